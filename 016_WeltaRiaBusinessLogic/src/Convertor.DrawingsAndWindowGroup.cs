@@ -385,19 +385,19 @@ namespace WeltaRia.BusinessLogic
                             oLI.StartShipDate = startShipDate;
                         }
 
-                        // A stop date is copied only while the line has none yet. The first unit
-                        // that carries a stop date sets it, and later units leave it unchanged.
-                        if (stopQuoteDate != DateTime.MinValue && oLI.StopQuoteDate < DateTime.MinValue || oLI.StopQuoteDate == DateTime.MinValue && stopQuoteDate != DateTime.MinValue)
+                        // A stop date is copied when the line has none or a later one, so the
+                        // line ends with the earliest stop date among its units.
+                        if (stopQuoteDate != DateTime.MinValue && oLI.StopQuoteDate > stopQuoteDate || oLI.StopQuoteDate == DateTime.MinValue && stopQuoteDate != DateTime.MinValue)
                         {
                             oLI.StopQuoteDate = stopQuoteDate;
                         }
 
-                        if (stopOrderDate != DateTime.MinValue && oLI.StopOrderDate < DateTime.MinValue || oLI.StopOrderDate == DateTime.MinValue && stopOrderDate != DateTime.MinValue)
+                        if (stopOrderDate != DateTime.MinValue && oLI.StopOrderDate > stopOrderDate || oLI.StopOrderDate == DateTime.MinValue && stopOrderDate != DateTime.MinValue)
                         {
                             oLI.StopOrderDate = stopOrderDate;
                         }
 
-                        if (stopShipDate != DateTime.MinValue && oLI.StopShipDate < DateTime.MinValue || oLI.StopShipDate == DateTime.MinValue && stopShipDate != DateTime.MinValue)
+                        if (stopShipDate != DateTime.MinValue && oLI.StopShipDate > stopShipDate || oLI.StopShipDate == DateTime.MinValue && stopShipDate != DateTime.MinValue)
                         {
                             oLI.StopShipDate = stopShipDate;
                         }

@@ -184,16 +184,15 @@ namespace WeltaRia.BusinessLogic {
 						if ((windowGroupStartShip != DateTime.MinValue && oli.StartShipDate == DateTime.MinValue) || oli.StartShipDate < windowGroupStartShip) {
 							oli.StartShipDate = windowGroupStartShip;
 						}
-						// Stop dates are only filled in, never moved. A line with no stop date
-						// takes the group's, and a line that already has one keeps it, even if it
-						// is later than the group's.
-						if ((windowGroupExpireQuote != DateTime.MinValue && oli.StopQuoteDate < DateTime.MinValue) || (oli.StopQuoteDate == DateTime.MinValue && windowGroupExpireQuote != DateTime.MinValue)) {
+						// A line with no stop date takes the group's, and a line stop date later
+						// than the group's is pulled back to it.
+						if ((windowGroupExpireQuote != DateTime.MinValue && oli.StopQuoteDate > windowGroupExpireQuote) || (oli.StopQuoteDate == DateTime.MinValue && windowGroupExpireQuote != DateTime.MinValue)) {
 							oli.StopQuoteDate = windowGroupExpireQuote;
 						}
-						if ((windowGroupExpireOrder != DateTime.MinValue && oli.StopOrderDate < DateTime.MinValue) || (oli.StopOrderDate == DateTime.MinValue && windowGroupExpireOrder != DateTime.MinValue)) {
+						if ((windowGroupExpireOrder != DateTime.MinValue && oli.StopOrderDate > windowGroupExpireOrder) || (oli.StopOrderDate == DateTime.MinValue && windowGroupExpireOrder != DateTime.MinValue)) {
 							oli.StopOrderDate = windowGroupExpireOrder;
 						}
-						if ((windowGroupExpireShip != DateTime.MinValue && oli.StopShipDate < DateTime.MinValue) || oli.StopShipDate == DateTime.MinValue && windowGroupExpireShip != DateTime.MinValue) {
+						if ((windowGroupExpireShip != DateTime.MinValue && oli.StopShipDate > windowGroupExpireShip) || oli.StopShipDate == DateTime.MinValue && windowGroupExpireShip != DateTime.MinValue) {
 							oli.StopShipDate = windowGroupExpireShip;
 						}
 					} else {

@@ -649,7 +649,7 @@ namespace WeltaRia.BusinessLogic
                 
                     // DateTime.MinValue means "no date". A start date is replaced only when the
                     // group has one and the line's own date is unset or earlier, so the later
-                    // start wins. A stop date is taken only when the line has none yet.
+                    // start wins. A stop date is taken when the line has none or a later one.
                     if (startQuoteDate != DateTime.MinValue && 
                        (newLine.StartQuoteDate == DateTime.MinValue || newLine.StartQuoteDate < startQuoteDate)) newLine.StartQuoteDate = startQuoteDate;                                      
                     if (startOrderDate != DateTime.MinValue && 
@@ -657,13 +657,13 @@ namespace WeltaRia.BusinessLogic
                     if (startShipDate != DateTime.MinValue && 
                         (newLine.StartShipDate == DateTime.MinValue || newLine.StartShipDate < startShipDate)) newLine.StartShipDate = startShipDate;                                               
                     if (stopQuoteDate != DateTime.MinValue && 
-                        (newLine.StopQuoteDate < DateTime.MinValue || 
+                        (newLine.StopQuoteDate > stopQuoteDate || 
                         (newLine.StopQuoteDate == DateTime.MinValue && stopQuoteDate != DateTime.MinValue))) newLine.StopQuoteDate = stopQuoteDate;                                                                   
                     if (stopOrderDate != DateTime.MinValue && 
-                        (newLine.StopOrderDate < DateTime.MinValue || 
+                        (newLine.StopOrderDate > stopOrderDate || 
                         (newLine.StopOrderDate == DateTime.MinValue && stopOrderDate != DateTime.MinValue))) newLine.StopOrderDate = stopOrderDate;                                                                   
                     if (stopShipDate != DateTime.MinValue && 
-                        (newLine.StopShipDate < DateTime.MinValue || 
+                        (newLine.StopShipDate > stopShipDate || 
                         (newLine.StopShipDate == DateTime.MinValue && stopShipDate != DateTime.MinValue))) newLine.StopShipDate = stopShipDate;                                                                   
                 }
                 else

@@ -494,19 +494,19 @@ namespace WeltaRia.BusinessLogic
               item.StartShipDate = shpstartDate;
             }
 
-            if (((qtStopDate != DateTime.MinValue && item.StopQuoteDate < DateTime.MinValue)
+            if (((qtStopDate != DateTime.MinValue && item.StopQuoteDate > qtStopDate)
                   || (item.StopQuoteDate == DateTime.MinValue && qtStopDate != DateTime.MinValue)))
             {
               item.StopQuoteDate = qtStopDate;
             }
 
-            if (((ordStopDate != DateTime.MinValue && item.StopOrderDate < DateTime.MinValue)
+            if (((ordStopDate != DateTime.MinValue && item.StopOrderDate > ordStopDate)
                   || (item.StopOrderDate == DateTime.MinValue && ordStopDate != DateTime.MinValue)))
             {
               item.StopOrderDate = ordStopDate;
             }
 
-            if (((shpStopDate != DateTime.MinValue && item.StopShipDate < DateTime.MinValue)
+            if (((shpStopDate != DateTime.MinValue && item.StopShipDate > shpStopDate)
                   || (item.StopShipDate == DateTime.MinValue && shpStopDate != DateTime.MinValue)))
             {
               item.StopShipDate = shpStopDate;

@@ -114,17 +114,17 @@ namespace WeltaRia
                         {
                             lineItem.StartShipDate = dtStartShipDate;
                         }
-                        // An unset stop date on the line item takes the group's stop date. A stop
-                        // date that is already set is kept.
-                        if (dtStopQuoteDate != DateTime.MinValue && lineItem.StopQuoteDate < DateTime.MinValue || (lineItem.StopQuoteDate == DateTime.MinValue && dtStopQuoteDate != DateTime.MinValue))
+                        // An unset or later stop date on the line item takes the group's stop
+                        // date.
+                        if (dtStopQuoteDate != DateTime.MinValue && lineItem.StopQuoteDate > dtStopQuoteDate || (lineItem.StopQuoteDate == DateTime.MinValue && dtStopQuoteDate != DateTime.MinValue))
                         {
                             lineItem.StopQuoteDate = dtStopQuoteDate;
                         }
-                        if (dtStopOrderDate != DateTime.MinValue && lineItem.StopOrderDate < DateTime.MinValue || (lineItem.StopOrderDate == DateTime.MinValue && dtStopOrderDate != DateTime.MinValue))
+                        if (dtStopOrderDate != DateTime.MinValue && lineItem.StopOrderDate > dtStopOrderDate || (lineItem.StopOrderDate == DateTime.MinValue && dtStopOrderDate != DateTime.MinValue))
                         {
                             lineItem.StopOrderDate = dtStopOrderDate;
                         }
-                        if (dtStopShipDate != DateTime.MinValue && lineItem.StopShipDate < DateTime.MinValue || (lineItem.StopShipDate == DateTime.MinValue && dtStopShipDate != DateTime.MinValue))
+                        if (dtStopShipDate != DateTime.MinValue && lineItem.StopShipDate > dtStopShipDate || (lineItem.StopShipDate == DateTime.MinValue && dtStopShipDate != DateTime.MinValue))
                         {
                             lineItem.StopShipDate = dtStopShipDate;
                         }

@@ -248,20 +248,19 @@ namespace WeltaRia
                             oLI.StartShipDate = dStartShipDate;
                         }
 
-                        // A line stop date is copied from the group only when the line has none
-                        // and the group has one; an existing line stop date is kept even if it
-                        // differs from the group's.
-                        if ( ( dStopQuoteDate != DateTime.MinValue && oLI.StopQuoteDate < DateTime.MinValue ) ||
+                        // A line stop date is copied from the group when the group has one and
+                        // the line has none or a later one.
+                        if ( ( dStopQuoteDate != DateTime.MinValue && oLI.StopQuoteDate > dStopQuoteDate ) ||
                             ( oLI.StopQuoteDate == DateTime.MinValue && dStopQuoteDate != DateTime.MinValue ) )
                         {
                             oLI.StopQuoteDate = dStopQuoteDate;
                         }
-                        if ( ( dStopOrderDate != DateTime.MinValue && oLI.StopOrderDate < DateTime.MinValue ) ||
+                        if ( ( dStopOrderDate != DateTime.MinValue && oLI.StopOrderDate > dStopOrderDate ) ||
                             ( oLI.StopOrderDate == DateTime.MinValue && dStopOrderDate != DateTime.MinValue ) )
                         {
                             oLI.StopOrderDate = dStopOrderDate;
                         }
-                        if ( ( dStopShipDate != DateTime.MinValue && oLI.StopShipDate < DateTime.MinValue ) ||
+                        if ( ( dStopShipDate != DateTime.MinValue && oLI.StopShipDate > dStopShipDate ) ||
                             ( oLI.StopShipDate == DateTime.MinValue && dStopShipDate != DateTime.MinValue ) )
                         {
                             oLI.StopShipDate = dStopShipDate;

@@ -653,16 +653,16 @@ namespace WeltaRia
                     {
                         oLine.StartShipDate = dStartShipDate;
                     }
-                    // A stop date is copied only when the line has none and the group has one.
-                    if ((dStopQuoteDate != DateTime.MinValue && oLine.StopQuoteDate < DateTime.MinValue) || (oLine.StopQuoteDate == DateTime.MinValue && dStopQuoteDate != DateTime.MinValue))
+                    // A stop date is copied when the group has one and the line has none or a later one.
+                    if ((dStopQuoteDate != DateTime.MinValue && oLine.StopQuoteDate > dStopQuoteDate) || (oLine.StopQuoteDate == DateTime.MinValue && dStopQuoteDate != DateTime.MinValue))
                     {
                         oLine.StopQuoteDate = dStopQuoteDate;
                     }
-                    if ((dStopOrderDate != DateTime.MinValue && oLine.StopOrderDate < DateTime.MinValue) || (oLine.StopOrderDate == DateTime.MinValue && dStopOrderDate != DateTime.MinValue))
+                    if ((dStopOrderDate != DateTime.MinValue && oLine.StopOrderDate > dStopOrderDate) || (oLine.StopOrderDate == DateTime.MinValue && dStopOrderDate != DateTime.MinValue))
                     {
                         oLine.StopOrderDate = dStopOrderDate;
                     }
-                    if ((dStopShipDate != DateTime.MinValue && oLine.StopShipDate < DateTime.MinValue) || (oLine.StopShipDate == DateTime.MinValue && dStopShipDate != DateTime.MinValue))
+                    if ((dStopShipDate != DateTime.MinValue && oLine.StopShipDate > dStopShipDate) || (oLine.StopShipDate == DateTime.MinValue && dStopShipDate != DateTime.MinValue))
                     {
                         oLine.StopShipDate = dStopShipDate;
                     }
