@@ -73,13 +73,13 @@ namespace WeltaRia.BusinessLogic
                     subMullWindowGroup = mullWindowGroup.Children[subLineItem.LineItemID];
                 }
 
-                // This reassigns the parameter, so the mode used for the next iteration's group
-                // lookup comes from the previous sub-line's level, not from the caller's value.
-                isParentLine = subLineItem.LineLevel == 0;
+                // The sub-line's own level decides its mode; the caller's value stays in use for
+                // every iteration's group lookup.
+                bool isSubParentLine = subLineItem.LineLevel == 0;
 
                 if (subMullWindowGroup != null)
                 {
-                    GetLineItemTranslation(subLineItem, subMullWindowGroup, isParentLine);
+                    GetLineItemTranslation(subLineItem, subMullWindowGroup, isSubParentLine);
                 }
             }
         }
