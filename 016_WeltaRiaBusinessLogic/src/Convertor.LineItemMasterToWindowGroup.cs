@@ -488,7 +488,9 @@ namespace WeltaRia.BusinessLogic {
 				if (!lim.SpecialUnitDrawingSet) {
 					lim.SpecialUnitDrawing = lim.SerializedDrawingPrimes;
 				}
-				lim.Price = -1e9;
+				if (!wg.ParadigmPlusAppConfig.KeepSpecialOrderEstimates) {
+					lim.Price = 0.0;
+				}
 				GenerateSpecialBOM(lim, wg);
 				foreach (clsLineItem lineItemChild in lim.LineItems) {
 					if (lineItemChild.SpecialOrderUnit) {
