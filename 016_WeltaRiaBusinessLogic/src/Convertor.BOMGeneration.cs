@@ -215,7 +215,7 @@ namespace WeltaRia.BusinessLogic
         public static void GenerateSpecialBOM(clsLineItemMaster lim, AWindowGroup wg)
         {
             //TFS # 75176 - Added below condition.
-            if (wg.ParadigmPlusAppConfig.AllowSpecialOrderLineBOMEdit)
+            if (wg.ParadigmPlusAppConfig.AllowSpecialOrderLineBOMEdit || !wg.CanGenerateBOM)
                 return;
             MullWindowGroupList oMWGs;
 
