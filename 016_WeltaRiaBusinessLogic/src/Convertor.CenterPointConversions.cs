@@ -252,7 +252,10 @@ namespace WeltaRia.BusinessLogic
             // The nomenclature list configuration does not generate its own grid.
             if (configuration == null || configuration.DataAccess.IsNomenclatureBrand || configuredLine.TouchQuote == null || configuredLine.TouchQuote.ProductId < 1)
             {
-                SaveTouchQuoteGridToConfiguredLine(configuredLine, configuration, null, null);
+                if (configuredLine.TouchQuote != null)
+                {
+                    SaveTouchQuoteGridToConfiguredLine(configuredLine, configuration, null, null);
+                }
                 return;
             }
 
