@@ -577,6 +577,7 @@ namespace WeltaRia.BusinessLogic
             double QuoteExchangeRate = 0;
 
             // Make sure we only put the pricing modifiers on once.
+            oLI.PricingModifiers.Clear();
             oLI.PricingModifiersCustomer.Clear();
             oLI.Discounts.Clear();
             oLI.CostMods.Clear();
