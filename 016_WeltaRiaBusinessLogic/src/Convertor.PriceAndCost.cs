@@ -336,7 +336,7 @@ namespace WeltaRia.BusinessLogic
                         // replaces the one stored above. The original list, manufacturer and
                         // dealer prices are still the newly calculated ones.
                         SetLineItemPrice(oLI, listPrice, fManufacturerPrice, dlrPrice,
-                            customerListPrice, listPrice, fManufacturerPrice,
+                            customerPrice, listPrice, fManufacturerPrice,
                             discountedPrice, customerListPrice, dealerQuote, origCustomerPrice,Cost);
                     }
                 }
