@@ -2286,14 +2286,16 @@ namespace WeltaRia.BusinessLogic
 
 			//Add Info Link for Brand
 			Brand brand = m_oAppConfig.Brands.Find(BrandID);
-            // brand is not checked for null before this copy, while the image line below does
-            // check it.
-            oTreeNode.AnswerInfoLink.CopyFrom(brand);
+            // A brand missing from the configuration leaves the node without an info link.
+            if (brand != null)
+            {
+                oTreeNode.AnswerInfoLink.CopyFrom(brand);
+            }
 
 			//Image
 			oTreeNode.ImageRelativePath = brand == null ? null : brand.ProductTreeImageLocation;
 
-            if (m_dctDataAccess.All.ContainsKey(0))
+            if (brand != null && m_dctDataAccess.All.ContainsKey(0))
             {
                 IAppDataAccess InfoDataAccess = m_dctDataAccess.All[0];
                 oTreeNode.AnswerInfoLink.InfoLinkIconURL = InfoDataAccess.TranslateMessage(brand.InfoLinkIconURL, BrandID.ToString(), TranslationTables.BrandInfo, "InfoLinkIconURL");
