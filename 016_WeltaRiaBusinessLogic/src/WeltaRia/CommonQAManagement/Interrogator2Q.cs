@@ -104,7 +104,7 @@ namespace WeltaRia.CommonQAManagement
     {
       //From the questions in the group, generate the QuestionGroupList
       //from the WindowList
-      QuestionGroupList lCommon = this.CreateQGLFromWindowList(wl, false, null, false);
+      QuestionGroupList lCommon = this.CreateQGLFromWindowList(wl, false, null, includeSubunitNameInQuestionName);
 
 
       return lCommon;
