@@ -427,6 +427,8 @@ namespace WeltaRia {
 					case QuestionClass.WindowGrilleTypeQuestion:
 					case QuestionClass.WindowGrillePatternQuestion:
 					case QuestionClass.CommonQuestion:
+					case QuestionClass.CommonGrilleTypeQuestion:
+					case QuestionClass.CommonGrillePatternQuestion:
 					case QuestionClass.CommonDimension:
 					case QuestionClass.LayoutQuestion:
 					case QuestionClass.WrappingQuestion:
