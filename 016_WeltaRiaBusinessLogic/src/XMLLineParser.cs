@@ -107,8 +107,8 @@ namespace WeltaRia.BusinessLogic
                                 }
                             }
                         }
-                        FillQuestionInformation(subunitElem, AttributeTypes.WindowQuestion);
-                        FillDimensionInformation(subunitElem, AttributeTypes.WindowDimension);
+                        item.Attributes.AddRange(FillQuestionInformation(subunitElem, AttributeTypes.WindowQuestion));
+                        item.Attributes.AddRange(FillDimensionInformation(subunitElem, AttributeTypes.WindowDimension));
                         item.Attributes.Add(attribute);
                     }
                 }
