@@ -63,12 +63,14 @@ namespace WeltaRia.Data
             }
             //load DL 5.2 and above std ws query codes
             sb.Length = 0;
-            // This read has no try/catch, so if WindowsetStandards2 is missing or the query fails,
-            // the exception escapes and the whole load is lost. The left join keeps standards that
+            // Like the first block, failures in this read are swallowed, so a missing
+            // WindowsetStandards2 table adds no codes. The left join keeps standards that
             // have no group, which is why GroupName is checked for DBNull below.
             sb.Append("select standardid, quickcode, WSID, Height, Width, NumberWide, groupname from WindowsetStandards2")
                 .Append(" left join WindowSetStandardGroup")
                 .Append(" on WindowSetStandardGroup.groupid = WindowsetStandards2.groupid where quickcode is not null order by quickcode");
+            try
+            {
             using (IDbCommand cmd = conn.CreateCommand())
             {
                 cmd.CommandText = sb.ToString();
@@ -98,6 +100,10 @@ namespace WeltaRia.Data
                         ql.Add(qc);
                     }
                 }
+            }
+            }
+            catch
+            {
             }
 
             //load DL 4.00 minor and above std quick codes
