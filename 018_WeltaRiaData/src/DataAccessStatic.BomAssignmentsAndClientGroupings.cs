@@ -374,11 +374,21 @@ namespace WeltaRia.Data
             var dbFullPath = GetLocalSqlToAccessDBFullPath(sqlToAccessDbRelativePath, appConfig, rootlocalDbPath);
             // The file name may be part of the relative path, so split that off first
             var matchIndex = dbFullPath.LastIndexOf(sqlToAccessDbRelativePath);
+            if (matchIndex < 0)
+            {
+                var segmentCount = sqlToAccessDbRelativePath.Trim().TrimStart(new[] { '\\' }).Split('\\').Length;
+                matchIndex = dbFullPath.Length;
+                for (var i = 0; i < segmentCount && matchIndex > 0; i++)
+                {
+                    matchIndex = dbFullPath.LastIndexOfAny(new[] { '\\', '/' }, matchIndex - 1);
+                }
+                matchIndex = Math.Max(0, matchIndex + 1);
+            }
             // The path is split at the last occurrence of the adjusted relative path, so the
-            // prefix becomes the base directory and the remainder the file part. LastIndexOf
-            // returns -1 when the relative path is not found verbatim, for example after the Trim
-            // or TrimStart of a leading backslash in GetLocalSqlToAccessDBFullPath, and Substring
-            // then throws.
+            // prefix becomes the base directory and the remainder the file part. When the
+            // relative path is not found verbatim, for example after the Trim or TrimStart in
+            // GetLocalSqlToAccessDBFullPath or a renamed file, the remainder is taken as the
+            // same number of trailing path segments as the relative path has.
             var baseDirectory = dbFullPath.Substring(0, matchIndex);// Let's assume the app path cannot be a substring of the database path
 
             return SQLToAccessHelper.
