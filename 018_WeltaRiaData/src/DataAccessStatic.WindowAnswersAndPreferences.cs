@@ -513,9 +513,9 @@ namespace WeltaRia.Data
 		{
 			XmlNamedNodeMap nodeMap = node.Attributes;
 
-			// Attributes is null only for non-element nodes. An element with no attributes still
-			// reaches Item(Count), which returns null there.
-			if (nodeMap != null)
+			// Attributes is null only for non-element nodes. An element with too few attributes
+			// also returns an empty string.
+			if (nodeMap != null && nodeMap.Count > Count)
 				return nodeMap.Item(Count).Value;
 			else
 				return "";

@@ -995,7 +995,7 @@ namespace ZALDETIA.PartsConfigurator.Data
 		{
 			XmlNamedNodeMap nodeAttrb = node.Attributes;
 
-			if (nodeAttrb != null)
+			if (nodeAttrb != null && nodeAttrb.Count > Count)
 			{
 				return nodeAttrb.Item(Count).Value;
 			}
