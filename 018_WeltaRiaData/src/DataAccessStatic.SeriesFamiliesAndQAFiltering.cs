@@ -534,16 +534,16 @@ where r.DoorModelID = @DoorModelID
                     cacheSettings);
 
             // The result transposes the table: list[i] holds column i of every row. Every row is
-            // assumed to be at least as long as the first. Because empty and "-" entries are
-            // dropped, rows can differ in length, and then qq[i] throws. For example, rows {a,b,v}
-            // and {c,v} fail at i = 2.
+            // sized by the first row. Because empty and "-" entries are dropped, rows can differ
+            // in length, and a row shorter than the first gives an empty string for the missing
+            // column. For example, rows {a,b,v} and {c,v} give column 2 as {v, ""}.
             if (table.Length > 0)
             {
                 var list =
                     new System.Collections.Generic.List<System.Collections.Generic.List<string>>(table[0].Length);
                 for (int i = 0; i < table[0].Length; i++)
                 {
-                    list.Add(table.Select(qq => qq[i]).ToList());
+                    list.Add(table.Select(qq => i < qq.Length ? qq[i] : string.Empty).ToList());
 
                 }
                 return list;
