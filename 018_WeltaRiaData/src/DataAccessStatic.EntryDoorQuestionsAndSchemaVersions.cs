@@ -324,8 +324,11 @@ namespace WeltaRia.Data
 		internal static Dictionary<EntryDoorQuestion, Question> GetEntryDoorQuestions(OnDemandConnection connection, DataProviderType? localDataProviderType,
 			DBSchemaVersions schemaVersion, AWindow unit, FENMEROObjectCache cache, DataAccessCacheTimeToLiveSettings cacheSettings)
 		{
-			// Unlike its siblings this overload does not check the schema version; before schema
+			// Like its siblings this overload returns null before schema 39; before schema
 			// 67 the assignment query is not filtered by group.
+			if (schemaVersion < DBSchemaVersions.EntryDoorTemplates)
+				return null;
+
 			if (unit == null)
 				return null;
 
