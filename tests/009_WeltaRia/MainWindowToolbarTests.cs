@@ -169,6 +169,50 @@ namespace Suite.Tests
             }
         }
 
+        // Deleting a dealer's return from the project list: a delete the user cancels leaves the original's line master marked
+        // as taken by a return, and so does one that goes ahead while another return still takes another line of it.
+        [Fact]
+        public void DeletingAReturn_KeepsTheOriginalsReturnMark_WhileAReturnStillTakesFromIt()
+        {
+            clsApplicationObject app;
+            Guid clientID;
+            using (WeltaRia.ClientApplication.Form1 form = MainWindow(out app, out clientID))
+            {
+                var lim = new clsLineItemMaster { Quantity = 1, ReturnLIM = ReturnLIMTypes.ExistingLIMReferencedForReturn };
+                lim.AddLineItem(new clsLineItem { Quantity = 1 });
+                lim.AddLineItem(new clsLineItem { Quantity = 1 });
+                clsQuotation order = Save(app, clientID, "Q-6", ChildQuoteTypes.None, line: lim);
+                var returns = new List<clsQuotation>();
+                foreach (clsLineItem taken in lim.LineItems)
+                {
+                    var rlim = new clsLineItemMaster { Quantity = -1, ReturnLIM = ReturnLIMTypes.Return, SourceLineItemMaster = lim.LineItemMasterID };
+                    rlim.AddLineItem(new clsLineItem { Quantity = -1, SourceLineItem = taken.LineItemID });
+                    clsQuotation ret = Save(app, clientID, "Q-6-R" + (returns.Count + 1), ChildQuoteTypes.Return, QuoteStatus.None, line: rlim);
+                    ret.ParentQuotes.Add(new QuoteRelationShip { ParentID = order.QuotationID, ChildID = ret.QuotationID, ChildType = ChildQuoteTypes.Return });
+                    Assert.True(new WeltaRia.SimpleQuoteOperations(app).SaveQuote(ret, true, true));
+                    returns.Add(ret);
+                }
+                Func<ReturnLIMTypes> mark = () => ((clsLineItemMaster)new WeltaRia.SimpleQuoteOperations(app)
+                    .LoadQuote(order.QuotationID, false, false, app.AppConfig.ApplicationName, false).LineItemMasters[0]).ReturnLIM;
+                form.Show();
+                var dialogs = new Timer { Interval = 100 };
+                dialogs.Tick += delegate
+                {
+                    foreach (ZALDETIAMessageBox box in Application.OpenForms.OfType<ZALDETIAMessageBox>().ToArray())
+                        box.DialogResult = DialogResult.Cancel;
+                };
+                dialogs.Start();
+                form.OnDeleteQuote(returns[0].QuotationID);
+                dialogs.Stop();
+                Assert.NotNull(app.LocalDataAccess.LoadQuote(returns[0].QuotationID, false, false));
+                Assert.Equal(ReturnLIMTypes.ExistingLIMReferencedForReturn, mark());
+
+                form.OnDeleteQuote(returns[0].QuotationID, true);
+                Assert.Null(app.LocalDataAccess.LoadQuote(returns[0].QuotationID, false, false));
+                Assert.Equal(ReturnLIMTypes.ExistingLIMReferencedForReturn, mark());
+            }
+        }
+
         // "View Retail Quotes with errors" above the project list shows the user's quotes with errors (the main window's
         // ViewQuoteErrors, which also shows them when the window is first shown); once shown, the main window no longer
         // stays on top, so the dialogs it opens show above it.
