@@ -213,6 +213,48 @@ namespace Suite.Tests
             }
         }
 
+        // Closing a dealer's main window while a quote waits to be sent to the server asks about it; Cancel there keeps the
+        // window open, and with it the quotes saved only for the session (temporarily), which a close removes.
+        [Fact]
+        public void CancelledClose_KeepsTheTemporarilySavedQuotes()
+        {
+            using (var server = new DealerServer())
+            {
+                server.Start();
+                clsApplicationObject app;
+                Guid clientID;
+                using (WeltaRia.ClientApplication.Form1 form = MainWindow(out app, out clientID, server))
+                {
+                    clsQuotation unsent = Save(app, clientID, "Q-7", ChildQuoteTypes.None, QuoteStatus.None);
+                    clsQuotation temporary = Save(app, clientID, "Q-8", ChildQuoteTypes.None, QuoteStatus.None);
+                    app.LocalDataAccess.UpdateQuoteDirtyBit(unsent.QuotationID, LocalQuoteDirtyBit.UploadToServer);
+                    app.LocalDataAccess.UpdateQuoteDirtyBit(temporary.QuotationID, LocalQuoteDirtyBit.TemporarySave);
+                    form.Show();
+                    app.StartNetworkMonitor();   // (the start's background thread starts it after its preloads)
+                    for (DateTime end = DateTime.Now.AddSeconds(30); !app.NetworkIsAvailable && DateTime.Now < end; System.Threading.Thread.Sleep(100))
+                        Application.DoEvents();
+                    int asked = 0;
+                    var dialogs = new Timer { Interval = 100 };
+                    dialogs.Tick += delegate
+                    {
+                        foreach (ZALDETIA.CenterpointUI.FormDirtyQuotes dirty in Application.OpenForms.OfType<ZALDETIA.CenterpointUI.FormDirtyQuotes>().ToArray())
+                        {
+                            asked++;
+                            dirty.Close();
+                        }
+                    };
+                    dialogs.Start();
+                    form.Close();
+                    dialogs.Stop();
+                    app.StopNetworkMonitor();
+
+                    Assert.Equal(1, asked);
+                    Assert.False(form.IsDisposed);
+                    Assert.NotNull(app.LocalDataAccess.LoadQuote(temporary.QuotationID, false, false));
+                }
+            }
+        }
+
         // "View Retail Quotes with errors" above the project list shows the user's quotes with errors (the main window's
         // ViewQuoteErrors, which also shows them when the window is first shown); once shown, the main window no longer
         // stays on top, so the dialogs it opens show above it.
