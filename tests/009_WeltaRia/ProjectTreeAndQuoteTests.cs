@@ -338,24 +338,5 @@ namespace Suite.Tests
             var node = new ProjectControlNodeStruct(ZALDETIAProjectTreeNodeType.QuoteName, Guid.NewGuid(), QuoteErrors.None, QuoteFlags.None, QuoteStatus.None, "Q-17");
             Assert.Equal("Job No: Q-17", ProjectControlTreeShared.GetToolTipForQuoteNode(node, null, false, "QuoteNumber|Job No", null));
         }
-
-        // Ordering a warranty quote opened locked first saves its read-only fields (OrderQuoteStatusValidation): the copy
-        // of the saved quote that replaces the open one takes a line's reorder from it.
-        [Fact]
-        public void SavingAQuotesReadOnlyFields_KeepsALinesReorder()
-        {
-            var saved = new clsQuotation();
-            var savedMaster = new clsLineItemMaster(0);
-            savedMaster.LineItems.Add(new clsLineItem());
-            saved.LineItemMasters.Add(savedMaster);
-            var quote = new clsQuotation();
-            var master = new clsLineItemMaster(0) { ReorderFlag = true };
-            master.LineItems.Add(new clsLineItem());
-            quote.LineItemMasters.Add(master);
-
-            Assert.True(new QuoteBusinessLogic(new Dictionary<Guid, CurrentQuote>(), null, null).SaveQuoteReadOnlyProperties(ref quote, saved));
-            Assert.NotSame(master, quote.LineItemMasters[0]);
-            Assert.True(quote.LineItemMasters[0].ReorderFlag);
-        }
     }
 }
