@@ -32,5 +32,20 @@ namespace Suite.Tests
         {
             Assert.Throws<Exception>(() => XMLLineParser.ParseXMLForLine(XElement.Parse("<line><window/></line>")));
         }
+
+        [Fact]
+        public void SubunitQuestionsAndDimensionsAreKept()
+        {
+            var line = XElement.Parse(
+                "<line><windowset><windowsetid>42</windowsetid></windowset><window><subunits><subunit><subunittype>Casement</subunittype>" +
+                "<questions><question><questionbackendname>Hinge</questionbackendname><answerbackendname>Left</answerbackendname></question></questions>" +
+                "<dimensions><dimension><dimensionbackendname>Width</dimensionbackendname><value>20</value></dimension></dimensions>" +
+                "</subunit></subunits></window></line>");
+
+            var item = XMLLineParser.ParseXMLForLine(line);
+
+            Assert.Equal(new[] { "Hinge=Left", "Width=20" },
+                item.Attributes.FindAll(a => a.Name != null).ConvertAll(a => a.Name + "=" + a.Value).ToArray());
+        }
     }
 }
