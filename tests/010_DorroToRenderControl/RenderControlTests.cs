@@ -1,5 +1,9 @@
 using System.Collections;
 using System.Drawing;
+using System.Globalization;
+using System.IO;
+using System.Runtime.Serialization.Formatters.Binary;
+using System.Threading;
 using DorroTo.RenderControl;
 using DorroTo.RenderControl.DrawDXF;
 using DorroTo.RenderControl.Primes;
@@ -82,6 +86,53 @@ namespace Suite.Tests
             Assert.Equal(4f, p2.X, 3);
             Assert.Equal(36.87f, angle, 1);
             Assert.Equal(IntersectPoint.None, PrimeHelper.DoTheyIntersect(new DrawLine(-10, -3, 10, -3), arc, ref p1, ref p2, ref angle));
+        }
+
+        [Fact]
+        public void DxfNumbersAreWrittenWithAPointUnderACommaCulture()
+        {
+            CultureInfo previous = Thread.CurrentThread.CurrentCulture;
+            try
+            {
+                Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+                string dxf = new RenderDXF(Drawing(new DrawLine(1.5f, 2, 5, 6.25f, 0, Color.Red, 1))).DrawPrimesDXF();
+
+                Assert.Contains("\n1.5\n", dxf);
+                Assert.Contains("\n6.25\n", dxf);
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = previous;
+            }
+        }
+
+        [Fact]
+        public void DxfExportAsPolylinesSkipsAnEmptyLayer()
+        {
+            ArrayList drawing = Drawing(new DrawLine(1, 2, 5, 6, 0, Color.Red, 1));
+            ((PrimeContainer)drawing[0]).AddLayer(new LayerContainer { sLayerName = "Glass", bSaveAsPoly = true });
+
+            string dxf = new RenderDXF(drawing) { ExportPolylineAsLineArcs = false }.DrawPrimesDXF();
+
+            LayerContainer layer = (LayerContainer)((PrimeContainer)new RenderDXF().RenderDXFDrawing(dxf)[0]).oLayers[0];
+            DrawLine line = Assert.IsType<DrawLine>(layer.oPrimes[0]);
+            Assert.Equal(new[] { 1f, 2f, 5f, 6f }, new[] { line.X1, line.Y1, line.X2, line.Y2 });
+        }
+
+        [Fact]
+        public void AnImageSerializedWithTheFormatterKeepsItsPlaceSizeAndDrawOrder()
+        {
+            DrawImage original = new DrawImage("sash.png", 3f, 4f) { X1 = 10, Y1 = 20, DrawOrder = 2 };
+            BinaryFormatter formatter = new BinaryFormatter();
+            using (MemoryStream stream = new MemoryStream())
+            {
+                formatter.Serialize(stream, original);
+                stream.Position = 0;
+                DrawImage copy = (DrawImage)formatter.Deserialize(stream);
+
+                Assert.Equal(new RectangleF(10, 20, 4, 3), copy.GetThisPrimeRect());
+                Assert.Equal(2, copy.DrawOrder);
+            }
         }
     }
 }
