@@ -73,5 +73,17 @@ namespace Suite.Tests
             Assert.Single(p.glass);
             Assert.Equal(28f, p.glass[0].StartY);
         }
+
+        // Measured from the top, the proportion is the upper pane's glass height: the upper glass is 25 high, and the
+        // sash splits below it by the upper pane's glass offsets alone.
+        [Fact]
+        public void MeasuredFromTheTopTheUpperGlassHasTheGivenHeight()
+        {
+            Parametric p = Load();
+            Draw(p, "Glass Height Top", "True");
+
+            Glass upper = p.glass[1];
+            Assert.Equal(new float[] { 34, 25 }, new[] { upper.StartY, upper.Height });
+        }
     }
 }

@@ -162,5 +162,24 @@ namespace Suite.Tests
 
             Assert.Equal(new[] { "1001", "1002" }, groups.Select(g => g.WorkOrderNumber));
         }
+
+        // Insert Row on a grid the user can add rows to, with no cell chosen: the row is added at the end, ahead of the
+        // new-row placeholder.
+        [Fact]
+        public void InsertRowWithNoCurrentCellAddsTheRowAheadOfTheNewRow()
+        {
+            using (var grid = new DataGridView())
+            {
+                grid.Columns.Add("Part", "Part");
+                grid.Rows.Add("Sash");
+
+                int index = DataGridViewHelper.InsertRow(grid);
+
+                Assert.Equal(1, index);
+                Assert.Equal(3, grid.RowCount);
+                Assert.Equal("Sash", grid.Rows[0].Cells[0].Value);
+                Assert.True(grid.Rows[2].IsNewRow);
+            }
+        }
     }
 }
