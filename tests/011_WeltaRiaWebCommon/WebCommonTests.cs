@@ -158,6 +158,25 @@ namespace Suite.Tests
         }
 
         [Fact]
+        public void UserData_LoadedFromLegacyXml_SavesAndReadsBackAgain()
+        {
+            var user = new UserData();
+            user.LoadSerialization("<UserData><UserName>ann</UserName><LastUpdate>2026-12-14 08:30:00</LastUpdate></UserData>");
+
+            var copy = new UserData();
+            copy.LoadSerialization(user.GetSerialization());
+
+            Assert.Equal("ann", copy.UserName);
+            Assert.Equal(new DateTime(2026, 12, 14, 8, 30, 0), copy.LastUpdate);
+        }
+
+        [Fact]
+        public void Version_WithALargeRevision_KeepsTheRevision()
+        {
+            Assert.Equal(new Version(5, 2, 3, 40000), ZALDETIA.Versioning.ApplicationVersioning.CreateVersionFromText("5.2.3.40000"));
+        }
+
+        [Fact]
         public void LoginReply_CarriesTheSessionKeyEncrypted()
         {
             var login = new AuthenticateUserAppOutputParams { UserID = Guid.NewGuid() };
