@@ -1,6 +1,8 @@
 using System;
 using System.Collections.Generic;
+using Moq;
 using WeltaRia;
+using WeltaRia.Data;
 using Xunit;
 
 namespace Suite.Tests
@@ -46,6 +48,27 @@ namespace Suite.Tests
             Assert.Equal(72f, look.GetWidth());
             Assert.Equal(60f, look.GetHeight());
             Assert.Equal(LookStatusFlag.BaseLookRatiosChanged, look.LookAction);
+        }
+
+        [Fact]
+        public void TheTopWindowIsTheOneThatCoversTheLowerWindowNotOneBesideIt()
+        {
+            Func<float, float, Window> make = (startX, width) =>
+            {
+                Window w = new Window();
+                Dimension d = new Dimension("Width", MeasurementTypes.Width, QuestionTypes.FreeNumeric);
+                d.Value = width;
+                w.Dimensions.Add(d);
+                w.StartX = startX;
+                return w;
+            };
+            IDataAccess da = new Mock<IDataAccess>().Object;
+            Windowset top = new Windowset(da);
+            Window beside = make(20f, 10f), covering = make(0f, 40f);
+            top.Windows.Add(beside);
+            top.Windows.Add(covering);
+
+            Assert.Same(covering, new WindowGroup(da, null).GetTopWindow(top, make(5f, 10f)));
         }
     }
 }

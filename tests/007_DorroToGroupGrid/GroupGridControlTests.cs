@@ -95,5 +95,29 @@ namespace Suite.Tests
             Assert.Equal("6.5", child.GetFormattedValue());
             Assert.Equal("6.5", parent.GetFormattedValue());
         }
+
+        [Fact]
+        public void SelectRangeSelectsTheGivenNumberOfRows()
+        {
+            using (var grid = Load(false, "a", "b", "c"))
+            {
+                grid.SelectRange(0, 2);
+                Assert.Equal(2, grid.SelectedRows.Count);
+            }
+        }
+
+        [Fact]
+        public void YesNoAggregatesSkipEmptyValues()
+        {
+            var any = AggregateFactory.GetAggregate(AggregateAction.YesNoAny);
+            var all = AggregateFactory.GetAggregate(AggregateAction.YesNoAll);
+            foreach (object value in new object[] { null, "Yes" })
+            {
+                any.Add(value);
+                all.Add(value);
+            }
+            Assert.Equal("Yes", any.GetFormattedValue());
+            Assert.Equal("Yes", all.GetFormattedValue());
+        }
     }
 }
