@@ -264,17 +264,20 @@ namespace WeltaRia
 			m_sTexture = string.Empty;
 
 			//#81 the glasses that have at least one arc prime is marked as has radius
-			for (int i = 0; i < m_alPrimes.Count; i++)
-				if (m_alPrimes[i].GetType().ToString().EndsWith("DrawArc"))
-				{
-					m_bHasRadius = true;
-					break;
-				}
+			m_bHasRadius = HasArc(m_alPrimes);
 
 			//Read the Part Number and set the index of the Part number.
 			SGFunctions.ReadPartNumber(ref m_alPrimes, out m_sPartNumber, out m_iPartNumberIndex);
 		}
 		
+		private static bool HasArc(ArrayList alPrimes)
+		{
+			for (int i = 0; i < alPrimes.Count; i++)
+				if (alPrimes[i].GetType().ToString().EndsWith("DrawArc"))
+					return true;
+			return false;
+		}
+
 		/// <summary>
 		/// Builds an empty piece meant to be filled by LoadSerialization.
 		/// </summary>
@@ -493,14 +496,7 @@ namespace WeltaRia
 						m_oLC = oCont;
 						m_oLimits = oCont.Limits;
 						m_alPrimes = oCont.oPrimes;
-						// The glasses that have at least one arc prime are marked as has radius.
-						m_bHasRadius = false;
-						for (int i = 0; i < m_alPrimes.Count; i++)
-							if (m_alPrimes[i].GetType().ToString().EndsWith("DrawArc"))
-							{
-								m_bHasRadius = true;
-								break;
-							}
+						m_bHasRadius = HasArc(m_alPrimes);
 						break;
 					}
 				}

@@ -324,9 +324,9 @@ namespace WeltaRia
                                         }
                                     }
 
+                                    AMullWindowGroup foundwindowgroup = null;
                                     if (sharesFieldUnitBelow)
                                     {
-                                        AMullWindowGroup foundwindowgroup = null;
                                         for (int i = mullwindowgroup.Count - 1; i > -1; i--)
                                         {
                                             AMullWindowGroup fw = mullwindowgroup[i];
@@ -336,36 +336,21 @@ namespace WeltaRia
                                                 break;
                                             }
                                         }
+                                    }
 
-                                        // When no group fits, the window starts a new group,
-                                        // since its left mull splits it from the group being built.
-                                        if (foundwindowgroup != null)
+                                    // When no group below fits, the window starts a new group,
+                                    // since its left mull splits it from the group being built.
+                                    if (foundwindowgroup != null)
+                                    {
+                                        foundwindowgroup.Windows.Add(win);
+                                        foundwindowgroup.WrappingDLL.WindowSets.Add(ws);
+                                        foundwindowgroup.CommonDLL.WindowSets.Add(ws);
+                                        foundwindowgroup.EndX = win.StartX + win.Width;
+                                        foundwindowgroup.EndY = win.StartY + win.Height;
+                                        foreach (Mull m in win.BottomMulls)
                                         {
-                                            foundwindowgroup.Windows.Add(win);
-                                            foundwindowgroup.WrappingDLL.WindowSets.Add(ws);
-                                            foundwindowgroup.CommonDLL.WindowSets.Add(ws);
-                                            foundwindowgroup.EndX = win.StartX + win.Width;
-                                            foundwindowgroup.EndY = win.StartY + win.Height;
-                                            foreach (Mull m in win.BottomMulls)
-                                            {
-                                                if (!foundwindowgroup.Mulls.Contains(m))
-                                                    foundwindowgroup.Mulls.Add(m);
-                                            }
-                                        }
-                                        else
-                                        {
-                                            mullwindowgrp = (AMullWindowGroup)this.odataaccess.GetMullWindowGroup(win.WrapID, win.WID, ws.WSID);
-                                            mullwindowgrp.LineNumber = linenum;
-                                            mullwindowgrp.CommonDLL.RotationAngle = this.RotationAngle;
-                                            linenum++;
-                                            this.mullwindowgroup.Add(mullwindowgrp);
-                                            mullwindowgrp.Windows.Add(win);
-                                            mullwindowgrp.WrappingDLL.WindowSets.Add(ws);
-                                            mullwindowgrp.CommonDLL.WindowSets.Add(ws);
-                                            mullwindowgrp.StartX = win.StartX;
-                                            mullwindowgrp.StartY = win.StartY;
-                                            mullwindowgrp.EndX = win.StartX + win.Width;
-                                            mullwindowgrp.EndY = win.StartY + win.Height;
+                                            if (!foundwindowgroup.Mulls.Contains(m))
+                                                foundwindowgroup.Mulls.Add(m);
                                         }
                                     }
                                     else

@@ -509,12 +509,7 @@ namespace ZALDETIA.CommonLibrary
                     await webClient.DownloadFileTaskAsync(new Uri(WEBVIEW_RUNTIME_INSTALLER_LINK), installerPath);
                 }
                 var proecess = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo(installerPath, "/install") { UseShellExecute = true, Verb = "runas" });
-                await System.Threading.Tasks.Task.Run(() =>
-                {
-                    do
-                    {
-                    } while (proecess.WaitForExit(1000) == false);
-                });
+                await System.Threading.Tasks.Task.Run(() => proecess.WaitForExit());
                 if (proecess.ExitCode == 0)
                 {
                     ClearLinkSource();

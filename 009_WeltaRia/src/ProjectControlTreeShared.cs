@@ -471,14 +471,12 @@ namespace WeltaRia
 
 					if (item.StartsWith("QuoteNumber"))
 					{
-						string displayName = "Quote Number";
+						string displayName = GetTTDisplayNameOverride("Quote Number", item);
 						// The system quote name is used only when no override label was given. An
 						// explicit "QuoteNumber|Quote Number" label looks the same as no override
 						// and is also replaced.
-						if (GetTTDisplayNameOverride(displayName, item) == displayName)
+						if (displayName == "Quote Number")
 							displayName = oAO.AppConfig.SystemNameRetailQuoteSingularCaps + " Number";
-						else
-							displayName = GetTTDisplayNameOverride(displayName, item);
 
 						sb.AppendFormat("{0}: {1}", displayName, quoteNodeData.QuoteNumber);
 					}

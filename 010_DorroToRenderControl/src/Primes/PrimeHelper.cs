@@ -180,32 +180,7 @@ namespace DorroTo.RenderControl.Primes
                 }
                 else if (oPrime is DrawRegion)
                 {
-                    ArrayList regionPrimes = ((DrawRegion)oPrime).RegionItems;
-                    for (int i = 0; i < regionPrimes.Count; i++)
-                    {
-                        DrawRegion.RegionItem pri = (DrawRegion.RegionItem)regionPrimes[i];
-                        switch (pri.Type)
-                        {
-                            case DrawRegion.RegionType.Line:
-                                DrawRegion.RegionLine regline = (DrawRegion.RegionLine)pri.Item;
-                                DrawLine lin = new DrawLine();
-                                PointF p1 = new PointF(regline.X1, regline.Y1);
-                                PointF p2 = new PointF(regline.X2, regline.Y2);
-                                Transform(ref p1, Sx, Sy);
-                                Transform(ref p2, Sx, Sy);
-                                DrawLine line2 = new DrawLine(p1.X, p1.Y, p2.X, p2.Y, lin.LineWidth, lin.LineColor, lin.LineStyle);
-                                oLC.AddPrime(line2);
-                                break;
-                            case DrawRegion.RegionType.Arc:
-                                DrawRegion.RegionArc regarc = (DrawRegion.RegionArc)pri.Item;
-                                DrawArc arc = new DrawArc();
-                                PointF p = new PointF(regarc.CenterX, regarc.CenterY);
-                                Transform(ref p, Sx, Sy);
-                                DrawArc arc2 = new DrawArc(p.X, p.Y, regarc.Radius * Sx, (360 - regarc.StartAngle) - (regarc.EndAngle), 360 - regarc.StartAngle, arc.LineWidth, arc.LineColor, arc.LineStyle);
-                                oLC.AddPrime(arc2);
-                                break;
-                        }
-                    }
+                    AddRegionItems(oLC, (DrawRegion)oPrime, pt => { Transform(ref pt, Sx, Sy); return pt; }, Sx, 0);
                 }
             }
             RecalculateLimits(oLC);
@@ -248,41 +223,45 @@ namespace DorroTo.RenderControl.Primes
                 }
                 else if (oPrime is DrawRegion)
                 {
-                    ArrayList regionPrimes = ((DrawRegion)oPrime).RegionItems;
-                    for (int i = 0; i < regionPrimes.Count; i++)
-                    {
-                        DrawRegion.RegionItem pri = (DrawRegion.RegionItem)regionPrimes[i];
-                        switch (pri.Type)
-                        {
-                            case DrawRegion.RegionType.Line:
-                                DrawRegion.RegionLine regline = (DrawRegion.RegionLine)pri.Item;
-                                // These new default primes only supply the pen width, colour and
-                                // style for the rebuilt items.
-                                DrawLine lin = new DrawLine();
-                                PointF p1 = new PointF(regline.X1, regline.Y1);
-                                PointF p2 = new PointF(regline.X2, regline.Y2);
-                                Rotate(ref p1, fAngle, pPivot);
-                                Rotate(ref p2, fAngle, pPivot);
-                                DrawLine line2 = new DrawLine(p1.X, p1.Y, p2.X, p2.Y, lin.LineWidth, lin.LineColor, lin.LineStyle);
-                                oLC.AddPrime(line2);
-                                break;
-                            case DrawRegion.RegionType.Arc:
-                                DrawRegion.RegionArc regarc = (DrawRegion.RegionArc)pri.Item; 
-                                DrawArc arc = new DrawArc();
-                                PointF p = new PointF(regarc.CenterX, regarc.CenterY);
-                                Rotate(ref p, fAngle, pPivot);
-                                // Region arcs store their angles in the other direction. Before
-                                // fAngle is added, the new start is 360 - StartAngle - EndAngle
-                                // and the end is 360 - StartAngle. For example, a start of 30 with
-                                // a sweep of 90 gives 240 to 330.
-                                DrawArc arc2 = new DrawArc(p.X, p.Y, regarc.Radius, (360 - regarc.StartAngle) - (regarc.EndAngle) + fAngle, 360 - regarc.StartAngle + fAngle, arc.LineWidth, arc.LineColor, arc.LineStyle);
-                                oLC.AddPrime(arc2);
-                                break;
-                        }
-                    }
+                    AddRegionItems(oLC, (DrawRegion)oPrime, pt => { Rotate(ref pt, fAngle, pPivot); return pt; }, 1, fAngle);
                 }
             }
             RecalculateLimits(oLC);
+        }
+
+        // Adds a region's lines and arcs to oLC as plain primes, each point passed through map; an arc's
+        // radius is multiplied by fScale and fAngle is added to both its angles.
+        private static void AddRegionItems(LayerContainer oLC, DrawRegion region, Func<PointF, PointF> map, float fScale, float fAngle)
+        {
+            ArrayList regionPrimes = region.RegionItems;
+            for (int i = 0; i < regionPrimes.Count; i++)
+            {
+                DrawRegion.RegionItem pri = (DrawRegion.RegionItem)regionPrimes[i];
+                switch (pri.Type)
+                {
+                    case DrawRegion.RegionType.Line:
+                        DrawRegion.RegionLine regline = (DrawRegion.RegionLine)pri.Item;
+                        // These new default primes only supply the pen width, colour and
+                        // style for the rebuilt items.
+                        DrawLine lin = new DrawLine();
+                        PointF p1 = map(new PointF(regline.X1, regline.Y1));
+                        PointF p2 = map(new PointF(regline.X2, regline.Y2));
+                        DrawLine line2 = new DrawLine(p1.X, p1.Y, p2.X, p2.Y, lin.LineWidth, lin.LineColor, lin.LineStyle);
+                        oLC.AddPrime(line2);
+                        break;
+                    case DrawRegion.RegionType.Arc:
+                        DrawRegion.RegionArc regarc = (DrawRegion.RegionArc)pri.Item;
+                        DrawArc arc = new DrawArc();
+                        PointF p = map(new PointF(regarc.CenterX, regarc.CenterY));
+                        // Region arcs store their angles in the other direction. Before
+                        // fAngle is added, the new start is 360 - StartAngle - EndAngle
+                        // and the end is 360 - StartAngle. For example, a start of 30 with
+                        // a sweep of 90 gives 240 to 330.
+                        DrawArc arc2 = new DrawArc(p.X, p.Y, regarc.Radius * fScale, (360 - regarc.StartAngle) - (regarc.EndAngle) + fAngle, 360 - regarc.StartAngle + fAngle, arc.LineWidth, arc.LineColor, arc.LineStyle);
+                        oLC.AddPrime(arc2);
+                        break;
+                }
+            }
         }
 
         public static void Rotate(ref PointF p, float fAngle, PointF pPivot)
