@@ -30,7 +30,7 @@ Public Class TwoDimensionalShapeMetadata
     Private iSlopedLineCount As Integer = 0
 
     ''' <summary>
-    ''' Arch buckets for arcs that lie wholly in [0, pi). The Inverse buckets hold arcs that lie
+    ''' Arch buckets for arcs that lie wholly in [0, pi]. The Inverse buckets hold arcs that lie
     ''' wholly in [pi, 2pi).
     ''' </summary>
     Private iFullArchCount As Integer = 0
@@ -646,7 +646,7 @@ Public Class TwoDimensionalShapeMetadata
         oNewMetadata.RadiusLineCount = 1
         oNewMetadata.HorizontalLineCount = 1
         oNewMetadata.VerticalLineCount = 2
-        oNewMetadata.FullArchCount = 1
+        oNewMetadata.FullQuarterArchCount = 1
         oNewMetadata.CounterClockwiseRadiusLines = 1
         oExtendedShapeDictionary.Add(ExtendedShapes.ExtendedQuarterRound, oNewMetadata)
 
@@ -1120,6 +1120,7 @@ Public Class TwoDimensionalShapeMetadata
         Dim dHeight As Double = -System.Double.MaxValue
 
         Dim oRadiiCommonPoint As PointD = PointD.Empty
+        Dim bRadiiCommonPointSet As Boolean = False
 
         'Get the source adp components
         Dim oSourceComponents As List(Of IComponent) = SourceADP.Components
@@ -1242,9 +1243,9 @@ Public Class TwoDimensionalShapeMetadata
                     'check for the arch topped three components
                     'first check for a positive radius upper bound component
                     If oRadiusComponent.StartAngle >= 0 And _
-                       oRadiusComponent.StartAngle < Math.PI And _
+                       oRadiusComponent.StartAngle <= Math.PI And _
                        oRadiusComponent.EndAngle >= 0 And _
-                       oRadiusComponent.EndAngle < Math.PI Then
+                       oRadiusComponent.EndAngle <= Math.PI Then
 
                         'get the angle offset
                         Dim dQuarterCircleAngleOffset As Double = Math.PI / 2
@@ -1340,9 +1341,10 @@ Public Class TwoDimensionalShapeMetadata
                     End If
 
                     'check the radius center point
-                    If oRadiiCommonPoint = PointD.Empty Then
+                    If Not bRadiiCommonPointSet Then
                         'establish the initial center point
                         oRadiiCommonPoint = oRadiusComponent.CenterPoint
+                        bRadiiCommonPointSet = True
                         ' The first radius seen sets the reference centre. Every later centre
                         ' must lie within 0.001 on both axes, otherwise the flag goes False
                         ' and stays False. With no radii the flag keeps its default of True.
