@@ -40,7 +40,7 @@ Public Class WindowGroupADPGroupManager : Inherits AADPGroupManager
         Set(value As String)
 
 
-            If oTargetWrapperADPKey IsNot value Then
+            If Not String.Equals(oTargetWrapperADPKey, value) Then
                 oTargetWrapperADPKey = value
                 OnPropertyChanged("TargetWrapperADPKey")
             End If
@@ -662,8 +662,8 @@ Public Class WrappedWindowGroupADPManager : Inherits AEUEFParametric
     Public Overrides Function GetChildADPs(ByVal SearchRecursively As Boolean) As AAdvacnedDrawingParametric()
         Dim oLI As New List(Of AAdvacnedDrawingParametric)(MyBase.GetChildADPs(SearchRecursively))
 
-        oLI.Add(GroupADP)
         If GroupADP IsNot Nothing Then
+            oLI.Add(GroupADP)
             If SearchRecursively Then
                 ' Descendants of the group are included only on a recursive search.
                 oLI.AddRange(GroupADP.GetChildADPs(SearchRecursively))

@@ -58,7 +58,7 @@ Public Class WindowGroupADPGroupManager
       Return oTargetWrapperADPKey
     End Get
     Set(ByVal value As String)
-      If oTargetWrapperADPKey IsNot value Then
+      If Not String.Equals(oTargetWrapperADPKey, value) Then
         oTargetWrapperADPKey = value
         OnPropertyChanged("TargetWrapperADPKey")
       End If
