@@ -220,20 +220,20 @@ Public Class Quattrefoil
                 Dim iRadCount As Integer = 0
                 For Each oSeg As ISegment In spts
                     If oSeg.SegmentType = SegmentTypes.Line Then
-                        ' Each point is turned about the drawing origin by mat_angle and then
-                        ' moved by the pass corner pt.
+                        ' Each point is taken relative to StartX/StartY, turned by mat_angle and
+                        ' then moved by the pass corner pt.
                         Dim oLineSeg As LineSegment = oSeg
 
 
                         'ROTATION*******************
-                        Dim LineCenter As Double = Sqrt(oLineSeg.StartX ^ 2 + oLineSeg.StartY ^ 2)
-                        Dim LineTheta As Double = Atan((oLineSeg.StartY) / (oLineSeg.StartX))
+                        Dim LineCenter As Double = Sqrt((oLineSeg.StartX - StartX) ^ 2 + (oLineSeg.StartY - StartY) ^ 2)
+                        Dim LineTheta As Double = Atan((oLineSeg.StartY - StartY) / (oLineSeg.StartX - StartX))
 
                         Dim LineStartX As Double = LineCenter * Cos(LineTheta + mat_angle)
                         Dim LineStartY As Double = LineCenter * Sin(LineTheta + mat_angle)
 
-                        LineCenter = Sqrt(oLineSeg.EndX ^ 2 + oLineSeg.EndY ^ 2)
-                        LineTheta = Atan((oLineSeg.EndY) / (oLineSeg.EndX))
+                        LineCenter = Sqrt((oLineSeg.EndX - StartX) ^ 2 + (oLineSeg.EndY - StartY) ^ 2)
+                        LineTheta = Atan((oLineSeg.EndY - StartY) / (oLineSeg.EndX - StartX))
 
                         Dim LineEndX As Double = LineCenter * Cos(LineTheta + mat_angle)
                         Dim LineEndY As Double = LineCenter * Sin(LineTheta + mat_angle)
@@ -253,8 +253,8 @@ Public Class Quattrefoil
                         'ROTATION*******************
                         Dim oRadSeg As RadiusSegment = oSeg
 
-                        Dim RadCenter As Double = Sqrt(oRadSeg.CenterX ^ 2 + oRadSeg.CenterY ^ 2)
-                        Dim RadTheta As Double = Atan((oRadSeg.CenterY) / (oRadSeg.CenterX))
+                        Dim RadCenter As Double = Sqrt((oRadSeg.CenterX - StartX) ^ 2 + (oRadSeg.CenterY - StartY) ^ 2)
+                        Dim RadTheta As Double = Atan2(oRadSeg.CenterY - StartY, oRadSeg.CenterX - StartX)
 
                         Dim MaterialCenterX As Double = RadCenter * Cos(RadTheta + mat_angle)
                         Dim MaterialCenterY As Double = RadCenter * Sin(RadTheta + mat_angle)
