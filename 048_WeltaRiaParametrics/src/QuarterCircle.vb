@@ -641,7 +641,6 @@ Inherits Parametric
       With oOperationLayer
 
         .AddPrime(New DrawLine(fXs(0), fYs(0), fXs(1), fYs(1), 0, Drawing.Color.White, 1))
-        oALLayers.Add(oOperationLayer)
         .AddPrime(New DrawLine(fXs(1), fYs(1), fXs(2), fYs(2), 0, Drawing.Color.White, 1))
         oALLayers.Add(oOperationLayer)
       End With

@@ -624,7 +624,6 @@ Public Class QuarterEyebrow
             Dim nLayer4 As New DorroTo.RenderControl.Primes.LayerContainer("Operation")
 
             nLayer4.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(x1(0), y1(0), x1(1), y1(1), 0, Color.White, 1))
-            oALLayers.Add(nLayer4)
             nLayer4.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(x1(1), y1(1), x1(2), y1(2), 0, Color.White, 1))
             oALLayers.Add(nLayer4)
         End If

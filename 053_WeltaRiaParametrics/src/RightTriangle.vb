@@ -590,7 +590,6 @@ Public Class RightTriangle
         If LeftOperation(0) > 0 Then
             oOperationLayerContainer = New Primes.LayerContainer("Operation")
             oOperationLayerContainer.AddPrime(New Primes.DrawLine(LeftOperation(0), RightOperation(0), LeftOperation(1), RightOperation(1), 0.0, Color.White, 1))
-            oALLayers.Add(oOperationLayerContainer)
             oOperationLayerContainer.AddPrime(New Primes.DrawLine(LeftOperation(1), RightOperation(1), LeftOperation(2), RightOperation(2), 0.0, Color.White, 1))
             oALLayers.Add(oOperationLayerContainer)
         End If

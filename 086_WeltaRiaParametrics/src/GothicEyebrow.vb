@@ -517,7 +517,6 @@ Public Class GothicEyebrow
         If LineX(0) > 0 Then
             oLayer = New Primes.LayerContainer("Operation")
             oLayer.AddPrime(New DrawLine(LineX(0), LineY(0), LineX(1), LineY(1), 0.0, Drawing.Color.White, 1))
-            oALLayers.Add(oLayer)
             oLayer.AddPrime(New DrawLine(LineX(1), LineY(1), LineX(2), LineY(2), 0.0, Drawing.Color.White, 1))
             oALLayers.Add(oLayer)
         End If

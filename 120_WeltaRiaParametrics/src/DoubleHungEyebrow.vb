@@ -418,7 +418,6 @@ Public Class DoubleHungEyebrow
         If fOperationPtX(0) > 0 Then
             oLayer2 = New LayerContainer("Operation")
             oLayer2.AddPrime(New DrawLine(fOperationPtX(0), fOperationPtY(0), fOperationPtX(1), fOperationPtY(1), 0, Color.White, 1))
-            oALLayers.Add(oLayer2)
             oLayer2.AddPrime(New DrawLine(fOperationPtX(1), fOperationPtY(1), fOperationPtX(2), fOperationPtY(2), 0, Color.White, 1))
             oALLayers.Add(oLayer2)
         End If

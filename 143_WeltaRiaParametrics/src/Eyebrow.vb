@@ -442,7 +442,6 @@ Public Class Eyebrow
         If fUpperWidths(0) > 0 Then
             Dim oLC As New RenderControl.Primes.LayerContainer("Operation")
             oLC.AddPrime(New RenderControl.Primes.DrawLine(fUpperWidths(0), fLowerWidths(0), fUpperWidths(1), fLowerWidths(1), 0, Color.White, RenderControl.Primes.LineStyles.Exterior))
-            oALLayers.Add(oLC)
             oLC.AddPrime(New RenderControl.Primes.DrawLine(fUpperWidths(1), fLowerWidths(1), fUpperWidths(2), fLowerWidths(2), 0, Color.White, RenderControl.Primes.LineStyles.Exterior))
             oALLayers.Add(oLC)
         End If

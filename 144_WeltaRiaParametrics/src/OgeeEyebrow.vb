@@ -763,7 +763,6 @@ Public Class OgeeEyebrow
             If LineAngle(0) > 0 Then
                 oPDO = New LayerContainer("Operation")
                 oPDO.AddPrime(New DrawLine(LineAngle(0), LineLength(0), LineAngle(1), LineLength(1), 0, Color.White, 1))
-                oALLayers.Add(oPDO)
                 oPDO.AddPrime(New DrawLine(LineAngle(1), LineLength(1), LineAngle(2), LineLength(2), 0, Color.White, 1))
                 oALLayers.Add(oPDO)
             End If

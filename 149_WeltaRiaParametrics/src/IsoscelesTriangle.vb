@@ -528,7 +528,6 @@ Public Class IsoscelesTriangle
     If sngEndPtsX(0) > 0 Then
       oLayer2 = New LayerContainer("Operation")
       oLayer2.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(sngEndPtsX(0), sngEndPtsY(0), sngEndPtsX(1), sngEndPtsY(1), 0, Color.White, 1))
-      oALLayers.Add(oLayer2)
       oLayer2.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(sngEndPtsX(1), sngEndPtsY(1), sngEndPtsX(2), sngEndPtsY(2), 0, Color.White, 1))
       oALLayers.Add(oLayer2)
     End If

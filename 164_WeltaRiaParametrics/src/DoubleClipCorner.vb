@@ -459,7 +459,6 @@ Public Class DoubleClipCorner
         If myXL(0) > 0 Then
             oLayer = New DorroTo.RenderControl.Primes.LayerContainer("Operation")
             oLayer.AddPrime(New Controls.RenderControl.Primes.DrawLine(myXL(0), myYL(0), myXL(1), myYL(1), 0, System.Drawing.Color.White, 1))
-            oALLayers.Add(oLayer)
             oLayer.AddPrime(New Controls.RenderControl.Primes.DrawLine(myXL(1), myYL(1), myXL(2), myYL(2), 0, System.Drawing.Color.White, 1))
             oALLayers.Add(oLayer)
         End If

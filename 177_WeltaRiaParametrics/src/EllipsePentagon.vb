@@ -128,7 +128,7 @@ Public Class EllipsePentagon
             ' The index 0 offsets keep their zero defaults in this case.
             ExistGlass = False
         End If
-        If InStr(1, Mid(sOP, 1, 1), "O") > 0 Then
+        If InStr(1, Mid(sOP, 2, 1), "O") > 0 Then
             sOPMode = "Operating"
         Else
             sOPMode = "Fixed"
@@ -181,7 +181,7 @@ Public Class EllipsePentagon
                 If InStr(meetingStyle, "Left") > 0 Then
                     proportional = (cFW - sideOS(0) - interlockOS(0) - sideOS(1) - interlockOS(1) - sideDOOS(0) - interlockDOOS(0) - sideDOOS(1) - interlockDOOS(1)) * proportional
                 Else
-                    proportional = (cFW - sideOS(0) - interlockOS(0) - sideOS(1) - interlockOS(1) - sideDOOS(0) - interlockDOOS(0) - sideDOOS(1) - interlockDOOS(1)) / proportional
+                    proportional = (cFW - sideOS(0) - interlockOS(0) - sideOS(1) - interlockOS(1) - sideDOOS(0) - interlockDOOS(0) - sideDOOS(1) - interlockDOOS(1)) * (1 - proportional)
                 End If
                 proportional = proportional + sideDOOS(0) + interlockDOOS(0)
             End If
@@ -390,7 +390,7 @@ Public Class EllipsePentagon
                 gl.DOWidth = DrawWidth
 
                 If sOP = "DoubleHung" Then
-                    gl.DOHeight = sSE - DO2AngleSeg - SillOffset - HeadOffset - proportional
+                    gl.DOHeight = sSE - DO2AngleSeg - SillOffset - HeadOffset
                 Else
                     gl.DOHeight = cFH - DO2AngleSeg - SillOffset
                 End If
@@ -449,9 +449,9 @@ Public Class EllipsePentagon
                 gl.GlassSegments.AddLineSegment(DrawStartX, YCoord, g3X, YCoord2)
             End If
             'done.
-            DrawStartX = g3X
+            g3X = DrawStartX + DrawWidth
+            DrawStartX = StartX + cFW / 2
             YCoord = YCoord2
-            g3X = DrawStartX + DrawWidth / 2
             YCoord2 = StartY + SillOffset + DO2AngleY
             dr.AddLine(DrawStartX, YCoord, g3X, YCoord2)
             If bGlass Then
@@ -513,7 +513,7 @@ Public Class EllipsePentagon
                     'again prime to prime comparison though.
 
                     YCoord = StartY + sillOS(0) + proportional - headDOOS(0)
-                    lc.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(DrawStartX, YCoord, DrawStartX + DrawWidth, YCoord, 0, System.Drawing.Color.White, CShort(0)))
+                    lc.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(DrawStartX - DrawWidth, YCoord, DrawStartX, YCoord, 0, System.Drawing.Color.White, CShort(0)))
                 End If
             End If
             'we drew another DO.. w00t !@X$!@
@@ -571,7 +571,6 @@ Public Class EllipsePentagon
             Dim lc As DorroTo.RenderControl.Primes.LayerContainer
             lc = New DorroTo.RenderControl.Primes.LayerContainer("Operation")
             lc.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(arcPTS(0), arcPTS2(0), arcPTS(1), arcPTS2(1), CShort(0), System.Drawing.Color.White, CShort(1)))
-            oALLayers.Add(lc)
             lc.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(arcPTS(1), arcPTS2(1), arcPTS(2), arcPTS2(2), CShort(0), System.Drawing.Color.White, CShort(1)))
             oALLayers.Add(lc)
             're applied the line to the pentagon to drawlines array, and to the pline.

@@ -741,7 +741,6 @@ Public Class EyebrowFrench
         If daStartXOp(0) > 0 Then
             Dim oLayerOperation As New DorroTo.RenderControl.Primes.LayerContainer("Operation")
             oLayerOperation.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(daStartXOp(0), daStartYOp(0), daStartXOp(1), daStartYOp(1), 0, System.Drawing.Color.White, 0))
-            oALLayers.Add(oLayerOperation)
             oLayerOperation.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(daStartXOp(1), daStartYOp(1), daStartXOp(2), daStartYOp(2), 0, System.Drawing.Color.White, 0))
             oALLayers.Add(oLayerOperation)
         End If
@@ -785,7 +784,6 @@ Public Class EyebrowFrench
         If daStartXOp(0) > 0 Then
             Dim oLayerOperation As New DorroTo.RenderControl.Primes.LayerContainer("Operation")
             oLayerOperation.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(daStartXOp(0), daStartYOp(0), daStartXOp(1), daStartYOp(1), 0, System.Drawing.Color.White, 0))
-            oALLayers.Add(oLayerOperation)
             oLayerOperation.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(daStartXOp(1), daStartYOp(1), daStartXOp(2), daStartYOp(2), 0, System.Drawing.Color.White, 0))
             oALLayers.Add(oLayerOperation)
         End If

@@ -620,7 +620,6 @@ Public Class ClipCorner
         If X1(0) > 0 Then
             Dim linelayer As New DorroTo.RenderControl.Primes.LayerContainer("Operation")
             linelayer.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(X1(0), Y1(0), X1(1), Y1(1), 0, Color.White, 1))
-            oALLayers.Add(linelayer)
 
             linelayer.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(X1(1), Y1(1), X1(2), Y1(2), 0, Color.White, 1))
             oALLayers.Add(linelayer)

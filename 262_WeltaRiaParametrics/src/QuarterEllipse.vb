@@ -519,7 +519,6 @@ Public Class QuarterEllipse
         If lControlPtX(0) > 0 Then
             lOperLayerContainer = New LayerContainer("Operation")
             lOperLayerContainer.AddPrime(New DrawLine(lControlPtX(0), lControlPtY(0), lControlPtX(1), lControlPtY(1), 0, Color.White, 1))
-            oALLayers.Add(lOperLayerContainer)
             lOperLayerContainer.AddPrime(New DrawLine(lControlPtX(1), lControlPtY(1), lControlPtX(2), lControlPtY(2), 0, Color.White, 1))
             oALLayers.Add(lOperLayerContainer)
         End If
