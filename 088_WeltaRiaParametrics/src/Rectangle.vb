@@ -190,7 +190,7 @@ Public Class Rectangle
                                                          , 0 _
                                                          , 0 _
                                                          , 0))
-            oALLayers.Add(oLayerContainerInside)
+            If iCount = 1 Then oALLayers.Add(oLayerContainerInside)
 
             ' A detail marked Yes sets the operation bounds. When several are marked, the last one
             ' counts.
@@ -207,13 +207,9 @@ Public Class Rectangle
                 ' no miter.
                 If iCount <> 1 Then
                     oLayerContainerInside.AddPrime(New DrawLine(sP1x, sP1y, sPP1x, sPP1y, 0, Color.White, CType(5, Short)))
-                    oALLayers.Add(oLayerContainerInside)
                     oLayerContainerInside.AddPrime(New DrawLine(sP1x, sP2y, sPP1x, sPP2y, 0, Color.White, CType(5, Short)))
-                    oALLayers.Add(oLayerContainerInside)
                     oLayerContainerInside.AddPrime(New DrawLine(sP2x, sP2y, sPP2x, sPP2y, 0, Color.White, CType(5, Short)))
-                    oALLayers.Add(oLayerContainerInside)
                     oLayerContainerInside.AddPrime(New DrawLine(sP2x, sP1y, sPP2x, sPP1y, 0, Color.White, CType(5, Short)))
-                    oALLayers.Add(oLayerContainerInside)
                 End If
             End If
 

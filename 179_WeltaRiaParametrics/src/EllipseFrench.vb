@@ -182,7 +182,7 @@ Public Class EllipseFrench
                 If InStr(iPercentOfType, "Left") > 0 Then
                     iPercentOfStart = (iFrameWidth - sfs(0) - sfd(0) - sfs(1) - sfd(1) - sgd(0) - sgi(0) - sgd(1) - sgi(1)) * iPercentOfStart
                 Else
-                    iPercentOfStart = (iFrameWidth - sfs(0) - sfd(0) - sfs(1) - sfd(1) - sgd(0) - sgi(0) - sgd(1) - sgi(1)) / iPercentOfStart
+                    iPercentOfStart = (iFrameWidth - sfs(0) - sfd(0) - sfs(1) - sfd(1) - sgd(0) - sgi(0) - sgd(1) - sgi(1)) * (1 - iPercentOfStart)
                 End If
                 iPercentOfStart = iPercentOfStart + sgd(0) + sgi(0)
             End If
@@ -298,6 +298,7 @@ Public Class EllipseFrench
                 iRise = SweepAngle
                 EndAngle = PI - iRise
 
+                oDR = New DorroTo.RenderControl.Primes.DrawRegion(oPrimeFill)
                 ' The inset can reach above the short side; the vertical sides are then left
                 ' out.
                 If iHeightOfGlass > 0 Then
@@ -312,7 +313,6 @@ Public Class EllipseFrench
                 oDR.AddLine(x + iWidth, y, x, y)
 
                 bPrimeContainer.AddPrime(oDR)
-                oALLayers.Add(bPrimeContainer)
             Else
                 'interlock lines
                 iInterlockTop = iBC(0) + sgh(0) + sfh(0)
@@ -334,6 +334,9 @@ Public Class EllipseFrench
             iDetail += 1
 
         Loop
+        If iDetail > 1 Then
+            oALLayers.Add(bPrimeContainer)
+        End If
 
         iSCRadiusIdx = 0
         bPrimeContainer = New DorroTo.RenderControl.Primes.LayerContainer("Glass")
@@ -377,8 +380,8 @@ Public Class EllipseFrench
                 oGs.Width = iBottomOfHead(iSCRadiusIdx) - iSideWidth(iSCRadiusIdx)
                 oGs.Height = iBottomOfSill(iSCRadiusIdx) - iSillStart(iSCRadiusIdx)
 
-                x = iStartX + iSideWidth(iSCRadiusIdx)
-                y = iStartY + iSillStart(iSCRadiusIdx)
+                x = iSideWidth(iSCRadiusIdx)
+                y = iSillStart(iSCRadiusIdx)
 
                 ' Sash 0's left side is straight only up to the short side and its interlock
                 ' side runs the full glass height. Sash 1 is the mirror.
@@ -418,7 +421,7 @@ Public Class EllipseFrench
                     oDR.AddArc(x + iMinorRadius - sfh(iSCRadiusIdx), y + iShortSide - ffs(iSCRadiusIdx), _
                       iMinorRadius - sfh(iSCRadiusIdx), _
                       StartAngle, SweepAngle - StartAngle)
-                    oGs.GlassSegments.AddRadiusSegment(iMinorRadius - sfh(iSCRadiusIdx), x + iMinorRadius - sfh(iSCRadiusIdx), y + iShortSide - ffs(iSCRadiusIdx), PI - SweepAngle, SweepAngle - StartAngle)
+                    oGs.GlassSegments.AddRadiusSegment(iMinorRadius - sfh(iSCRadiusIdx), x + iMinorRadius - sfh(iSCRadiusIdx), y + iShortSide - ffs(iSCRadiusIdx), StartAngle, SweepAngle - StartAngle)
 
                     oDR.AddArc(x + iFrameWidth / 2 - sfh(iSCRadiusIdx), _
                         y + iFrameHeight - iEllipseRadius - ffs(iSCRadiusIdx), _
@@ -428,10 +431,10 @@ Public Class EllipseFrench
 
                 Else
                     oDR.AddArc(x - sfd(iSCRadiusIdx) + sfs(iSCRadiusIdx), _
-                    y + iFrameHeight - iEllipseRadius - sfh(iSCRadiusIdx), _
+                    y + iFrameHeight - iEllipseRadius - ffs(iSCRadiusIdx), _
                     iEllipseRadius - sfh(iSCRadiusIdx), _
                     iRise, EndAngle - iRise)
-                    oGs.GlassSegments.AddRadiusSegment(iEllipseRadius - sfh(iSCRadiusIdx), x - sfd(iSCRadiusIdx) + sfs(iSCRadiusIdx), y + iFrameHeight - iEllipseRadius - sfh(iSCRadiusIdx), iRise, EndAngle - iRise)
+                    oGs.GlassSegments.AddRadiusSegment(iEllipseRadius - sfh(iSCRadiusIdx), x - sfd(iSCRadiusIdx) + sfs(iSCRadiusIdx), y + iFrameHeight - iEllipseRadius - ffs(iSCRadiusIdx), iRise, EndAngle - iRise)
 
                     oDR.AddArc(x + iFrameWidth / 2 - iMinorRadius - sfd(iSCRadiusIdx) + sfs(iSCRadiusIdx), _
                     y + iShortSide - ffs(iSCRadiusIdx), _
@@ -464,8 +467,8 @@ Public Class EllipseFrench
                 oGs.DOHeight = iBC(iSCRadiusIdx) - iTopOfSill(iSCRadiusIdx)
 
 
-                x = iStartX + iLeftEdgeDO(iSCRadiusIdx)
-                y = iStartY + iTopOfSill(iSCRadiusIdx)
+                x = iLeftEdgeDO(iSCRadiusIdx)
+                y = iTopOfSill(iSCRadiusIdx)
 
                 ' Daylight offsets are totals from the frame: the glass offset plus the offset
                 ' from the glass.
@@ -526,13 +529,13 @@ Public Class EllipseFrench
                         iStartY + iFrameHeight - iEllipseRadius, _
                         iEllipseRadius - iHeadOffset, _
                         iRise, EndAngle - iRise)
-                    oGs.DOSegments.AddRadiusSegment(iEllipseRadius - iHeadOffset, iStartX + iFrameWidth / 2, y + iFrameHeight - iEllipseRadius - iHeadOffset, iRise, EndAngle - iRise)
+                    oGs.DOSegments.AddRadiusSegment(iEllipseRadius - iHeadOffset, iStartX + iFrameWidth / 2, iStartY + iFrameHeight - iEllipseRadius, iRise, EndAngle - iRise)
 
                     oDR2.AddArc(iStartX + iFrameWidth - iMinorRadius, _
                       y + iShortSide - iSillOffset, _
                       iMinorRadius - iHeadOffset, _
                       StartAngle, SweepAngle - StartAngle)
-                    oGs.DOSegments.AddRadiusSegment(iMinorRadius - iHeadOffset, x + iFrameWidth / 2 - iMinorRadius - iDOInterlock + iDOSide, y + iShortSide - iSillOffset, StartAngle, SweepAngle - StartAngle)
+                    oGs.DOSegments.AddRadiusSegment(iMinorRadius - iHeadOffset, iStartX + iFrameWidth - iMinorRadius, y + iShortSide - iSillOffset, StartAngle, SweepAngle - StartAngle)
 
 
                 End If
@@ -546,12 +549,12 @@ Public Class EllipseFrench
                 bPrimeContainerDO.AddPrime(oDR2)
             End If
 
-            If Not bPrimeContainer Is Nothing Then
-                oALLayers.Add(bPrimeContainer)
-                oALLayers.Add(bPrimeContainerDO)
-            End If
-
         Next
+
+        If Not bPrimeContainer Is Nothing Then
+            oALLayers.Add(bPrimeContainer)
+            oALLayers.Add(bPrimeContainerDO)
+        End If
 
         ' Three points of a swing marker, with the apex at index 1. After the loop, x, y,
         ' iWidth and iHeightOfGlass hold the last sash drawn.
@@ -605,7 +608,7 @@ Public Class EllipseFrench
                 x11(0) = iBT(0)
                 y11(0) = iTopOfSill(0)
                 x11(1) = iLeftEdgeDO(0)
-                y11(1) = iBC(0) / 2
+                y11(1) = iTopOfSill(0) + (iBC(0) - iTopOfSill(0)) / 2
                 x11(2) = iBT(0)
                 y11(2) = iBC(0)
             Else
@@ -613,9 +616,9 @@ Public Class EllipseFrench
                 x11(0) = iLeftEdgeDO(0)
                 y11(0) = iTopOfSill(0)
                 x11(1) = iBT(0)
-                y11(1) = iBC(0) / 2
+                y11(1) = iTopOfSill(0) + (iBC(0) - iTopOfSill(0)) / 2
                 x11(2) = iLeftEdgeDO(0)
-                y11(2) = iTopOfSill(0) / 2
+                y11(2) = iBC(0)
             End If
         End If
 
@@ -623,9 +626,9 @@ Public Class EllipseFrench
         If x11(0) > 0 Then
             Dim oPCL As New DorroTo.RenderControl.Primes.LayerContainer("Operation")
             oPCL.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(x11(0), y11(0), x11(1), y11(1), 0, Color.White, 0))
-            oALLayers.Add(oPCL)
             oPCL.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(x11(1), y11(1), x11(2), y11(2), 0, Color.White, 0))
             oALLayers.Add(oPCL)
+            x11(0) = 0
         End If
 
         'Display right operation - Swing type operated from hinges
@@ -645,14 +648,14 @@ Public Class EllipseFrench
                 x11(0) = iBT(1)
                 y11(0) = iTopOfSill(1)
                 x11(1) = iLeftEdgeDO(1)
-                y11(1) = iBC(1) / 2
+                y11(1) = iTopOfSill(1) + (iBC(1) - iTopOfSill(1)) / 2
                 x11(2) = iBT(1)
-                y11(2) = iTopOfSill(1) / 2
+                y11(2) = iBC(1)
             Else
                 x11(0) = iLeftEdgeDO(1)
                 y11(0) = iTopOfSill(1)
                 x11(1) = iBT(1)
-                y11(1) = iBC(1) / 2
+                y11(1) = iTopOfSill(1) + (iBC(1) - iTopOfSill(1)) / 2
                 x11(2) = iLeftEdgeDO(1)
                 y11(2) = iBC(1)
             End If
@@ -661,7 +664,6 @@ Public Class EllipseFrench
         If x11(0) > 0 Then
             Dim oPCL As New DorroTo.RenderControl.Primes.LayerContainer("Operation")
             oPCL.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(x11(0), y11(0), x11(1), y11(1), 0, Color.White, 0))
-            oALLayers.Add(oPCL)
             oPCL.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(x11(1), y11(1), x11(2), y11(2), 0, Color.White, 0))
             oALLayers.Add(oPCL)
         End If

@@ -743,6 +743,7 @@ Public Class EyebrowFrench
             oLayerOperation.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(daStartXOp(0), daStartYOp(0), daStartXOp(1), daStartYOp(1), 0, System.Drawing.Color.White, 0))
             oLayerOperation.AddPrime(New DorroTo.RenderControl.Primes.DrawLine(daStartXOp(1), daStartYOp(1), daStartXOp(2), daStartYOp(2), 0, System.Drawing.Color.White, 0))
             oALLayers.Add(oLayerOperation)
+            daStartXOp(0) = 0
         End If
 
 
