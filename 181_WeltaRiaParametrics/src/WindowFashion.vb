@@ -361,8 +361,8 @@ Public Class WindowFashion
 		If Not Me.m_AL("OS Frame Sill Offset") Is Nothing Then
 			fBtmX = fFrameStartX + Me.m_AL("OS Frame Left Side Offset").f
 			fBtmY = fFrameStartY + Me.m_AL("OS Frame Sill Offset").f
-			fTopX = fWindowWidth - Me.m_AL("OS Frame Left Side Offset").f - Me.m_AL("OS Frame Right Side Offset").f
-			fTopY = fWindowHeight - Me.m_AL("OS Frame Head Offset").f - Me.m_AL("OS Frame Sill Offset").f
+			fTopX = fFrameStartX + fWindowWidth - Me.m_AL("OS Frame Right Side Offset").f
+			fTopY = fFrameStartY + fWindowHeight - Me.m_AL("OS Frame Head Offset").f
 			l1.AddPrime(Me.DrawRectangleRegen(fBtmX, fBtmY, fTopX - fBtmX, fTopY - fBtmY, Color.White, 0))
 		Else
 			fBtmX = fFrameStartX
@@ -1244,7 +1244,7 @@ Public Class WindowFashion
 					Case "Wand", "CordLoop"
 						Dim operationControlWidth As Single = 0.5F * UomConversionFactor 'Width of wand
 						If fOperationControlOption = "CordLoop" Then operationControlWidth = 1 * UomConversionFactor
-						regn = Me.DrawRectangleRegen(fCordX, fCordY, operationControlWidth, fTiltControlHeight, Color.Transparent, 0)
+						regn = Me.DrawRectangleRegen(fCordX, fCordY, operationControlWidth, fCordHeight, Color.Transparent, 0)
 						Me.AddImageToRegion(regn, iImageSettingsOC)
 						l3_PC.AddPrime(regn)
 					Case "Cord"
