@@ -336,11 +336,12 @@ Partial Public Class BillOfMaterials
                     Return GetBrickmouldCutHeight(Params.Attributes.ReferenceCommon)
                 Case "GetToplitePosition"
                     Dim ToplitePosition As String = ""
-                    ' This case needs ReferenceWindow as well as ReferenceCommon, but only
-                    ' ReferenceCommon is checked for this pass. Any location not listed below
-                    ' gives an empty string.
+                    ' This case needs ReferenceWindow as well as ReferenceCommon. A missing
+                    ' ReferenceWindow, or any location not listed below, gives an empty string.
                     Dim w As Window = Params.Attributes.ReferenceWindow
-                    If w.WindowLocation = StandardWindowLocations.CathedralSingleTopCenter Then
+                    If w Is Nothing Then
+                        ToplitePosition = ""
+                    ElseIf w.WindowLocation = StandardWindowLocations.CathedralSingleTopCenter Then
                         ToplitePosition = "CENTER"
                     ElseIf w.WindowLocation = StandardWindowLocations.DualTopCenter Then
                         ToplitePosition = "CENTER"
@@ -438,7 +439,7 @@ Partial Public Class BillOfMaterials
                         If Params.Attributes.ReferenceWindow IsNot Nothing Then
                             Return GetParentAssemblyInstruction(FunctionName.ToUpper.Replace("GETPARENTAINST", ""))
                         End If
-                    ElseIf FunctionName.ToUpper.StartsWith("INSTVAL") Then
+                    ElseIf FunctionName.ToUpper.StartsWith("INSTVAL") AndAlso Not FunctionName.ToUpper.StartsWith("INSTVALUEREPLACE") Then
                         If Params.Attributes.ReferenceWindow IsNot Nothing Then
                             Dim PotentialSplitter As String = FunctionName.ToUpper.Replace("INSTVAL", "")
                             Dim splitterArray() As String = PotentialSplitter.Split("|")
@@ -505,11 +506,11 @@ Partial Public Class BillOfMaterials
                                     sInstVal = GetCurrentAssemblyInstruction(sVal).ToString.ToUpper
                                     iCountTotal = Len(sInstVal)
                                     sInstVal = sInstVal.Replace(sRemaining, "")
-                                    ' This counts characters removed, so it equals the number of
-                                    ' occurrences only when the search text is one character long.
-                                    ' For "CountStringOccurence7|AB" against an instruction value
-                                    ' of "ABXAB" it gives 5 - 1 = 4.
-                                    iCountMinusTotal = iCountTotal - sInstVal.Length
+                                    ' The characters removed, divided by the search text length,
+                                    ' give the number of occurrences. For
+                                    ' "CountStringOccurence7|AB" against an instruction value of
+                                    ' "ABXAB" it gives (5 - 1) \ 2 = 2.
+                                    iCountMinusTotal = (iCountTotal - sInstVal.Length) \ Len(sRemaining)
                                 End If
                             End If
                             Return iCountMinusTotal.ToString
