@@ -712,7 +712,7 @@ Partial Public Class BillOfMaterials
                 TempCallWidth = CallWidth
             Else
 
-                TempCallWidth = CustomSlabWidthTranslator(TempCallWidth, oWindow)
+                TempCallWidth = CustomSlabWidthTranslator(CallWidth, oWindow)
 
 
             End If
