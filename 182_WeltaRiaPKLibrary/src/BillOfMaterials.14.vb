@@ -199,7 +199,7 @@ Partial Public Class BillOfMaterials
                     If oQuestion.BackendName.ToUpper.Contains("COLOR") Then
                         'Skip the exterior and interior answers
                         If oQuestion.CurrentAnswer IsNot Nothing Then
-                            If Not oQuestion.CurrentAnswerBackendName.ToUpper.Contains("EXTERIOR") And Not oQuestion.CurrentAnswerBackendName.Contains("INTERIOR") Then
+                            If Not oQuestion.CurrentAnswerBackendName.ToUpper.Contains("EXTERIOR") And Not oQuestion.CurrentAnswerBackendName.ToUpper.Contains("INTERIOR") Then
                                 'Gather information
                                 sTmpValue = oQuestion.CurrentAnswer.BackendName.ToUpper
                                 'Identify the "Other gentek color" color
