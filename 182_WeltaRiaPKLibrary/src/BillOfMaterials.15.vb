@@ -305,6 +305,7 @@ Partial Public Class BillOfMaterials
         For Each oBOM As MultilevelBom In oW.MultiLevelBOM
             Dim oLineAssembly As CommonLibrary.MultilevelBom = Nothing
             oLineAssembly = FindBOMAssembly("Unit", oBOM)
+            If oLineAssembly Is Nothing Then Continue For
             For Each oWk As Workstation In oLineAssembly.Routing
                 Select Case oWk.Name.ToUpper()
                     Case "KVAL LINE C"
