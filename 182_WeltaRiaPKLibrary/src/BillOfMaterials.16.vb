@@ -240,7 +240,7 @@ Partial Public Class BillOfMaterials
                                 For Each pMlb As MultilevelBom In pWin.MultiLevelBOM
                                     Dim assemblyBomPart As MultilevelBom = Nothing
                                     assemblyBomPart = FindBOMAssembly("Unit", pMlb)
-                                    If Not assemblyBomPart.Instructions("Production Line") Is Nothing Then
+                                    If Not assemblyBomPart Is Nothing AndAlso Not assemblyBomPart.Instructions("Production Line") Is Nothing Then
                                         strTransomProdLine = assemblyBomPart.Instructions("Production Line").Value
                                     End If
 
@@ -393,7 +393,7 @@ Partial Public Class BillOfMaterials
                     With frameGroup.Questions(qFRAME__SILL_TYPE)
                         If .CurrentAnswer IsNot Nothing Then
                             With .CurrentAnswer
-                                If frameGroup.Questions(qFRAME__BASE_JAMB_DEPTH) IsNot Nothing Then
+                                If frameGroup.Questions(qFRAME__BASE_JAMB_DEPTH) IsNot Nothing AndAlso frameGroup.Questions(qFRAME__SILL_DEPTH) IsNot Nothing AndAlso frameGroup.Questions(qFRAME__SILL_DEPTH).CurrentAnswer IsNot Nothing Then
                                     Dim jambDepth As Single = frameGroup.Questions(qFRAME__BASE_JAMB_DEPTH).CurrentFloatValue
                                     Dim sillDepth As Single = frameGroup.Questions(qFRAME__SILL_DEPTH).CurrentAnswer.FloatValue
 
