@@ -237,9 +237,9 @@ Partial Public Class BillOfMaterials
 
         For Each GB As GrilleBar In oW.Grillepattern.GrilleBars
             If GB.GrilleBarType = GrilleBarTypes.Vertical Then
-                TotalGrilleLength = TotalGrilleLength + (GB.DrawEndX - GB.DrawStartX)
-            ElseIf GB.GrilleBarType = GrilleBarTypes.Horizontal Then
                 TotalGrilleLength = TotalGrilleLength + (GB.DrawEndY - GB.DrawStartY)
+            ElseIf GB.GrilleBarType = GrilleBarTypes.Horizontal Then
+                TotalGrilleLength = TotalGrilleLength + (GB.DrawEndX - GB.DrawStartX)
             End If
         Next
 
