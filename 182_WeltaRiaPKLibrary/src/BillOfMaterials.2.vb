@@ -126,6 +126,7 @@ changed4:
             dtMLBOM = CreateMLBList(window)
             For Each oMLB As ZALDETIA.CommonLibrary.MultilevelBom In dtMLBOM
                 For Each oMLP As ZALDETIA.CommonLibrary.MultilevelBomPart In oMLB.Parts
+                    Try
                     Dim dtTP As DataTable = GetTrackpointPartData(oMLP.ID)
                     If Not dtTP Is Nothing Then
                         For Each dr As System.Data.DataRow In dtTP.Rows
@@ -140,6 +141,9 @@ changed4:
 
                         Next
                     End If
+                    Catch exPart As Exception
+
+                    End Try
 
                 Next
             Next
@@ -206,10 +210,10 @@ changed4:
         Dim strInstructionValue As String = ""
         Try
             strInstructionValue = GetInstructionValue(ow, AssemblyID, InstructionID)
-            ' Mid is 1-based, and the value must hold at least start + length characters. For
-            ' "ABCDEF" with start 2 and length 3, 6 >= 5 gives "BCD". With start 4 and length
+            ' Mid is 1-based, and the value must hold at least start + length - 1 characters. For
+            ' "ABCDEF" with start 2 and length 3, 6 >= 4 gives "BCD". With start 5 and length
             ' 3, 6 >= 7 fails and "" is returned.
-            If strInstructionValue <> "" AndAlso strInstructionValue.Length >= start AndAlso strInstructionValue.Length >= start + length Then
+            If strInstructionValue <> "" AndAlso strInstructionValue.Length >= start AndAlso strInstructionValue.Length >= start + length - 1 Then
                 strMIDValue = Mid(strInstructionValue, start, length)
             End If
         Catch ex As Exception
