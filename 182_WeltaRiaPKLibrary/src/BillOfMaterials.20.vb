@@ -331,7 +331,7 @@ Partial Public Class BillOfMaterials
           End If
           TempConnect2(0) = -1
           TempConnect2(1) = -1
-          If Not Connect1 Is Nothing AndAlso Not Connect1.X = 0 And Not Connect1.Y = 0 Then
+          If Not Connect1 Is Nothing AndAlso Not Connect1.X = 0 AndAlso Not Connect1.Y = 0 Then
             Dim ConnectBearing As Double = GetAngle(oRadiusSegment.CenterX, oRadiusSegment.CenterY, Connect1.X, Connect1.Y)
             Dim MaxBearing, MinBearing, TempBearing As Single
             ' EndAngle is a signed sweep from StartAngle. For example, StartAngle 1.0 with
