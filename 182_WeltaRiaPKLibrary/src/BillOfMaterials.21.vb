@@ -101,10 +101,9 @@ Partial Public Class BillOfMaterials
                     BarWidth = Abs(PLLine(0).EndX - PLLine(1).EndX)
                 Else
                     dSlope = (PLLine(0).EndY - PLLine(0).StartY) / (PLLine(0).EndX - PLLine(0).StartX)
-                    ' The intercept is found from the two endpoints without the slope: y2 -
-                    ' (x2/x1)*y1 = b*(1 - x2/x1). This needs StartX nonzero and different from
-                    ' EndX.
-                    dIntercept = (PLLine(0).EndY - ((PLLine(0).StartY * PLLine(0).EndX) / PLLine(0).StartX)) / (1 - (PLLine(0).EndX / PLLine(0).StartX))
+                    ' The intercept is found from the slope and the first line's start: b = y1 -
+                    ' m*x1.
+                    dIntercept = PLLine(0).StartY - (dSlope * PLLine(0).StartX)
                     ' dswitch is the intercept of the perpendicular through the second line's
                     ' start (slope -1/dSlope). dX is where it meets the first line and
                     ' dAngleOfLine is the Y there. Example: first line (1,1)-(3,3) gives slope 1
@@ -356,7 +355,25 @@ Partial Public Class BillOfMaterials
             Case GrilleBarTypes.ArchedBar, GrilleBarTypes.MuntinBar, grillebartypes.customcurvedbar
                 For i = 0 To GBBom.Notches.Count - 1
                     If GBBom.Notches(i).BarIsWideCheckrail = True Then
-                        nGBBom = GBBom
+                        ' GrilleBarBom is a class, so the piece after the notch is a new bar that copies
+                        ' this one's fields, with its own cut angles and notches.
+                        nGBBom.BarAngle = GBBom.BarAngle
+                        nGBBom.BarCutAngle = CType(GBBom.BarCutAngle.Clone(), Single())
+                        nGBBom.BarIsWideCheckrail = GBBom.BarIsWideCheckrail
+                        nGBBom.BarThickness = GBBom.BarThickness
+                        nGBBom.BarType = GBBom.BarType
+                        nGBBom.BarType_Radius = GBBom.BarType_Radius
+                        nGBBom.bEndSplit = GBBom.bEndSplit
+                        nGBBom.CenterX = GBBom.CenterX
+                        nGBBom.CenterY = GBBom.CenterY
+                        nGBBom.EndWorkType = GBBom.EndWorkType
+                        nGBBom.EndX = GBBom.EndX
+                        nGBBom.EndY = GBBom.EndY
+                        nGBBom.GrilleBar = GBBom.GrilleBar
+                        nGBBom.ISRadius = GBBom.ISRadius
+                        nGBBom.NumberOfNotches = GBBom.NumberOfNotches
+                        nGBBom.OSRadius = GBBom.OSRadius
+                        nGBBom.Quantity = GBBom.Quantity
                         nGBBom.BarCutAngle(0) = GBBom.Notches(i).CutAngle
                         ' Notch width is twice the distance from the notch edge point (x, y) to
                         ' its center. Example: edge (10,0) and center (10.5,0) give width 1. With
@@ -489,6 +506,9 @@ Partial Public Class BillOfMaterials
         Dim dDist As Double
         Dim dm As Double
         Dim dB As Double
+        If CSng(dLineStartX) = CSng(dLineEndX) Then
+            Return Abs(sX - dLineStartX)
+        End If
         Call Calculate_m_b(dLineStartX, dLineStartY, _
                            dLineEndX, dLineEndY, _
                            dm, dB)
@@ -618,6 +638,7 @@ Partial Public Class BillOfMaterials
                 dAngleOfRadSegStart = dAngleOfRadSegStart + dAngleOfRadSegEnd
                 dAngleOfRadSegEnd = Abs(dAngleOfRadSegEnd)
             End If
+            If dAngleOfRadSegStart < 0 Then dAngleOfRadSegStart += 2 * PI
             If dAngleOfPoint >= dAngleOfRadSegStart - TOLERANCE Then
                 If dAngleOfPoint <= dAngleOfRadSegStart + dAngleOfRadSegEnd + TOLERANCE Then
                     bResults = True

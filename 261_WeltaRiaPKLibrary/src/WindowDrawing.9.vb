@@ -547,6 +547,9 @@ Partial Public Class WindowDrawing
         'To use formula, slope and y-intecept must be found.  The equation for the line: y = mx + b.
         Dim dM As Double
         Dim db As Double
+        If CSng(dLineStartX) = CSng(dLineEndX) Then
+            Return Math.Abs(sX - dLineStartX)
+        End If
         Calculate_m_b(dLineStartX, dLineStartY, dLineEndX, dLineEndY, dM, db)
 
         Dim dDistance As Double
