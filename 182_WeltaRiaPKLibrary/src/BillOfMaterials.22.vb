@@ -642,7 +642,7 @@ Partial Public Class BillOfMaterials
           End If
         Next
         If Not ShowDim Then
-          Dim ang As Single
+          Dim ang As Single = 0
           For Each stR In GBBom(j).GrilleBar.GrilleBarSegments
             If stR.SegmentType = WeltaRia.SegmentTypes.Radius Then
               RS = stR
