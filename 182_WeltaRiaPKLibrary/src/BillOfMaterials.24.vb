@@ -366,7 +366,7 @@ Partial Public Class BillOfMaterials
                         Dim isInterior As Boolean = False
                         ' Whether this is the interior or exterior panel is decided only by
                         ' the assembly name containing INTERIOR.
-                        If Me.m_oCurrentAssembly.Name.ToUpper.Contains("INTERIOR") Then
+                        If Me.m_oCurrentAssembly IsNot Nothing AndAlso Me.m_oCurrentAssembly.Name.ToUpper.Contains("INTERIOR") Then
                             isInterior = True
                         End If
                         GlazingMethodAnswer = CSSharedFunctions.GetAnswerBackendName(ow, gCategoryName, slotName_GlazingMethod)
