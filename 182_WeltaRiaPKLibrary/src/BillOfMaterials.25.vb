@@ -118,8 +118,8 @@ Partial Public Class BillOfMaterials : Inherits GeneratedScript_BillOfMaterials
         ' keeps the standard text.
         If sGlass.ToUpper.Contains("CUSTOM") Then
             Select Case oW.ProductType
-                Case ProductTypes.Door, ProductTypes.PatioDoor, ProductTypes.BayBowWindow, ProductTypes.FrenchPatioDoor, ProductTypes.FrenchSmallPaneDoor, ProductTypes.EarlyDecoTransom _
-                Or ProductTypes.Window
+                Case ProductTypes.Door, ProductTypes.PatioDoor, ProductTypes.BayBowWindow, ProductTypes.FrenchPatioDoor, ProductTypes.FrenchSmallPaneDoor, ProductTypes.EarlyDecoTransom, _
+                ProductTypes.Window
                     sCustomSublites = CSSharedFunctions.GetAnswerStringValue(oW, qgGLASS, "Custom Color Type")
                     If Not sCustomSublites = "" Then
                         sGlassDesc = sCustomSublites.ToUpper
@@ -652,8 +652,8 @@ Partial Public Class BillOfMaterials : Inherits GeneratedScript_BillOfMaterials
 
         If sGlass.ToUpper.Contains("CUSTOM") Then
             Select Case oW.ProductType
-                Case ProductTypes.Door, ProductTypes.PatioDoor, ProductTypes.BayBowWindow, ProductTypes.FrenchPatioDoor, ProductTypes.FrenchSmallPaneDoor, ProductTypes.EarlyDecoTransom _
-                Or ProductTypes.Window
+                Case ProductTypes.Door, ProductTypes.PatioDoor, ProductTypes.BayBowWindow, ProductTypes.FrenchPatioDoor, ProductTypes.FrenchSmallPaneDoor, ProductTypes.EarlyDecoTransom, _
+                ProductTypes.Window
                     sCustomColorType = CSSharedFunctions.GetAnswerStringValue(oW, qgGLASS, "Custom Color Type")
                     If Not sCustomColorType = "" Then
                         sGlassDesc = sCustomColorType.ToUpper
