@@ -646,6 +646,7 @@ Partial Public Class BillOfMaterials
             End If
 
             Dim AllOptionForThisSlabColl As New Collection
+            Dim SlabQueryFailed As Boolean = False
 
             Try
 
@@ -677,7 +678,9 @@ Partial Public Class BillOfMaterials
                         Next
                     End If
                 Catch ex As Exception
-                    ' no results
+                    ' the query failed
+                    SlabQueryFailed = True
+                    Throw
                 End Try
 
                 If AllOptionForThisSlabColl.Count = 1 Then
@@ -740,7 +743,9 @@ Partial Public Class BillOfMaterials
 
                 End If
             Catch ex As Exception
-
+                If SlabQueryFailed Then
+                    Throw
+                End If
             End Try
         Else
             PTOCustomSlabDefinition = GetPTOSlabDefinitionCustom(ow, ParentAssemblyID, ForcedSupplier)
