@@ -80,7 +80,7 @@ Partial Public Class BillOfMaterials
             End If
 
         Catch ex As Exception
-
+            Throw
         End Try
 
 
@@ -269,7 +269,7 @@ EndFunction2:
                     End If
 
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
 
@@ -315,7 +315,7 @@ EndFunction2:
                 Next
             End If
         Catch ex As Exception
-
+            Throw
         End Try
 
         If tempPrice <> 0.0 Then result = tempPrice
@@ -366,7 +366,7 @@ EndFunction2:
                     Next
                 End If
             Catch ex As Exception
-
+                Throw
             End Try
             ' A zero sum leaves result at 0, which then becomes 999999 below.
             If tempPrice <> 0.0 Then result = tempPrice
