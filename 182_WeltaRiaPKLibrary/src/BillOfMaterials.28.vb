@@ -83,7 +83,7 @@ Partial Public Class BillOfMaterials
     ' (attrvalue) cover this glass and that is at least the minimum. The comma-to-point
     ' replacement keeps the SQL numbers valid under comma-decimal cultures. If no row comes
     ' back, prevSize stays at the minimum.
-    Dim q As String = "select top 1 flddesc from attributes where groupID = 398 and  attr1 = '" & GlassStrength.Replace("'", "''") & "' and  attr2 = '" & UnitTypeSearch.Replace("'", "''") & "' and convert(float, attr3) >= " & perimeter.ToString.Replace(",", ".") & " and convert(float,attrvalue) >= " & squareFeet.ToString.Replace(",", ".") & " and convert(float,flddesc) >= " & prevSize.ToString.Replace(",", ".") & " order by flddesc ASC" 'returns mins
+    Dim q As String = "select top 1 flddesc from attributes where groupID = 398 and  attr1 = '" & GlassStrength.Replace("'", "''") & "' and  attr2 = '" & UnitTypeSearch.Replace("'", "''") & "' and convert(float, attr3) >= " & perimeter.ToString.Replace(",", ".") & " and convert(float,attrvalue) >= " & squareFeet.ToString.Replace(",", ".") & " and convert(float,flddesc) >= " & prevSize.ToString.Replace(",", ".") & " order by convert(float,flddesc) ASC" 'returns mins
     Dim tempOrderMin As Single = 3
     Try
       Dim objAccess As New PKDataAccess(Me)
@@ -105,7 +105,7 @@ Partial Public Class BillOfMaterials
     ' Same lookup for the second pane, keyed by the energy option and prevSizeH.
     q = "select top 1 flddesc from attributes where groupID = 398 and  attr1 = '" & GlassStrength.Replace("'", "''") & "' and  attr2 = '" & GlassEnergySearch.Replace("'", "''") & "' and convert(float, attr3) >= " & perimeter.ToString.Replace(",", ".") & _
         " and convert(float,attrvalue) >= " & squareFeet.ToString.Replace(",", ".") & " and convert(float,flddesc) >= " & prevSizeH.ToString.Replace(",", ".") & _
-        " order by flddesc ASC" 'returns mins
+        " order by convert(float,flddesc) ASC" 'returns mins
     tempOrderMin = 3
     Try
       Dim objAccess As New PKDataAccess(Me)
@@ -128,7 +128,7 @@ Partial Public Class BillOfMaterials
     UnitTypeSearch = UnitType.ToUpper
     GlassEnergySearch = GlassEnergy.ToUpper
     ' Raises the first pane to the next thickness that group 399 offers for this unit type.
-    q = "select top 1 attr2 from attributes where groupID = 399 and  attr1 = '" & UnitTypeSearch.Replace("'", "''") & "' and convert(float,attr2) >= " & prevSize.ToString.Replace(",", ".") & " order by attr2 ASC"
+    q = "select top 1 attr2 from attributes where groupID = 399 and  attr1 = '" & UnitTypeSearch.Replace("'", "''") & "' and convert(float,attr2) >= " & prevSize.ToString.Replace(",", ".") & " order by convert(float,attr2) ASC"
     Try
       Dim objAccess As New PKDataAccess(Me)
       Dim oTable As DataTable = Nothing
@@ -137,7 +137,7 @@ Partial Public Class BillOfMaterials
 
       If Not oTable Is Nothing Then
         For Each dr As DataRow In oTable.Rows
-          tempOrderMin = CSng(dr(0).ToString)
+          tempOrderMin = Single.Parse(dr(0).ToString, NumberStyles.Any, CultureInfo.InvariantCulture.NumberFormat)
           ' Integer.Parse on the text of the Single accepts only whole numbers. Any other value
           ' raises an exception, which is caught, so prevSize keeps the group 398 value.
           prevSize = Integer.Parse(tempOrderMin)
@@ -153,7 +153,7 @@ Partial Public Class BillOfMaterials
     Dim glassDesc As String = prevSize.ToString.ToUpper + " " + UnitTypeSearch.ToUpper + " " + prevSizeH.ToString.ToUpper() + " " + GlassEnergySearch.ToUpper + " " + GlassStrength.ToUpper
 
     ' Per-square-foot price for this exact combination. It stays 0 when no row covers the size.
-    q = "select top 1 flddesc from attributes where groupID = 400 and  attr1 = '" & glassDesc.Replace("'", "''") & "' and convert(float,attr3) >= " & perimeter.ToString.Replace(",", ".") & " and convert(float,attrvalue) >= " & squareFeet.ToString.Replace(",", ".") & " order by attr1 ASC"
+    q = "select top 1 flddesc from attributes where groupID = 400 and  attr1 = '" & glassDesc.Replace("'", "''") & "' and convert(float,attr3) >= " & perimeter.ToString.Replace(",", ".") & " and convert(float,attrvalue) >= " & squareFeet.ToString.Replace(",", ".") & " order by convert(float,attr3) ASC, convert(float,attrvalue) ASC"
     Try
       Dim objAccess As New PKDataAccess(Me)
       Dim oTable As DataTable = Nothing
