@@ -280,23 +280,23 @@ Partial Public Class BillOfMaterials
                     ' code "EXT:PR/INT:PR".
                     Dim paintCode As String = oInstruction.Value.Replace(" ", "")
                     If paintCode = "W141" Or paintCode = "PR" Or paintCode = "No" Or paintCode = "W137" Or paintCode = "EXT:W141/INT:W141" Or paintCode = "EXT:PR/INT:PR" Then
-                        ' Exit For leaves only this part's instruction loop, so a
-                        ' PaintedOverride listed after Painted on the same part is never read.
+                        ' Continue For moves on to this part's next instruction, so a
+                        ' PaintedOverride listed after Painted on the same part is still read.
                         ' The outer loop still goes on to the later parts.
-                        Exit For
+                        Continue For
                     End If
                     ' When this instruction matches, left and right slider sash parts with
                     ' exterior A19, A23 or A33 over interior W141 are not counted as painted.
                     If GetInstructionValue(oW, 11, 230) = "Belle-Vue Prestige" Then
                         If oPart.Name.StartsWith("Slider Sash - Left") OrElse oPart.Name.StartsWith("Slider Sash - Right") Then
                             If paintCode = "EXT:A19/INT:W141" Then
-                                Exit For
+                                Continue For
                             End If
                             If paintCode = "EXT:A23/INT:W141" Then
-                                Exit For
+                                Continue For
                             End If
                             If paintCode = "EXT:A33/INT:W141" Then
-                                Exit For
+                                Continue For
                             End If
                         End If
                     End If
@@ -356,10 +356,10 @@ Partial Public Class BillOfMaterials
             For Each oSet As Windowset In oc.WindowSets
                 For Each oWindow As Window In oSet.Windows
                     If oWindow.ProductType = ProductTypes.Toplite Then
-                        ' Unlike the sidelite branch, this question is read directly. Any
-                        ' exception ends the whole scan with False, even if a later window
+                        ' As in the sidelite branch, a missing question or answer is skipped.
+                        ' Any exception ends the whole scan with False, even if a later window
                         ' would match.
-                        If oWindow.QuestionGroups("Frame").Questions("Transom Frame Material").CurrentAnswerBackendName = "Welded PVC" Then
+                        If oWindow.QuestionGroups("Frame").Questions("Transom Frame Material") IsNot Nothing AndAlso oWindow.QuestionGroups("Frame").Questions("Transom Frame Material").CurrentAnswer IsNot Nothing AndAlso oWindow.QuestionGroups("Frame").Questions("Transom Frame Material").CurrentAnswerBackendName = "Welded PVC" Then
                             Return True
                         End If
                     ElseIf oWindow.ProductType = ProductTypes.Sidelite AndAlso oWindow.QuestionGroups("Frame").Questions("Sidelite Frame Material") IsNot Nothing AndAlso oWindow.QuestionGroups("Frame").Questions("Sidelite Frame Material").CurrentAnswer IsNot Nothing AndAlso oWindow.QuestionGroups("Frame").Questions("Sidelite Frame Material").CurrentAnswerBackendName = "Welded PVC" Then
