@@ -533,7 +533,7 @@ Partial Public Class BillOfMaterials
                     Case "Right Operating Panel (Exterior View 3LITE)"
                         If (thepanelcount.ToUpper.Contains("ONE ")) Then
                             If thescreeninstallation.ToUpper.Contains("LOOSE") Then
-                                encodedValue = "l"
+                                encodedValue = "r"
                             Else
                                 encodedValue = "d"
                             End If
