@@ -230,6 +230,7 @@ leave:
                                     Case Else
                                         bHasSlab = False
                                 End Select
+                                If bHasSlab Then Return True
                             End If
                         End If
                     Next
@@ -668,7 +669,9 @@ leave:
 
                 For Each owp As Window In owC.Windows
                     ' Sums each unit's own painted part count over the parent common.
-                    iPaintedPart = iPaintedPart + PAINT_GetNbPaintedParts_ThisUnit(owp)
+                    Dim iUnitParts As Integer = PAINT_GetNbPaintedParts_ThisUnit(owp)
+                    If iUnitParts < 0 Then Return -1
+                    iPaintedPart = iPaintedPart + iUnitParts
                 Next
 
             End If
