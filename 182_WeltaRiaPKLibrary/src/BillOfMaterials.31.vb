@@ -154,7 +154,7 @@ Partial Public Class BillOfMaterials : Inherits GeneratedScript_BillOfMaterials
             Catch ex As Exception
             End Try
 
-            If bAddedCaul Then
+            If bAddedCaul AndAlso fw <> 199 Then
                 Select Case oW.SeriesID
                     Case 4, 5, 21, 22
                         ' For example, series 4 adds 1 7/16 = 1.4375 and series 2 adds 4 3/16 =
@@ -587,21 +587,23 @@ Partial Public Class BillOfMaterials : Inherits GeneratedScript_BillOfMaterials
         Dim PickingList As New List(Of MultilevelBom)
 
         ' MTOInstructionFound becomes True once any IG unit has a stock mode other than "MTO" and
-        ' stays True for the rest of the list, so later IG units keep workstations 63 and 147 in
-        ' their routing.
+        ' stays True for the rest of the list; workstations 63 and 147 are removed from each IG
+        ' unit whose own stock mode was not found to be other than "MTO".
         For Each oBOM As MultilevelBom In MLBList
             If oBOM.Name.Contains("IG Unit") Then
+                Dim unitNotMTO As Boolean = False
                 For Each itm As MultilevelBomInstruction In oBOM.Instructions
                     If itm.Name = "Hinge - Glass Stock Mode" Then
                         If itm.Value.ToUpper = "MTO" Then
                             Exit For
                         Else
                             MTOInstructionFound = True
+                            unitNotMTO = True
                             Exit For
                         End If
                     End If
                 Next
-                If Not MTOInstructionFound Then
+                If Not unitNotMTO Then
                     For i As Integer = oBOM.Routing.Count - 1 To 0 Step -1
                         Dim ws As Scheduling.Workstation = CType(oBOM.Routing.Item(i), Scheduling.Workstation)
                         If ws.ID = 63 Then
