@@ -86,7 +86,7 @@ Partial Public Class BillOfMaterials : Inherits GeneratedScript_BillOfMaterials
         Catch ex As Exception
 
         Finally
-            If cn.State = ConnectionState.Open Then
+            If cn IsNot Nothing AndAlso cn.State = ConnectionState.Open Then
                 cn.Close()
                 cn.Dispose()
                 cn = Nothing
