@@ -141,8 +141,9 @@ Partial Public Class BillOfMaterials
                                 Dim iOrderIndex As Integer = 1
                                 For Each r As System.Data.DataRow In oDT.Rows
                                     cnta = cnta + 1
-                                    ' The first and last rows each take one unit in order, and
-                                    ' every middle row is written to units 2 through N-1.
+                                    ' The first and last rows each take one unit in order, each
+                                    ' middle row takes the next unit, and the last middle row
+                                    ' also takes the units after it up to N-1.
                                     ' Example: 5 units and 3 rows gives row 1 to unit 1, row 2
                                     ' to units 2 to 4, and row 3 to unit 5, because
                                     ' iOrderIndex has advanced to 5 by then.
@@ -161,7 +162,7 @@ Partial Public Class BillOfMaterials
                                         ImportGlassToBOMAddPartInfo(temp, r(0).ToString, r(3).ToString, sGlassLookupCode, r(1).ToString(), r(2).ToString, "")
                                         iOrderIndex += 1
                                     Else
-                                        For x = 2 To oFoundListOfIG.Count - 1
+                                        For x = iOrderIndex To If(cnta = oDT.Rows.Count - 1, oFoundListOfIG.Count - 1, iOrderIndex)
 
                                             Dim temp As MultilevelBom = CType(oFoundListOfIG(x), MultilevelBom)
                                             Dim supposedLocation As String
@@ -308,6 +309,7 @@ Partial Public Class BillOfMaterials
                                         Next
 
                                     End If
+                                    If window.ProductType = ProductTypes.TiltTurn Then Exit For
                                 Next
                             End If
                         Next
@@ -338,14 +340,14 @@ Partial Public Class BillOfMaterials
                                 Next
                             Else
                                 'go to the nearest datatable glass, instead of importing them in order, import in the first datatable that they fit in
-                                For Each r As System.Data.DataRow In oDT.Rows
-                                    ' Every collected unit already holds a PTO part, so each
-                                    ' row is written to every unit and the call returns True
-                                    ' each time. Later rows add more instructions and replace
-                                    ' the description. GlassCount only tallies these writes.
-                                    For Each ig_Units As MultilevelBom In GlassIGUnits
+                                For Each ig_Units As MultilevelBom In GlassIGUnits
+                                    ' Each unit takes the first row that fits it, so it gets
+                                    ' one set of instructions. GlassCount only tallies these
+                                    ' writes.
+                                    For Each r As System.Data.DataRow In oDT.Rows
                                         If ImportGlassToBOMAddPartInfo(ig_Units, r(0).ToString, r(3).ToString, sGlassLookupCode, r(1).ToString(), r(2).ToString, "") Then
                                             GlassCount = GlassCount + 1 'increment the glassCount by 1
+                                            Exit For
                                         End If
                                     Next
                                 Next
