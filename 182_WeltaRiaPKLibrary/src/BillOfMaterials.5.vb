@@ -226,7 +226,7 @@ Partial Public Class BillOfMaterials
                     If Not adjustableSecurityBar Then
                         partCode = "[SBH2]"
                     Else
-                        partCode = "[SBH4]"
+                        partCode = "[SBH6]"
                     End If
                 Else
                     If Not adjustableSecurityBar Then
@@ -603,12 +603,14 @@ Partial Public Class BillOfMaterials
 
         ' The series override applies after the size test: quad doors always get True, and
         ' trimline always gets False, whatever the size.
-        Select Case ow.SeriesID
-            Case 2, 19, 23, 24   ' quad doors
-                canGoOnUPAL = True
-            Case 1, 18  ' trimline
-                canGoOnUPAL = False
-        End Select
+        If Not ow Is Nothing Then
+            Select Case ow.SeriesID
+                Case 2, 19, 23, 24   ' quad doors
+                    canGoOnUPAL = True
+                Case 1, 18  ' trimline
+                    canGoOnUPAL = False
+            End Select
+        End If
 
         Return canGoOnUPAL
     End Function
