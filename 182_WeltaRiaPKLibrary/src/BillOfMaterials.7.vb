@@ -128,11 +128,10 @@ Partial Public Class BillOfMaterials
 
                 Case "HasPaintedParts" 'checks if this window has any painted parts. (frame/slab/gridbar) Validate for Paint.
                     Try
-                        ' If this throws, nothing is returned here and evaluation continues with
-                        ' the checks after this Select.
+                        ' If this throws, False is returned.
                         Return HasPaintedParts(Params.SourceWindow, m_oCurrentAssembly)
                     Catch ex As Exception
-
+                        Return False
                     End Try
 
                 Case "IsGlassMouldingInTrackpoint" 'checks if the Glass Moulding derived from a Trackpoint code
@@ -252,9 +251,8 @@ Partial Public Class BillOfMaterials
                 Dim specifiedSpec As String = FunctionName.Replace("IsExtJamb", "").Replace("P", ".")
                 If specifiedSpec.Contains("G") Then 'Greater than
                     Dim extJambWidth As Single = GetExtJambWidth(Params.SourceWindow)
-                    ' Both sides are strings here, so this comparison orders them by characters,
-                    ' not by numeric value.
-                    If extJambWidth.ToString() > specifiedSpec.Replace("G", "") Then
+                    ' Both sides are compared as numbers.
+                    If extJambWidth > CSng(Val(specifiedSpec.Replace("G", ""))) Then
                         isJamb = True
                     End If
                 ElseIf specifiedSpec.Contains("E") Then 'Equal to
@@ -266,7 +264,7 @@ Partial Public Class BillOfMaterials
                     End If
                 ElseIf specifiedSpec.Contains("S") Then 'Smaller than
                     Dim extJambWidth As Single = GetExtJambWidth(Params.SourceWindow)
-                    If extJambWidth.ToString() < specifiedSpec.Replace("S", "") Then
+                    If extJambWidth < CSng(Val(specifiedSpec.Replace("S", ""))) Then
                         isJamb = True
                     End If
                 End If
@@ -627,11 +625,11 @@ Partial Public Class BillOfMaterials
                     stringToCheck = tmpCondExpression.Substring(loopCntr + 1).Replace("=", "")
                     If stringToCheck <> "" Then
                         Try
-                            ' The expected text is upper-cased with the whole name, but the
-                            ' instruction value is not, so the match is case-sensitive against
-                            ' upper-case text. Mid throws when the start is below 1, and the Catch
+                            ' The expected text is upper-cased with the whole name, and the
+                            ' instruction value is upper-cased too, so the match ignores case.
+                            ' Mid throws when the start is below 1, and the Catch
                             ' leaves the result False.
-                            If Microsoft.VisualBasic.Mid(instValue, startPos, Len) = stringToCheck Then
+                            If Microsoft.VisualBasic.Mid(instValue.ToUpper, startPos, Len) = stringToCheck Then
                                 evaluationResult = True
                             End If
                         Catch ex As Exception
@@ -641,7 +639,7 @@ Partial Public Class BillOfMaterials
                     stringToCheck = tmpCondExpression.Substring(loopCntr + 1).Replace("<>", "")
                     If stringToCheck <> "" Then
                         Try
-                            If Microsoft.VisualBasic.Mid(instValue, startPos, Len) <> stringToCheck Then
+                            If Microsoft.VisualBasic.Mid(instValue.ToUpper, startPos, Len) <> stringToCheck Then
                                 evaluationResult = True
                             End If
                         Catch ex As Exception
@@ -769,7 +767,7 @@ Partial Public Class BillOfMaterials
             Return PositionalOperation(FunctionName, Params)
 
         End If
-        If Params.SourceWindow.ParentCommon IsNot Nothing Then
+        If Params.SourceWindow IsNot Nothing AndAlso Params.SourceWindow.ParentCommon IsNot Nothing Then
             Select Case FunctionName
                 Case "IsGlassMouldingShaped"
                     Return IsGlassMouldingShaped(Params.SourceWindow.ParentCommon)
