@@ -239,6 +239,7 @@ Partial Public Class BillOfMaterials
                         End If
                         Return ret
                     Catch ex As Exception
+                        Return False
                     End Try
                 Case "IsGroundLevelDirectSetSeparateSidelite"
                     Try
@@ -317,9 +318,9 @@ Partial Public Class BillOfMaterials
                 Dim curWidth As Single
                 If width.Contains("G") Then
                     curWidth = GetExtJambWidth(Params.Attributes.ReferenceWindow)
-                    ' Both sides of this comparison are strings, so the ordering is string
-                    ' ordering of the jamb width text, not numeric ordering.
-                    If curWidth.ToString() > width.Replace("G", "") Then
+                    ' The text after the letter is read as a number, so the ordering is
+                    ' numeric ordering of the jamb width.
+                    If curWidth > CSng(Val(width.Replace("G", ""))) Then
                         result = True
                     End If
                 ElseIf width.Contains("E") Then
@@ -329,7 +330,7 @@ Partial Public Class BillOfMaterials
                     End If
                 ElseIf width.Contains("S") Then
                     curWidth = GetExtJambWidth(Params.Attributes.ReferenceWindow)
-                    If curWidth.ToString() < width.Replace("S", "") Then
+                    If curWidth < CSng(Val(width.Replace("S", ""))) Then
                         result = True
                     End If
                 End If
@@ -677,15 +678,15 @@ Partial Public Class BillOfMaterials
             If paramsOk Then
                 Dim strInsValue As String = ""
                 Dim strComparisonString As String = ""
-                strInsValue = GetCurrentAssemblyInstruction(strIns)
+                strInsValue = UCase(GetCurrentAssemblyInstruction(strIns))
 
                 ' "=" is tested first. "<>" contains no "=", so the two forms cannot collide.
                 If strFxName.Contains("=") Then
                     strComparisonString = strFxName.Substring(indexOfClosingBracket + 1).Replace("=", "")
                     If strComparisonString <> "" Then
                         Try
-                            ' The comparison text comes from the upper-cased name, but the
-                            ' instruction value is not upper-cased. A start below 1 makes Mid
+                            ' The comparison text comes from the upper-cased name, and the
+                            ' instruction value is upper-cased too. A start below 1 makes Mid
                             ' throw, and the catch leaves the result False.
                             If Mid(strInsValue, intSubStringIndex, intSubLength) = strComparisonString Then
                                 returnValue = True
@@ -791,7 +792,10 @@ Partial Public Class BillOfMaterials
                     Return IsGlassMouldingShaped(Params.Attributes.ReferenceCommon)
                 Case "IsToplitePresent"
                     ' Side panels, lite-cut doors and fixed singles are checked on their own
-                    ' window. Every other product type is checked on the common.
+                    ' window. Every other product type, or no window, is checked on the common.
+                    If Params.Attributes.ReferenceWindow Is Nothing Then
+                        Return CSSharedFunctions.IsToplitePresent(Params.Attributes.ReferenceCommon)
+                    End If
                     Select Case Params.Attributes.ReferenceWindow.ProductType
                         Case ProductTypes.SteelEntryDoorSidePanel, ProductTypes.SteelEntryDoorLiteCut, ProductTypes.SteelEntryDoorPermanentlyFixedSingle
                             Return CSSharedFunctions.IsToplitePresent(Params.Attributes.ReferenceWindow)
