@@ -662,7 +662,7 @@ Partial Public Class Description
             Finally
                 ' The connection is closed only if it was opened. Any query error leaves the
                 ' calendar unused, so the result is 0.
-                If DBCon.State = ConnectionState.Open Then
+                If DBCon IsNot Nothing AndAlso DBCon.State = ConnectionState.Open Then
                     DBCon.Close()
                     DBCon.Dispose()
                     DBCon = Nothing

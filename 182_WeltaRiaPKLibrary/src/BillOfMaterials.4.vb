@@ -593,7 +593,7 @@ Partial Public Class BillOfMaterials
         Catch ex As Exception
         Finally
             ' The connection is closed and disposed only if it reached the Open state.
-            If conn.State = ConnectionState.Open Then
+            If conn IsNot Nothing AndAlso conn.State = ConnectionState.Open Then
                 conn.Close()
                 conn.Dispose()
                 conn = Nothing
@@ -635,7 +635,7 @@ Partial Public Class BillOfMaterials
 
         Catch ex As Exception
         Finally
-            If conn.State = ConnectionState.Open Then
+            If conn IsNot Nothing AndAlso conn.State = ConnectionState.Open Then
                 conn.Close()
                 conn.Dispose()
                 conn = Nothing

@@ -227,7 +227,7 @@ Partial Public Class BillOfMaterials
                 If doorpanel IsNot Nothing Then
                     slabStyleQ = doorpanel.Questions(qDOORPANELSTEELSLABSTYLE)
                     If slabStyleQ IsNot Nothing Then
-                        If slabStyleQ.CurrentAnswerBackendName.Contains("XE") = True Then
+                        If slabStyleQ.CurrentAnswerBackendName IsNot Nothing AndAlso slabStyleQ.CurrentAnswerBackendName.Contains("XE") = True Then
                             isXEemboss = True
                         End If
                     End If
@@ -313,7 +313,7 @@ Partial Public Class BillOfMaterials
 
         Finally
             ' The connection is closed and disposed only if it reached the Open state.
-            If conn.State = ConnectionState.Open Then
+            If conn IsNot Nothing AndAlso conn.State = ConnectionState.Open Then
                 conn.Close()
                 conn.Dispose()
                 conn = Nothing

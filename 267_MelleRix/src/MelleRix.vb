@@ -93,7 +93,7 @@ Public Class MelleRix
             Catch ex As Exception
                 Throw ex
             Finally
-                If sqlconn.State = ConnectionState.Open Then
+                If sqlconn IsNot Nothing AndAlso sqlconn.State = ConnectionState.Open Then
                     sqlconn.Close()
                     sqlconn.Dispose()
                     sqlconn = Nothing
