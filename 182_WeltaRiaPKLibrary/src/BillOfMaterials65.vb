@@ -280,7 +280,7 @@ Partial Public Class BillOfMaterials
                                         ' and chord 10 this gives about 10.47.
                                         x2group = 2 * GBBom.OSRadius * Math.Asin((ArcLen2Notch / 2) / GBBom.OSRadius)
                                     Else
-                                        x2group = Math.PI * GBBom.OSRadius * (2 * Math.PI - 2 * Math.Asin((ArcLen2Notch / 2) / GBBom.OSRadius))
+                                        x2group = GBBom.OSRadius * (2 * Math.PI - 2 * Math.Asin((ArcLen2Notch / 2) / GBBom.OSRadius))
                                     End If
 
                                     Dim MaybeThisOneX As Single
@@ -334,7 +334,7 @@ Partial Public Class BillOfMaterials
                                         If ConLoc(1) > GB.CenterY Then
                                             newNotch.Length = 2 * GBBom.OSRadius * Math.Asin((ArcLen2Notch / 2) / GBBom.OSRadius)
                                         Else
-                                            newNotch.Length = Math.PI * GBBom.OSRadius * (2 * Math.PI - 2 * Math.Asin((ArcLen2Notch / 2) / GBBom.OSRadius))
+                                            newNotch.Length = GBBom.OSRadius * (2 * Math.PI - 2 * Math.Asin((ArcLen2Notch / 2) / GBBom.OSRadius))
                                         End If
                                     Else
                                         newNotch.Length = Math.Sqrt((newNotch.x) ^ 2 + newNotch.y ^ 2)
@@ -411,16 +411,16 @@ Partial Public Class BillOfMaterials
                                                 NotchBarAngle = GetAngle(oGBBomList(j).GrilleBar.DrawEndX, oGBBomList(j).GrilleBar.DrawEndY _
                                                         , oGBBomList(j).GrilleBar.DrawStartX, oGBBomList(j).GrilleBar.DrawStartY)
                                             End If
-                                            ' Steps NotchBarAngle by π until it is within π of
+                                            ' Steps NotchBarAngle by 2π until it is within π of
                                             ' BarAngle, so the comparison below sees the nearer
                                             ' difference.
                                             If NotchBarAngle > BarAngle Then
                                                 Do Until NotchBarAngle - BarAngle <= Math.PI
-                                                    NotchBarAngle -= Math.PI
+                                                    NotchBarAngle -= 2 * Math.PI
                                                 Loop
                                             Else
                                                 Do Until BarAngle - NotchBarAngle <= Math.PI
-                                                    NotchBarAngle += Math.PI
+                                                    NotchBarAngle += 2 * Math.PI
                                                 Loop
                                             End If
                                             If NotchBarAngle > BarAngle Then
@@ -450,8 +450,8 @@ Partial Public Class BillOfMaterials
                                                 And oGBBomList(j).GrilleBar.GrilleBarType <> GrilleBarTypes.Radius Then
                                         Dim LA1 As Double = GetAngle(GB) * 180 / Math.PI
                                         Dim LA2 As Double = GetAngle(oGBBomList(j).GrilleBar) * 180 / Math.PI
-                                        If (Math.Abs(LA1 - LA2) / 90 + 1) >= CInt(Math.Abs(LA1 - LA2) / 90) _
-                                            And (Math.Abs(LA1 - LA2) / 90 - 1) <= CInt(Math.Abs(LA1 - LA2) / 90) Then
+                                        If ((Math.Abs(LA1 - LA2) + 1) / 90) >= CInt(Math.Abs(LA1 - LA2) / 90) _
+                                            And ((Math.Abs(LA1 - LA2) - 1) / 90) <= CInt(Math.Abs(LA1 - LA2) / 90) Then
                                             If ButtJoint Then
                                                 GBBom.NumberOfNotches.StraightStraight90ButtJoint += 1
                                             Else
