@@ -781,7 +781,7 @@ AfterFiberglassTextureIfStatement:
                 Select Case aPaintedGrilleConfiguration
                     Case "Painted Exterior Side Only".ToUpper
                         ' An exterior-only paint puts the exterior code first and W second.
-                        ' Interior-only puts W first. This case joins interior then exterior.
+                        ' Interior-only puts W first. This case joins exterior then interior.
                         aDetailedGrilleCodeValue = EncodeHingeConfigurationAsSmartCodePaintFormater(CSSharedFunctions.GetGrilleAnswerBackendName(ow, qCOLORFINISH__EXTERIOR_COLOR)) & "W"
 
                     Case "Painted Interior Side Only".ToUpper
@@ -794,8 +794,8 @@ AfterFiberglassTextureIfStatement:
                         aDetailedGrilleCodeValue = aDetailedGrilleCodeValue & aDetailedGrilleCodeValue
 
                     Case "Painted Exterior And Interior Different Colors".ToUpper
-                        aDetailedGrilleCodeValue = EncodeHingeConfigurationAsSmartCodePaintFormater(CSSharedFunctions.GetGrilleAnswerBackendName(ow, qCOLORFINISH__INTERIOR_COLOR))
-                        aDetailedGrilleCodeValue = aDetailedGrilleCodeValue & EncodeHingeConfigurationAsSmartCodePaintFormater(CSSharedFunctions.GetGrilleAnswerBackendName(ow, qCOLORFINISH__EXTERIOR_COLOR))
+                        aDetailedGrilleCodeValue = EncodeHingeConfigurationAsSmartCodePaintFormater(CSSharedFunctions.GetGrilleAnswerBackendName(ow, qCOLORFINISH__EXTERIOR_COLOR))
+                        aDetailedGrilleCodeValue = aDetailedGrilleCodeValue & EncodeHingeConfigurationAsSmartCodePaintFormater(CSSharedFunctions.GetGrilleAnswerBackendName(ow, qCOLORFINISH__INTERIOR_COLOR))
                 End Select
 
             End If
