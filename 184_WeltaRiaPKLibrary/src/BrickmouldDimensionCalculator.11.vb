@@ -80,7 +80,7 @@ Partial Public Class BrickmouldDimensionCalculator
                         If ScreenOption.ToUpper.Contains("ONE ") Then
                             'screen operating loose means the case is reversed.
                             If ScreenInstallation.ToUpper.Contains("LOOSE") Then
-                                Smartcode = "l"
+                                Smartcode = "r"
                             Else
                                 Smartcode = "d"
                             End If
