@@ -195,6 +195,7 @@ Partial Public Class BrickmouldDimensionCalculator
 
 
         If ow.producttype = ProductTypes.Sidelite Then
+            g_QG1 = qgSIDELITEPANEL
             g_GlassFamilyQuestion = qSIDELITEGLASSFAMILY
             g_GlassSizeQuestion = qSIDELITEGLASSSIZE
             g_Method_Question = "Sidelite Standard Glazing Method"
@@ -203,6 +204,7 @@ Partial Public Class BrickmouldDimensionCalculator
         ElseIf ow.producttype = ProductTypes.EntranceDoor Then
             la = False
         Else
+            g_QG1 = qgDOORPANEL
             g_GlassFamilyQuestion = qDOORPANELGLASSFAMILY
             g_GlassSizeQuestion = qDOORPANELGLASSSIZE
             g_Method_Question = "Standard Glazing Method"
