@@ -385,6 +385,7 @@ Partial Public Class BrickmouldDimensionCalculator 'VSA/General\Paradigm Logic C
 
 
             SetWindowStopType(SourceWindow)
+            If Not MyParadigmPerformance Is Nothing Then MyParadigmPerformance.Stop()
             Try
                 'renaming DoorPanel group to Glass
                 If SourceWindow.ProductType = ProductTypes.EstarNoMat Then
