@@ -347,7 +347,7 @@ Partial Public Class BrickmouldDimensionCalculator
 
                         ' The visible list is captured before HideAllAnswers, so a guarded
                         ' answer below comes back only if it was visible on entry. Unguarded
-                        ' answers (Novatech Complete Line, Verre, Trimlite, Vitre-Art, ODL,
+                        ' answers (Novatech Complete Line, Specialty, Verre, Trimlite, Vitre-Art, ODL,
                         ' Fusion, Standard Quick Ship) appear whenever the catalogue lists
                         ' them, even if an earlier filter hid them.
                         q.Answers.HideAllAnswers()
@@ -377,7 +377,9 @@ Partial Public Class BrickmouldDimensionCalculator
                                         Case "Novatech Glass".ToUpper
                                             q.Answers.SetVisible(True, "Novatech Complete Line Glass")
                                         Case "Specialty Glass Quick Ship".ToUpper
+                                            q.Answers.SetVisible(True, "Specialty Quick Ship Glass")
                                         Case "Specialty Glass".ToUpper
+                                            q.Answers.SetVisible(True, "Specialty Complete Line Glass")
                                         Case "Verre Select Quick Ship".ToUpper
                                             q.Answers.SetVisible(True, "Verre Quick Ship Select")
                                         Case "Verre Select".ToUpper
