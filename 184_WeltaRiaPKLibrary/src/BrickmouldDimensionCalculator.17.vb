@@ -418,7 +418,7 @@ Partial Public Class BrickmouldDimensionCalculator
             If qCommodityOrSS Is Nothing = True And sourceWindow.SeriesID = 20 Then
                 strSQLDoorGlassSize = strSQLDoorGlassSize & " and attr1 = 'Special Order' "
             Else
-                If qCommodityOrSS.CurrentAnswer Is Nothing = False Then
+                If qCommodityOrSS Is Nothing = False AndAlso qCommodityOrSS.CurrentAnswer Is Nothing = False Then
                     If sourceWindow.SeriesID = 20 Then
                         strSQLDoorGlassSize = strSQLDoorGlassSize & " and attr1 = 'Special Order' "
                     Else
@@ -620,7 +620,7 @@ Partial Public Class BrickmouldDimensionCalculator
             If qCommodityOrSS Is Nothing = True And sourceWindow.SeriesID = 20 Then
                 strSQLGlazingMethod = strSQLGlazingMethod & " and attr1 = 'Special Order' "
             Else
-                If qCommodityOrSS.CurrentAnswer Is Nothing = False Then
+                If qCommodityOrSS Is Nothing = False AndAlso qCommodityOrSS.CurrentAnswer Is Nothing = False Then
                     If sourceWindow.SeriesID = 20 Then
                         strSQLGlazingMethod = strSQLGlazingMethod & " and attr1 = 'Special Order' "
                     Else
