@@ -301,7 +301,8 @@ Partial Public Class BrickmouldDimensionCalculator
             qPanelGlassEnergy = GetQuestion(sourceWindow, strGroup, strQuestionEnergyGlass)
 
             If Not qPanelGlassMethod Is Nothing And Not qPanelGlassFamily Is Nothing _
-            And Not qPanelGlassType Is Nothing And Not qPanelGlassSize Is Nothing Then
+            And Not qPanelGlassType Is Nothing And Not qPanelGlassSize Is Nothing _
+            And Not qPanelGlassEnergy Is Nothing Then
                 Dim SQL As String
                 Dim FilterMethod As String
                 Dim FilterFamily As String
