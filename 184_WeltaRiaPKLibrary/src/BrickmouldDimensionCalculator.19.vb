@@ -33,7 +33,7 @@ Partial Public Class BrickmouldDimensionCalculator
             manu = GetAnswerBackendName(sourceWindow, Me.qgUNITTYPE, Me.qUNITTYPE__FIBERGLASS_MANUFACTURER)
             ' A smooth texture with the Mastergrain manufacturer clears manu, so the Mastergrain
             ' filtering below is skipped and the moulding answers are left untouched.
-            If GetAnswerBackendName(sourceWindow, Me.qgUNITTYPE, Me.qUNITFIBERGLASSTEXTURE).ToUpper = "SMOOTH" AndAlso manu = "MASTERGRAIN" Then manu = ""
+            If GetAnswerBackendName(sourceWindow, Me.qgUNITTYPE, Me.qUNITFIBERGLASSTEXTURE).ToUpper = "SMOOTH" AndAlso manu.ToUpper = "MASTERGRAIN" Then manu = ""
 
             If manu.ToUpper = "MASTERGRAIN" Then
 
