@@ -92,8 +92,8 @@ Partial Public Class BrickmouldDimensionCalculator
                 End If
             End If
 
-            If Not PerformanceCounter Is Nothing Then PerformanceCounter.Stop()
         End If
+        If Not PerformanceCounter Is Nothing Then PerformanceCounter.Stop()
 
         If window.ProductType = ProductTypes.ServicePart Then
 
@@ -389,7 +389,7 @@ Partial Public Class BrickmouldDimensionCalculator
             If Not datatblDumy Is Nothing Then oDtReturn = datatblDumy
         Catch ex As Exception
         Finally
-            If oCon.State = ConnectionState.Open Then
+            If oCon IsNot Nothing AndAlso oCon.State = ConnectionState.Open Then
                 oCon.Close()
                 oCon.Dispose()
                 oCon = Nothing
@@ -453,6 +453,7 @@ Partial Public Class BrickmouldDimensionCalculator
                 If fields.Length > 2 Then
                     Select Case fields(1).ToString.ToUpper
                         Case "QUEST"
+                            If fields.Length < 4 Then Continue For
                             Dim SLAResult As KeyValuePair(Of String, Integer) = GenerateLineProductionTimeQuestionEvaluation(ow, fields(2).ToString, fields(3).ToString, dr(1).ToString, dr(2).ToString, dr(3).ToString, Val(dr(4).ToString))
                             ' The lead time keeps the largest value any matching rule gives,
                             ' so a rule can only raise it. Line codes other than "Regular" are
@@ -468,6 +469,7 @@ Partial Public Class BrickmouldDimensionCalculator
                                 End If
                             End If
                         Case "DIM"
+                            If fields.Length < 4 Then Continue For
                             Dim SLAResult As KeyValuePair(Of String, Integer) = GenerateLineProductionTimeDimensionEvaluation(ow, fields(2).ToString, fields(3).ToString, dr(1).ToString, dr(2).ToString, dr(3).ToString, Val(dr(4).ToString))
                             If SLAResult.Value > TaktTime Then TaktTime = SLAResult.Value
                             If Not LineCode.Contains(SLAResult.Key) Then
