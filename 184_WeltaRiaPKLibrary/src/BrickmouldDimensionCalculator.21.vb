@@ -310,13 +310,13 @@ Partial Public Class BrickmouldDimensionCalculator
 
                     GlassSizeString = GlassSizeString & " " & ExtendedWhereClauseString
                 Else
-                    GlassSizeString = GlassSizeString & " and attrvalue in (" & SlabString & ")" & ExtendedWhereClauseString & LowerSteel
+                    GlassSizeString = GlassSizeString & " and " & If(IsCallWidthNegative = True AndAlso IsFiberglassSlab(sourceWindow) = False, "attr1", "attrvalue") & " in (" & SlabString & ")" & ExtendedWhereClauseString & LowerSteel
                 End If
             Else
 
                 ' In panel-fit mode the steel base query selects attr1 from group 575, so the
                 ' style is matched on attr1.
-                If IsCallWidthNegative = True Then
+                If IsCallWidthNegative = True AndAlso IsFiberglassSlab(sourceWindow) = False Then
 
                     GlassSizeString = GlassSizeString & " and attr1 in (" & SlabString & ")" & ExtendedWhereClauseString & LowerSteel
 
@@ -383,12 +383,12 @@ Partial Public Class BrickmouldDimensionCalculator
 
                                 ' A door with 22 X 17 glass and quantity 3 may not use "3-Panel XE
                                 ' Slab". The next check applies the same rule to sidelites.
-                                If FiberGlassSlabQuestion.BackendName.ToUpper.Contains("SIDELITE") = False AndAlso CSSharedFunctions.GetAnswerBackendName(sourceWindow, qgDOORPANEL, GlassSizeQuestion.BackendName) = "22 X 17" AndAlso CSSharedFunctions.GetAnswerBackendName(sourceWindow, qgDOORPANEL, qDOORPANELGLASSQUANTITY) = "3" AndAlso GlassList.Item(i).BackendName = "3-Panel XE Slab" Then
+                                If FiberGlassSlabQuestion.BackendName.ToUpper.Contains("SIDELITE") = False AndAlso GlassSizeQuestion IsNot Nothing AndAlso CSSharedFunctions.GetAnswerBackendName(sourceWindow, qgDOORPANEL, GlassSizeQuestion.BackendName) = "22 X 17" AndAlso CSSharedFunctions.GetAnswerBackendName(sourceWindow, qgDOORPANEL, qDOORPANELGLASSQUANTITY) = "3" AndAlso GlassList.Item(i).BackendName = "3-Panel XE Slab" Then
 
                                     Continue For
                                 End If
 
-                                If FiberGlassSlabQuestion.BackendName.ToUpper.Contains("SIDELITE") = True AndAlso CSSharedFunctions.GetAnswerBackendName(sourceWindow, qgSIDELITEPANEL, GlassSizeQuestion.BackendName) = "22 X 17" AndAlso CSSharedFunctions.GetAnswerBackendName(sourceWindow, qgSIDELITEPANEL, qSIDELITEGLASSQUANTITY) = "3" AndAlso GlassList.Item(i).BackendName = "3-Panel XE Slab" Then
+                                If FiberGlassSlabQuestion.BackendName.ToUpper.Contains("SIDELITE") = True AndAlso GlassSizeQuestion IsNot Nothing AndAlso CSSharedFunctions.GetAnswerBackendName(sourceWindow, qgSIDELITEPANEL, GlassSizeQuestion.BackendName) = "22 X 17" AndAlso CSSharedFunctions.GetAnswerBackendName(sourceWindow, qgSIDELITEPANEL, qSIDELITEGLASSQUANTITY) = "3" AndAlso GlassList.Item(i).BackendName = "3-Panel XE Slab" Then
 
                                     Continue For
                                 End If
