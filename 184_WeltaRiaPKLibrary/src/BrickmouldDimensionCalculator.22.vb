@@ -462,6 +462,8 @@ Partial Public Class BrickmouldDimensionCalculator
                 Return
             End If
 
+            If qSize Is Nothing Then Return
+
             Dim qDoorSlabType As Question
             Dim qFrpType1 As Question
             Dim qFrpType2 As Question
@@ -471,10 +473,12 @@ Partial Public Class BrickmouldDimensionCalculator
                 If window.QuestionGroups.Item(qgDOORPANEL).Questions.Item(qDOORPANELSTEELSLAB) IsNot Nothing Then
                     qDoorSlabType = window.QuestionGroups.Item(qgDOORPANEL).Questions.Item(qDOORPANELSTEELSLAB)
                     DoorMaterial = "Steel Door Slab"
+                    EmptyAnswer = False
                 End If
 
                 If window.QuestionGroups.Item(qgDOORPANEL).Questions.Item("Fiberglass Smooth Slab Style") IsNot Nothing Then
                     qFrpType1 = window.QuestionGroups.Item(qgDOORPANEL).Questions.Item("Fiberglass Smooth Slab Style")
+                    If Not EmptyAnswer Then DoorMaterial = DoorMaterial & "' OR Attr1 ='"
                     EmptyAnswer = False
                     DoorMaterial = DoorMaterial & "Fiberglass Smooth Slab"
                 End If
@@ -491,7 +495,8 @@ Partial Public Class BrickmouldDimensionCalculator
                 End If
             Else
                 Dim Smallsize As Boolean = False
-                If window.Width >= 24 Then Smallsize = False
+                ' A sidelite 24 or more wide takes the door slab names, as in SlabStyleFilterByDoor.
+                If window.Width >= 24 Then Smallsize = True
                 ' only for sidelites
                 If window.QuestionGroups.Item(qgSIDELITEPANEL).Questions.Item(qSIDELITESTEELSLAB) IsNot Nothing Then
                     qDoorSlabType = window.QuestionGroups.Item(qgSIDELITEPANEL).Questions.Item(qSIDELITESTEELSLAB)
@@ -500,10 +505,12 @@ Partial Public Class BrickmouldDimensionCalculator
                     Else
                         DoorMaterial = "Steel Sidelite Slab"
                     End If
+                    EmptyAnswer = False
                 End If
 
                 If window.QuestionGroups.Item(qgSIDELITEPANEL).Questions.Item("Fiberglass Smooth Sidelite Style") IsNot Nothing Then
                     qFrpType1 = window.QuestionGroups.Item(qgSIDELITEPANEL).Questions.Item("Fiberglass Smooth Sidelite Style")
+                    If Not EmptyAnswer Then DoorMaterial = DoorMaterial & "' OR Attr1 ='"
                     EmptyAnswer = False
                     If Smallsize Then
                         DoorMaterial = DoorMaterial & "Fiberglass Smooth Slab"
@@ -533,9 +540,9 @@ Partial Public Class BrickmouldDimensionCalculator
             sqlStatement.Append(" WHERE ")
             sqlStatement.Append("(Attr1 = '" & DoorMaterial & "')")
             sqlStatement.Append(" AND ")
-            ' For a complete unit this yields Attr3 = 'C'. Otherwise lastSlabLetter carries its
-            ' own quotes and the text becomes Attr3 = 'C' OR Attr3 = 'R'.
-            sqlStatement.Append("Attr3 = '" & lastSlabLetter & "'")
+            ' For a complete unit this yields (Attr3 = 'C'). Otherwise lastSlabLetter carries its
+            ' own quotes and the text becomes (Attr3 = 'C' OR Attr3 = 'R').
+            sqlStatement.Append("(Attr3 = '" & lastSlabLetter & "')")
             sqlStatement.Append(" AND ")
             sqlStatement.Append("GroupID = " & attribGroupID)
 
