@@ -78,17 +78,17 @@ Partial Public Class BrickmouldDimensionCalculator
         End If
 
         If isDoor Then
-            glassProductLine = doorPanelGlassNameQuestion.CurrentAnswerBackendName
+            glassProductLine = If(doorPanelGlassNameQuestion.CurrentAnswerBackendName, "").Replace("'", "''")
         Else
             Dim i As Integer
             For i = 0 To collSideliteGlassName.Count - 1
-                ' Sidelite names still "Unanswered" are skipped. When several are answered, only
-                ' the last one ends up in glassProductLine.
+                ' Sidelite names still "Unanswered" are skipped. When several are answered, all
+                ' of them are joined into glassProductLine.
                 If collSideliteGlassName.Item(i).CurrentAnswerBackendName <> "Unanswered" Then
                     If firstRun = False Then
-                        glassProductLine = "' OR AttrValue ='"
+                        glassProductLine = glassProductLine & "' OR AttrValue ='"
                     End If
-                    glassProductLine = collSideliteGlassName(i).CurrentAnswerBackendName
+                    glassProductLine = glassProductLine & If(collSideliteGlassName(i).CurrentAnswerBackendName, "").Replace("'", "''")
                     firstRun = False
                 End If
             Next
@@ -96,16 +96,16 @@ Partial Public Class BrickmouldDimensionCalculator
 
         ' Without an answered glass name there is nothing to query, and the size list is left as
         ' it is.
-        If glassProductLine Is Nothing Or glassProductLine = "Unanswered" Then
+        If glassProductLine Is Nothing Or glassProductLine = "Unanswered" Or glassProductLine = "" Then
             Exit Sub
         End If
 
         sQuery.Append("SELECT Attr1 FROM Attributes")
         sQuery.Append(" WHERE ")
-        sQuery.Append("Attr3 = '" & unitAttributetype & "'")
+        sQuery.Append("(Attr3 = '" & unitAttributetype & "')")
         sQuery.Append(" AND ")
-        ' Doubling single quotes keeps an apostrophe in a backend name inside the SQL literal.
-        sQuery.Append("(AttrValue = '" & glassProductLine.Replace("'", "''") & "')")
+        ' Each name had its single quotes doubled above, so an apostrophe stays inside the SQL literal.
+        sQuery.Append("(AttrValue = '" & glassProductLine & "')")
         sQuery.Append(" AND ")
         sQuery.Append("GroupID = " & groupId)
 
@@ -212,9 +212,13 @@ Partial Public Class BrickmouldDimensionCalculator
             If Not window.QuestionGroups(qgDOORPANEL).Questions(qDOORPANELSTEELSLAB) Is Nothing Then
                 doorSlabStyleQuestionSteel = window.QuestionGroups(qgDOORPANEL).Questions(qDOORPANELSTEELSLAB)
                 slabProductLine = "Steel Door Slab"
+                firstRun = False
             End If
             If Not window.QuestionGroups(qgDOORPANEL).Questions("Fiberglass Smooth Slab Style") Is Nothing Then
                 doorSlabStyleQuestionSmooth = window.QuestionGroups(qgDOORPANEL).Questions("Fiberglass Smooth Slab Style")
+                If Not firstRun Then
+                    slabProductLine = slabProductLine & "' OR Attr1 ='"
+                End If
                 firstRun = False
                 slabProductLine = slabProductLine + "Fiberglass Smooth Slab"
             End If
@@ -232,7 +236,7 @@ Partial Public Class BrickmouldDimensionCalculator
         Else ' sidelite
             Dim isDoorSize As Boolean = False
             If window.Width >= 24 Then
-                isDoorSize = False
+                isDoorSize = True
             End If
             If Not window.QuestionGroups(qgSIDELITEPANEL).Questions(qSIDELITESTEELSLAB) Is Nothing Then
                 doorSlabStyleQuestionSteel = window.QuestionGroups(qgSIDELITEPANEL).Questions(qSIDELITESTEELSLAB)
@@ -241,10 +245,14 @@ Partial Public Class BrickmouldDimensionCalculator
                 Else
                     slabProductLine = "Steel Sidelite Slab"
                 End If
+                firstRun = False
             End If
 
             If Not window.QuestionGroups(qgSIDELITEPANEL).Questions("Fiberglass Smooth Sidelite Style") Is Nothing Then
                 doorSlabStyleQuestionSmooth = window.QuestionGroups(qgSIDELITEPANEL).Questions("Fiberglass Smooth Sidelite Style")
+                If Not firstRun Then
+                    slabProductLine = slabProductLine & "' OR Attr1 ='"
+                End If
                 firstRun = False
                 If isDoorSize Then
                     slabProductLine = slabProductLine + "Fiberglass Smooth Slab"
@@ -294,7 +302,7 @@ Partial Public Class BrickmouldDimensionCalculator
         sQuery.Append(" AND ")
         sQuery.Append("Attr2 = '" & If(glassSizeBackendName, "").Replace("'", "''") & "'")
         sQuery.Append(" AND ")
-        sQuery.Append("Attr3 = '" & unitAttributetype & "'")
+        sQuery.Append("(Attr3 = '" & unitAttributetype & "')")
         sQuery.Append(" AND ")
         sQuery.Append("GroupID = " & groupId)
 
@@ -450,7 +458,7 @@ Partial Public Class BrickmouldDimensionCalculator
                     sQuery.Append(" WHERE ")
                     sQuery.Append("Attr2 = '" & If(glassSizeBackendName, "").Replace("'", "''") & "'")
                     sQuery.Append(" AND ")
-                    sQuery.Append("Attr3 = '" & unitAttributetype & "'")
+                    sQuery.Append("(Attr3 = '" & unitAttributetype & "')")
                     sQuery.Append(" AND ")
                     sQuery.Append("GroupID = " & groupId)
 
@@ -526,8 +534,10 @@ Partial Public Class BrickmouldDimensionCalculator
         If isDoor = True Then
             glassSizeQuestion = window.QuestionGroups(qgDOORPANEL).Questions(qDOORPANELGLASSSIZE)
             ' Quick Ship is detected only by the family backend name containing "Quick Ship".
-            If window.QuestionGroups(qgDOORPANEL).Questions(qDOORPANELGLASSFAMILY).CurrentAnswerBackendName.Contains("Quick Ship") = True Then
-                isQuickShipProduct = True
+            If Not (window.QuestionGroups(qgDOORPANEL).Questions(qDOORPANELGLASSFAMILY)) Is Nothing Then
+                If window.QuestionGroups(qgDOORPANEL).Questions(qDOORPANELGLASSFAMILY).CurrentAnswerBackendName.Contains("Quick Ship") = True Then
+                    isQuickShipProduct = True
+                End If
             End If
             For Each panelQuestion As Question In window.QuestionGroups(qgDOORPANEL).Questions
                 If panelQuestion.Visible = True Then
@@ -578,7 +588,7 @@ Partial Public Class BrickmouldDimensionCalculator
         ' matched in code.
         sQuery.Append("SELECT DISTINCT Attr1, AttrValue FROM Attributes")
         sQuery.Append(" WHERE ")
-        sQuery.Append("Attr3 = '" & unitAttributetype & "'")
+        sQuery.Append("(Attr3 = '" & unitAttributetype & "')")
         sQuery.Append(" AND ")
         sQuery.Append("GroupID = " & groupId)
 
