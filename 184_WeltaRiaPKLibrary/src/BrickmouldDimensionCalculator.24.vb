@@ -291,7 +291,7 @@ Partial Public Class BrickmouldDimensionCalculator
 				oSB.Append("Attr1 = '" & Replace(sGlassFamily, "'", "''") & "'")
 				oSB.Append(" AND ")
 			End If
-			oSB.Append("Attr3 = '" & sProductType & "'")
+			oSB.Append("(Attr3 = '" & sProductType & "')")
 			oSB.Append(" AND ")
 			oSB.Append("(AttrValue = '" & sGlassName & "')")
 			oSB.Append(" AND ")
@@ -523,7 +523,7 @@ Partial Public Class BrickmouldDimensionCalculator
 
       For Each answer As Answer In oDWidth.Answers.GetVisibleAnswers
         ' Answers whose characters at index 2 to 4 are `" (` are never candidates.
-        If answer.BackendName.Length > 3 AndAlso answer.BackendName.Substring(2, 3) = """ (" Then
+        If answer.BackendName.Length > 4 AndAlso answer.BackendName.Substring(2, 3) = """ (" Then
           Continue For
         End If
 
