@@ -107,7 +107,7 @@ Partial Public Class BrickmouldDimensionCalculator
                     strDoorSize = strCallWidth & " X " & strCallHeight
             End Select
         Catch ex As Exception
-            Return strDoorSize = ""
+            Return ""
         End Try
 
         Return strDoorSize
