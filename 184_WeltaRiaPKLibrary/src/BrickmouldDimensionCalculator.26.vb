@@ -151,7 +151,7 @@ Partial Public Class BrickmouldDimensionCalculator
                 End If
             Next
         End If
-        dtAttributeData.Dispose()
+        If dtAttributeData IsNot Nothing Then dtAttributeData.Dispose()
 
         Return Result
 
@@ -182,7 +182,7 @@ Partial Public Class BrickmouldDimensionCalculator
                 End If
             Next
         End If
-        dtAttributeData.Dispose()
+        If dtAttributeData IsNot Nothing Then dtAttributeData.Dispose()
 
     End Function
 
@@ -226,7 +226,7 @@ Partial Public Class BrickmouldDimensionCalculator
                 End If
             Next
         End If
-        dtAttributeData.Dispose()
+        If dtAttributeData IsNot Nothing Then dtAttributeData.Dispose()
         Return returnValue
     End Function
 
@@ -468,10 +468,11 @@ Partial Public Class BrickmouldDimensionCalculator
             Else
                 overallJambDepth = CSSharedFunctions.GetAnswerFloatValue(oW, qgFRAME, qFRAME__CUSTOM_JAMB_OVERALL_WIDTH)
                 ' For this pricebook the typed width is capped at 8.625 on the question. The local
-                ' overallJambDepth keeps the value read before the cap.
+                ' overallJambDepth takes the same capped value.
                 If IsSliderUSD2016PricebookSelected(oW) Then
                     If overallJambDepth > 8.625 Then
                         oW.QuestionGroups(qgFRAME).Questions(qFRAME__CUSTOM_JAMB_OVERALL_WIDTH).CurrentFloatValue = 8.625
+                        overallJambDepth = 8.625
                     End If
                 End If
             End If
