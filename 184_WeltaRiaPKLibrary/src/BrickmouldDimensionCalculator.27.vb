@@ -65,8 +65,8 @@ Partial Public Class BrickmouldDimensionCalculator
     ''' Raises a custom overall jamb depth that is too shallow, and caps it for hinged doors
     ''' that extend everything to the exterior. The reference depth picked by the loop is not
     ''' always the largest answer. Several branches take the smallest positive answer or one
-    ''' fixed depth. If no answer matches, the reference stays Nothing, the comparison below
-    ''' throws, the Catch swallows it, and the overall depth is left unchanged.
+    ''' fixed depth. If no answer matches, the active base jamb depth passed in is used as the
+    ''' reference instead.
     ''' </summary>
     Private Sub ManageJambDepth_RestrictOverallJambDepth(ByVal oW As Window, ByVal minimumExtensionDepth As Single, ByVal baseJambDepth As Single)
         Try
@@ -159,8 +159,10 @@ Partial Public Class BrickmouldDimensionCalculator
             ' changed. The floor is the reference depth plus the minimum extension. For
             ' example, a reference of 3.5 with a minimum of 1 gives a floor of 4.5, so an
             ' entry of 4 becomes 4.5.
-            If customOverallDepthQuestion.CurrentFloatValue <> -1 AndAlso customOverallDepthQuestion.CurrentFloatValue < largestActiveJambDepth.FloatValue + minimumExtensionDepth Then
-                customOverallDepthQuestion.CurrentFloatValue = largestActiveJambDepth.FloatValue + minimumExtensionDepth
+            Dim referenceJambDepth As Single = baseJambDepth
+            If largestActiveJambDepth IsNot Nothing Then referenceJambDepth = CSng(largestActiveJambDepth.FloatValue)
+            If customOverallDepthQuestion.CurrentFloatValue <> -1 AndAlso customOverallDepthQuestion.CurrentFloatValue < referenceJambDepth + minimumExtensionDepth Then
+                customOverallDepthQuestion.CurrentFloatValue = referenceJambDepth + minimumExtensionDepth
             ElseIf CSSharedFunctions.IsThisAHingeDoor(oW) Then
                 If customOverallDepthQuestion.CurrentFloatValue > baseJambDepth + 5 Then
                     If CSSharedFunctions.GetAnswerBackendName(oW, qgFRAME, qFRAME__CUSTOM_EXTERIOR_JAMB_EXTENSION_WIDTH) = "EXTEND ALL TO THE EXTERIOR" Then
