@@ -269,7 +269,7 @@ Partial Public Class BrickmouldDimensionCalculator
                                             'Check for any other deths included on the jamb
                                             If Not oFrameQG.Questions(qFRAME__CUSTOM_JAMB_OVERALL_WIDTH) Is Nothing AndAlso Not oFrameQG.Questions(qFRAME__JAMB_WIDTH) Is Nothing AndAlso oFrameQG.Questions(qFRAME__JAMB_WIDTH).CurrentAnswerBackendName = "Other (Jamb Extension Included)" Then
                                                 Dim OtherExtendedJambWidth As Single = oFrameQG.Questions(qFRAME__CUSTOM_JAMB_OVERALL_WIDTH).CurrentFloatValue
-                                                If Not oFrameQG.Questions(qFRAME__OTHER_JAMB_EXTENSION_DEPTH) Is Nothing AndAlso Not oFrameQG.Questions(qFRAME__OTHER_JAMB_EXTENSION_DEPTH).CurrentAnswer Is Nothing AndAlso Not oFrameQG.Questions(qFRAME__OTHER_JAMB_EXTENSION_DEPTH).CurrentAnswerBackendName.ToUpper = "CUSTOM" And Not oFrameQG.Questions(qFRAME__OTHER_JAMB_EXTENSION_DEPTH).CurrentAnswerBackendName.ToUpper = "UNANSWERED" Then
+                                                If Not oFrameQG.Questions(qFRAME__OTHER_JAMB_EXTENSION_DEPTH) Is Nothing AndAlso Not oFrameQG.Questions(qFRAME__OTHER_JAMB_EXTENSION_DEPTH).CurrentAnswer Is Nothing AndAlso Not oFrameQG.Questions(qFRAME__OTHER_JAMB_EXTENSION_DEPTH).CurrentAnswerBackendName.ToUpper = "CUSTOM" AndAlso Not oFrameQG.Questions(qFRAME__OTHER_JAMB_EXTENSION_DEPTH).CurrentAnswerBackendName.ToUpper = "UNANSWERED" Then
                                                     OtherExtendedJambWidth = oFrameQG.Questions(qFRAME__OTHER_JAMB_EXTENSION_DEPTH).CurrentAnswer.FloatValue
                                                 End If
                                                 ActualJambDepth = OtherExtendedJambWidth
@@ -524,15 +524,13 @@ Partial Public Class BrickmouldDimensionCalculator
                                 Dim BackendName As String = a.BackendName
 
 
-                                If BackendName.Contains("w/ ") Then
+                                If BackendName.Contains("w/ ") AndAlso BackendName.Contains(" Extended") Then
 
                                     ' This reads the text between "w/ " and " Extended" in the
                                     ' answer name, drops the inch marks and converts the fraction.
                                     ' The brickmould extension is then taken off before the answer
                                     ' is compared to the base jamb. A name with "w/ " but no "
-                                    ' Extended" gives a negative length and throws. The Catch
-                                    ' below then ends the loop, and answers handled earlier keep
-                                    ' their changes.
+                                    ' Extended" is taken as having no extension.
                                     Dim strTmp As String = BackendName.Substring(BackendName.IndexOf("w/ ") + "w/ ".Length, BackendName.IndexOf(" Extended") - (BackendName.IndexOf("w/ ") + "w/ ".Length))
                                     BrickmouldExtension = CSSharedFunctions.frac2dec(strTmp.Replace("""", ""))
 
