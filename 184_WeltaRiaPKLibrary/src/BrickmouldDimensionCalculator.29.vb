@@ -28,12 +28,11 @@ Partial Public Class BrickmouldDimensionCalculator
                     Dim SillSize As Single = xA.FloatValue
                     Dim jambadd As Single = 0 'without jamb thicknss you will not be able do the math.
                     Dim ibackendname As String = xA.BackendName
-                    If ibackendname.Contains("w/ ") Then
+                    If ibackendname.Contains("w/ ") AndAlso ibackendname.Contains(" Extended") Then
                         ' The extension is the text between "w/ " and " Extended". For a name
                         ' ending "w/ 1-1/2" Extended" this gives 1-1/2" with its inch mark, which
-                        ' is removed before frac2dec. If a name holds "w/ " but not " Extended",
-                        ' the length goes negative and Substring throws. The Catch then ends the
-                        ' whole method, so later answers and the horn question stay as they were.
+                        ' is removed before frac2dec. A name that holds "w/ " but not " Extended"
+                        ' is taken as having no extension.
                         Dim inxtns = ibackendname.Substring(ibackendname.IndexOf("w/ ") + "w/ ".Length, ibackendname.IndexOf(" Extended") - (ibackendname.IndexOf("w/ ") + "w/ ".Length))
                         jambadd = CType(frac2dec(inxtns.Replace("""", "")), Single)
                     End If
@@ -54,9 +53,8 @@ Partial Public Class BrickmouldDimensionCalculator
 
             Dim SillHornLengthQ As Question = oFrameQG.Questions("Sill Horn Length")
             ' A sill no deeper than the actual sill depth hides the horn question, and nothing
-            ' here shows it again. With no current sill answer this throws, and the Catch skips
-            ' the stacker check below.
-            If SillDepthQ.CurrentAnswer.FloatValue <= ActualSillDepth Then
+            ' here shows it again. With no current sill answer this check is skipped.
+            If SillDepthQ.CurrentAnswer IsNot Nothing AndAlso SillDepthQ.CurrentAnswer.FloatValue <= ActualSillDepth Then
                 SillHornLengthQ.Visible = False
             End If
 
@@ -103,14 +101,14 @@ Partial Public Class BrickmouldDimensionCalculator
                     Dim SillSize As Single = xA.FloatValue
                     Dim jambadd As Single = 0 'without jamb thicknss you will not be able do the math.
                     Dim ibackendname As String = xA.BackendName
-                    If ibackendname.Contains("w/ ") Then
+                    If ibackendname.Contains("w/ ") AndAlso ibackendname.Contains(" Extended") Then
                         Dim inxtns = ibackendname.Substring(ibackendname.IndexOf("w/ ") + "w/ ".Length, ibackendname.IndexOf(" Extended") - (ibackendname.IndexOf("w/ ") + "w/ ".Length))
                         jambadd = CType(frac2dec(inxtns.Replace("""", "")), Single)
                     End If
                     Dim NetSillSize As Single = SillSize - jambadd
                     If NetSillSize < JambBase Then
                         xA.Visible = False
-                    ElseIf SillSize <> JambBase AndAlso baseJambDepth <> ActualSillDepth Then
+                    ElseIf NetSillSize <> JambBase AndAlso baseJambDepth <> ActualSillDepth Then
                         xA.Visible = False
                     ElseIf xA.FloatValue > ActualSillDepth AndAlso xA.FloatValue - ActualSillDepth < 0.5 Then
                         xA.Visible = False
