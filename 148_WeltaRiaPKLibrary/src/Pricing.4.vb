@@ -530,6 +530,8 @@ Partial Public Class Pricing
                 If window.glass.Count > 0 Then
                     For myLoop As Integer = 0 To window.glass.Count - 1
                         If Not window.glass(myLoop) Is Nothing Then
+                            height = 0
+                            width = 0
                             If window.glass(myLoop).Height > 0 Then
                                 ' Each side is rounded up to a whole number, then to the next even
                                 ' one: 23.2 by 35 becomes 24 by 36, an area of 864.
@@ -540,11 +542,9 @@ Partial Public Class Pricing
                                 width = Decimal.Ceiling(window.glass(myLoop).Width)
                                 If width Mod 2 = 1 Then width += 1
                             End If
-                            ' Each glass overwrites the result, so the last glass with both sides
-                            ' known sets the area. A glass with a zero side reuses the previous
-                            ' glass's value for that side, and 0 is returned when no glass has
-                            ' both.
-                            If height > 0 And width > 0 Then GetWindowArea = height * width
+                            ' Each glass with both sides known adds its area, and 0 is returned
+                            ' when no glass has both.
+                            If height > 0 And width > 0 Then GetWindowArea += height * width
                         End If
                     Next
                 End If

@@ -451,6 +451,8 @@ Partial Public Class BrickmouldDimensionCalculator
             ' piece of 23.2 by 24.6 becomes 24 by 26, giving 624.
             For ctr As Integer = 0 To window.Glass.Count - 1
                 If Not window.Glass(ctr) Is Nothing Then
+                    iheight = 0
+                    iWidth = 0
                     If window.Glass(ctr).Height > 0 Then
                         iheight = Math.Ceiling(CDec(window.Glass(ctr).Height))
                         If iheight Mod 2 = 1 Then
@@ -464,9 +466,9 @@ Partial Public Class BrickmouldDimensionCalculator
                         End If
                     End If
                     If iheight > 0 And iWidth > 0 Then
-                        ' GlassArea is assigned rather than added, so with several pieces the
-                        ' value returned comes from the last qualifying piece.
-                        GlassArea = iheight * iWidth
+                        ' GlassArea is added per piece, so with several pieces the value
+                        ' returned is the sum over all qualifying pieces.
+                        GlassArea += iheight * iWidth
                     End If
 
                 End If
