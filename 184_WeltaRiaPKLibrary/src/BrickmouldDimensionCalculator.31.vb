@@ -242,14 +242,15 @@ Partial Public Class BrickmouldDimensionCalculator
         Return retVal
     End Function
     ''' <summary>
-    ''' retVal is not reset per window, so window order decides the result. A decorative family sets
-    ''' True, and a later Q470, Q550, Elevation or Venting answer on any window clears it again. The
-    ''' family match is case-sensitive.
+    ''' Each window is judged on its own answers. A decorative family sets True, and a Q470, Q550,
+    ''' Elevation or Venting answer on the same window clears it again. Any decorative window makes
+    ''' the result True. The family match is case-sensitive.
     ''' </summary>
     Private Function IsAnyGlassDecorative(ByRef wset As Windowset) As Boolean
         Dim retVal As Boolean = False
         If Not wset Is Nothing Then
             For Each w As Window In wset.Windows
+                If retVal Then Return True
                 If Not w Is Nothing Then
                     If w.ProductType = ProductTypes.Sidelite Then
                         Dim glassQG As QuestionGroup = w.QuestionGroups(qgSIDELITEPANEL)
