@@ -43,6 +43,7 @@ Partial Public Class BrickmouldDimensionCalculator
                         Case ProductTypes.FixedSidelite, _
                           ProductTypes.SemiOperationalSidelite, _
                           ProductTypes.SillSidelite
+                            oQ_Control = Nothing
                             If Not (oWin.QuestionGroups.Item(qgUNITTYPE) Is Nothing) Then
                                 oQ_Control = oWin.QuestionGroups.Item(qgUNITTYPE).Questions.Item("Configuration Operation / Venting")
                             End If
