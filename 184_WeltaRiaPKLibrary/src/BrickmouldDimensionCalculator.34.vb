@@ -292,7 +292,7 @@ Partial Public Class BrickmouldDimensionCalculator
                 'OK
 
             ElseIf oA.ToString.ToUpper.Contains("1 1/2") Then
-                DeadBoltCenter = 1.625
+                DeadBoltCenter = 1.5
                 DeadBoltDiameter = oA.FloatValue
             ElseIf oA.ToString.ToUpper.Contains("2 1/8") Then
                 DeadBoltCenter = 2.125
