@@ -64,7 +64,7 @@ Inherits GeneratedScript_TransformLogic
                         ' With Jamb Width set to "Other (Jamb Extension Included)", the custom
                         ' overall width replaces the base depth on both sides. The interior
                         ' extension is taken off it at the comparison below.
-                        If Not (oFrameGroup.Questions(qFRAME__CUSTOM_JAMB_OVERALL_WIDTH) Is Nothing) And Not (oFrameGroup.Questions(qFRAME__JAMB_WIDTH) Is Nothing) And oFrameGroup.Questions(qFRAME__JAMB_WIDTH).CurrentAnswerBackendName = "Other (Jamb Extension Included)" Then
+                        If Not (oFrameGroup.Questions(qFRAME__CUSTOM_JAMB_OVERALL_WIDTH) Is Nothing) AndAlso Not (oFrameGroup.Questions(qFRAME__JAMB_WIDTH) Is Nothing) AndAlso oFrameGroup.Questions(qFRAME__JAMB_WIDTH).CurrentAnswerBackendName = "Other (Jamb Extension Included)" Then
                            dblJambOverallWidth = oFrameGroup.Questions(qFRAME__CUSTOM_JAMB_OVERALL_WIDTH).CurrentFloatValue
                            dblRHSJambDepth = dblJambOverallWidth
                            dblLHSJambDepth = dblRHSJambDepth
@@ -74,7 +74,7 @@ Inherits GeneratedScript_TransformLogic
 
                         ' This stays 0 unless that same Jamb Width answer is chosen, so the
                         ' comparison below falls back to the full jamb depth.
-                        If Not (oFrameGroup.Questions(qFRAME__CUSTOM_INTERIOR_JAMB_EXTENSION_DEPTH) Is Nothing) And Not (oFrameGroup.Questions(qFRAME__JAMB_WIDTH) Is Nothing) And oFrameGroup.Questions(qFRAME__JAMB_WIDTH).CurrentAnswerBackendName = "Other (Jamb Extension Included)" Then
+                        If Not (oFrameGroup.Questions(qFRAME__CUSTOM_INTERIOR_JAMB_EXTENSION_DEPTH) Is Nothing) AndAlso Not (oFrameGroup.Questions(qFRAME__JAMB_WIDTH) Is Nothing) AndAlso oFrameGroup.Questions(qFRAME__JAMB_WIDTH).CurrentAnswerBackendName = "Other (Jamb Extension Included)" Then
                            dblNewJambOverallWidth = oFrameGroup.Questions(qFRAME__CUSTOM_INTERIOR_JAMB_EXTENSION_DEPTH).CurrentFloatValue
                            dblJambExtensionWidth = dblRHSJambDepth - dblNewJambOverallWidth - dblBaseJambDepth
                         End If
@@ -103,6 +103,7 @@ Inherits GeneratedScript_TransformLogic
                                        Case 8.5625 : dblSillDepthLowerlimit = 6.5625
                                        Case 9.25 : dblSillDepthLowerlimit = 7.25
                                        Case 11.25 : dblSillDepthLowerlimit = 7.25
+                                       Case Else : dblSillDepthLowerlimit = 0
                                     End Select
 
                                     ' The test is strict, so a jamb equal to the limit keeps the
