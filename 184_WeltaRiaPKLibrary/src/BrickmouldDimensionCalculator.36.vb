@@ -31,7 +31,7 @@ Inherits GeneratedScript_TransformLogic
                 Next
 
                 For Each w As Window In oc.Windows
-                    If CSSharedFunctions.GetAnswerBackendName(ow, qgUNITTYPE, qSWINGORIENTATION) = "OUTSWING" Then
+                    If CSSharedFunctions.GetAnswerBackendName(w, qgUNITTYPE, qSWINGORIENTATION) = "OUTSWING" Then
                         hasoutswing = True
                         Exit For
                     End If
