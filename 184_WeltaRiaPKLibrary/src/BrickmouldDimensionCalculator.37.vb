@@ -365,6 +365,7 @@ Partial Public Class BrickmouldDimensionCalculator
         Try
             For Each s As Windowset In oc.WindowSets
                 For Each owindow As Window In s.Windows
+                  Try
                     Dim brickmouldOrnailfin As String = CSSharedFunctions.GetAnswerBackendName(owindow, "Frame", "Brickmould Or Nail Fin")
                     Dim bmq As Question = CSSharedFunctions.GetQuestion(owindow, "Frame", "Brickmould Size")
                     Dim bmextwithsill As String = CSSharedFunctions.GetAnswerBackendNameBaseProduct(owindow, "Frame", "Sill Extended to sit brickmould")
@@ -397,7 +398,8 @@ Partial Public Class BrickmouldDimensionCalculator
                     ' jamb end gives a cut height of 81.25.
                     BrickmouldCut_Height_Q.CurrentFloatValue = BrickmouldTTT_Height_Q.CurrentFloatValue - BrickMould_SillHeight_AtJambEnd
                     BrickmouldCut_Width_Question.CurrentFloatValue = BrickmouldTTT_Width_Q.CurrentFloatValue
-
+                  Catch ex As Exception
+                  End Try
                 Next
             Next
         Catch ex As Exception
