@@ -79,9 +79,13 @@ Partial Public Class BrickmouldDimensionCalculator
                                                                   ByVal BrickmouldMinDim As PointF, ByVal BrickmouldMaxDim As PointF)
         Try
             ' The check looks for "Min" without the parenthesis. Once a range is appended, the
-            ' width label keeps that first range until a standard size strips it.
+            ' width label has its range replaced on each update, as the height does.
             If Not brickmouldwidth.DisplayName.Contains("Min") Then
                 brickmouldwidth.DisplayName = brickmouldwidth.DisplayName & " (Min: " & BrickmouldMinDim.X.ToString & " Max: " & BrickmouldMaxDim.X.ToString & ")"
+            Else
+                If brickmouldwidth.DisplayName.Contains("(") Then
+                    brickmouldwidth.DisplayName = brickmouldwidth.DisplayName.Substring(0, brickmouldwidth.DisplayName.IndexOf("Min") - 2) & " (Min: " & BrickmouldMinDim.X.ToString & " Max: " & BrickmouldMaxDim.X.ToString & ")"
+                End If
             End If
 
             If Not brickmouldheight.DisplayName.Contains("Min") Then
@@ -134,7 +138,7 @@ Partial Public Class BrickmouldDimensionCalculator
                     ' Each list builder returns a list on both its normal and error paths, so
                     ' the loop normally runs. An error during building yields an empty list,
                     ' and then no entry matches.
-                    If SelectedBMList Is Nothing AndAlso SillExtended = "UNANSWERED" Then
+                    If SillExtended = "UNANSWERED" Then
                         'don't set brickmould dimension
                     ElseIf SelectedBMList Is Nothing Then
                         BMMountEnum = New BrickMouldEnum("", 0, 0, 0, 0)
