@@ -230,6 +230,7 @@ Partial Public Class BrickmouldDimensionCalculator
 
         ' The list is taken before hiding so the loop below can check each database value against
         ' the question's own backend names.
+        If sLookupQuestion Is Nothing Then Exit Sub
         future_answer = sLookupQuestion.Answers
         ' Hiding everything and then showing "Unanswered" keeps that choice in the list even when
         ' temp comes back Nothing or with no rows.
