@@ -56,6 +56,7 @@ Partial Public Class BrickmouldDimensionCalculator
                                 Case Else
                                     HasNovatechDesignCollectionSlab = False
                             End Select
+                            If HasNovatechDesignCollectionSlab Then Return True
 
                         End If
 
