@@ -1547,7 +1547,7 @@ Public Class CSSharedFunctions
             dec = Math.Round(dec / precision, 0)
             dec = dec * precision
             Dim num_whole As Single = Math.Floor(dec)
-            Dim num_dec As Single = dec - num_whole
+            Dim num_dec As Decimal = CDec(dec - num_whole)
             If num_dec = 0 Then
                 Return num_whole.ToString
             End If

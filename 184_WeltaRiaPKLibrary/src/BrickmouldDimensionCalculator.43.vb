@@ -418,7 +418,7 @@ Partial Public Class BrickmouldDimensionCalculator
         ' Input : dec = 3.21, precision = 0.01
         ' Output : 3 21/100
 
-        Dim denom As Integer, gcd As Double, wholenum As Single, num As Single, dec1 As Single
+        Dim denom As Integer, gcd As Double, wholenum As Single, num As Decimal, dec1 As Single
         Dim fractout As String = ""
 
         ' The sign is dropped, so -1.5 and 1.5 both give "1 1/2".
@@ -441,7 +441,7 @@ Partial Public Class BrickmouldDimensionCalculator
         ' we keep this since this
         ' will be the final fraction in
         ' numerator of the fraction
-        num = dec1
+        num = CDec(dec1)
 
         If num = 0 Then
             Return wholenum.ToString
