@@ -375,12 +375,14 @@ Partial Public Class BrickmouldDimensionCalculator
                 attributeTable = Nothing
                 FillAttributeDataset(sql, attributeTable)
                 glassNames = New Collection
-                For Each row In attributeTable.Rows
-                    If row IsNot Nothing Then
-                        glassNames.Add(row(0).ToString())
-                    End If
-                Next
-                attributeTable.Dispose()
+                If attributeTable IsNot Nothing Then
+                    For Each row In attributeTable.Rows
+                        If row IsNot Nothing Then
+                            glassNames.Add(row(0).ToString())
+                        End If
+                    Next
+                    attributeTable.Dispose()
+                End If
 
                 For answerIndex = 0 To oWindow.QuestionGroups(qgDOORPANEL).Questions(glassQuestionName).Answers.Count - 1
                     If oWindow.QuestionGroups(qgDOORPANEL).Questions(glassQuestionName).Answers(answerIndex).BackendName <> "Unanswered" Then
