@@ -276,7 +276,7 @@ Partial Public Class BrickmouldDimensionCalculator
 
             Dim answers As AnswerList
 
-            If Not SZQ Is Nothing Then
+            If Not SZQ Is Nothing AndAlso Not gp Is Nothing Then
 
                 Dim softwareAt1 As String = " and attr2 = '" & SZQ.CurrentAnswerBackendName.Replace("'", "''") & "' "
                 ' When no glass name is chosen, the attr2 condition is dropped so the query covers
