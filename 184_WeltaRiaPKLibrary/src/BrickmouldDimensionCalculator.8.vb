@@ -195,9 +195,9 @@ Partial Public Class BrickmouldDimensionCalculator
                 ' whatever height was chosen, giving "V-1379-SATI-EN".
                 If sGlassFamily.ToUpper.Contains("QUICK") Then
                     ignoreSmartcodes = True
-                    ' Single.ToString follows the current culture, so the width text is "13.5"
-                    ' only where the decimal separator is a period.
-                    If parsedWidth = "13.5" Then
+                    ' The width is compared as a number, so the match does not depend on the
+                    ' culture's decimal separator.
+                    If inputwidth = 13.5F Then
                         parsedWidth = "13"
                         parsedHeight = "79"
                     End If
@@ -353,7 +353,7 @@ Partial Public Class BrickmouldDimensionCalculator
             End If
 
         Catch ex As Exception
-
+            Generate_STD_Glass_Code = ""
         End Try
 
 
@@ -654,7 +654,7 @@ Partial Public Class BrickmouldDimensionCalculator
                 End If
 
             Catch ex As Exception
-
+                EncodeConfigurationAsSmartCodeDoorlite = ""
             End Try
         End If
 
