@@ -169,8 +169,8 @@ Public Class Shutter
             oOSWidth = dWallOpeningWidth + m_Al("OS Frame Left Side Offset").f
             oOSHeight = dWallOpeningHeight + m_Al("OS Frame Sill Offset").f
 
-            oOSWidthR = dImageWidth - m_Al("OS Frame Left Side Offset").f - m_Al("OS Frame Right Side Offset").f
-            oOSHeightR = dImageHeight - m_Al("OS Frame Head Offset").f - m_Al("OS Frame Sill Offset").f
+            oOSWidthR = dWallOpeningWidth + dImageWidth - m_Al("OS Frame Right Side Offset").f
+            oOSHeightR = dWallOpeningHeight + dImageHeight - m_Al("OS Frame Head Offset").f
 
             oOSLayerContainer.AddPrime(DrawRectangleRegen(oOSWidth, oOSHeight, oOSWidthR - oOSWidth, oOSHeightR - oOSHeight, Color.White, 0, 0F, PrimeFill.Gradient))
         Else
@@ -432,7 +432,7 @@ Public Class Shutter
             AddImageToRegion(p, m_AL("PanelImage"), m_AL("PanelTileMode"), m_AL("PanelTileWidth"), m_AL("PanelTileHeight"), m_AL("PanelColorShading"), m_AL("PanelOpacity"))
             oLayerContainer.AddPrime(p)
             'draw the shutter segs
-            p = DrawRectangleRegen(pxleft + dStileWidth, oTmpImageHeight - tmpHeight - dLouverSize, dPanelwidth - (dStileWidth * 2), tmpHeight, Color.Transparent, 0, 0F, PrimeFill.Gradient)
+            p = DrawRectangleRegen(pxleft + dStileWidth, oTmpImageHeight - tmpHeight - dRailHeight, dPanelwidth - (dStileWidth * 2), tmpHeight, Color.Transparent, 0, 0F, PrimeFill.Gradient)
             ' The overlay tiles 10 wide and one louver tall, so each row of tiles draws one
             ' louver.
             p.SetImage(ShadowOverlay, WrapMode.Tile, 10.0F, dLouverSize)
