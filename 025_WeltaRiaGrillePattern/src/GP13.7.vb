@@ -155,7 +155,7 @@ Partial Public Class GP13
                     DOStartY = MinTop
                     DOHeight = OAHeight
                 Else
-                    DOStartY = GXValue + IntOffsetVar
+                    DOStartY = GYValue + IntOffsetVar
                     DOHeight = KnowDoHeight - (2 * (IntOffsetVar))
                 End If
 

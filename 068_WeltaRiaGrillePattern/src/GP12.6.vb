@@ -157,7 +157,7 @@ Partial Public Class GP12
 
                 Else
 
-                    DOStartY = GlassOffsetX + BarLength
+                    DOStartY = GlassOffsetY + BarLength
                     DOHeight = GlassHeight - 2 * BarLength
                 End If
             Case Else

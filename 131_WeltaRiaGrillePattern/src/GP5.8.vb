@@ -138,7 +138,7 @@ Partial Public Class GP5
                     DOStartY = MinY
                     DOHeight = DOBripToY
                 Else
-                    DOStartY = StartX + BripHeightOffset
+                    DOStartY = StartY + BripHeightOffset
                     DOHeight = Height - 2 * BripHeightOffset
 
 

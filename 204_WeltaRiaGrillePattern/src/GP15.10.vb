@@ -100,7 +100,7 @@ Partial Public Class GP15
                     DOStartY = maxY
                     DOHeight = oaSegHeight
                 Else
-                    DOStartY = HeadO + BarThickness
+                    DOStartY = SillO + BarThickness
                     DOHeight = GlassHeight - 2 * BarThickness
                 End If
             Case Else
