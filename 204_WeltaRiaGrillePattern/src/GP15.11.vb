@@ -145,7 +145,8 @@ Partial Public Class GP15
 
 		' A "Typical" division locks every other question on this pane. The division type itself
 		' is locked only on a pane that is not first, and only when the joinery asks for it. Any
-		' other division unlocks every question, including the division type.
+		' other division unlocks every question, and the division type too unless the shape
+		' family forced it to "None".
 		If InStr(oGlass.Questions("Grille Division Type").CurrentStringValue, "Typical") > 0 Then
 
 			For Each votGlassQuest In oGlass.Questions
@@ -166,7 +167,9 @@ Partial Public Class GP15
 			'Division type is not typical so unlock all questions
 			For Each votGlassQuest In oGlass.Questions
 
-				votGlassQuest.Locked = False
+				If bSolidHubValid = True Or UCase(votGlassQuest.BackendName) <> UCase("Grille Division Type") Then
+					votGlassQuest.Locked = False
+				End If
 
 			Next
 		End If
@@ -691,7 +694,7 @@ Partial Public Class GP15
 			If joinInfo.WideHighReference = WideHighReference.Daylight_Opening Then
 				oGlass.Questions("Number High").CurrentAnswer = oGlass.Questions("Number High").Answers(1)
 			Else
-				oGlass.Questions("Number High").CurrentAnswer = oGlass.Questions("Number High").Answers(1)
+				oGlass.Questions("Number High").CurrentAnswer = oGlass.Questions("Number High").Answers(0)
 			End If
 		End If
 
@@ -771,7 +774,7 @@ Partial Public Class GP15
 				'Mullion horz mode - add 1 to the number mullions
 				HighHorz = votGlassQuest.CurrentFloatValue + 1
 			End If
-			If InStr(window.WindowType, "Quarter") > 0 Then
+			If InStr(window.WindowType.ToString(), "Quarter") > 0 Then
 				WideVert = HighHorz - 1
 			ElseIf (HighHorz) / 2 = CInt(HighHorz / 2) Then 'even number of horz mullions
 				WideVert = HighHorz / 2 - 1
