@@ -90,9 +90,12 @@ Partial Public Class GP15
                     End If
             End Select
             If bBringThroughVDivs Then
-                ' Number High must equal the previous horizontal bar count to keep "Yes". For
-                ' example, 2 previous bars and Number High 3 hides "Yes" and forces "No".
-                If oGlass.Questions("Number High").CurrentFloatValue <> nPreviousBars Then
+                ' Number High must equal the count that bringing bars through sets to keep "Yes". For
+                ' example, under a daylight-opening reference on a rectangular pane, 2 previous bars
+                ' and Number High 2 hides "Yes" and forces "No".
+                Dim nExpectedHigh As Integer = nPreviousBars
+                If oJoineryType.WideHighReference = WideHighReference.Daylight_Opening And eShape <> WindowTypes.CustomRoundTop And eShape <> WindowTypes.CustomRectangleArchedSidelight2 And eShape <> WindowTypes.CustomArchedSidelight2 Then nExpectedHigh = nPreviousBars + 1
+                If oGlass.Questions("Number High").CurrentFloatValue <> nExpectedHigh Then
                     oQuestion.Answers("Yes").Visible = False
                     If oQuestion.CurrentStringValue = "Yes" Then
                         oQuestion.CurrentAnswer = oQuestion.Answers("No")
