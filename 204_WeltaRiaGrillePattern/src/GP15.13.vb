@@ -375,6 +375,14 @@ Bypass:
                     If iMaxRadius = 0 Then
                         sngMaxCircNum = 0
                     Else
+                        ' For example, iNumWide 7 gives (7 - 1) / 2 = 3 and iNumWide 8 gives 8 / 2
+                        ' - 1 = 3. The result is then capped by iNumHigh.
+                        If iNumWide / 2 = CInt(iNumWide / 2) Then
+                            sngMaxCircNum = iNumWide / 2 - 1
+                        Else
+                            sngMaxCircNum = (iNumWide - 1) / 2
+                        End If
+                        If sngMaxCircNum > iNumHigh Then sngMaxCircNum = iNumHigh
                         Select Case oGlass.Questions("Hub Type").CurrentStringValue
                             Case "Open Hub"
                                 If sngMaxCircNum / 2 = CInt(sngMaxCircNum / 2) Then
@@ -385,14 +393,6 @@ Bypass:
                                     sngMaxCircNum -= 1
                                 End If
                         End Select
-                        ' For example, iNumWide 7 gives (7 - 1) / 2 = 3 and iNumWide 8 gives 8 / 2
-                        ' - 1 = 3. The result is then capped by iNumHigh.
-                        If iNumWide / 2 = CInt(iNumWide / 2) Then
-                            sngMaxCircNum = iNumWide / 2 - 1
-                        Else
-                            sngMaxCircNum = (iNumWide - 1) / 2
-                        End If
-                        If sngMaxCircNum > iNumHigh Then sngMaxCircNum = iNumHigh
                     End If
                 End If
             Case Else
