@@ -247,8 +247,8 @@ Partial Public Class GP15
                 End If
                 If ABay.glass.Count > 1 Then
                     For k = 0 To ABay.glass.Count - 1
-                        SkipPair = False
                         For j = k + 1 To ABay.glass.Count - 1
+                            SkipPair = False
                             ' Only pairs with a vertical gap between the two glasses count;
                             ' overlapping pairs are skipped.
                             If ABay.glass.Item(k).DOStartY + ABay.glass.Item(k).DOHeight < ABay.glass.Item(j).DOStartY Then
@@ -387,11 +387,11 @@ Partial Public Class GP15
                                 BarCount20200 = False
                             End If
                             If BarCount20200 Then
-                                For Each upLowerGlass In ABay.glass
+                                For Each BayGlass As Glass In ABay.glass
                                     Joineryi2 = Joineryi
                                     Joineryi2.LightSpeedHeightOffset = ABay.Grilleapp.LightSpeedOffsetHead
                                     Joineryi2.LightSpeedWidthOffset = ABay.Grilleapp.LightSpeedOffsetSide
-                                    GetDOHeight(upLowerGlass, ABay, ProjStartY1, ProjStartY2, Joineryi2)
+                                    GetDOHeight(BayGlass, ABay, ProjStartY1, ProjStartY2, Joineryi2)
 
                                     ' PreviousGB.DrawStartY tracks the highest glass top in the
                                     ' bay that is still below the opening top. That value becomes
