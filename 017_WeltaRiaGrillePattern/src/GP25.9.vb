@@ -107,11 +107,9 @@ PrevGB.DrawStartY - barThickness * 3 / 4 < PrevGB.DrawEndY And PrevGB.Radius <= 
 
                 If tempwin.glass.Count > 1 Then
                     For n = 0 To tempwin.glass.Count - 1
-                        ' gapFound is reset once per n, not per index. Once one pairing for glass
-                        ' n is rejected, the remaining pairings for n are skipped too.
-                        gapFound = False ''init variable
                         'find the two glass that are next to each other
                         For index = n + 1 To tempwin.glass.Count - 1
+                            gapFound = False ''init variable
                             If tempwin.glass.Item(n).DOStartY + tempwin.glass.Item(n).DOHeight < tempwin.glass.Item(index).DOStartY Then
                                 '' this gives you the lowest of the two glasses.
                                 SGLowGL = tempwin.glass.Item(n)
@@ -464,10 +462,8 @@ PrevGB.DrawStartX - barThickness * 3 / 4 < PrevGB.DrawEndX Then
                 If Not PrevEqGaps.Count <= 0 Then
                     If tempwin.glass.Count > 1 Then
                         For pgid0 = 0 To tempwin.glass.Count - 1
-                            ' gapDistanceFound is reset once per pgid0, not per i. After one
-                            ' rejected pairing, the remaining pairings for that glass are skipped.
-                            gapDistanceFound = False
                             For i = pgid0 + 1 To tempwin.glass.Count - 1
+                                gapDistanceFound = False
                                 If tempwin.glass.Item(pgid0).DOStartX + tempwin.glass.Item(pgid0).DOWidth < tempwin.glass.Item(i).DOStartX Then
 
                                     PrevGLLower = tempwin.glass.Item(pgid0)

@@ -738,9 +738,9 @@ Partial Public Class GP13
 
         Angle_A = Abs(TempValue - LinePA)
 
-        ' A ratio above 1 means the line never reaches the circle. Angle_C is set to 0 rather
-        ' than calling Asin, which would return NaN for it, and a point is still returned.
-        If ((Side_b * Sin(Angle_A)) / Side_c) > 1 Then
+        ' A ratio beyond 1 either way means the line never reaches the circle. Angle_C is set to
+        ' 0 rather than calling Asin, which would return NaN for it, and a point is still returned.
+        If Abs((Side_b * Sin(Angle_A)) / Side_c) > 1 Then
             Angle_C = 0
         Else
             ' Asin returns the acute angle at the hit point. That picks the farther crossing

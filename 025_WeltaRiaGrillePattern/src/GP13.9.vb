@@ -192,9 +192,8 @@ Partial Public Class GP13
                 End If
                 If oWindow.glass.Count > 1 Then
                     For iHorBars = 0 To oWindow.glass.Count - 1
-                        ' The flag is cleared once per glass, not once per pair.
-                        blnHasIntermediateBar = False
                         For intglassIndex1 = iHorBars + 1 To oWindow.glass.Count - 1
+                            blnHasIntermediateBar = False
                             ' Pairs are ordered by Y: GOT1 is the glass with the lower Y range and
                             ' GOB1 the one above it. Glasses whose Y ranges touch or overlap set
                             ' the flag instead.
@@ -628,8 +627,8 @@ Partial Public Class GP13
                 'between the lite bars
                 If oWindow.glass.Count > 1 Then
                     For iyCount = 0 To oWindow.glass.Count - 1
-                        blnISBar = False
                         For iyCount2 = iyCount + 1 To oWindow.glass.Count - 1
+                            blnISBar = False
                             ' Same gap search as for horizontal bars, but across X. Glasses whose
                             ' X ranges overlap or touch set the flag.
                             If oWindow.glass.Item(iyCount).DOStartX + oWindow.glass.Item(iyCount).DOWidth < oWindow.glass.Item(iyCount2).DOStartX Then

@@ -250,8 +250,8 @@ Partial Public Class GP2
                 'breaking the loop based on glass pointer
                 If oWindow.glass.Count > 1 Then
                     For i = 0 To oWindow.glass.Count - 1
-                        bIgnore = False
                         For j = i + 1 To oWindow.glass.Count - 1
+                            bIgnore = False
                             ' Only glasses stacked with a clear vertical gap pair up. FirstGlass
                             ' is always the upper one, and glasses that overlap in Y are skipped.
                             If oWindow.glass(i).DOStartY + oWindow.glass(i).DOHeight < oWindow.glass(j).DOStartY Then
@@ -385,8 +385,8 @@ Partial Public Class GP2
                 If tmpGlass Is oGlass Then Exit For
                 If PreviousBars.Count > 0 AndAlso oWindow.glass.Count > 1 Then
                     For i = 0 To oWindow.glass.Count - 1
-                        bIgnore = False
                         For j = i + 1 To oWindow.glass.Count - 1
+                            bIgnore = False
                             If oWindow.glass(i).DOStartX + oWindow.glass(i).DOWidth < oWindow.glass(j).DOStartX Then
                                 FirstGlass = oWindow.glass(i)
                                 SecondGlass = oWindow.glass(j)

@@ -1049,8 +1049,8 @@ Public Class VSAGrilleEngine
                 If OtherWindow.glass.Count > 1 Then
                     For i = 0 To OtherWindow.glass.Count - 1
 
-                        bIsValid = False
                         For j = i + 1 To OtherWindow.glass.Count - 1
+                            bIsValid = False
                             ' Two glasses that do not overlap in X leave a gap. Overlapping pairs
                             ' set bIsValid and are skipped.
                             If OtherWindow.glass(i).DOStartX + OtherWindow.glass(i).DOWidth < OtherWindow.glass(j).DOStartX Then

@@ -502,8 +502,8 @@ Partial Public Class GP5
                     ' The check rail pass is not limited to panes before oGlass. Every vertically
                     ' separated pair in the window can add a rail if its gap falls inside oGlass.
                     For i = 0 To oWindow.glass.Count - 1
-                        bOverlap = False
                         For j = i + 1 To oWindow.glass.Count - 1
+                            bOverlap = False
                             'glass in i is the lower CP2
                             If oWindow.glass(i).DOStartY + oWindow.glass(i).DOHeight < oWindow.glass(j).DOStartY Then
                                 HGlass1 = oWindow.glass(i)

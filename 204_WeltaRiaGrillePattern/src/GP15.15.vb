@@ -119,8 +119,8 @@ Partial Public Class GP15
                 End If
                 If tempwin.glass.Count > 1 Then
                     For i = 0 To tempwin.glass.Count - 1
-                        SpaceFound = False
                         For t2 = i + 1 To tempwin.glass.Count - 1
+                            SpaceFound = False
                             ' Only pairs with a real gap between them qualify. Overlapping or
                             ' touching panes set SpaceFound, so the unset
                             ' tempGlass1/tempGlass2 are never read for them.
@@ -553,7 +553,7 @@ Partial Public Class GP15
 
         ' If the ray misses the circle, the angle is clamped to 0 and the returned point does
         ' not lie on the arc.
-        If LineRadDistance * Sin(AngleBetweenLineRad) / FrameWidth > 1 Then
+        If Abs(LineRadDistance * Sin(AngleBetweenLineRad) / FrameWidth) > 1 Then
             AngleIntersRadPerp = 0
         Else
             ' Asin gives the acute angle. From outside the circle this yields the far
