@@ -20,19 +20,17 @@ Partial Public Class GP15
         JoineryI = GetJoineryType(oGlass)
 
         If JoineryI.APOx < -99 Then
-            JoineryI.APOx = JoineryI.APOx
+            JoineryI.APOx = JoineryI.APO
         End If
 
 
         JoineryI.SPOx = -999
-        JoineryI = GetJoineryType(oGlass)
         ' A value below -99 counts as unset and falls back to SPO.
         If JoineryI.SPOx < -99 Then
             JoineryI.SPOx = JoineryI.SPO
         End If
 
         JoineryI.Radius_Center_Point_Offset_Y = -999
-        JoineryI = GetJoineryType(oGlass)
         ' A value below -99 counts as unset and falls back to Radius_Center_Point_Offset.
         If JoineryI.Radius_Center_Point_Offset_Y < -99 Then
             JoineryI.Radius_Center_Point_Offset_Y = JoineryI.Radius_Center_Point_Offset
@@ -603,8 +601,8 @@ Partial Public Class GP15
                             'Bar is a complete diameter bar for full rounds, so we need to create a temp bar for matching
                             'first half
                             oGrilleBar = New GrilleBar(oGB.GrilleBarType)
-                            oGrilleBar.DrawStartX = Math.Abs(oGB.DrawStartX - oGB.DrawEndX) / 2
-                            oGrilleBar.DrawStartY = Math.Abs(oGB.DrawStartY - oGB.DrawEndY) / 2
+                            oGrilleBar.DrawStartX = (oGB.DrawStartX + oGB.DrawEndX) / 2
+                            oGrilleBar.DrawStartY = (oGB.DrawStartY + oGB.DrawEndY) / 2
                             oGrilleBar.DrawEndX = oGB.DrawStartX
                             oGrilleBar.DrawEndY = oGB.DrawStartY
                             ' Radial bars and vertical ladders take their start X from the
@@ -631,8 +629,8 @@ Partial Public Class GP15
 
                             'Now second half
                             oGrilleBar = New GrilleBar(oGB.GrilleBarType)
-                            oGrilleBar.DrawStartX = Math.Abs(oGB.DrawStartX - oGB.DrawEndX) / 2
-                            oGrilleBar.DrawStartY = Math.Abs(oGB.DrawStartY - oGB.DrawEndY) / 2
+                            oGrilleBar.DrawStartX = (oGB.DrawStartX + oGB.DrawEndX) / 2
+                            oGrilleBar.DrawStartY = (oGB.DrawStartY + oGB.DrawEndY) / 2
                             oGrilleBar.DrawEndX = oGB.DrawEndX
                             oGrilleBar.DrawEndY = oGB.DrawEndY
                             Select Case oGrilleBar.GrilleBarType
