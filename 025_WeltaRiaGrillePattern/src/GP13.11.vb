@@ -706,7 +706,7 @@ Partial Public Class GP13
             End Try
 
             If Not IsNothing(b) Then
-                gBar = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, b, JoineryType.InternalBarThickness)
+                gBar = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, b, IB)
             End If
         Else
             gBar = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, TouchObj)

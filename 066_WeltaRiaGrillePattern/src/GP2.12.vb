@@ -286,7 +286,7 @@ Partial Public Class GP2
                 TempT = Nothing
             End Try
             If Not IsNothing(TempT) Then
-                TempGrilleBar = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, TempT, JoineryType.InternalBarThickness)
+                TempGrilleBar = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, TempT, tmpIntBarThickness)
             End If
         Else
             TempGrilleBar = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, TouchObj)

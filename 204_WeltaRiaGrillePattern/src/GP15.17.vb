@@ -133,7 +133,7 @@ Partial Public Class GP15
                 oTouchGrilleBar = Nothing
             End Try
             If Not IsNothing(oTouchGrilleBar) Then
-                oGrilleBar = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, oTouchGrilleBar, JoineryType.InternalBarThickness)
+                oGrilleBar = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, oTouchGrilleBar, InternalBarThickness)
             End If
         Else
             oGrilleBar = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, TouchObj)
