@@ -708,7 +708,7 @@ Partial Public Class GP25
         End If
 
         ' The highest point lies at PI/2. Otherwise the end nearer to PI/2 sets yMax.
-        If (StartAngle <= PI / 2 Or (StartAngle > EndAngle And EndAngle <= PI / 2)) And EndAngle >= PI / 2 Then
+        If (StartAngle <= PI / 2 And EndAngle >= PI / 2) Or (StartAngle > EndAngle And (StartAngle <= PI / 2 Or EndAngle >= PI / 2)) Then
             yMax = CenterY + Radius
         Else
             If StartAngle <= PI / 2 Then

@@ -613,7 +613,7 @@ Partial Public Class GP13
         End If
 
         'largest Y
-        If (StartAngle <= Math.PI / 2 Or StartAngle > EndAngle And EndAngle <= Math.PI / 2) And EndAngle >= Math.PI / 2 Then
+        If (StartAngle <= Math.PI / 2 And EndAngle >= Math.PI / 2) Or (StartAngle > EndAngle And (StartAngle <= Math.PI / 2 Or EndAngle >= Math.PI / 2)) Then
             dMaxY = CenterY + Radius
         Else
             If StartAngle <= Math.PI / 2 Then

@@ -516,7 +516,7 @@ Partial Public Class GP15
 
         Dim MaxY As Double
         ' MaxY reaches CenterY + Radius only when the arc spans π/2.
-        If (StartAngle <= Math.PI / 2 Or (StartAngle > EndAngle And EndAngle <= Math.PI / 2)) And EndAngle >= Math.PI / 2 Then
+        If (StartAngle <= Math.PI / 2 And EndAngle >= Math.PI / 2) Or (StartAngle > EndAngle And (StartAngle <= Math.PI / 2 Or EndAngle >= Math.PI / 2)) Then
             MaxY = CenterY + Radius
         Else
             Dim A2 As Double

@@ -654,7 +654,7 @@ Partial Public Class WindowDrawing
             YTop = CenterY - (Radius * Math.Cos(OARelVal))
         End If
 
-        If ((StartAngle <= Math.PI / 2) Or (StartAngle > EndAngle And EndAngle <= Math.PI / 2)) And EndAngle >= Math.PI / 2 Then
+        If (StartAngle <= Math.PI / 2 And EndAngle >= Math.PI / 2) Or (StartAngle > EndAngle And (StartAngle <= Math.PI / 2 Or EndAngle >= Math.PI / 2)) Then
             YBottom = CenterY + Radius
         Else
             If StartAngle <= Math.PI / 2 Then
