@@ -33,6 +33,7 @@ Partial Public Class GP25
         OrigWindowGlassList = glass
 
         ' This is paired with ReorderGlass(True) at the end of the method.
+        Dim blnGlassReordered As Boolean = JoineryI.ReorderGlass
         If JoineryI.ReorderGlass = True Then
             Call ReorderGlass(False)
         End If
@@ -1294,9 +1295,7 @@ Partial Public Class GP25
 
         Next
 
-        ' By this point JoineryI holds the joinery of the last pane handled, because it is
-        ' reassigned for each pane.
-        If JoineryI.ReorderGlass = True Then
+        If blnGlassReordered = True Then
             Call ReorderGlass(True)
         End If
 

@@ -186,6 +186,7 @@ Partial Public Class GP13
         ' The list is saved before reordering so the closing ReorderGlass(True) restores this
         ' order.
         OrigWindowGlassList = glass
+        Dim blnGlassReordered As Boolean = JoineryI.ReorderGlass
         If JoineryI.ReorderGlass Then
             ReorderGlass()
         End If
@@ -282,7 +283,7 @@ Partial Public Class GP13
 
             Next
         End If
-        If JoineryI.ReorderGlass Then
+        If blnGlassReordered Then
             ReorderGlass(True)
         End If
     End Sub

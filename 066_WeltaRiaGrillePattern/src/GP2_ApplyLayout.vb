@@ -108,6 +108,7 @@ Partial Public Class GP2
         ' Reordering happens only after OrigWindowGlassList captures the current list. It is
         ' paired with ReorderGlass(True) after the pane loop, so every exit path between the two
         ' must still reach that second call.
+        Dim blnGlassReordered As Boolean = JoineryI.ReorderGlass
         If JoineryI.ReorderGlass Then ReorderGlass(False)
 
         ' The standard prairie number is set at most once, and only when no pane is custom. The
@@ -2189,9 +2190,8 @@ NoDivision:
             Next
         End If
 
-        ' This restores the order changed before the pane loop. The same joinery flag governs both
-        ' calls, and it is read from the last pane's joinery here.
-        If JoineryI.ReorderGlass Then ReorderGlass(True)
+        ' This restores the order changed before the pane loop, by the flag that governed it.
+        If blnGlassReordered Then ReorderGlass(True)
 
         'Need to reset the bring through options to
         'Make sure not overwritten user selections

@@ -22,6 +22,7 @@ Partial Public Class GP12
         ' The order is saved before reordering so that ReorderGlass(True) can put the panes back
         ' at the end.
         Me.OrigWindowGlassList = Me.glass
+        Dim blnGlassReordered As Boolean = JoineryI.ReorderGlass
         If JoineryI.ReorderGlass Then ReorderGlass()
 
         'set window type and facing
@@ -114,7 +115,7 @@ Partial Public Class GP12
 
 
         ' Restores the order saved before ReorderGlass.
-        If JoineryI.ReorderGlass Then ReorderGlass(True)
+        If blnGlassReordered Then ReorderGlass(True)
     End Sub
 
     Public Overrides Sub QuestionChangeLogic(ByVal changedquestion As Question, ByVal origquestion As Question)
@@ -252,6 +253,7 @@ Partial Public Class GP12
 
         'reorder glassList to laySpec if necessary
         Me.OrigWindowGlassList = Me.glass
+        Dim blnGlassReordered As Boolean = JoineryI.ReorderGlass
         If JoineryI.ReorderGlass Then ReorderGlass()
 
 
@@ -343,7 +345,7 @@ Partial Public Class GP12
         End If
 
         ' Put back the pane order saved before the reorder above.
-        If JoineryI.ReorderGlass Then ReorderGlass(True)
+        If blnGlassReordered Then ReorderGlass(True)
 
     End Sub
     

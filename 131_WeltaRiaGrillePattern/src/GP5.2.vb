@@ -1616,7 +1616,7 @@ Partial Public Class GP5
         'Call Sub if ReorderGlass needs to make sure Joinery is reset if glass counter has changed
         'Issue 180
         '***************************************************************************************
-        Me.GetPatternJoineryType(Nothing)
+        JoineryI = Me.GetPatternJoineryType(Nothing)
         ' Runs after the joinery has been reset with no glass, as the pair of the call at 44.
         If JoineryI.ReorderGlass = True Then ReorderGlass(True)
 

@@ -41,6 +41,7 @@ Partial Public Class GP15
             'Here we are reordering all the glass objects in the windows.  Later on in this function, we will be noticing
             'differences in the drawing orgin and the regular glass origins...that makes it more difficult for us because we have to 
             'account for the original window glass origin on surrounds, spacers, air spaces, etc.
+            Dim blnGlassReordered As Boolean = JoineryInfo.ReorderGlass
             If JoineryInfo.ReorderGlass = True Then
                 ' The glass is reordered before the pattern is applied, and ReorderGlass(True) at
                 ' the end restores the original order.
@@ -276,7 +277,7 @@ Partial Public Class GP15
                         ' Otherwise the counts are bars, so the same values add (2 + 1) * (3 + 1)
                         ' = 12.
                         Select Case window.WindowType
-                            Case WindowTypes.IsoscelesTrapezoid, WindowTypes.LeftTriangle, WindowTypes.IsoscelesTriangle, WindowTypes.RightTriangle, WindowTypes.Pentagon, WindowTypes.RightTrapezoid, WindowTypes.Hexagon
+                            Case WindowTypes.IsoscelesTrapezoid, WindowTypes.LeftTriangle, WindowTypes.IsoscelesTriangle, WindowTypes.RightTriangle, WindowTypes.Pentagon, WindowTypes.RightTrapezoid, WindowTypes.LeftTrapezoid, WindowTypes.Hexagon
                                 If JoineryInfo.WideHighReference = WideHighReference.Daylight_Opening Then
                                     fltNumberOfLites = fltNumberOfLites + intNumberWideGrille * intNumberHighGrille
                                 Else
@@ -323,8 +324,8 @@ Partial Public Class GP15
 
             ' JoineryInfo holds the last value assigned to it. That is the last glass in the loop,
             ' or the first window glass when no grille was applied. The restoring reorder follows
-            ' that value, not the one used for the first reorder.
-            If JoineryInfo.ReorderGlass = True Then
+            ' the value used for the first reorder, not that last value.
+            If blnGlassReordered = True Then
                 'We need to reorder the glass one more time.  We had to reorder the glass before we applied
                 'the grille pattern.  But now we have to reorder it again to preserve the original order of 
                 'the glasses.  But the difference between the original window and the modified window is the
@@ -450,7 +451,7 @@ Partial Public Class GP15
                             fltPointX = ScallopEndX(i)
                             fltPointY = (fltSlope2 * fltPointX) + fltIntercept2
                         ElseIf Single.IsInfinity(fltSlope2) Then
-                            fltPointX = ScallopEndX(oIndex)
+                            fltPointX = oPoint.X
                             fltPointY = (fltSlope1 * fltPointX) + fltIntercept1
                         Else
                             ' This is the intersection of y = m1*x + b1 and y = m2*x + b2: x = (b1
@@ -512,6 +513,7 @@ Partial Public Class GP15
             fltDistanceCompareTo = CalculateLength(oSpokeList(i).DrawEndX, oSpokeList(i).DrawEndY, oEndPoint.X, oEndPoint.Y)
             If fltDistance = -1 Then
                 fltDistance = fltDistanceCompareTo
+                iRValue = i
                 blnRValue = False
             ElseIf fltDistanceCompareTo < fltDistance Then
                 fltDistance = fltDistanceCompareTo
