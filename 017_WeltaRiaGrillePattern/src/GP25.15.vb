@@ -542,7 +542,7 @@ Partial Public Class GP25
             PointAngle = GetAngle(LineSeg.StartX, LineSeg.StartY, oPoint.X, oPoint.Y)
 
             'The point must lie in the direction of the line from its start point
-            If Math.Abs(LineAngle - PointAngle) < TestVal Then
+            If Math.Abs(LineAngle - PointAngle) < TestVal Or Math.Abs(Math.Abs(LineAngle - PointAngle) - 2 * Math.PI) < TestVal Then
                 Dim LenX, LenP, DistLineStartToPoint As Double
                 ' Both lengths are rounded to 6 and then 5 decimals, so float noise below the
                 ' fifth decimal does not push an end point off the line.
@@ -584,6 +584,7 @@ Partial Public Class GP25
                 oStartAngle += oAngleSpan
                 oAngleSpan = Math.Abs(oAngleSpan)
             End If
+            If oStartAngle < 0 Then oStartAngle += 2 * Math.PI
 
             If Math.Round(Math.Round(oAngle, 6), 5) >= Math.Round(Math.Round(oStartAngle, 6), 5) - TestVal Then
                 If Math.Round(Math.Round(oAngle, 6), 5) <= Math.Round(Math.Round(oStartAngle + oAngleSpan, 6), 5) + TestVal Then Ret = True

@@ -421,7 +421,7 @@ Partial Public Class GP13
         If Dist < Epsilon Then
             Dim Ang1 As Double = GetAngle(LineSeg)
             Dim ang2 As Double = GetAngle(LineSeg.StartX, LineSeg.StartY, oPoint.X, oPoint.Y)
-            If System.Math.Abs(Ang1 - ang2) < Epsilon Then
+            If System.Math.Abs(Ang1 - ang2) < Epsilon Or System.Math.Abs(System.Math.Abs(Ang1 - ang2) - 2 * Math.PI) < Epsilon Then
                 Dim MagA As Double = System.Math.Sqrt((LineSeg.StartX - Round(Math.Round(LineSeg.EndX, 6), 5)) ^ 2 + (LineSeg.StartY - Round(Math.Round(LineSeg.EndY, 6), 5)) ^ 2)
                 Dim MagB As Double = System.Math.Sqrt((LineSeg.StartX - oPoint.X) ^ 2 + (LineSeg.StartY - oPoint.Y) ^ 2)
                 If MagB > -Epsilon Then
@@ -457,6 +457,7 @@ Partial Public Class GP13
                 Sa += EA
                 EA = System.Math.Abs(EA)
             End If
+            If Sa < 0 Then Sa += (Math.PI * 2)
             If Round(Math.Round(Ang1, 6), 5) >= Round(Math.Round(Sa, 6), 5) - Epsilon Then
                 If Round(Math.Round(Ang1, 6), 5) <= Round(Math.Round(Sa + EA, 6), 5) + Epsilon Then
                     bResult = True

@@ -590,7 +590,7 @@ Partial Public Class GP2
             'Check to see if Angles are close
             sTheta = GetAngle(LineSeg)
 
-            If (Abs(sTheta - GetAngle(LineSeg.StartX, LineSeg.StartY, oPoint.X, oPoint.Y)) < e) Then
+            If (Abs(sTheta - GetAngle(LineSeg.StartX, LineSeg.StartY, oPoint.X, oPoint.Y)) < e) Or Abs(Abs(sTheta - GetAngle(LineSeg.StartX, LineSeg.StartY, oPoint.X, oPoint.Y)) - 2 * PI) < e Then
                 'Angles of Segment/GrillePoint are the same
                 Dim sCheckDist As Double
                 ' Lengths are compared after rounding to 6 then 5 places, the same grid
@@ -652,6 +652,7 @@ Partial Public Class GP2
                 sArcAngle += sArcEndAngle
                 sArcEndAngle = Abs(sArcEndAngle)
             End If
+            If sArcAngle < 0 Then sArcAngle += 2 * PI
 
 
             'sArcEndAngle Should always be positive at this point

@@ -483,7 +483,7 @@ Partial Public Class GP12
             Dim dist1 As Double
             Dim lineAngle As Double = GetAngle(LineSeg)
             Dim pointAngle As Double = GetAngle(LineSeg.StartX, LineSeg.StartY, oPoint.X, oPoint.Y)
-            If Abs(lineAngle - pointAngle) < tolerance Then
+            If Abs(lineAngle - pointAngle) < tolerance Or Abs(Abs(lineAngle - pointAngle) - 2 * Math.PI) < tolerance Then
                 Dim lineDist As Double = Math.Sqrt(Math.Pow(LineSeg.StartX - Math.Round(Math.Round(LineSeg.EndX, 6), 5), 2) + Math.Pow(LineSeg.StartY - Math.Round(Math.Round(LineSeg.EndY, 6), 5), 2))
                 dist1 = Math.Sqrt(Math.Pow(LineSeg.StartX - oPoint.X, 2) + Math.Pow(LineSeg.StartY - oPoint.Y, 2))
                 If dist1 > -tolerance Then
@@ -526,6 +526,7 @@ Partial Public Class GP12
                 startAngle += sweepAngle
                 sweepAngle = Math.Abs(sweepAngle)
             End If
+            If startAngle < 0 Then startAngle += 2 * Math.PI
             If Math.Round(Math.Round(angle, 6), 5) >= Math.Round(Math.Round(startAngle, 6), 5) - tolerance Then
                 If Math.Round(Math.Round(angle, 6), 5) <= Math.Round(Math.Round(startAngle + sweepAngle, 6), 5) + tolerance Then
                     rtn = True

@@ -507,7 +507,7 @@ Partial Public Class GP5
             AngLP = GetAngle(LineSeg.StartX, LineSeg.StartY, oPoint.X, oPoint.Y)
             ' The angle test keeps only points ahead of the start in the line's direction. A
             ' point that fails it is accepted below only if it is within 0.0001 of the start.
-            If System.Math.Abs(AngLS - AngLP) < DeltaBound Then
+            If System.Math.Abs(AngLS - AngLP) < DeltaBound Or System.Math.Abs(System.Math.Abs(AngLS - AngLP) - 2 * System.Math.PI) < DeltaBound Then
                 'Check between the start and end
                 Dim LenLS As Double = System.Math.Sqrt((LineSeg.StartX - System.Math.Round(System.Math.Round(LineSeg.EndX, 6), 5)) ^ 2 + (LineSeg.StartY - System.Math.Round(System.Math.Round(LineSeg.EndY, 6), 5)) ^ 2)
                 Dim LenLP As Double = System.Math.Sqrt((LineSeg.StartX - oPoint.X) ^ 2 + (LineSeg.StartY - oPoint.Y) ^ 2)
@@ -554,6 +554,7 @@ Partial Public Class GP5
                 SAng = SAng + EAng
                 EAng = System.Math.Abs(EAng)
             End If
+            If SAng < 0 Then SAng = SAng + 2 * System.Math.PI
 
             If System.Math.Round(System.Math.Round(AngRP, 6), 5) >= System.Math.Round(System.Math.Round(SAng, 6), 5) - DeltaBound Then
                 If System.Math.Round(System.Math.Round(AngRP, 6), 5) <= System.Math.Round(System.Math.Round(SAng + EAng, 6), 5) + DeltaBound Then

@@ -590,7 +590,7 @@ Partial Public Class GP15
             ' and no farther from the start than the line's length plus 0.0001.
             dLineAngle = GetAngle(LineSeg)
             dPointAngle = GetAngle(LineSeg.StartX, LineSeg.StartY, oPoint.X, oPoint.Y)
-            If Math.Abs(dLineAngle - dPointAngle) < dTestValue Then
+            If Math.Abs(dLineAngle - dPointAngle) < dTestValue Or Math.Abs(Math.Abs(dLineAngle - dPointAngle) - 2 * Math.PI) < dTestValue Then
                 Dim dLineLength As Double
                 ' Lengths are rounded to 6 and then 5 decimals so they compare like the already
                 ' rounded points from TrimSegments.
@@ -643,6 +643,7 @@ Partial Public Class GP15
                 dStart += dEnd
                 dEnd = Math.Abs(dEnd)
             End If
+            If dStart < 0 Then dStart += 2 * Math.PI
             If Math.Round(Math.Round(dAngle, 6), 5) >= Math.Round(Math.Round(dStart, 6), 5) - dTestValue Then
                 If Math.Round(Math.Round(dAngle, 6), 5) <= Math.Round(Math.Round(dStart + dEnd, 6), 5) + dTestValue Then
                     bOut = True

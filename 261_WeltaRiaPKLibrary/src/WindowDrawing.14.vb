@@ -54,7 +54,7 @@ Partial Public Class WindowDrawing
       ' The angle from the start to the point must match the segment's angle. This rejects points
       ' on the infinite line that lie behind the start.
       PointAngle = GetAngle(LineSeg.StartX, LineSeg.StartY, oPoint.X, oPoint.Y)
-      If Abs(SegAngle - PointAngle) < Tol Then
+      If Abs(SegAngle - PointAngle) < Tol Or Abs(Abs(SegAngle - PointAngle) - 2 * Math.PI) < Tol Then
         SegLength = Sqrt(Pow(LineSeg.StartX - LineSeg.EndX, 2) + Pow(LineSeg.StartY - LineSeg.EndY, 2))
         PointLength = Sqrt(Pow(LineSeg.StartX - oPoint.X, 2) + Pow(LineSeg.StartY - oPoint.Y, 2))
         If PointLength > -Tol Then
@@ -104,6 +104,7 @@ Partial Public Class WindowDrawing
         EndAngle = EndAngle + SweepAngle
         SweepAngle = Abs(SweepAngle)
       End If
+      If EndAngle < 0 Then EndAngle = EndAngle + 2 * Math.PI
 
       'Since the lines are not cut from the DLO, they are extended all the way through the circle.
       'Thus, they may overlap at the end angle farther than they should.
