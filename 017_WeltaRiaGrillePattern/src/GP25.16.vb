@@ -492,11 +492,9 @@ Partial Public Class GP25
                         If tempArray(i).OSRadius > 0.0 Then
                             'Modified this to capture surround from Rad Seg instead of line
                             'because of small length pieces on top and bottom arc.
-                            Dim jAngle As Double = kSegs(i).RadiusEndAngle
-                            ' Angles come from kSegs at the same index even when tempArray is
-                            ' OSegs, so the two arrays must line up one to one.
-                            Dim iAngle As Double = kSegs(i).RadiusStartAngle
-                            Dim kAngle As Double = kSegs(i).RadiusSweepAngle
+                            Dim jAngle As Double = tempArray(i).RadiusEndAngle
+                            Dim iAngle As Double = tempArray(i).RadiusStartAngle
+                            Dim kAngle As Double = tempArray(i).RadiusSweepAngle
                             ' The arc starts at end minus sweep: end 3.0 with sweep 1.0 starts at
                             ' 2.0.
                             Dim tRad As New RadiusSegment(tempArray(i).OSRadius, tempArray(i).RadSeg.CenterX, tempArray(i).RadSeg.CenterY, jAngle - kAngle, kAngle)

@@ -369,9 +369,9 @@ ByVal SurroundSillWidth As Single, ByVal SurroundSideWidth As Single, ByVal Surr
                 If Not IsNothing(CompSurroundSegs) Then
                     For i = 0 To UBound(CompSurroundSegs)
                         If CompSurroundSegs(i).OSRadius > 0 Then
-                            SurroundSegStartAngle = CompSurrounds(i).RadiusEndAngle
-                            SurroundSegEndAngle = CompSurrounds(i).RadiusStartAngle
-                            SurroundSegSweepAngle = CompSurrounds(i).RadiusSweepAngle
+                            SurroundSegStartAngle = CompSurroundSegs(i).RadiusEndAngle
+                            SurroundSegEndAngle = CompSurroundSegs(i).RadiusStartAngle
+                            SurroundSegSweepAngle = CompSurroundSegs(i).RadiusSweepAngle
                             ' The segment runs from the end angle minus the sweep, for a length of
                             ' the sweep. For example, an end of PI with a sweep of PI gives a
                             ' start of 0.

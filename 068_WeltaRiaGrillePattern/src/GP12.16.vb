@@ -322,12 +322,9 @@ Partial Public Class GP12
                 If Not IsNothing(SourceSegs) Then
                     For i = 0 To UBound(SourceSegs)
                         If SourceSegs(i).OSRadius > 0 Then
-                            ' Arc angles are read from ISSegs(i) even when SourceSegs is the
-                            ' outer ring, so with a negative side width ISSegs must have an
-                            ' entry at every index of OSSegs, in the same order.
-                            dblEndAng = ISSegs(i).RadiusEndAngle
-                            dblStartAngle = ISSegs(i).RadiusStartAngle
-                            dblSweepAngle = ISSegs(i).RadiusSweepAngle
+                            dblEndAng = SourceSegs(i).RadiusEndAngle
+                            dblStartAngle = SourceSegs(i).RadiusStartAngle
+                            dblSweepAngle = SourceSegs(i).RadiusSweepAngle
                             ' The start angle is end minus sweep. Example: end 3.0 and sweep
                             ' 1.0 give a start of 2.0.
                             oRad = New RadiusSegment(SourceSegs(i).OSRadius, SourceSegs(i).RadSeg.CenterX, SourceSegs(i).RadSeg.CenterY, CSng(dblEndAng - dblSweepAngle), CSng(dblSweepAngle))

@@ -402,11 +402,9 @@ Partial Public Class GP5
                 If Not IsNothing(segIS) Then
                     For i = 0 To UBound(segIS)
                         If segIS(i).OSRadius > 0 Then
-                            ' The angles always come from oOSSegs(i), whichever array segIS points
-                            ' to.
-                            ISEndRad = (oOSSegs(i).RadiusEndAngle)
-                            ISStartRad = (oOSSegs(i).RadiusStartAngle)
-                            sngISRadAngle = (oOSSegs(i).RadiusSweepAngle)
+                            ISEndRad = (segIS(i).RadiusEndAngle)
+                            ISStartRad = (segIS(i).RadiusStartAngle)
+                            sngISRadAngle = (segIS(i).RadiusSweepAngle)
                             ' The arc starts at end minus sweep. For example, an end angle of 0
                             ' and a sweep of 2*pi give a start of -2*pi, which the circle test
                             ' below catches.

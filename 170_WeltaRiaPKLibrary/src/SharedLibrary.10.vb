@@ -265,9 +265,9 @@ Partial Public Class SharedLibrary
 
                     For I = 0 To UBound(CompSegArrSur)
                         If CompSegArrSur(I).OSRadius > 0 Then
-                            OSStartAngle = CompSettingsArr1(I).RadiusEndAngle
-                            OSEndAngle = CompSettingsArr1(I).RadiusStartAngle
-                            OSSweepAngle = CompSettingsArr1(I).RadiusSweepAngle
+                            OSStartAngle = CompSegArrSur(I).RadiusEndAngle
+                            OSEndAngle = CompSegArrSur(I).RadiusStartAngle
+                            OSSweepAngle = CompSegArrSur(I).RadiusSweepAngle
                             ' The arc starts at RadiusEndAngle minus the sweep; a
                             ' RadiusEndAngle of π with a sweep of π starts at 0.
                             RadSegTemp = New RadiusSegment(CompSegArrSur(I).OSRadius, CompSegArrSur(I).RadSeg.CenterX, CompSegArrSur(I).RadSeg.CenterY, OSStartAngle - OSSweepAngle, OSSweepAngle)

@@ -245,8 +245,8 @@ Partial Public Class GP15
                                 ' Offsetting keeps each straight edge parallel, so a DO line is
                                 ' paired with the first inner line whose direction is within
                                 ' 0.15625 radians (about 9 degrees). Only arcs are skipped here.
-                                ' Directions near 0 and near 2π are not treated as close.
-                                If Abs(dblDOAngle - dblISAngle) <= 0.15625 Then
+                                ' Directions near 0 and near 2π are treated as close.
+                                If Abs(dblDOAngle - dblISAngle) <= 0.15625 OrElse Abs(dblDOAngle - dblISAngle) >= 2 * PI - 0.15625 Then
                                     MatchingISSegNum = lngCounter1
                                     Exit For
                                     'without a fine tolerance level I was running into weird math error and odd outputs, this seems to solve the problem.
@@ -352,9 +352,9 @@ Partial Public Class GP15
                 If Not IsNothing(oSegs) Then
                     For lngCounter = 0 To UBound(oSegs)
                         If oSegs(lngCounter).OSRadius > 0 Then
-                            sngRadEnd = oDO(lngCounter).RadiusEndAngle
-                            sngRadStart = oDO(lngCounter).RadiusStartAngle
-                            sngSweep = oDO(lngCounter).RadiusSweepAngle
+                            sngRadEnd = oSegs(lngCounter).RadiusEndAngle
+                            sngRadStart = oSegs(lngCounter).RadiusStartAngle
+                            sngSweep = oSegs(lngCounter).RadiusSweepAngle
 
                             ' The arc's start is rebuilt as end minus sweep. For example, an end
                             ' of 3.14 and a sweep of 1.57 give a start of 1.57.

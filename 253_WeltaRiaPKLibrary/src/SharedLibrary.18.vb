@@ -282,9 +282,9 @@ Partial Public Class SharedLibrary
                         'loop thru all elements
                         'if the element is an Arc then 
                         If oISSourceArr(intSurroundIndex).OSRadius > 0 Then
-                            dblSourceISRadSegEndAngle = oSurroundArray(intSurroundIndex).RadiusEndAngle
-                            dblSourceISRadSegStartAngle = oSurroundArray(intSurroundIndex).RadiusStartAngle
-                            dblSourceISRadSegSweepAngle = oSurroundArray(intSurroundIndex).RadiusSweepAngle
+                            dblSourceISRadSegEndAngle = oISSourceArr(intSurroundIndex).RadiusEndAngle
+                            dblSourceISRadSegStartAngle = oISSourceArr(intSurroundIndex).RadiusStartAngle
+                            dblSourceISRadSegSweepAngle = oISSourceArr(intSurroundIndex).RadiusSweepAngle
                             ' The start is rebuilt as end minus sweep. An end of π with a sweep of
                             ' π/2 gives a start of π/2.
                             oISRadSeg = New RadiusSegment(oISSourceArr(intSurroundIndex).OSRadius,

@@ -697,9 +697,9 @@ NextIDX:
         For LoopIdx = 0 To UBound(ISSurroundSegs)
           If ISSurroundSegs(LoopIdx).OSRadius > 0 Then  'It is an arc
             'build a radiussegment and add it to the segment list to add to the iit1 list.
-            EndAngle = DonutSegs(LoopIdx).RadiusEndAngle
-            StartAngle = DonutSegs(LoopIdx).RadiusStartAngle
-            SweepAngle = DonutSegs(LoopIdx).RadiusSweepAngle
+            EndAngle = ISSurroundSegs(LoopIdx).RadiusEndAngle
+            StartAngle = ISSurroundSegs(LoopIdx).RadiusStartAngle
+            SweepAngle = ISSurroundSegs(LoopIdx).RadiusSweepAngle
             ' The start is end minus sweep. Example: end 3pi/2 and sweep pi give start pi/2.
             SurrRadSeg = New RadiusSegment(ISSurroundSegs(LoopIdx).OSRadius, ISSurroundSegs(LoopIdx).RadSeg.CenterX, _
                                            ISSurroundSegs(LoopIdx).RadSeg.CenterY, EndAngle - SweepAngle, SweepAngle)
