@@ -589,16 +589,17 @@ Partial Public Class GP15 : Inherits clsGrillePattern
             Dim maxctr As Integer
             maxctr = StaticBar.Segs.GetUpperBound(0)
             Dim db As Integer
+            Dim lLayerBarThickness As Single = lBarThickness
 
             For db = 0 To 1
               Select Case db
                 Case 0 'dryseal
 
-                  ' Pass 0 keeps the stored radii; pass 1 adds the full Barthickness, not half of
-                  ' it. SegList therefore holds both outlines.
+                  ' Pass 0 keeps the stored radii; pass 1 adds the layer's full bar thickness, not
+                  ' half of it. SegList therefore holds both outlines.
                   lBarThickness = 0
                 Case 1 'barthickness
-                  lBarThickness = Barthickness
+                  lBarThickness = lLayerBarThickness
 
               End Select
               '-------------At this point, the total width of the static curve equals the 
