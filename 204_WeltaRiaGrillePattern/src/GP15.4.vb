@@ -27,11 +27,11 @@ Partial Public Class GP15
 
         fHubOffset = GetRPO()
 
-        If window.Facing = FacingTypes.Exterior Or _
-              (window.Facing = FacingTypes.BothSameHeight And oGlass.GlassFacing = FacingTypes.Exterior) Then
+        If window.Facing = FacingTypes.Exterior OrElse _
+              (window.Facing = FacingTypes.BothSameHeight AndAlso Not IsNothing(oGlass) AndAlso oGlass.GlassFacing = FacingTypes.Exterior) Then
             FacingConstant = FacingTypes.Exterior
-        ElseIf window.Facing = FacingTypes.Interior Or _
-            (window.Facing = FacingTypes.BothSameHeight And oGlass.GlassFacing = FacingTypes.Interior) Then
+        ElseIf window.Facing = FacingTypes.Interior OrElse _
+            (window.Facing = FacingTypes.BothSameHeight AndAlso Not IsNothing(oGlass) AndAlso oGlass.GlassFacing = FacingTypes.Interior) Then
             FacingConstant = FacingTypes.Interior
         End If
 
@@ -56,8 +56,7 @@ Partial Public Class GP15
                             fY = oGlass.DOStartY - window.StartY - fHubOffset - JoineryType.Radius_Center_Point_Offset
                             fY = oGlass.DOStartY - fY
                         Case FacingTypes.Interior
-                            fX = fHubOffset + JoineryType.Radius_Center_Point_Offset + _
-                                Math.Sqrt(JoineryType.SmallOpenHubRadius)
+                            fX = fHubOffset + JoineryType.Radius_Center_Point_Offset
                             fY = oGlass.DOStartY - window.StartY - fHubOffset - JoineryType.Radius_Center_Point_Offset
                             fY = oGlass.DOStartY - fY
                     End Select
