@@ -586,9 +586,9 @@ Partial Public Class GP15
                             End If
                         Next
                         If InStr(sSpecifyDirection, "Bottom to Top") > 0 Then
-                            BarUpperYCoords(0) = dArchStartY + oGlass.Questions("Horizontal Specify " & iOffset + 2).CurrentFloatValue + Grilleapp.BarThickness
+                            BarUpperYCoords(0) = dArchStartY + oGlass.Questions("Horizontal Specify " & iOffset + 2).CurrentFloatValue + If(iOffset < 0, Grilleapp.BarThickness / 2, Grilleapp.BarThickness)
                         Else
-                            BarUpperYCoords(0) = dArchStartY + oGlass.Questions("Horizontal Specify " & iNumberArchedBars).CurrentFloatValue + Grilleapp.BarThickness
+                            BarUpperYCoords(0) = dArchStartY + oGlass.Questions("Horizontal Specify " & iNumberArchedBars).CurrentFloatValue + If(iOffset < 0, Grilleapp.BarThickness / 2, Grilleapp.BarThickness)
                         End If
                         For i = 1 To UBound(BarUpperYCoords)
                             If InStr(sSpecifyDirection, "Bottom to Top") > 0 Then
