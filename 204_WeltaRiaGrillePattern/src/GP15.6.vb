@@ -161,7 +161,7 @@ Partial Public Class GP15
                             Dim EA As Double = rSeg.EndAngle
                             ' Start angles below zero are lifted by a full turn when the bar lies
                             ' past PI, so that both are compared on the same turn.
-                            If rSeg.StartAngle < 0 AndAlso angleToBar > PI Then SA += (PI * 2) : EA += (PI * 2)
+                            If rSeg.StartAngle < 0 AndAlso angleToBar > PI Then SA += (PI * 2)
                             ' EndAngle is used as a sweep added to StartAngle. The bar is gathered
                             ' when its angle from the arc centre falls in that range and it lies
                             ' further out than the arc radius.
@@ -477,7 +477,7 @@ Partial Public Class GP15
                                     tmpRadius = SS_RadSegLeft.Radius + Grilleapp.BarThickness / 2
                                     ReDim Preserve XValues(XVal + 1) '<--Add two locations
                                     XValues(XVal) = SS_RadSegLeft.CenterX - tmpRadius
-                                    XValues(XVal + 1) = Window.Width - XValues(XVal)
+                                    XValues(XVal + 1) = Window.StartX + Window.Width - (XValues(XVal) - Window.StartX)
                                     XVal += 2
                                     BarCount += 1
                                 End If
@@ -486,7 +486,7 @@ Partial Public Class GP15
                                     tmpRadius = SS_RadSegRight.Radius - Grilleapp.BarThickness / 2
                                     ReDim Preserve YValues(Y + 1) '<--Add two locations
                                     YValues(Y) = SS_RadSegRight.CenterY + tmpRadius
-                                    YValues(Y + 1) = Window.Height - YValues(Y)
+                                    YValues(Y + 1) = Window.StartY + Window.Height - (YValues(Y) - Window.StartY)
                                     Y += 2
                                 End If
                             Else
@@ -884,8 +884,8 @@ Partial Public Class GP15
             If JoineryItem.RoundBarYLocationsfromGlass = True Then
                 I = 1
                 Do Until oGlass.Questions("Horizontal Changed " & I) Is Nothing
-                    If oGlass.Questions("Horizontal Changed " & I).CurrentStringValue = CStr("False") Then
-                        JoineryItem.RoundBarYLocationsfromGlass = True
+                    If InStr(oGlass.Questions("Horizontal Changed " & I).CurrentStringValue, "True") > 0 Then
+                        JoineryItem.RoundBarYLocationsfromGlass = False
                         Exit Do
                     End If
                     I += 1
