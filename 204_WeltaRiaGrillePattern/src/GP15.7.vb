@@ -669,10 +669,15 @@ Partial Public Class GP15
 				If lSpaceCount > 1 And lSpaceCount = iLiteCount Then
 					'Clear all custom specify and reset
 					ReDim fChangeArray(iLiteCount)
-					For lInc = 0 To UBound(fChangeArray)
+					For lInc = 0 To UBound(fChangeArray) - 1
 						oGlass.Questions.Item("Vertical Changed " & lInc + 1).CurrentStringValue = "False"
 					Next
-					ValidateSpecifyOptions(oGlass, oChangedQ, oPrevChangedQ)
+					If bContinuousSpecify And iLiteCount = 2 Then
+						' Two lites are the edited entry and its mirror, which would be marked again without end.
+						ValidateSpecifyOptions(oGlass, Nothing, oPrevChangedQ)
+					Else
+						ValidateSpecifyOptions(oGlass, oChangedQ, oPrevChangedQ)
+					End If
 					Exit Sub
 				End If
 
