@@ -25,6 +25,7 @@ Partial Public Class GP15
                 Exit Do
             End If
             FinishedFindingNumRadBars = True
+            lNumRadBars = 0
 
             lRadBarCount = 1
 
