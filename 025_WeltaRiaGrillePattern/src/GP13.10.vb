@@ -227,7 +227,7 @@ Partial Public Class GP13
                 ShortFrameSide = WindowHeight + Grilleapp.BarThickness / 2 - window.StartY
         End Select
 
-
+        RadiusHeight = RadHeight
         ' Lite height once LiteHigh lites and LiteHigh-1 bars fill WindowHeight. Example: 26
         ' high, 3 lites, bar 0.75 gives 24.5/3 = 8.17. A LiteHigh of 0 divides by zero and
         ' gives Infinity or NaN, not an error.

@@ -201,6 +201,7 @@ Partial Public Class GP15
         End If
 
         Dim phgdiff As Single
+        Yang = FirstY1
         ' Pane height per row above the spring bar: the span less (n - 1) bar thicknesses, split
         ' over n rows. With numhigh = 0 the Single division gives infinity rather than an error.
         tmpos = (SprBarStartX - Yang - (SprBarCount - 1) * Grilleapp.BarThickness) / SprBarCount
