@@ -203,6 +203,7 @@ Partial Public Class GP15
         OrigWindowGlassList = glass
         ' Paired with ReorderGlass(True) at the end. The only early exit comes before this
         ' point.
+        Dim blnGlassReordered As Boolean = JoineryInfo.ReorderGlass
         If JoineryInfo.ReorderGlass Then
             ReorderGlass(False)
         End If
@@ -231,9 +232,9 @@ Partial Public Class GP15
                 Case "Grille Division Type", "Number Wide", "Number High"
                     ' On the first pass bIsNothing is still True, so the source pane is
                     ' skipped and every later pane takes the answer with the same BackendName.
-                    For Each WorkingGlass In glass
+                    For Each OtherGlass As Glass In glass
                         If Not bIsNothing Then
-                            aQuestion = WorkingGlass.Questions(changedquestion.BackendName)
+                            aQuestion = OtherGlass.Questions(changedquestion.BackendName)
                             With aQuestion
                                 ' Locked panes keep their answer, except that a Grille
                                 ' Division Type other than None overrides the lock.
@@ -341,7 +342,7 @@ Partial Public Class GP15
         Else
             ValidateSpecifyOptions(WorkingGlass, changedquestion, origquestion)
         End If
-        If JoineryInfo.ReorderGlass Then
+        If blnGlassReordered Then
             ReorderGlass(True)
         End If
     End Sub
