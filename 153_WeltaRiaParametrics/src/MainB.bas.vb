@@ -61,6 +61,7 @@ Public Class MultiBifoldDoor
             glass = New GlassList
             bCreateGlass = True
         ElseIf glass.Count < nNumPanels Then
+            glass = New GlassList
             bCreateGlass = True
         Else
             bCreateGlass = False
@@ -195,8 +196,8 @@ Public Class MultiBifoldDoor
             'Rectangle for Glass Boundary of Panel
             oPanelGlassPL.AddPrime(DrawRectangleRegen(0, nCurrGStartX, nCurrGStartY, nCurrGEndX - nCurrGStartX, nCurrGEndY - nCurrGStartY))
 
-            'Filled rectangle over the Glass Boundary on the Daylight Opening layer
-            oPanelDOPL.AddPrime(DrawRectangleRegen(2, nCurrGStartX, nCurrGStartY, nCurrGEndX - nCurrGStartX, nCurrGEndY - nCurrGStartY))
+            'Filled rectangle over the Daylight Opening on the Daylight Opening layer
+            oPanelDOPL.AddPrime(DrawRectangleRegen(2, nCurrDOStartX, nCurrDOStartY, nCurrDOEndX - nCurrDOStartX, nCurrDOEndY - nCurrDOStartY))
 
             If Not oPanelInsidePL Is Nothing Then oALLayers.Add(oPanelInsidePL)
             If Not oPanelGlassPL Is Nothing Then oALLayers.Add(oPanelGlassPL)

@@ -110,6 +110,7 @@ Public Class MultiPanelSlidingDoor
             glass = New GlassList
             flagRegenGlass = True
         ElseIf glass.Count < iPanelCount Then
+            glass = New GlassList
             flagRegenGlass = True
         Else
             flagRegenGlass = False
@@ -264,8 +265,8 @@ Public Class MultiPanelSlidingDoor
             'Glass layer
             GlassLayer.AddPrime(DrawRectangleRegen(0, UsableOpeningStartX, UsableOpeningStartY, UsableOpeningEndX - UsableOpeningStartX,
                                                UsableOpeningEndY - UsableOpeningStartY))
-            DOLayer.AddPrime(DrawRectangleRegen(2, UsableOpeningStartX, UsableOpeningStartY, UsableOpeningEndX - UsableOpeningStartX,
-                                               UsableOpeningEndY - UsableOpeningStartY))
+            DOLayer.AddPrime(DrawRectangleRegen(2, OpStartX, OpStartY, OpEndX - OpStartX,
+                                               OpEndY - OpStartY))
 
 
             If OpLayer IsNot Nothing Then
