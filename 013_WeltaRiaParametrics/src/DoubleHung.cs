@@ -240,10 +240,9 @@ namespace WeltaRia.Parametrics
 				}
 				else
 				{
-					// In this branch the stored proportion is a divisor and not a multiplier. The
-					// height that is left after every glass and daylight offset is divided by it.
-					// A proportion of zero gives an infinite or NaN split line.
-					proportion = (FrameHeight - glassSill[0] - glassHead[0] - glassSill[1] - glassHead[1] - doSill[0] - doHead[0] - doSill[1] - doHead[1]) / proportion;
+					// Here the proportion is a fraction of the height that is left after every
+					// glass and daylight offset.
+					proportion = (FrameHeight - glassSill[0] - glassHead[0] - glassSill[1] - glassHead[1] - doSill[0] - doHead[0] - doSill[1] - doHead[1]) * proportion;
 					proportion = proportion + glassSill[0] + doSill[0] + doHead[0] + glassHead[0];
 				}
 			}

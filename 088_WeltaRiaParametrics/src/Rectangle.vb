@@ -537,7 +537,7 @@ Public Class Rectangle
                 sngProportion = (sngTempHeight - SpacerSillOffset(0) - SpacerHeadOffset(0) - SpacerSillOffset(1) - SpacerHeadOffset(1)) * sngProportion
                 sngProportion = sngProportion + SpacerSillOffset(0) + SpacerHeadOffset(0)
             Else
-                sngProportion = (sngTempHeight - SpacerSillOffset(0) - SpacerHeadOffset(0) - SpacerSillOffset(1) - SpacerHeadOffset(1) - DOSillOffsetFromSpacers(0) - DOHeadOffsetFromSpacers(0) - DOSillOffsetFromSpacers(1) - DOHeadOffsetFromSpacers(1)) / sngProportion
+                sngProportion = (sngTempHeight - SpacerSillOffset(0) - SpacerHeadOffset(0) - SpacerSillOffset(1) - SpacerHeadOffset(1) - DOSillOffsetFromSpacers(0) - DOHeadOffsetFromSpacers(0) - DOSillOffsetFromSpacers(1) - DOHeadOffsetFromSpacers(1)) * sngProportion
                 sngProportion = sngProportion + SpacerSillOffset(0) + DOSillOffsetFromSpacers(0) + DOHeadOffsetFromSpacers(0) + SpacerHeadOffset(0)
             End If
         Else

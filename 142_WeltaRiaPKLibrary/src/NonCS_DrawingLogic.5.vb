@@ -312,7 +312,7 @@ Partial Public Class NonCS_DrawingLogic
             Else
                 proportion = (unitH - glassSillO(0) - glassHeadO(0) - glassSillO(1) - glassHeadO(1) - _
                            daylightOpeningSillO(0) - daylightOpeningHeadO(0) - _
-                           daylightOpeningSillO(1) - daylightOpeningHeadO(1)) / proportion
+                           daylightOpeningSillO(1) - daylightOpeningHeadO(1)) * proportion
                 proportion = proportion + glassSillO(0) + daylightOpeningSillO(0) + daylightOpeningHeadO(0) + glassHeadO(0)
             End If
         Else

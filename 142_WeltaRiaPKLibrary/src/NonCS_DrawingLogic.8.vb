@@ -500,7 +500,7 @@ Partial Public Class NonCS_DrawingLogic
                 If InStr(proportionType, "Left") > 0 Then
                     proportion = (frameWidth - fixedGlassSideOffset(0) - fixedGlassInterlockOffset(0) - fixedGlassSideOffset(1) - fixedGlassInterlockOffset(1) - fixedDOSideOffsetFromGlass2(0) - fixedDOInterlockOffsetFromGlass2(0) - fixedDOSideOffsetFromGlass2(1) - fixedDOInterlockOffsetFromGlass2(1)) * proportion
                 Else
-                    proportion = (frameWidth - fixedGlassSideOffset(0) - fixedGlassInterlockOffset(0) - fixedGlassSideOffset(1) - fixedGlassInterlockOffset(1) - fixedDOSideOffsetFromGlass2(0) - fixedDOInterlockOffsetFromGlass2(0) - fixedDOSideOffsetFromGlass2(1) - fixedDOInterlockOffsetFromGlass2(1)) / proportion
+                    proportion = (frameWidth - fixedGlassSideOffset(0) - fixedGlassInterlockOffset(0) - fixedGlassSideOffset(1) - fixedGlassInterlockOffset(1) - fixedDOSideOffsetFromGlass2(0) - fixedDOInterlockOffsetFromGlass2(0) - fixedDOSideOffsetFromGlass2(1) - fixedDOInterlockOffsetFromGlass2(1)) * (1 - proportion)
                 End If
                 ' The left panel's daylight offsets are added back, turning the daylight width
                 ' into a glass width.

@@ -151,7 +151,7 @@ Public Class IsoscelesTriangle
       Else
         fProportion = (fFrameShortSide - fGlassSillOffsets(0) - fGlassHeadOffsets(0) _
       - fGlassSillOffsets(1) - fGlassHeadOffsets(1) - fDOSillOffsets(0) - fDOHeadOffsets(0) _
-      - fDOSillOffsets(1) - fDOHeadOffsets(1)) / fProportion
+      - fDOSillOffsets(1) - fDOHeadOffsets(1)) * fProportion
         fProportion = fProportion + fGlassSillOffsets(0) + fDOSillOffsets(0) + fDOHeadOffsets(0) + fGlassHeadOffsets(0)
       End If
     Else

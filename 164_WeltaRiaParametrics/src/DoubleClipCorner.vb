@@ -146,7 +146,7 @@ Public Class DoubleClipCorner
 
 
             Else
-                fProportion = (fFrameShortSide - saGlassOffsetSill(0) - saGlassOffsetHead(0) - saGlassOffsetSill(1) - saGlassOffsetHead(1) - faDOOffsetSill(0) - faDOOffsetHead(0) - faDOOffsetSill(1) - faDOOffsetHead(1)) / fProportion
+                fProportion = (fFrameShortSide - saGlassOffsetSill(0) - saGlassOffsetHead(0) - saGlassOffsetSill(1) - saGlassOffsetHead(1) - faDOOffsetSill(0) - faDOOffsetHead(0) - faDOOffsetSill(1) - faDOOffsetHead(1)) * fProportion
                 fProportion = fProportion + saGlassOffsetSill(0) + faDOOffsetSill(0) + faDOOffsetHead(0) + saGlassOffsetHead(0)
 
             End If

@@ -180,9 +180,9 @@ Public Class Slider
                 If InStr(aProportionType, "Left", CompareMethod.Binary) > 0 Then
                     aProportion = (aFrameWidth - aSideOffset(0) - aInterlockOffset(0) - aSideOffset(1) - aInterlockOffset(1) - aDOSideOffset(0) - aDOInterlockOffset(0) - aDOSideOffset(1) - aDOInterlockOffset(1)) * aProportion
                 Else
-                    ' This divides by Proportion, so the value must be non-zero for non-Left
-                    ' daylight types.
-                    aProportion = (aFrameWidth - aSideOffset(0) - aInterlockOffset(0) - aSideOffset(1) - aInterlockOffset(1) - aDOSideOffset(0) - aDOInterlockOffset(0) - aDOSideOffset(1) - aDOInterlockOffset(1)) / aProportion
+                    ' For non-Left daylight types the left pane gets the rest of the daylight
+                    ' width after the given fraction.
+                    aProportion = (aFrameWidth - aSideOffset(0) - aInterlockOffset(0) - aSideOffset(1) - aInterlockOffset(1) - aDOSideOffset(0) - aDOInterlockOffset(0) - aDOSideOffset(1) - aDOInterlockOffset(1)) * (1 - aProportion)
                 End If
                 aProportion = aProportion + aDOSideOffset(0) + aDOInterlockOffset(0)
             End If
@@ -244,9 +244,9 @@ Public Class Slider
                     lDI = 1
                 End If
                 aDOTemp = aDOStartXR(lDI) - Me.m_AL.Item("Additional Detail " & iFrame & " Side Offset").f
-                aDOTemp2 = aDOStartXR(lDI) - Me.m_AL.Item("Additional Detail " & iFrame & " Sill Offset").f
-                aDOTemp3 = aDOStartXR(lDI) + Me.m_AL.Item("Additional Detail " & iFrame & " Side Offset").f
-                aDOTemp4 = aDOStartXR(lDI) + Me.m_AL.Item("Additional Detail " & iFrame & " Head Offset").f
+                aDOTemp2 = aDOStartYR(lDI) - Me.m_AL.Item("Additional Detail " & iFrame & " Sill Offset").f
+                aDOTemp3 = aDOEndXR(lDI) + Me.m_AL.Item("Additional Detail " & iFrame & " Side Offset").f
+                aDOTemp4 = aDOEndYR(lDI) + Me.m_AL.Item("Additional Detail " & iFrame & " Head Offset").f
                 pl.AddPrime(DrawRectangleRegen(Primes.PrimeFill.Solid, aDOTemp, aDOTemp2, aDOTemp3 - aDOTemp, aDOTemp4 - aDOTemp2, aBaseColor))
             Else
                 ' aTemp2 and aEndY carry over from an earlier Frame detail. With none before it,
@@ -311,12 +311,14 @@ Public Class Slider
                         aDOEndYR(iGlassR) - aDOStartYR(iGlassR), aBaseColor))
                 End If
 
-                ' An existing non-empty list is updated in place by pane index. It must already
-                ' hold one entry per pane in left-right order.
+                ' An existing non-empty list is updated in place. It must already hold one
+                ' entry per drawn pane in left-right order.
                 If bRecreateGlassList Then
                     aGlass = New Glass
-                Else
+                ElseIf bGlassR Then
                     aGlass = Me.glass.Item(iGlassR)
+                Else
+                    aGlass = Me.glass.Item(0)
                 End If
                 With aGlass
                     ' Cleared first so that repeated draws replace the recorded geometry instead

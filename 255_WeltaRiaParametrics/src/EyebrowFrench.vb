@@ -215,7 +215,7 @@ Public Class EyebrowFrench
                 If InStr(sProp1, "Left") > 0 Then
                     dProp1 = CSng(dFrWid - dOffset2(0) - dOffset9(0) - dOffset2(1) - dOffset9(1) - dOffset4(0) - dOffset10(0) - dOffset4(1) - dOffset10(1)) * dProp1
                 Else
-                    dProp1 = CSng(dFrWid - dOffset2(0) - dOffset9(0) - dOffset2(1) - dOffset9(1) - dOffset4(0) - dOffset10(0) - dOffset4(1) - dOffset10(1)) / dProp1
+                    dProp1 = CSng(dFrWid - dOffset2(0) - dOffset9(0) - dOffset2(1) - dOffset9(1) - dOffset4(0) - dOffset10(0) - dOffset4(1) - dOffset10(1)) * (1 - dProp1)
                 End If
                 dProp1 = dProp1 + dOffset4(0) + dOffset10(0)
             End If

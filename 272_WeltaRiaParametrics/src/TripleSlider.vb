@@ -246,9 +246,9 @@ Public Class TripleSlider
                     n = 2
                 End If
                 DOStartX = AllDOStartXs(n) - m_AL("Additional Detail " & CStr(DetailCt) & " Side Offset").f
-                DOStartY = AllDOStartXs(n) - m_AL("Additional Detail " & CStr(DetailCt) & " Sill Offset").f
-                DOEndX = AllDOStartXs(n) + m_AL("Additional Detail " & CStr(DetailCt) & " Side Offset").f
-                DOEndY = AllDOStartXs(n) + m_AL("Additional Detail " & CStr(DetailCt) & " Head Offset").f
+                DOStartY = AllDOStartYs(n) - m_AL("Additional Detail " & CStr(DetailCt) & " Sill Offset").f
+                DOEndX = AllDOEndXs(n) + m_AL("Additional Detail " & CStr(DetailCt) & " Side Offset").f
+                DOEndY = AllDOEndYs(n) + m_AL("Additional Detail " & CStr(DetailCt) & " Head Offset").f
 
                 frameLayerContainer.AddPrime(DrawRectangleRegen(PrimeFill.None, DOStartX, DOStartY, DOEndX - DOStartX, DOEndY - DOStartY, BaseColor))
             Else
