@@ -199,7 +199,7 @@ Public Class QuadDoor
             ElseIf InStr(CType(m_AL("Additional Detail " & Detail & " Type"), ParaElement).sB, "Daylight") > 0 Then
                 Dim Opening As Integer
                 'Get which opening were working with
-                For Opening = 1 To 3
+                For Opening = 1 To 4
                     If InStr(CType(m_AL("Additional Detail " & Detail & " Type"), ParaElement).sB, CStr(Opening)) > 0 Then
                         'Pass the Opening
                         OpeningIndex = Opening - 1
@@ -207,9 +207,9 @@ Public Class QuadDoor
                     End If
                 Next
                 DayStartX = DOStartX(OpeningIndex) - CType(m_AL("Additional Detail " & Detail & " Side Offset"), ParaElement).f
-                DayStartY = DOStartX(OpeningIndex) - CType(m_AL("Additional Detail " & Detail & " Sill Offset"), ParaElement).f
-                DayEndX = DOStartX(OpeningIndex) + CType(m_AL("Additional Detail " & Detail & " Side Offset"), ParaElement).f
-                DayEndY = DOStartX(OpeningIndex) + CType(m_AL("Additional Detail " & Detail & " Head Offset"), ParaElement).f
+                DayStartY = DOStartY(OpeningIndex) - CType(m_AL("Additional Detail " & Detail & " Sill Offset"), ParaElement).f
+                DayEndX = DOEndX(OpeningIndex) + CType(m_AL("Additional Detail " & Detail & " Side Offset"), ParaElement).f
+                DayEndY = DOEndY(OpeningIndex) + CType(m_AL("Additional Detail " & Detail & " Head Offset"), ParaElement).f
                 OpLayerCollection.AddPrime(DrawRectangleRegen(RenderControl.Primes.PrimeFill.None, DayStartX, DayStartY, DayEndX - DayStartX, DayEndY - DayStartY))
             ElseIf InStr(CType(m_AL("Additional Detail " & Detail & " Type"), ParaElement).sB, "Interlock") > 0 Then
                 ' StartY and EndY carry over from an earlier Frame detail in this loop, so a Frame
@@ -234,12 +234,12 @@ Public Class QuadDoor
                     StartY = FrameStartY
                     EndY = StartY + FrameHeight
                 End If
-                ' The second line sits at FrameWidth - StartX, measured from 0 and not from
-                ' FrameStartX. With FrameStartX 0, width 120 and offset 1, the pair lands at 59
+                ' The second line mirrors the first about the frame centre, FrameStartX +
+                ' FrameWidth / 2. With FrameStartX 0, width 120 and offset 1, the pair lands at 59
                 ' and 61.
                 StartX = FrameStartX + FrameWidth / 2 - CType(m_AL("Additional Detail " & Detail & " Astragal Offset from Center"), ParaElement).f
                 OpLayerCollection.AddPrime(New RenderControl.Primes.DrawLine(StartX, StartY, StartX, EndY, 0, System.Drawing.Color.White, RenderControl.Primes.LineType.Solid))
-                OpLayerCollection.AddPrime(New RenderControl.Primes.DrawLine(FrameWidth - StartX, StartY, FrameWidth - StartX, EndY, 0, System.Drawing.Color.White, RenderControl.Primes.LineType.Solid))
+                OpLayerCollection.AddPrime(New RenderControl.Primes.DrawLine(2 * FrameStartX + FrameWidth - StartX, StartY, 2 * FrameStartX + FrameWidth - StartX, EndY, 0, System.Drawing.Color.White, RenderControl.Primes.LineType.Solid))
             End If
             Detail += 1
         Loop
@@ -328,10 +328,10 @@ Public Class QuadDoor
             ' StartX is multiplied by StartIndex so that dividing every edge by StartIndex below
             ' gives back FrameStartX plus the quarter-scale layout.
             StartX = FrameStartX * StartIndex
-            ' Panels run from StartY - PanelHeight up to StartY, and StartY is 9 below FrameHeight
-            ' counted from 0, not from FrameStartY. FrameHeight 80 with PanelHeight 30 gives 41 to
-            ' 71.
-            StartY = FrameHeight - 9
+            ' Panels run from StartY - PanelHeight up to StartY, and StartY is 9 below the frame
+            ' top, FrameStartY + FrameHeight. FrameStartY 0, FrameHeight 80 with PanelHeight 30
+            ' gives 41 to 71.
+            StartY = FrameStartY + FrameHeight - 9
 
             Dim StileDeduct, j As Integer
             StileDeduct = 0
