@@ -467,7 +467,7 @@ Partial Public Class GP3
         ' Frame dimensions that are absent leave their values at 0.
         If Not window.Dimensions("Frame Radius Point Offset") Is Nothing Then
             FrameRadiusPointOffset = window.Dimensions("Frame Radius Point Offset").Value
-        ElseIf Not window.Dimensions("Frame Short Side") Is Nothing And (window.WindowType <> WindowTypes.Radius_Top_Cathedral_Trapezoid Or window.WindowType <> WindowTypes.Radius_Top_Trapezoid) Then
+        ElseIf Not window.Dimensions("Frame Short Side") Is Nothing And (window.WindowType <> WindowTypes.Radius_Top_Cathedral_Trapezoid And window.WindowType <> WindowTypes.Radius_Top_Trapezoid) Then
             FrameRadiusPointOffset = window.Dimensions("Frame Short Side").Value
         End If
 
@@ -505,7 +505,7 @@ Partial Public Class GP3
                 DOStartX = xDist + LSOffsetH / Tan(FrameAngle) + LSOffsetW / Sin(FrameAngle)
 
             Case WindowTypes.Radius_Bottom_Tri_Vent
-                DOStartX = xDist + LSOffsetH / Tan(FrameAngle) + LSOffsetH / Sin(FrameAngle)
+                DOStartX = xDist + LSOffsetH / Tan(FrameAngle) + LSOffsetW / Sin(FrameAngle)
 
             Case WindowTypes.Radius_Bottom_Trapezoid
                 LSRadiusForH = yDist - FrameRadiusPointOffset + oGlass.DOHeight - LSOffsetH
@@ -591,7 +591,7 @@ Partial Public Class GP3
                 If window.Facing = FacingTypes.In Then
                     DOWidth = Sqrt(LSRadiusForH ^ 2 - (yDist - FrameRadiusPointOffset + LSOffsetH) ^ 2) + FrameRadiusPointOffset - (window.Width - (xDist + oGlass.DOWidth) + LSOffsetW)
                 Else
-                    DOWidth = Sqrt(LSRadiusForH ^ 2 - (yDist + LSOffsetW - FrameRadiusPointOffset) ^ 2) - DOStartX + FrameRadiusPointOffset
+                    DOWidth = Sqrt(LSRadiusForH ^ 2 - (yDist + LSOffsetH - FrameRadiusPointOffset) ^ 2) - DOStartX + FrameRadiusPointOffset
 
                 End If
 
