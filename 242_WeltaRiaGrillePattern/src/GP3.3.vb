@@ -33,7 +33,7 @@ Partial Public Class GP3
         If Not window.Dimensions("Frame Radius Point Offset") Is Nothing Then
             RadOff = window.Dimensions("Frame Radius Point Offset").Value
         ElseIf Not window.Dimensions("Frame Short Side") Is Nothing And _
-            (window.WindowType <> WindowTypes.TypeO Or window.WindowType <> WindowTypes.TypeM) Then
+            (window.WindowType <> WindowTypes.TypeO And window.WindowType <> WindowTypes.TypeM) Then
             RadOff = window.Dimensions("Frame Short Side").Value
         End If
 
@@ -321,6 +321,7 @@ Partial Public Class GP3
                         ' Each pair of lights N < M is visited once. Light order in the collection
                         ' does not matter, because the pair is sorted by position below.
                         For M = N + 1 To NextWindow.glass.Count - 1
+                            LightBetween = False
 
 
                             'Assign the valus for the before and after glass
@@ -542,6 +543,7 @@ Partial Public Class GP3
                             ' The gap search runs only when this step already yielded at least one
                             ' bar in DOGBs. Pairs are visited once, with n < i.
                             For i = n + 1 To NextWin.glass.Count - 1
+                                pv = False
 
                                 'Assign the valus for the before and after glass
                                 If (NextWin.glass(n).DOStartX + NextWin.glass(n).DOWidth) < NextWin.glass(i).DOStartX Then
@@ -749,8 +751,8 @@ Partial Public Class GP3
 
                 For Each GB In oGBs
                     Position = GB.DrawStartX
-                    If NextValue - DOStartY < MinDistance Or _
-                    DOStartY + DOHeight - NextValue < MinDistance Then
+                    If Position - Start < MinDistance Or _
+                    Start + Ending - Position < MinDistance Then
                         ValidatePreviousGrilleBars = False
                     End If
                     If Not ValidatePreviousGrilleBars Then Exit For
@@ -902,8 +904,9 @@ Partial Public Class GP3
 
             'Determine if the DO in Question is the last DO on the Lefft Side
             'of the Current Step.              
+            AtStart = False
             If g.StartX = glass.Item(glass.Count - 1).StartX And g.StartY = glass.Item(glass.Count - 1).StartY Then
-                ' AtStart is set once and stays True for every later glass in the loop.
+                ' AtStart is True only for glass that shares the last light's start point.
                 AtStart = True
             End If
 
