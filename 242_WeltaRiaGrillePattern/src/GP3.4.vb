@@ -728,7 +728,7 @@ Partial Public Class GP3
             End If
         End If
         If JoineryType.InternalBarThickness > 0 And JoineryType.InternalDrawn2InsideSpacer And Not (oSpacerGlass Is Nothing) Then
-            ISGB = oSpacerGlass.GetScallopGrilleBar(startX, startY, endX, endY, radius, barThickness)
+            ISGB = oSpacerGlass.GetScallopGrilleBar(startX, startY, endX, endY, radius, JoineryType.InternalBarThickness)
             If ISGB.GrilleBarSegments.Count > 0 Then
                 GB.GrilleBarSegmentsInternal = ISGB.GrilleBarSegments
             End If
