@@ -74,7 +74,7 @@ Partial Public Class GP3
         Dim vSpacerGrilleBar As GrilleBarList
         Dim vInternalGrilleBar As GrilleBarList
         If JoineryType.InternalBarThickness > 0 Then
-            vGrilleBar = oGlass.GetGothicGrilleBar(pointX, pointY, centerX, centerY, barThickness, dDirection, gType)
+            vGrilleBar = oGlass.GetGothicGrilleBar(pointX, pointY, centerX, centerY, barThickness, dDirection, gType, sprLineBar)
             vInternalGrilleBar = oGlass.GetGothicGrilleBar(pointX, pointY, centerX, centerY, JoineryType.InternalBarThickness, dDirection, gType, sprLineBar)
             If vGrilleBar.Count = vInternalGrilleBar.Count Then
                 For i = 0 To vInternalGrilleBar.Count - 1
