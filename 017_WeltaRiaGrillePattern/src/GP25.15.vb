@@ -639,6 +639,7 @@ Partial Public Class GP25
             End If
 
             Dim oLineAngle As Double = GetAngle(oLine)
+            ReDim oPoints(1)
             GetLineRadiusConnectionPoints(oLine, oRadius, oPoints(0), oPoints(1))
 
             Dim bOnLine(1) As Boolean

@@ -510,6 +510,7 @@ Partial Public Class GP13
 
                 'Define Direction of Line so nothing thrown off badly
                 Dim LineAngle As Double = GetAngle(oLine)
+                ReDim oPoints(1)
                 GetLineRadiusConnectionPoints(oLine, oRad, oPoints(0), oPoints(1))
 
 

@@ -715,6 +715,7 @@ Partial Public Class GP2
 
                 'Get Intersection Points for Line/Radius Pair
                 sSAngle = GetAngle(oLine)
+                ReDim oPts(1)
                 Call GetLineRadiusConnectionPoints(oLine, oArc, oPts(0), oPts(1))
 
                 'Determine the intersection point of Line/Arc

@@ -581,6 +581,7 @@ Partial Public Class GP12
                 End If
                 angle1 = GetAngle(oLine)
 
+                ReDim oPoint(1)
                 GetLineRadiusConnectionPoints(oLine, oRad, oPoint(0), oPoint(1))
                 'the following corrects rounding errors with the point values
                 Dim pointOnLine(1) As Boolean

@@ -615,6 +615,7 @@ Partial Public Class GP5
 
 
                 Ang0 = GetAngle(oLineSeg)
+                ReDim oPoints(1)
                 GetLineRadiusConnectionPoints(oLineSeg, oRadSeg, oPoints(0), oPoints(1))
 
                 Dim Pt(1) As Boolean

@@ -584,7 +584,7 @@ Partial Public Class GP3
 
             ' A point before the start lies in the opposite direction and fails here; the length
             ' test then rejects points past the end.
-            If Math.Abs(dAngle1 - dAngle2) < dTolerance Then
+            If Math.Abs(dAngle1 - dAngle2) < dTolerance Or Math.Abs(Math.Abs(dAngle1 - dAngle2) - 2 * Math.PI) < dTolerance Then
                 Dim dLength, dLength2 As Double
                 dLength = Math.Sqrt((LineSeg.StartX - LineSeg.EndX) ^ 2 + _
                                     (LineSeg.StartY - LineSeg.EndY) ^ 2)
@@ -629,6 +629,7 @@ Partial Public Class GP3
                 dRadSegAngle1 = dRadSegAngle1 + dRadSegAngle2
                 dRadSegAngle2 = Math.Abs(dRadSegAngle2)
             End If
+            If dRadSegAngle1 < 0 Then dRadSegAngle1 += 2 * System.Math.PI
 
             ' Test if point lies within angle 2
             If dAngle >= dRadSegAngle1 - dTolerance Then
@@ -689,6 +690,7 @@ Partial Public Class GP3
 
                 dLineAngle = GetAngle(oLine)
 
+                ReDim aPoints(1)
                 GetLineRadiusConnectionPoints(oLine, oRad, aPoints(0), aPoints(1))
                 Dim bOnLine(1) As Boolean
                 Dim bOnRad(1) As Boolean

@@ -180,6 +180,7 @@ Partial Public Class WindowDrawing
         InitialLineAngle = GetAngle(LineSeg)
 
         'Get the two points of interst between the line and the circle
+        ReDim ConnectionPoints(1)
         GetLineRadiusConnectionPoints(LineSeg, RadSeg, ConnectionPoints(0), ConnectionPoints(1))
 
         'Determine which point (if any) is correct
