@@ -374,7 +374,7 @@ Partial Public Class GP25
                                 ' A line pairs with the first outer line whose GetAngle result is
                                 ' within 0.15625 radians, about 9 degrees. Outer arcs are never
                                 ' considered for a line.
-                                If Abs(dAngleThis - dAngleThat) <= 0.15625 Then
+                                If Abs(dAngleThis - dAngleThat) <= 0.15625 OrElse Abs(dAngleThis - dAngleThat) >= 2 * PI - 0.15625 Then
                                     sngAngleNum = n
                                     Exit For
                                 End If

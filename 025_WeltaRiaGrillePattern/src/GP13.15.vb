@@ -271,9 +271,9 @@ ByVal SurroundSillWidth As Single, ByVal SurroundSideWidth As Single, ByVal Surr
                             If CompDOSegs(j).OSRadius <= 0 Then
                                 DOAngle = GetAngle(CompDOSegs(j).LineSeg)
                                 ' Lines are paired by direction within 0.15625 radians, about 9
-                                ' degrees. Angles are compared without wrapping, so directions of
-                                ' 0.05 and 6.25 do not match.
-                                If Abs(SurroundAngle - DOAngle) <= 0.15625 Then
+                                ' degrees. Angles are compared with wrapping, so directions of
+                                ' 0.05 and 6.25 match.
+                                If Abs(SurroundAngle - DOAngle) <= 0.15625 OrElse Abs(SurroundAngle - DOAngle) >= 2 * Math.PI - 0.15625 Then
                                     match = j
                                     Exit For
                                 End If

@@ -315,7 +315,7 @@ Partial Public Class GP2
                                 ' The first straight ISegs entry within it wins. When the outline
                                 ' is traced in one direction, parallel sides run opposite ways and
                                 ' differ by about π, which keeps opposite sides from pairing.
-                                If Math.Abs(sngOSAngle - sngISAngle) <= 1 / 64 * 10 Then
+                                If Math.Abs(sngOSAngle - sngISAngle) <= 1 / 64 * 10 OrElse Math.Abs(sngOSAngle - sngISAngle) >= 2 * Math.PI - 1 / 64 * 10 Then
                                     iOSBar = Index
                                     Exit For
                                 End If

@@ -239,10 +239,10 @@ Partial Public Class GP12
                             If Not OSSegs(j).OSRadius > 0 Then
                                 dblOSAngle = GetAngle(OSSegs(j).LineSeg)
                                 ' The tolerance is 0.15625 radians, about 9 degrees. Angles
-                                ' are compared directly with no wrap-around, so 0.05 and 6.25
-                                ' count as different directions. GetAngle gives direction, so
-                                ' edges running opposite ways never match each other.
-                                If Math.Abs(dblISAngle - dblOSAngle) <= 0.15625 Then
+                                ' wrap around, so 0.05 and 6.25 count as the same direction.
+                                ' GetAngle gives direction, so edges running opposite ways never
+                                ' match each other.
+                                If Math.Abs(dblISAngle - dblOSAngle) <= 0.15625 OrElse Math.Abs(dblISAngle - dblOSAngle) >= 2 * Math.PI - 0.15625 Then
                                     iMatch = j
                                     Exit For
                                 End If

@@ -296,7 +296,7 @@ Partial Public Class GP5
                                 ' Straight sides are paired by direction. Angles from GetAngle
                                 ' within 0.15625 radians (about 9 degrees) count as parallel, and
                                 ' the first such side wins.
-                                If Math.Abs(dblOSAngle - dblISAngle) <= 0.15625 Then
+                                If Math.Abs(dblOSAngle - dblISAngle) <= 0.15625 OrElse Math.Abs(dblOSAngle - dblISAngle) >= 2 * Math.PI - 0.15625 Then
                                     ISsegIndex = LowernghtOfIndex
                                     Exit For
                                 End If

@@ -119,7 +119,7 @@ Partial Public Class SharedLibrary
                                 ' Lines pair by the angle from DrawingHelpers.GetAngle, within
                                 ' 0.15625. The first fit wins, so when two second-pass lines
                                 ' share an angle the earlier one is always taken.
-                                If Math.Abs(OSEndAngle - IsEndAngle) <= 0.15625 Then
+                                If Math.Abs(OSEndAngle - IsEndAngle) <= 0.15625 OrElse Math.Abs(OSEndAngle - IsEndAngle) >= 2 * Math.PI - 0.15625 Then
                                     idx = J
                                     Exit For
                                 End If

@@ -78,10 +78,10 @@ Partial Public Class GP3
             oSettings.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
         Else
 
-            oSettings.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
-            oSettings.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-            oSettings.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-            oSettings.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
+            oSettings.HeadO = SurroundHeadWidth
+            oSettings.LeftSideO = SurroundSideWidth
+            oSettings.RightSideO = SurroundSideWidth
+            oSettings.SillO = SurroundSillWidth
             oSegs = ISSegs
 
         End If
@@ -294,9 +294,10 @@ Partial Public Class GP3
                                 ISLineAngle = GetAngle(ISSegs(k).LineSeg)
                                 ' Pairs a straight edge with the first second-pass edge whose
                                 ' direction is within 0.15625 radians (about 9 degrees). The
-                                ' difference is not wrapped, so directions of 0.05 and 6.25
-                                ' radians do not pair even though they are nearly parallel.
-                                If Abs(OSLineAngle - ISLineAngle) <= 0.15625 Then
+                                ' difference is wrapped, so directions of 0.05 and 6.25
+                                ' radians pair as nearly parallel.
+                                If Abs(OSLineAngle - ISLineAngle) <= 0.15625 _
+                                OrElse Abs(OSLineAngle - ISLineAngle) >= (2 * Math.PI) - 0.15625 Then
                                     PairDiff = k
                                     Exit For
                                 End If
@@ -413,11 +414,9 @@ Partial Public Class GP3
                 If Not IsNothing(CSSegs) Then
                     For l As Integer = 0 To UBound(CSSegs)
                         If CSSegs(l).OSRadius > 0 Then
-                            ' Arc angles come from OSSegs(l) whichever array was chosen, so
-                            ' OSSegs must have at least as many elements as CSSegs.
-                            OSAngle = OSSegs(l).RadiusEndAngle
-                            ISAngle = OSSegs(l).RadiusStartAngle
-                            ISAngle2 = OSSegs(l).RadiusSweepAngle
+                            OSAngle = CSSegs(l).RadiusEndAngle
+                            ISAngle = CSSegs(l).RadiusStartAngle
+                            ISAngle2 = CSSegs(l).RadiusSweepAngle
                             ' The start angle is end minus sweep. End π and sweep π/2 give a
                             ' start of π/2.
                             Dim ISRadSeg2 As New RadiusSegment(CSSegs(l).OSRadius, _

@@ -612,7 +612,7 @@ Partial Public Class WindowDrawing
           For LoopIdx2 = 0 To UBound(OuterSurroundToUse)
             If OuterSurroundToUse(LoopIdx2).OSRadius <= 0 Then    'It is an line
               EndLineAngle = GetAngle(OuterSurroundToUse(LoopIdx2).LineSeg)
-              If Abs(StartLineAngle - EndLineAngle) <= 0.15625 Then
+              If Abs(StartLineAngle - EndLineAngle) <= 0.15625 OrElse Abs(StartLineAngle - EndLineAngle) >= 2 * Math.PI - 0.15625 Then
                 InnerSurroundIndex = LoopIdx2
                 Exit For
               End If
