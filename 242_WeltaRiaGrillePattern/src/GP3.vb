@@ -283,6 +283,8 @@ Partial Public Class GP3
             Dim vertnl, hornl, qcount As Integer
             Dim locang As Double
             For Each LSO In glass
+                hornl = 0
+                vertnl = 0
                 Dim bars1Heading As GrilleBarList = New GrilleBarList
                 SetVisibility()
 
@@ -360,9 +362,9 @@ Partial Public Class GP3
 
                             'Check if horizontal or vertical bar, and then check if there is a question to define it
                             If locang + 2 * Math.PI / 360 > 0 And locang - 2 * Math.PI / 360 < 0 Then
-                                ' hornl and vertnl are not reset between panes, so "Horizontal
-                                ' Specify n" and "Vertical Specify n" numbering continues from
-                                ' the previous pane. The stored positions are measured from
+                                ' hornl and vertnl restart for each pane, so "Horizontal
+                                ' Specify n" and "Vertical Specify n" numbering starts at 1
+                                ' in every pane. The stored positions are measured from
                                 ' the window's StartY and StartX, not the pane's.
                                 hornl = hornl + 1
                                 If LSO.Questions.Item("Horizontal Specify " & hornl) Is Nothing = False Then
