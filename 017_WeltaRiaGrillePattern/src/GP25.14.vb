@@ -208,10 +208,10 @@ Partial Public Class GP25
                                             fSettings(1) = fLeft
                                             fSettings(0) = CSettings.HeadO + CSettings.HeadT
                                     End Select
-                                    ' A joint of exactly PI, compared without tolerance, overrides
-                                    ' the construction picked above with a miter on the full head
-                                    ' value at both ends.
-                                    If JoineryAngle = PI Then
+                                    ' A joint within 0.03125 of PI overrides the construction
+                                    ' picked above with a miter on the full head value at both
+                                    ' ends.
+                                    If JoineryAngle + 0.03125 > PI And JoineryAngle - 0.03125 < PI Then
                                         ConstrT = ConstructionType.Miter
                                         fSettings(0) = CSettings.HeadO + CSettings.HeadT
                                         fSettings(1) = CSettings.HeadO + CSettings.HeadT

@@ -605,10 +605,10 @@ Partial Public Class GP13
                                         Case Else
                                             Exit Select
                                     End Select
-                                    ' Exact comparison with PI, with no tolerance. When it holds,
+                                    ' Comparison with PI within FloatingPointNoise. When it holds,
                                     ' it overrides whatever the table above set and gives both
                                     ' entries HeadO plus HeadT.
-                                    If dJoineryAngle = PI Then
+                                    If dJoineryAngle + FloatingPointNoise > PI And dJoineryAngle - FloatingPointNoise < PI Then
                                         eType = ConstructionType.Miter
                                         LocOffset(0) = CSettings.HeadO + CSettings.HeadT
                                         LocOffset(1) = CSettings.HeadO + CSettings.HeadT

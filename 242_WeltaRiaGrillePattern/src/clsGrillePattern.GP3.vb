@@ -569,7 +569,7 @@ Partial Public Class GP3
                                             oArray(1) = SingleSideLength
                                             oArray(0) = CSettings.HeadO + CSettings.HeadT
                                     End Select
-                                    If JoineryAngle = PI Then 'Square Trap
+                                    If JoineryAngle + 1 / 32 > PI And JoineryAngle - 1 / 32 < PI Then 'Square Trap
                                         ConstType = ConstructionType.Miter
                                         oArray(0) = CSettings.HeadO + CSettings.HeadT
                                         oArray(1) = CSettings.HeadO + CSettings.HeadT
