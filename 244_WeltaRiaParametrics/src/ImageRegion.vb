@@ -206,6 +206,9 @@ Public Class ImageRegion : Inherits Parametric
                 Case "MatchWidth"
                     fImage3Width = fWWidth
                     fImage3Height = fWWidth
+                Case "MatchUnit"
+                    fImage3Width = fWWidth
+                    fImage3Height = fWHeight
             End Select
 
             ' Only an exact "width,height" pair is used. A part that is not numeric falls back to
