@@ -184,7 +184,7 @@ Public Class CommonConstants
                 End If
             Next
         End If
-        If oWindow IsNot Nothing Then
+        If oWindow IsNot Nothing AndAlso oWindow.QuestionGroups("Unit Type") IsNot Nothing Then
             If oWindow.QuestionGroups("Unit Type").Name.Contains("é") Or oWindow.QuestionGroups("Unit Type").Name.Contains("'") Then bIsFrench = True
         End If
 
