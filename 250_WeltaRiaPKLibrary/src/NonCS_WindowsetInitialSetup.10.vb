@@ -578,9 +578,10 @@ Partial Public Class NonCS_WindowsetInitialSetup
         ' The same holds for column links at 529 when there are no Vertical-orientation mulls.
         If VerticalMulls.Count > 0 Then
             ' Example with NumberHigh = 3 at row 1, column 0: this is a middle window, so
-            ' BottomMull is item 0 and TopMull is item 1. Row 0 links only to item iRow +
-            ' iColumn, and the last row links only to the item before it.
-            VerticalMullIndex = iRow + iColumn
+            ' BottomMull is item 0 and TopMull is item 1. Each column holds NumberHigh - 1
+            ' items, so row 0 links only to item iColumn * (NumberHigh - 1) + iRow, and the
+            ' last row links only to the item before it.
+            VerticalMullIndex = iColumn * (windowset.NumberHigh - 1) + iRow
             VerticalMullAboveIndex = VerticalMullIndex - 1
             If iRow = 0 Then 'top window
                 oWindow.TopMull = VerticalMulls.Item(VerticalMullIndex)
