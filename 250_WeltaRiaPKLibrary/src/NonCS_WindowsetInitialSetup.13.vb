@@ -78,7 +78,7 @@ Partial Public Class NonCS_WindowsetInitialSetup
         If tree.Count = 0 Then Return tree
         '//Display nomenclature pts if user is pic'ing
         Dim nomenclatureHDInstanceNode As TreeNode = Nothing
-        Dim nomenclatureChildNode As NormalTreeNode = Nothing
+        Dim nomenclatureChildNode As TreeNode = Nothing
         Dim nomenclatureParentInstanceNode As NormalTreeNode = Nothing
         Dim nomenclatureHDArray() As String
         Dim i As Integer
@@ -114,14 +114,16 @@ Partial Public Class NonCS_WindowsetInitialSetup
                     If UBound(nomenclatureHDArray) > 1 Then
                         ' The current node might contain children. Follow the known children down the path.
                         For i = 1 To UBound(nomenclatureHDArray) - 1
+                            Dim nextParentNode As NormalTreeNode = Nothing
                             If Not nomenclatureParentInstanceNode Is Nothing AndAlso Not nomenclatureParentInstanceNode.Children Is Nothing Then
                                 For Each nomenclatureChildNode In nomenclatureParentInstanceNode.Children
                                     If nomenclatureChildNode.DisplayName = nomenclatureHDArray(i) Then
-                                        nomenclatureParentInstanceNode = nomenclatureChildNode
+                                        nextParentNode = TryCast(nomenclatureChildNode, NormalTreeNode)
                                         Exit For
                                     End If
                                 Next
                             End If
+                            nomenclatureParentInstanceNode = nextParentNode
                         Next
                     End If
 
@@ -160,7 +162,7 @@ Partial Public Class NonCS_WindowsetInitialSetup
             For Each windowset As WindowSetInfo In DataAccess.GetAllWindowsets
                 ' A windowset listed in the WSID image removal list does not count as a product,
                 ' so its tree node can be pruned below.
-                If Not SearchProductTree_WSIDImages.Contains(windowset.WindowSetName) Then treeNodesThatHaveProducts.Add(windowset.TreeID)
+                If SearchProductTree_WSIDImages Is Nothing OrElse Not SearchProductTree_WSIDImages.Contains(windowset.WindowSetName) Then treeNodesThatHaveProducts.Add(windowset.TreeID)
             Next windowset
             ' get all full line tree nodes
             If DataAccess.WebContext = ZALDETIA.CommonLibrary.WebConfiguratorContext.None Then
