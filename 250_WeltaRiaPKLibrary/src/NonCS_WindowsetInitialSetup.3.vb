@@ -574,6 +574,7 @@ Partial Public Class NonCS_WindowsetInitialSetup
                     'continue...
                 Case Else
                     'these shapes are not supported for match lower...
+                    Params.EnableMatchLowerStacking = False
                     GoTo EarlyExit
             End Select
 
