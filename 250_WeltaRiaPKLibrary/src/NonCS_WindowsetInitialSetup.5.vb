@@ -267,6 +267,7 @@ Partial Public Class NonCS_WindowsetInitialSetup
                 Case StandardWindowLocations.FullRight
                   forecastedInfo.Shape = WindowTypes.TerraceHalfDoor
                 Case StandardWindowLocations.Left, StandardWindowLocations.Right
+                  forecastedInfo.Shape = WindowTypes.Opening
                 Case StandardWindowLocations.Boththirds
                   forecastedInfo.Shape = WindowTypes.Opening
               End Select
@@ -289,6 +290,7 @@ Partial Public Class NonCS_WindowsetInitialSetup
                 Case StandardWindowLocations.FullRight
                   forecastedInfo.Shape = WindowTypes.NeoTerraceHalfDoor
                 Case StandardWindowLocations.Left, StandardWindowLocations.Right
+                  forecastedInfo.Shape = WindowTypes.Opening
                 Case StandardWindowLocations.Boththirds
                   forecastedInfo.Shape = WindowTypes.Opening
               End Select
