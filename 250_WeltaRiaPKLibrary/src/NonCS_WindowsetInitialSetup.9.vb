@@ -285,6 +285,7 @@ Partial Public Class NonCS_WindowsetInitialSetup
 
             'Move the new subunits into the parent window
             window.SubUnits.Clear()
+            bRet = True
             ' The list is rebuilt grouped in lstSUT type order, and by new-name order within each
             ' type. A subunit of a type not in lstSUT, or an old one left unplaced, is no longer
             ' in SubUnits after this. It survives only in the context's Removed list.
