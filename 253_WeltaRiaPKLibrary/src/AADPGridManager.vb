@@ -1212,6 +1212,7 @@ Public MustInherit Class AADPGridManager
                             If Double.IsNaN(CellWidthDeltas(iRow, iCol)) = True Then CellWidthDeltas(iRow, iCol) = 1
                             If Double.IsNaN(CellHeightDeltas(iRow, iCol)) = True Then CellHeightDeltas(iRow, iCol) = 1
                         End If
+                        dCurrentX += dCurrentWidth
                     End If
 
                 End If
@@ -1307,6 +1308,7 @@ Public MustInherit Class AADPGridManager
                         If dBiggestWidth = Double.MinValue OrElse dBiggestWidth < Cells(iRow, column).Width Then
                             chosenRow = iRow
                             chosenADP = Cells(iRow, column)
+                            dBiggestWidth = Cells(iRow, column).Width
                         End If
                     End If
                 End If
@@ -1371,6 +1373,7 @@ Public MustInherit Class AADPGridManager
                         If dBiggestHeight = Double.MinValue OrElse dBiggestHeight < Cells(row, iCol).Height Then
                             chosenCol = iCol
                             chosenADP = Cells(row, iCol)
+                            dBiggestHeight = Cells(row, iCol).Height
                         End If
                     End If
                 End If
@@ -3217,7 +3220,11 @@ Public MustInherit Class AADPGridManager
             If Cells Is Nothing = False Then
                 .WriteStartElement("Cells")
 
+                Dim oWrittenADPs As New List(Of AAdvacnedDrawingParametric)
                 For Each oADP As AAdvacnedDrawingParametric In Cells
+
+                    If oADP Is Nothing OrElse oWrittenADPs.Contains(oADP) = True Then Continue For
+                    oWrittenADPs.Add(oADP)
 
                     Dim oPositions As List(Of ADPGridPosition) = GetADPPosition(oADP)
                     For Each oPos As ADPGridPosition In oPositions
