@@ -604,9 +604,9 @@ Public MustInherit Class AADPGroupManager
                                 bLocked = Boolean.Parse(oADPStateAttrib.Value)
                         End Select
                     Next
-                    ' Every ADPLockedState must name the ID of a loaded member, each only
-                    ' once. Dictionary.Add throws on a Nothing key or a repeated one.
-                    ADPLockedStates.Add(oADP, bLocked)
+                    ' Each ADPLockedState may name a loaded member only once. An unresolved ID
+                    ' is skipped; Dictionary.Add throws on a repeated one.
+                    If oADP IsNot Nothing Then ADPLockedStates.Add(oADP, bLocked)
                 Next
             Case "ADPMatchings"
                 ADPMatchings.Clear()

@@ -571,11 +571,10 @@ Public MustInherit Class AADPGroupManager
                                 CurrentState = Boolean.Parse(StateAttribute.Value)
                         End Select
                     Next
-                    ' Each ADPLockedState needs an ADPKey that names a loaded member, and each
-                    ' key may appear only once. An unresolved key leaves CurrentADP as Nothing
-                    ' and a repeated one duplicates a key, and Dictionary.Add throws on
-                    ' either.
-                    Me.ADPLockedStates.Add(CurrentADP, CurrentState)
+                    ' Each ADPLockedState key may appear only once. An unresolved key leaves
+                    ' CurrentADP as Nothing and the entry is skipped. A repeated one duplicates
+                    ' a key, and Dictionary.Add throws on it.
+                    If CurrentADP IsNot Nothing Then Me.ADPLockedStates.Add(CurrentADP, CurrentState)
                 Next
             Case "ADPMatchings"
                 Me.ADPMatchings.Clear()
