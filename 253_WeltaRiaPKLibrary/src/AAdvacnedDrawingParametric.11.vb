@@ -503,8 +503,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         oMidHeadRad.EndAngle -= Math.PI * 2
         oMidRadIntersectionPoints = oMidHeadRad.GetIntersectionPoints(oMidSillRad)
 
-        ' With any count other than two, the four corner arcs keep only their constructed
-        ' locations. They are still added, and the method still returns True.
+        ' With any count other than two, nothing is added and the method returns False.
         If oMidRadIntersectionPoints.Count = 2 Then
             Dim oIntersectBot As PointD
             Dim oIntersectTop As PointD
@@ -528,6 +527,8 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 
             oLeftSillRad.CalculateFromStartPointEndPointRadius(oMidHeadRad.EndPoint, oIntersectTop, oMidHeadRad.Radius)
             oLeftSillRad = oLeftSillRad.GenerateReverseLine()
+        Else
+            Return bIsSuccess
         End If
 
         ' Outline order: left side up, left and right head arcs, right side down, then the
