@@ -400,7 +400,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         Dim ww As Double = Width / 2
         Dim ss As Double = Height
         Dim atemp As IList(Of RadiusComponent) = GC_EllipseRadiusComponents(ww, ss, MinorRadius, _
-                                                                            New PointD(StartX + ww, StartY), ComponentLocations.Sill)
+                                                                            New PointD(StartX + ww, StartY), ComponentLocations.Head)
         If atemp.Count = 3 Then
             oComponents.AddRange(atemp)
             ' A straight sill from the last arc back to (StartX, StartY) closes the shape.
@@ -420,7 +420,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         ' at StartY + 50.
         Dim ss As Double = Height - ShortSide
         Dim atemp As IList(Of RadiusComponent) = GC_EllipseRadiusComponents(ww, ss, MinorRadius, _
-                                                                            New PointD(StartX + ww, StartY + Height - ss), ComponentLocations.Sill)
+                                                                            New PointD(StartX + ww, StartY + Height - ss), ComponentLocations.Head)
         If atemp.Count = 3 Then
             ' A straight left side of height ShortSide runs up to the start of the curve.
             oComponents.Add(New LineComponent(New PointD(StartX, StartY), New PointD(StartX, StartY + ShortSide), ComponentLocations.LeftSide))
@@ -595,7 +595,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
             xpos = EndX
         End If
         atemp = GC_EllipseRadiusComponents(ww, ss, MinorRadius, _
-                                                                            New PointD(xpos, StartY), ComponentLocations.Sill)
+                                                                            New PointD(xpos, StartY), ComponentLocations.Head)
         If atemp.Count = 3 Then
             Dim r As RadiusComponent
             Select Case Facing
