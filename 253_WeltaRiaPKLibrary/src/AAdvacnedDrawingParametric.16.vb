@@ -203,7 +203,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 					Case AdpOffsetShapeVersion.Original
 						GenerateOffsetShapeOriginal(offsets, OffsetADP)
 					Case AdpOffsetShapeVersion.Clipper
-						Dim lines = Components.Select(Function(c) c.Length)
+						Dim lines = Components.Select(Function(c) GetComponentOffset(c, offsets))
 						GenerateOffsetShapeClipper(lines, OffsetADP)
 					Case Else
 						Throw New NotImplementedException(String.Format("GenerateOffsetShape does not support AdpOffsetShapeVersion {0}", GenerateOffsetShapeSettings.ToString))
@@ -391,6 +391,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 						' The bridge maps to itself, so the later lookups of an original for
 						' each component also succeed for bridges.
 						OffsetToOriginalComponentMap.Add(tBulgeComponent, tBulgeComponent)
+						OriginalRadiusComponentSweepAngleMap.Add(tBulgeComponent, tBulgeComponent.SweepAngle)
 					End If
 				End If
 			Next
@@ -742,6 +743,20 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 			offsetResultAdp.InvalidOffsettedShape = True
 		End If
 	End Sub
+
+	Private Shared Function GetComponentOffset(component As IComponent, offsets As OffsetSettings) As Double
+		Select Case component.ComponentLocation
+			Case ComponentLocations.LeftSide
+				Return offsets.LeftSideOffset
+			Case ComponentLocations.RightSide
+				Return offsets.RightSideOffset
+			Case ComponentLocations.Head, ComponentLocations.LeftHead, ComponentLocations.RightHead
+				Return offsets.TopOffset
+			Case ComponentLocations.Sill, ComponentLocations.LeftSill, ComponentLocations.RightSill
+				Return offsets.BottomOffset
+		End Select
+		Return 0
+	End Function
 
 #End Region
 
