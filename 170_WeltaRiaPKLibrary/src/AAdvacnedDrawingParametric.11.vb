@@ -301,7 +301,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         ' applied, so the arguments act one after another in the order given. With no arguments,
         ' the cleared clone is returned.
         Dim overlayParameteric As AAdvacnedDrawingParametric = Me.Clone()
-        overlayParameteric.Components.Clear()
+        If CompairParametrics.Length = 0 Then overlayParameteric.Components.Clear()
         For Each compareParametric In CompairParametrics
             overlayParameteric.CopyFromExisting(overlayParameteric.GetCarvedObject(compareParametric))
         Next

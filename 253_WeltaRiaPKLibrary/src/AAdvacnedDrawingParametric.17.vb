@@ -468,7 +468,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
     Public Function GetCarvedObject(ParamArray CompairParametrics() As AAdvacnedDrawingParametric) As AAdvacnedDrawingParametric
         ' With no arguments the result has no components.
         Dim ReturnShape As New GeneralShapeParametric(Me)
-        ReturnShape.Components.Clear()
+        If CompairParametrics.Length = 0 Then ReturnShape.Components.Clear()
 
         For Each ADP As AAdvacnedDrawingParametric In CompairParametrics
             ReturnShape.SimpleCopyFromExisting(ReturnShape.GetCarvedObject(ADP))
