@@ -84,7 +84,7 @@ Public Class GeneralShapeParametric
 
         Shape = SourceADP.Shape
 
-        Components = SourceADP.Components
+        Components = New List(Of IComponent)(SourceADP.Components)
 
     End Sub
     ''' <summary>
@@ -95,7 +95,7 @@ Public Class GeneralShapeParametric
         Me.New(CType(SourceGeneralShape, IAdvancedDrawingParametric))
 
         FillStyle = SourceGeneralShape.FillStyle
-        Components = SourceGeneralShape.Components
+        Components = New List(Of IComponent)(SourceGeneralShape.Components)
 
     End Sub
 

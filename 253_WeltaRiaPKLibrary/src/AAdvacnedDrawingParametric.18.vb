@@ -432,7 +432,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         Dim ChildParametrics As New List(Of AAdvacnedDrawingParametric)
         Dim IntersectVertexPoints As New List(Of PointD)
         '******************************************************************************************************************
-        Dim LastComponent As IComponent = TargetParametric.Components(TargetParametric.Components.Count - 1)
+        Dim LastComponent As IComponent = If(TargetParametric.Components.Count > 0, TargetParametric.Components(TargetParametric.Components.Count - 1), Nothing)
         For Each Component As IComponent In TargetParametric.Components
             For Each CarveComponent As IComponent In Components
                 For Each IntersectionPoint As PointD In Component.GetIntersectionPoints(CarveComponent)
