@@ -400,6 +400,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         For Each TestComponent As IComponent In SourceComponents
             If TestComponent.IsPointOnLine(FillPoint) Then
                 IsPointOnComponent = True
+                StartComponent = TestComponent
                 Exit For
             End If
         Next
