@@ -171,6 +171,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
       End Get
       Set(ByVal value As Boolean)
          bAutoGenerateComponents = value
+         OnPropertyChanged("AutoGenerateComponenets")
          OnPropertyChanged("AutoGenerateComponents")
       End Set
    End Property

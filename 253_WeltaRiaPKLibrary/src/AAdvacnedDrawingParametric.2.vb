@@ -666,8 +666,9 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         End Get
         Set(ByVal value As Boolean)
             Me.bAutoGenerateComponents = value
-            ' The event name differs from the property name. Listeners must watch for
-            ' "AutoGenerateComponents", not "AutoGenerateComponenets".
+            ' The event is raised under the property name and also under
+            ' "AutoGenerateComponents" for listeners that watch that name.
+            OnPropertyChanged("AutoGenerateComponenets")
             OnPropertyChanged("AutoGenerateComponents")
         End Set
     End Property
