@@ -339,7 +339,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                                     ' If rebuilding flipped the sign of the sweep relative to
                                     ' the source arc, the start and end angles are swapped
                                     ' back.
-                                    If CType(oStartPointComponent, RadiusComponent).SweepAngle > 0 <> oRadius.SweepAngle > 0 Then
+                                    If (CType(oStartPointComponent, RadiusComponent).SweepAngle > 0) <> (oRadius.SweepAngle > 0) Then
                                         Dim nSwapAngle As Double = oRadius.EndAngle
                                         oRadius.EndAngle = oRadius.StartAngle
                                         oRadius.StartAngle = nSwapAngle
