@@ -23,7 +23,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                         ' A white line takes the colour from the drawing settings before it is
                         ' added.
                         If tmpLine.LineColor.Equals(Drawing.Color.White) Then tmpLine.LineColor = oDrawingSettings.PrimesColor
-                        If Not overrideColor.IsEmpty Then tmpLine.LineColor = Drawing.Color.Green
+                        If Not overrideColor.IsEmpty Then tmpLine.LineColor = overrideColor
                         oGeneralLayer.AddPrime(tmpLine)
 
                     Case "DorroTo.RenderControl.Primes.DrawArc"
@@ -32,7 +32,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                             tmpArc.LineStyle = Convert.ToInt16(oDrawingSettings.GetLineStyleIndex)
                         End If
                         If tmpArc.LineColor.Equals(Drawing.Color.White) Then tmpArc.LineColor = oDrawingSettings.PrimesColor
-                        If Not overrideColor.IsEmpty Then tmpArc.LineColor = Drawing.Color.Green
+                        If Not overrideColor.IsEmpty Then tmpArc.LineColor = overrideColor
                         oGeneralLayer.AddPrime(tmpArc)
 
                     Case "DorroTo.RenderControl.Primes.DrawRegion"
@@ -41,13 +41,13 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                         ' on its own.
                         If tmpRegion.Fill.Equals(Drawing.Color.White) Then tmpRegion.Fill = oDrawingSettings.PrimesColor
                         If tmpRegion.LineColor.Equals(Drawing.Color.White) Then tmpRegion.LineColor = oDrawingSettings.PrimesColor
-                        If Not overrideColor.IsEmpty Then tmpRegion.LineColor = Drawing.Color.Green
+                        If Not overrideColor.IsEmpty Then tmpRegion.LineColor = overrideColor
                         oGeneralLayer.AddPrime(tmpRegion)
 
                     Case "DorroTo.RenderControl.Primes.DrawText"
                         Dim tmpText As DrawText = DirectCast(Prime, DrawText)
                         If tmpText.FontColor.Equals(Drawing.Color.White) Then tmpText.FontColor = oDrawingSettings.PrimesColor
-                        If Not overrideColor.IsEmpty Then tmpText.FontColor = Drawing.Color.Green
+                        If Not overrideColor.IsEmpty Then tmpText.FontColor = overrideColor
                         oGeneralLayer.AddPrime(tmpText)
                 End Select
             Next
