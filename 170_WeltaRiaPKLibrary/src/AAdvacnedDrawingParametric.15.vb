@@ -39,6 +39,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         Height = 0
         ShortSide = 0
         FaceDimension = 0
+        VerticalFaceDimension = 0
         HorizontalFaceDimension = 0
         HeadLength = 0
         Radius = 0

@@ -19,6 +19,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         ShortSide = 0
         TallSide = 0
         FaceDimension = 0
+        VerticalFaceDimension = 0
         HorizontalFaceDimension = 0
         HorizontalDistance = 0
         HeadLength = 0
