@@ -368,9 +368,9 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 
         CheckParentRows = False
 
-        ' The switch uses the dimension's own kind. A tip-to-tip dimension therefore falls to
-        ' the Case Else branch and is locked here only when its backend name is "Hold Height".
-        Select Case SourceDimension.MeasurementKind
+        ' The switch uses the resolved measurement type, so a tip-to-tip dimension is handled
+        ' like the plain dimension it maps to.
+        Select Case MeasurementType
             Case MeasurementTypes.Throat, MeasurementTypes.HeightA, MeasurementTypes.HeightB, _
                  MeasurementTypes.Depth, MeasurementTypes.SweepAngle, MeasurementTypes.Radius, _
                  MeasurementTypes.Length, MeasurementTypes.Angle, _
