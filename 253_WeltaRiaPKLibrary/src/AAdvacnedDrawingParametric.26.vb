@@ -283,6 +283,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
             End Select
         Next
 
+        oMatrix.Dispose()
         Return oComponents.ToArray
     End Function
 
@@ -304,6 +305,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
             End Select
         Next
 
+        oMatrix.Dispose()
         Return oComponents.ToArray
     End Function
 

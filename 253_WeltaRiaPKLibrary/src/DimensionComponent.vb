@@ -274,6 +274,7 @@ Public MustInherit Class ADimensionComponent
 
         oTextRotationMatrix.TransformPoints(oRotatedDimTextCorners)
         oTextRotationMatrix.TransformPoints(oRotatedDimText)
+        oTextRotationMatrix.Dispose()
 
         oDimensionText.X1 = oRotatedDimText(0).X
         oDimensionText.Y1 = oRotatedDimText(0).Y
