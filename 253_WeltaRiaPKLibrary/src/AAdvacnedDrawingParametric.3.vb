@@ -48,6 +48,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric : Inherits ASerializ
                 ' Mulls with no positive value or with no mull type add nothing to the
                 ' drawing.
                 If l.Value > 0 AndAlso l.MullType <> MullTypes.None Then
+                    oSingleParamRegionComponent = Nothing
                     If l.ADP IsNot Nothing Then
                         ' A mull's own ADP is used as is when present. If it is not a
                         ' GenericEUEFParametric, TryCast yields Nothing and the Count check
