@@ -89,9 +89,8 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                 oComponents.Add(New LineComponent(oComponents.Item(oComponents.Count - 1), New PointD(StartX + Radius, StartY), ComponentLocations.RightSide, False))
                 oComponents.Add(New LineComponent(oComponents.Item(oComponents.Count - 1), New PointD(StartX, StartY), ComponentLocations.Sill, False))
             Case FacingTypes.Right
-                ' The left side rises to StartY + Height while the arc starts at StartY + Radius,
-                ' so the two meet only when Height equals Radius.
-                oComponents.Add(New LineComponent(New PointD(StartX, StartY), New PointD(StartX, StartY + Height), ComponentLocations.LeftSide, False))
+                ' The left side rises to StartY + Radius, where the arc starts at Pi / 2.
+                oComponents.Add(New LineComponent(New PointD(StartX, StartY), New PointD(StartX, StartY + Radius), ComponentLocations.LeftSide, False))
                 oComponents.Add(New RadiusComponent(Radius, New PointD(StartX, StartY), Pi / 2, 0, ComponentLocations.Head))
                 ' The arc already ends at sill level at (StartX + Radius, StartY), so no right
                 ' side line is added.
@@ -238,15 +237,15 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
             ' * 2 = 0.9273 and Sin = 0.8, so MajorRadius = 10 + 40 / 0.8 = 60. Each major centre
             ' then sits 50 from each minor centre, which is 60 - 10.
             MajorRadius = Me.MinorRadius + (Width / 2 - Me.MinorRadius) / Sin(Atan((Height / 2 - Me.MinorRadius) / (Width / 2 - Me.MinorRadius)) * 2)
-            ' A 0/0 in the formula above gives NaN, and the radius then falls back to the given
-            ' minor radius.
-            If Double.IsNaN(MajorRadius) = True Then
+            ' A 0/0 or a zero sine in the formula above gives NaN or infinity, and the radius then
+            ' falls back to the given minor radius.
+            If Double.IsNaN(MajorRadius) = True OrElse Double.IsInfinity(MajorRadius) = True Then
                 MajorRadius = Me.MinorRadius
             End If
         Else
             MajorRadius = Me.MinorRadius
             MinorRadius = Me.MinorRadius + (Height / 2 - Me.MinorRadius) / Sin(Atan((Width / 2 - Me.MinorRadius) / (Height / 2 - Me.MinorRadius)) * 2)
-            If Double.IsNaN(MinorRadius) = True Then
+            If Double.IsNaN(MinorRadius) = True OrElse Double.IsInfinity(MinorRadius) = True Then
                 MinorRadius = Me.MinorRadius
             End If
         End If
@@ -371,7 +370,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                 pt.Y = pt.Y + rise
                 oComponents.Add(New LineComponent(oComponents.Item(oComponents.Count - 1), pt, ComponentLocations.Head, False))
                 pt.Y = pt.Y - sideLength
-                oComponents.Add(New LineComponent(oComponents.Item(oComponents.Count - 1), pt, ComponentLocations.LeftSide, False))
+                oComponents.Add(New LineComponent(oComponents.Item(oComponents.Count - 1), pt, ComponentLocations.RightSide, False))
                 ' The sill closes back to the start point of the first component in the list, so
                 ' the angled shapes assume the list was empty when they began.
                 pt = oComponents.Item(0).StartPoint
@@ -385,7 +384,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                 pt.Y = pt.Y - rise
                 oComponents.Add(New LineComponent(oComponents.Item(oComponents.Count - 1), pt, ComponentLocations.Head, False))
                 pt.Y = pt.Y - sideLength
-                oComponents.Add(New LineComponent(oComponents.Item(oComponents.Count - 1), pt, ComponentLocations.LeftSide, False))
+                oComponents.Add(New LineComponent(oComponents.Item(oComponents.Count - 1), pt, ComponentLocations.RightSide, False))
                 pt = oComponents.Item(0).StartPoint
                 oComponents.Add(New LineComponent(oComponents.Item(oComponents.Count - 1), pt, ComponentLocations.Sill, False))
         End Select
