@@ -28,7 +28,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         oComponents.Add(New LineComponent(oComponents.Item(oComponents.Count - 1), New PointD(StartX + Width, StartY + Height / 2 + FaceDimension / 2), ComponentLocations.RightHead))
         oComponents.Add(New LineComponent(oComponents.Item(oComponents.Count - 1), New PointD(StartX + Width, StartY + Height / 2 - FaceDimension / 2), ComponentLocations.RightSide))
         oComponents.Add(New LineComponent(oComponents.Item(oComponents.Count - 1), New PointD(StartX + Width / 2, StartY), ComponentLocations.RightSill))
-        oComponents.Add(New LineComponent(oComponents.Item(oComponents.Count - 1), New PointD(StartX, StartY + Height / 2 - FaceDimension / 2), ComponentLocations.RightSill))
+        oComponents.Add(New LineComponent(oComponents.Item(oComponents.Count - 1), New PointD(StartX, StartY + Height / 2 - FaceDimension / 2), ComponentLocations.LeftSill))
         rBool = True
 
         Return rBool
