@@ -156,7 +156,7 @@ Public MustInherit Class ACasementParametric
                 End If
                 ' A sync is required whenever the answer's backend name differs from the name
                 ' SyncToAssignedQuestion would pick.
-                If TargetQuestion.CurrentAnswer.BackendName <> sAnswer Then
+                If TargetQuestion.CurrentAnswer Is Nothing OrElse TargetQuestion.CurrentAnswer.BackendName <> sAnswer Then
                     Return True
                 End If
         End Select
@@ -505,7 +505,7 @@ Public MustInherit Class ACasementParametric
             Me.ProportionalSizingType = oSource.ProportionalSizingType
             ' The copy gets its own clone of the Portion, so the two shapes do not share a
             ' child.
-            Me.Portion = oSource.Portion.Clone
+            If oSource.Portion IsNot Nothing Then Me.Portion = oSource.Portion.Clone
         End If
     End Sub
     ''' <summary>
