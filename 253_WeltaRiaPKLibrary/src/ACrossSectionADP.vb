@@ -207,13 +207,14 @@ Public MustInherit Class ACrossSectionADP
     ''' <summary>
     ''' Handlers receive a new argument object for each call.
     ''' </summary>
-    Protected Sub OnRequiresADPCrossSection(ByVal SourceADP As AAdvacnedDrawingParametric,
-                                            ByVal SelectionLine As LineComponent)
+    Protected Function OnRequiresADPCrossSection(ByVal SourceADP As AAdvacnedDrawingParametric,
+                                            ByVal SelectionLine As LineComponent) As ACrossSectionADP
 
-        RaiseEvent RequiresADPCrossSection(Me, New RequiresADPCrossSectionEventArgs(SourceADP, SelectionLine))
+        Dim e As New RequiresADPCrossSectionEventArgs(SourceADP, SelectionLine)
+        RaiseEvent RequiresADPCrossSection(Me, e)
 
-
-    End Sub
+        Return e.CrossSection
+    End Function
 
 
 End Class
