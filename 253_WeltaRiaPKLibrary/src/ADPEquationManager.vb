@@ -442,6 +442,7 @@ Finish:
             Select Case True
                 Case eqEquality.UsedColumnIndices.Count = newEq.Length
                     'reduction is good.  I have a base case.
+                    Exit While
 
                 Case eqEquality.UsedColumnIndices.Count > newEq.Length
                     'reduction is not good.  I have more solved equations than base equations. 
@@ -481,6 +482,7 @@ Finish:
                 Case eqEquality.UsedColumnIndices.Count < newEq.Length
                     'reduction is not good.  I have more base equations than solved ones.
                     'I probably should increase the priority number.
+                    Exit While
             End Select
 
             If newEq Is Nothing Then
@@ -576,8 +578,9 @@ Finish:
             If eq(i) <> 0 AndAlso eq(i) <> 1 Then Return False
         Next
 
-        ' A total of -1 marks an equation to ignore, and 0 means nothing remains to size.
-        If eq.RowTotal = -1 OrElse eq.RowTotal = 0 Then Return False
+        ' A total of -1 marks an equation to ignore, 0 means nothing remains to size, and other
+        ' negative totals cannot be sized.
+        If eq.RowTotal <= 0 Then Return False
 
         ' A positive total with no columns cannot be placed anywhere.
         If eq.RowTotal > 0 AndAlso eq.UsedColumnIndices.Count = 0 Then Return False
