@@ -257,7 +257,7 @@ Public Class WindowsetGridManager
                         'check rightmull
                         If ColumnPosition < ColumnCount - 1 Then
                             RequiredADP = Nothing : RequiredMull = Nothing
-                            RequiredMull = CurrentWindow.RightMull
+                            If CurrentWindow IsNot Nothing Then RequiredMull = CurrentWindow.RightMull
                             If RequiredMull IsNot Nothing Then
                                 RequiredADP = TryCast(RequiredMull.ADP, AAdvacnedDrawingParametric)
                                 Dim SegmentedMullADP As ASegmentedMullADP = TryCast(RequiredMull.ADP, ASegmentedMullADP)
@@ -291,7 +291,7 @@ Public Class WindowsetGridManager
                         'check Top mull
                         If RowPosition < RowCount - 1 Then
                             RequiredADP = Nothing : RequiredMull = Nothing
-                            RequiredMull = CurrentWindow.TopMull
+                            If CurrentWindow IsNot Nothing Then RequiredMull = CurrentWindow.TopMull
                             If RequiredMull IsNot Nothing Then
                                 RequiredADP = TryCast(RequiredMull.ADP, AAdvacnedDrawingParametric)
                                 Dim SegmentedMullADP As ASegmentedMullADP = TryCast(RequiredMull.ADP, ASegmentedMullADP)
@@ -385,7 +385,7 @@ Public Class WindowsetGridManager
                         'check rightmull
                         If ColumnPosition < ColumnCount - 1 Then
                             RequiredADP = Nothing : RequiredMull = Nothing
-                            RequiredMull = CurrentWindow.RightMull
+                            If CurrentWindow IsNot Nothing Then RequiredMull = CurrentWindow.RightMull
                             If RequiredMull IsNot Nothing Then
                                 RequiredADP = TryCast(RequiredMull.ADP, AAdvacnedDrawingParametric)
                                 Dim SegmentedMullADP As ASegmentedMullADP = TryCast(RequiredMull.ADP, ASegmentedMullADP)
@@ -401,7 +401,7 @@ Public Class WindowsetGridManager
                         'check Top mull
                         If RowPosition < RowCount - 1 Then
                             RequiredADP = Nothing : RequiredMull = Nothing
-                            RequiredMull = CurrentWindow.TopMull
+                            If CurrentWindow IsNot Nothing Then RequiredMull = CurrentWindow.TopMull
                             If RequiredMull IsNot Nothing Then
                                 RequiredADP = TryCast(RequiredMull.ADP, AAdvacnedDrawingParametric)
                                 Dim SegmentedMullADP As ASegmentedMullADP = TryCast(RequiredMull.ADP, ASegmentedMullADP)
