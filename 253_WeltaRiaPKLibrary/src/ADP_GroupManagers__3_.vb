@@ -115,7 +115,7 @@ Public Class SingleHungParametric
             Case "Operation"
                 ' Sync is needed whenever the answer's backend name differs from the enum member's
                 ' name.
-                If TargetQuestion.CurrentAnswer.BackendName <> Operation.ToString Then Return True
+                If TargetQuestion.CurrentAnswer IsNot Nothing AndAlso TargetQuestion.CurrentAnswer.BackendName <> Operation.ToString Then Return True
 
         End Select
         '*****
@@ -318,10 +318,14 @@ Public Class DoubleHungParametric
         Select Case PropertyName
 
             Case "Operation"
-                ' Only "Fixed" maps to Fixed. Every other answer becomes Operating, so a question
-                ' sync never yields TopFixed or BottomFixed.
+                ' "Fixed", "TopFixed" and "BottomFixed" map to the members of the same name. Every
+                ' other answer becomes Operating.
                 If TargetQuestion.CurrentAnswer.BackendName = "Fixed" Then
                     Me.Operation = DoubleHungOperations.Fixed
+                ElseIf TargetQuestion.CurrentAnswer.BackendName = "TopFixed" Then
+                    Me.Operation = DoubleHungOperations.TopFixed
+                ElseIf TargetQuestion.CurrentAnswer.BackendName = "BottomFixed" Then
+                    Me.Operation = DoubleHungOperations.BottomFixed
                 Else
                     Me.Operation = DoubleHungOperations.Operating
                 End If
@@ -335,7 +339,7 @@ Public Class DoubleHungParametric
         Select Case PropertyName
             Case "Operation"
                 ' Compares the answer's backend name with the enum member's name.
-                If TargetQuestion.CurrentAnswer.BackendName <> Operation.ToString Then Return True
+                If TargetQuestion.CurrentAnswer IsNot Nothing AndAlso TargetQuestion.CurrentAnswer.BackendName <> Operation.ToString Then Return True
 
         End Select
         '*****
