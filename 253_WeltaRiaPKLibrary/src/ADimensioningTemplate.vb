@@ -1032,6 +1032,8 @@ Public MustInherit Class ADimensioningTemplate
                                         oComponentMeasurementComponent.Component.Copy(CType(oComponentMeasurementComponent.Component, RadiusComponent).GetTransformedComponentUsingMidpointCalculation(oTranslateMatrix))
 
                                 End Select
+                                oScaleMatrix.Dispose()
+                                oTranslateMatrix.Dispose()
 
                                 ' realign components
                                 Dim oLockedComponents As New List(Of IComponent)
@@ -1107,6 +1109,8 @@ Public MustInherit Class ADimensioningTemplate
                                         oComponentMeasurementComponent.Component.Copy(CType(oComponentMeasurementComponent.Component, RadiusComponent).GetTransformedComponentUsingMidpointCalculation(oTranslateMatrix))
 
                                 End Select
+                                oScaleMatrix.Dispose()
+                                oTranslateMatrix.Dispose()
 
                                 ' realign components
                                 Dim oLockedComponents As New List(Of IComponent)
@@ -1337,9 +1341,9 @@ Public MustInherit Class ADimensioningTemplate
 
                                         Select Case oComponentPair.Anchor
 
-                                            Case ComponentAnglePairAnchors.Primary
+                                            Case ComponentAnglePairAnchors.Secondary
 
-                                                ' the primary component's start point is fixed
+                                                ' the primary component's end point is fixed
                                                 Dim oSecondaryVector As VectorComponent = CType(oComponentPair.SecondaryComponent, LineComponent).GetVector
 
                                                 Select Case oComponentPair.PrimaryComponent.ComponentType
@@ -1460,6 +1464,7 @@ Public MustInherit Class ADimensioningTemplate
                         End Select
 
                     Next
+                    oScaleMatrix.Dispose()
 
                 End If
 
@@ -1538,7 +1543,7 @@ Public MustInherit Class ADimensioningTemplate
                             ' The unlocked sum must be non-zero for the split to be finite.
                             Dim oUnlockedMeasurementRatio As Double = (NewValue - oLockedValue) * (dOldMeasurementValue(i) / oCurrentSum)
                             ' Transfer to all child measurement recalculations.  
-                            bSuccess = OnRecalculate(oMeasurement, oUnlockedMeasurementRatio, False, RecalculateErrors)
+                            If Not OnRecalculate(oMeasurement, oUnlockedMeasurementRatio, False, RecalculateErrors) Then bSuccess = False
                         End If
                     Next
 
