@@ -159,9 +159,10 @@ Public MustInherit Class ADimensioningTemplateGenerator
         'Clear the current components and template measurements
         'The allows us to start over from scratch
         SourceTemplate.TemplateComponents.Clear()
-        ' Both collections are emptied first, so a second call does not stack a new set of
+        ' The collections are emptied first, so a second call does not stack a new set of
         ' measurements on top of the old one.
         SourceTemplate.TemplateMeasurements.Clear()
+        SourceTemplate.TemplateContraints.Clear()
 
         'Build the General Shape ADP
         'This is needed so we have a standardized start point
@@ -1255,7 +1256,7 @@ Public MustInherit Class ADimensioningTemplateGenerator
                 Case ComponentLocations.LeftSide
                     oShortSideTemplateMeasurement.Components.Add(New ComponentMeasurementComponent(oComponent, ComponentMeasurementAnchors.StartPoint))
                 Case ComponentLocations.RightSide
-                    oShortSideTemplateMeasurement.Components.Add(New ComponentMeasurementComponent(oComponent, ComponentMeasurementAnchors.EndPoint))
+                    oTallSideTemplateMeasurement.Components.Add(New ComponentMeasurementComponent(oComponent, ComponentMeasurementAnchors.EndPoint))
                 Case ComponentLocations.Head
                     oDynamicRadiusTemplateMeasurement.Components.Add(New ComponentMeasurementComponent(oComponent, ComponentMeasurementAnchors.StartPoint))
                     oRadiusRiseTemplateMeasurement.Components.Add(New ComponentMeasurementComponent(oComponent, ComponentMeasurementAnchors.StartPoint))
