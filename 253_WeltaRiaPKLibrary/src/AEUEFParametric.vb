@@ -119,6 +119,10 @@ Public MustInherit Class AEUEFParametric
         If Me.TipToTipLayerBackendList.Contains(SourceTipToTipLayer) Then
             Me.TipToTipLayerBackendList.Remove(SourceTipToTipLayer)
 
+            If Me.CurrentTipToTipBackendLayer Is SourceTipToTipLayer Then
+                Me.CurrentTipToTipBackendLayer = Nothing
+            End If
+
             Me.OnSubParametricRemoved(SourceTipToTipLayer)
 
             Return True
@@ -133,6 +137,7 @@ Public MustInherit Class AEUEFParametric
             Me.OnSubParametricRemoved(oTipToTipLayer)
         Next
         Me.TipToTipLayerBackendList.Clear()
+        Me.CurrentTipToTipBackendLayer = Nothing
         Return True
     End Function
 
