@@ -53,11 +53,11 @@ Public MustInherit Class AEdsAdp
 
         Public Sub New(ByVal prefix As String)
             ' Patterns are built from the same formats as the keys. With the "EdsImages:"
-            ' prefix this gives "^EdsImages:Slab Image$" and "^EdsImages:Glass (\d)+ Image$".
+            ' prefix this gives "^EdsImages:Slab Image$" and "^EdsImages:Glass (\d+) Image$".
             slabPattern = "^" & String.Format(SlabAdornerFormat, prefix) & "$"
-            glassPattern = "^" & String.Format(GlassAdornerFormat, prefix, "(\d)+") & "$"
-            detalPattern = "^" & String.Format(DetailAdornerFormat, prefix, "(\d)+") & "$"
-            behindPattern = "^" & String.Format(BehindAdornerFormat, prefix, "(\d)+") & "$"
+            glassPattern = "^" & String.Format(GlassAdornerFormat, prefix, "(\d+)") & "$"
+            detalPattern = "^" & String.Format(DetailAdornerFormat, prefix, "(\d+)") & "$"
+            behindPattern = "^" & String.Format(BehindAdornerFormat, prefix, "(\d+)") & "$"
         End Sub
         ''' <summary>
         ''' The order is: behind images, then the slab image, then detail images, then glass
