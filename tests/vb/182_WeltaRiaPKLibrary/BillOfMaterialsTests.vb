@@ -98,4 +98,38 @@ Public Class BillOfMaterialsTests
         Assert.Equal("Frame", frame.Name)
         Assert.Equal("Frame Jamb", frame.Parts.Cast(Of ZALDETIA.CommonLibrary.MultilevelBomPart)().Single().Description)
     End Sub
+
+    <Fact>
+    Public Sub GenerateBOM_GivesTheOpeningsWindowsTheTransomsProductionLine_PastAUnitWithoutAUnitAssembly()
+        Dim data = New BomDataAccess().Access
+        Dim library As New WeltaRia.Library.Library() With {.DataAccess = data}
+        Dim bom As Object = LoadBillOfMaterials()
+        bom.LibraryObject = library
+        bom.DataAccess = data
+        ' the unit built here gets only the template's "Frame" assembly, no "Unit"
+        Dim w = NewWindow(60)
+        w.ShortDescription = "Test Unit"
+        Dim unitOn = Function(unit As Window, line As String)
+                         Dim mlb As New ZALDETIA.CommonLibrary.MultilevelBom("Unit", 1)
+                         mlb.Instructions.Add(New ZALDETIA.CommonLibrary.MultilevelBomInstruction("Production Line", line))
+                         unit.MultiLevelBOM.Add(mlb)
+                         Return mlb
+                     End Function
+        Dim transom As New Window() With {.ProductType = ProductTypes.DoorTransom}
+        unitOn(transom, "C")
+        Dim mainWindow As New Window() With {.ProductType = ProductTypes.Window}
+        Dim windowUnit = unitOn(mainWindow, "")
+        Dim windowset As New Windowset()
+        windowset.Windows.Add(w)
+        windowset.Windows.Add(transom)
+        windowset.Windows.Add(mainWindow)
+        w.ParentWindowset = windowset
+        w.ParentWrapping = New VSAWrapping() With {.WrapID = 1}
+        Dim common As New VSACommon()
+        common.WindowSets.Add(windowset)
+        common.Windows.Add(w)
+        w.ParentCommon = common
+        bom.GenerateBOM(common)
+        Assert.Equal("C", windowUnit.Instructions("Production Line").Value)
+    End Sub
 End Class
