@@ -21,4 +21,38 @@ Public Class SharedLibraryGeometryTests
     Public Sub ArcBox_TurnsANegativeSweepIntoTheSameArcForward()
         Assert.Equal(Box(0, Math.PI / 2), Box(Math.PI / 2, -Math.PI / 2))
     End Sub
+
+    ' GenerateComponentsFromShape is how an ADP builds its outline from its shape and sizes.
+    <Fact>
+    Public Sub EllipseShapes_BuildAClosedClockwiseOutlineUnderAnEllipticalHead()
+        For Each shp In New ExtendedShapes() {ExtendedShapes.Ellipse, ExtendedShapes.ExtendedEllipse}
+            Dim adp As New GeneralShapeParametric()
+            adp.Width = 60 : adp.Height = 20 : adp.ShortSide = 5 : adp.MinorRadius = 10 : adp.Shape = shp
+            Assert.True(adp.GenerateComponentsFromShape(shp, False), shp.ToString())
+            Assert.True(adp.IsClosedShape(), shp.ToString())
+            Dim arcs = adp.Components.OfType(Of RadiusComponent)().ToList()
+            Assert.Equal(3, arcs.Count)
+            Assert.All(arcs, Sub(a) Assert.Equal(ComponentLocations.Head, a.ComponentLocation))
+            ' the head runs from the left end of the curve to its right end
+            Assert.Equal(0, arcs(0).StartPoint.X, 6)
+            Assert.Equal(60, arcs(2).EndPoint.X, 6)
+        Next
+    End Sub
+
+    ' A grid is saved with its cells; one ADP may fill several cells and a cell may be empty.
+    <Fact>
+    Public Sub GridManager_SavesAnEmptyCell_AndASharedCellOncePerPosition()
+        Dim grid As New GenericADPGridManager()
+        grid.RowCount = 1 : grid.ColumnCount = 3
+        Dim filling = New GeneralShapeParametric()
+        grid.SetCellADP(0, 0, filling)
+        grid.SetCellADP(0, 1, filling)
+        grid.SetCellADP(0, 2, Nothing)
+        Dim doc As New System.Xml.XmlDocument()
+        doc.LoadXml(grid.GetSerialization(False, False))
+        Dim cells = doc.SelectNodes("//Cells/Cell")
+        Assert.Equal(2, cells.Count)
+        Assert.Equal("0", cells(0).Attributes("Column").Value)
+        Assert.Equal("1", cells(1).Attributes("Column").Value)
+    End Sub
 End Class
