@@ -114,6 +114,26 @@ Public Class GrillePatternTests
     End Sub
 
     <Fact>
+    Public Sub Prairie_NumbersEachPanesBarsFromOne()
+        Dim f = NewFactory()
+        Dim gp = NewPrairie(f)
+        gp.Questions.Add(Q("Vertical Specify 1", 0))
+        gp.Questions.Add(Q("Vertical Specify 2", 0))
+        Dim w = NewSash(f, gp)
+        ' two panes side by side, each of two lites, whose bars run up through the pane
+        w.glass(0).GlassShape = WindowTypes.RectangleDoubleLite
+        w.glass.Add(New Glass With {.StartX = 50, .StartY = 5, .Width = 30, .Height = 40, .DOStartX = 50, .DOStartY = 5, .DOWidth = 30, .DOHeight = 40, .GlassShape = WindowTypes.RectangleDoubleLite})
+        For Each g As Glass In w.glass
+            g.Questions = CType(gp.Questions.Clone(), QuestionList)
+        Next
+        gp.Initialize()
+        ' each pane keeps the places of its own two centred bars in its own first two specify questions
+        For Each pane In {New With {.Glass = w.glass(0), .Bars = {23.5F, 26.5F}}, New With {.Glass = w.glass(1), .Bars = {63.5F, 66.5F}}}
+            Assert.Equal(pane.Bars, {pane.Glass.Questions("Vertical Specify 1").CurrentFloatValue, pane.Glass.Questions("Vertical Specify 2").CurrentFloatValue})
+        Next
+    End Sub
+
+    <Fact>
     Public Sub Engine_AppliesThePatternToTheWindow()
         Dim f = NewFactory()
         Dim gp = NewPrairie(f)
