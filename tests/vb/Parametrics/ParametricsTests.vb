@@ -82,4 +82,48 @@ Public Class ParametricsTests
         Assert.Equal(New Single() {3, 9}, radii(p.glass(0).GlassSegments))
         Assert.Equal(New Single() {2.5F, 8.5F}, radii(p.glass(0).DOSegments))
     End Sub
+
+    ' Drawn away from the origin, the shape is the same outline moved by its start: the quarter outline is turned about
+    ' the frame's own corner, not about the drawing's origin.
+    <Fact>
+    Public Sub Quattrefoil_DrawnAwayFromTheOrigin_IsTheSameOutlineMoved()
+        Dim outline = Function(startX As Integer, startY As Integer)
+                          Dim p = Load("Quattrefoil")
+                          Draw(p, "StartX", startX, "StartY", startY, "Frame Width", 48, "Rectangle Width", 20,
+                               "Frame Radius", 10, "Frame Inside Radius", 1, "Glass Head Offset", 1)
+                          Return p.glass(0).GlassSegments.Cast(Of ISegment)().Select(
+                              Function(s) If(TypeOf s Is LineSegment,
+                                             New Single() {DirectCast(s, LineSegment).StartX, DirectCast(s, LineSegment).StartY},
+                                             New Single() {DirectCast(s, RadiusSegment).CenterX, DirectCast(s, RadiusSegment).CenterY})).ToList()
+                      End Function
+        Dim atOrigin = outline(0, 0)
+        Dim moved = outline(100, 50)
+        Assert.Equal(atOrigin.Count, moved.Count)
+        For i = 0 To atOrigin.Count - 1
+            Assert.Equal(atOrigin(i)(0) + 100, moved(i)(0), 3)
+            Assert.Equal(atOrigin(i)(1) + 50, moved(i)(1), 3)
+        Next
+    End Sub
+
+    ' A slider split by a daylight percent measured from the right: the right pane's daylight opening takes that share
+    ' of the daylight width. A pane with no offsets of its own is not glazed, and the shape draws again on the glass it
+    ' keeps.
+    <Fact>
+    Public Sub Slider_SplitsAtTheDaylightPercent_AndDrawsAgainWithOnlyItsRightPaneGlazed()
+        Dim p = Load("Slider")
+        p.AddParameter("Operation", "XO")
+        p.AddParameter("Proportion Type", "Daylight Percent")
+        For Each edge In {"Sill", "Side", "Interlock", "Head"}
+            p.AddParameter("Glass Fixed " & edge & " Offset", 1.0F)
+            p.AddParameter("Daylight Opening Fixed " & edge & " Offset from Glass", 0.5F)
+        Next
+        Draw(p, "StartX", 0, "StartY", 0, "Frame Width", 100, "Frame Height", 50, "Proportion", 0.25)
+        p.DrawMeLayers(New ArrayList)
+
+        ' the daylight width is 100 less the right pane's side offsets 1 + 1 and 0.5 + 0.5: 97, a quarter of it 24.25
+        Assert.Single(p.glass)
+        Dim g = p.glass(0)
+        Assert.Equal(New Single() {73.75F, 25.25F}, New Single() {g.StartX, g.Width})
+        Assert.Equal(New Single() {74.25F, 24.25F}, New Single() {g.DOStartX, g.DOWidth})
+    End Sub
 End Class
