@@ -15,7 +15,7 @@ Public Class BrickmouldDimensionCalculatorTests
         Return Path.Combine(folder.FullName, "bin")
     End Function
 
-    Private Shared Function LoadCalculator() As Object
+    Friend Shared Function LoadCalculator() As Object
         Static resolver As New WindowAndDoorConfiguratorAssemblyResolver(PKFolder(), New List(Of String) From {"library"})
         Dim pk = Assembly.LoadFrom(Path.Combine(PKFolder(), "library", "PKBrickmouldDimensionCalculator.dll")).CreateInstance("WeltaRia.PKLibrary.BrickmouldDimensionCalculator")
         DirectCast(pk, VSAPKLibrary).DataAccess = New FilteringDataAccess().Access
