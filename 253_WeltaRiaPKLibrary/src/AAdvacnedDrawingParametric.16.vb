@@ -300,16 +300,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 					SweepDirection = 1
 					If tRadiusComponent.SweepAngle < 0 Then SweepDirection = -1
 
-					Select Case tRadiusComponent.ComponentLocation
-						Case ComponentLocations.LeftSide
-							tRadiusComponent.Radius += (offsets.LeftSideOffset * SweepDirection)
-						Case ComponentLocations.RightSide
-							tRadiusComponent.Radius += (offsets.RightSideOffset * SweepDirection)
-						Case ComponentLocations.Head, ComponentLocations.LeftHead, ComponentLocations.RightHead
-							tRadiusComponent.Radius += (offsets.TopOffset * SweepDirection)
-						Case ComponentLocations.Sill, ComponentLocations.LeftSill, ComponentLocations.RightSill
-							tRadiusComponent.Radius += (offsets.BottomOffset * SweepDirection)
-					End Select
+					tRadiusComponent.Radius += (GetComponentOffset(tRadiusComponent, offsets) * SweepDirection)
 
 					OriginalComponentMidPointMap.Add(tRadiusComponent, tRadiusComponent.MidPoint)
 					OriginalComponentStartAngleMap.Add(tRadiusComponent, tRadiusComponent.StartAngle)
