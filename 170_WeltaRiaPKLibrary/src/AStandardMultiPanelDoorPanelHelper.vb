@@ -23,10 +23,10 @@ Public MustInherit Class AStandardMultiPanelDoorPanelHelper
             Me.LeftStileDLOOffset = sourcePanel.LeftStileDLOOffset
             Me.RightStileDLOOffset = sourcePanel.RightStileDLOOffset
             Me.GlassWidth = sourcePanel.GlassWidth
-            ' SetTrackIndex takes effect only if this panel already has a parent door whose
-            ' TrackCount covers the index.
-            Me.SetTrackIndex(sourcePanel.TrackIndex)
             Me.SetParentDoor(sourcePanel.ParentDoor)
+            ' SetTrackIndex takes effect only if the parent door set above has a TrackCount
+            ' that covers the index.
+            Me.SetTrackIndex(sourcePanel.TrackIndex)
         End If
     End Sub
 #End Region

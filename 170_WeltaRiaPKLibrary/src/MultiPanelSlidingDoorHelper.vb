@@ -17,9 +17,12 @@ Public Class MultiPanelSlidingDoorHelper
                 newPanel.Copy(panel)
                 Me.AddPanel(newPanel)
             Next
-            ' Ends are copied only where both doors already have one.
-            ' TrackEndConfigurationType is not copied, so which ends exist on this door does
-            ' not change.
+            For i As Integer = 0 To sourceDoor.PanelOverlapOffsets.Length - 1
+                Me.PanelOverlapOffsets(i).PanelOverlapOffset = sourceDoor.PanelOverlapOffsets(i).PanelOverlapOffset
+            Next
+            ' TrackEndConfigurationType is copied first, so this door gets ends of the same
+            ' kinds as the source; ends are copied where both doors have one.
+            Me.TrackEndConfigurationType = sourceDoor.TrackEndConfigurationType
             If Not IsNothing(sourceDoor.LeftTrackEnd) AndAlso Not IsNothing(Me.LeftTrackEnd) Then
                 Me.LeftTrackEnd.Copy(sourceDoor.LeftTrackEnd)
             End If

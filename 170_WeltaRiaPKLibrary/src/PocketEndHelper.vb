@@ -3,8 +3,7 @@ Public Class PocketEndHelper
 
 #Region "Constructor"
     ''' <summary>
-    ''' Copies only PocketWidth, HookStripWidth, HookStripOverlap and InsideTrackEnd.
-    ''' PocketDepth and the two wall depths keep this instance's values.
+    ''' Copies the widths, the depths and InsideTrackEnd.
     ''' </summary>
     Public Overrides Sub Copy(ByVal SourceObject As Object)
         MyBase.Copy(SourceObject)
@@ -13,6 +12,9 @@ Public Class PocketEndHelper
             Me.PocketWidth = sourceEnd.PocketWidth
             Me.HookStripWidth = sourceEnd.HookStripWidth
             Me.HookStripOverlap = sourceEnd.HookStripOverlap
+            Me.PocketDepth = sourceEnd.PocketDepth
+            Me.InsideWallDepth = sourceEnd.InsideWallDepth
+            Me.OutsideWallDepth = sourceEnd.OutsideWallDepth
             Me.InsideTrackEnd.Copy(sourceEnd.InsideTrackEnd)
         End If
     End Sub

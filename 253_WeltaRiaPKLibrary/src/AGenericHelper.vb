@@ -36,6 +36,9 @@ Public Class ObservableKeyValuePair(Of TKey, TValue)
             Return oKey
         End Get
         Set(ByVal value As TKey)
+            If TypeOf CObj(oKey) Is INotifyPropertyChanged Then
+                RemoveHandler CType(CObj(oKey), INotifyPropertyChanged).PropertyChanged, AddressOf KeyPropertyChanged
+            End If
             oKey = value
             ' GetType is called on the new key, so the key must not be Nothing. Only a key
             ' that implements INotifyPropertyChanged forwards its own changes as KeyModified.
@@ -51,6 +54,9 @@ Public Class ObservableKeyValuePair(Of TKey, TValue)
             Return oValue
         End Get
         Set(ByVal value As TValue)
+            If TypeOf CObj(oValue) Is INotifyPropertyChanged Then
+                RemoveHandler CType(CObj(oValue), INotifyPropertyChanged).PropertyChanged, AddressOf ValuePropertyChanged
+            End If
             oValue = value
             ' The value must not be Nothing, because GetType is called on it.
             If oValue.GetType().GetInterface("INotifyPropertyChanged") IsNot Nothing Then
@@ -89,9 +95,9 @@ Public Class ObservableDictionary(Of TKey, TValue)
     End Sub
 
     Public Shadows Function Remove(ByVal Key As TKey) As Boolean
-        ' ItemRemoved is raised even when the key was not found and False is returned.
+        ' ItemRemoved is raised only when the key was found and removed.
         Remove = MyBase.Remove(Key)
-        OnItemRemoved()
+        If Remove Then OnItemRemoved()
     End Function
 
 End Class
@@ -319,12 +325,12 @@ Public MustInherit Class AStandardMultiPanelDoorPanelHelper
             LeftStileDLOOffset = oSource.LeftStileDLOOffset
             RightStileDLOOffset = oSource.RightStileDLOOffset
             GlassWidth = oSource.GlassWidth
-            ' The range check uses this panel's current ParentDoor, which is set on the next
-            ' line. With no parent door, or an index outside 1 to TrackCount, TrackIndex keeps
-            ' its old value.
-            SetTrackIndex(oSource.TrackIndex)
             ' The copy points at the source panel's door, not at a copy of it.
             SetParentDoor(oSource.ParentDoor)
+            ' The range check uses this panel's current ParentDoor, which is set on the line
+            ' above. With no parent door, or an index outside 1 to TrackCount, TrackIndex keeps
+            ' its old value.
+            SetTrackIndex(oSource.TrackIndex)
         End If
     End Sub
 
@@ -582,6 +588,9 @@ Public Class PocketEndHelper
             PocketWidth = oSource.PocketWidth
             HookStripWidth = oSource.HookStripWidth
             HookStripOverlap = oSource.HookStripOverlap
+            PocketDepth = oSource.PocketDepth
+            InsideWallDepth = oSource.InsideWallDepth
+            OutsideWallDepth = oSource.OutsideWallDepth
             InsideTrackEnd.Copy(oSource.InsideTrackEnd)
         End If
     End Sub
@@ -868,13 +877,17 @@ Public Class MultiPanelSlidingDoorHelper
                 oNewPanel = New MultiPanelSlidingDoorPanelHelper
                 oNewPanel.Copy(oDoorPanel)
                 ' AddPanel creates new connections here, so each connection's
-                ' PanelOverlapOffset starts at 0.
+                ' PanelOverlapOffset starts at 0 and is copied below.
                 AddPanel(oNewPanel)
             Next
+            For iConnection As Integer = 0 To oSource.PanelOverlapOffsets.Length - 1
+                PanelOverlapOffsets(iConnection).PanelOverlapOffset = oSource.PanelOverlapOffsets(iConnection).PanelOverlapOffset
+            Next
 
-            ' Track ends are only copied into ends this door already has, and their kind comes
-            ' from TrackEndConfigurationType, which Copy does not set. Both ends must be the
+            ' Track ends are only copied into ends this door has, and their kind comes
+            ' from TrackEndConfigurationType, which is copied first. Both ends must be the
             ' same kind, or the cast inside the end's Copy throws.
+            TrackEndConfigurationType = oSource.TrackEndConfigurationType
             If Not IsNothing(oSource.LeftTrackEnd) AndAlso Not IsNothing(LeftTrackEnd) Then
                 LeftTrackEnd.Copy(oSource.LeftTrackEnd)
             End If
