@@ -501,8 +501,8 @@ Public Class StileAndRailDoorSystem : Inherits AAdvacnedDrawingParametric
 
                 Dim oSlabInherations As New Dictionary(Of StileAndRailSlab, List(Of SnRContinuousIntermediateRailParametric))
                 ' Build a map from each slab to the continuous rails crossing it. Rails are
-                ' appended in list order, so each slab's list stays bottom to top, and item i
-                ' pairs with rail i below.
+                ' appended in list order, so each slab's list stays bottom to top, and the
+                ' rails that cross its opening fill its items below in that order.
                 For i As Integer = 0 To oContinuousRails.Count - 1
                     For Each oLinkedSlab As StileAndRailSlab In GetLinkedSlabs(oContinuousRails(i))
                         If Not oSlabInherations.ContainsKey(oLinkedSlab) Then
@@ -513,7 +513,9 @@ Public Class StileAndRailDoorSystem : Inherits AAdvacnedDrawingParametric
                 Next
 
                 For Each oInheratingSlab As KeyValuePair(Of StileAndRailSlab, List(Of SnRContinuousIntermediateRailParametric)) In oSlabInherations
-                    ' Every linked slab must have an OpeningConfiguration at this point.
+                    If IsNothing(oInheratingSlab.Key.OpeningConfiguration) Then
+                        Continue For
+                    End If
                     ' Switching to ByRow first zeroes the item count so that none of the old
                     ' layout's items carry over.
                     If Not oInheratingSlab.Key.OpeningConfiguration.SnRConfigurationType = SnRConfigurationPanelParametric.SnRConfigurationTypes.ByRow Then
@@ -522,7 +524,8 @@ Public Class StileAndRailDoorSystem : Inherits AAdvacnedDrawingParametric
                     End If
                     ' The slab gets one intermediate item per crossing rail.
                     oInheratingSlab.Key.OpeningConfiguration.IntermediateItemCount = oInheratingSlab.Value.Count
-                    For i As Integer = 0 To oInheratingSlab.Key.OpeningConfiguration.IntermediateItems.Length - 1
+                    Dim iItem As Integer = 0
+                    For i As Integer = 0 To oInheratingSlab.Value.Count - 1
                         ' A Nothing result means this rail does not meet this opening, so the
                         ' slab keeps one item fewer.
                         Dim oInterObject As AAdvacnedDrawingParametric = oInheratingSlab.Key.OpeningConfiguration.GetIntersectionObject(oInheratingSlab.Value(i))
@@ -530,14 +533,15 @@ Public Class StileAndRailDoorSystem : Inherits AAdvacnedDrawingParametric
                             ' Take the geometry from the intersection. Marking the item fixed
                             ' keeps the slab's own layout from moving it, and since
                             ' FixedPosition forces FixedSize, from resizing it.
-                            CType(oInheratingSlab.Key.OpeningConfiguration.IntermediateItems(i), SnRIntermediateRailParametric).SimpleCopyFromExisting(oInterObject)
-                            CType(oInheratingSlab.Key.OpeningConfiguration.IntermediateItems(i), SnRIntermediateRailParametric).FixedPosition = True
-                            CType(oInheratingSlab.Key.OpeningConfiguration.IntermediateItems(i), SnRIntermediateRailParametric).InheritedContinuousRail = oInheratingSlab.Value(i)
-                            CType(oInheratingSlab.Key.OpeningConfiguration.IntermediateItems(i), SnRIntermediateRailParametric).IsInheritedFromContinuousRail = True
+                            CType(oInheratingSlab.Key.OpeningConfiguration.IntermediateItems(iItem), SnRIntermediateRailParametric).SimpleCopyFromExisting(oInterObject)
+                            CType(oInheratingSlab.Key.OpeningConfiguration.IntermediateItems(iItem), SnRIntermediateRailParametric).FixedPosition = True
+                            CType(oInheratingSlab.Key.OpeningConfiguration.IntermediateItems(iItem), SnRIntermediateRailParametric).InheritedContinuousRail = oInheratingSlab.Value(i)
+                            CType(oInheratingSlab.Key.OpeningConfiguration.IntermediateItems(iItem), SnRIntermediateRailParametric).IsInheritedFromContinuousRail = True
                             ' This back-reference is what ClearContinuousRails walks to detach
                             ' inherited rails.
-                            oInheratingSlab.Value(i).InheratingIntermediateRails.Add(oInheratingSlab.Key.OpeningConfiguration.IntermediateItems(i))
-                            CType(oInheratingSlab.Key.OpeningConfiguration.IntermediateItems(i), SnRIntermediateRailParametric).Recalculate()
+                            oInheratingSlab.Value(i).InheratingIntermediateRails.Add(oInheratingSlab.Key.OpeningConfiguration.IntermediateItems(iItem))
+                            CType(oInheratingSlab.Key.OpeningConfiguration.IntermediateItems(iItem), SnRIntermediateRailParametric).Recalculate()
+                            iItem += 1
                         Else
                             oInheratingSlab.Key.OpeningConfiguration.IntermediateItemCount -= 1
                         End If

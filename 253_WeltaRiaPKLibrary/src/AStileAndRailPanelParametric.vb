@@ -617,7 +617,7 @@ Public Class StileAndRailDoorSystem
         Next
 
         ' Each slab collects every continuous rail linked to it, in the order of
-        ' oContinuousRails, so index i of the list pairs with intermediate item i below.
+        ' oContinuousRails, so the rails that cross its opening fill the intermediate items below in that order.
         Dim oRailSlabDictionary As Dictionary(Of StileAndRailSlab, List(Of SnRContinuousIntermediateRailParametric)) = New Dictionary(Of StileAndRailSlab, List(Of SnRContinuousIntermediateRailParametric))
 
 
@@ -634,19 +634,25 @@ Public Class StileAndRailDoorSystem
             ' Slabs driven by continuous rails are forced to by-row layout. The item count is
             ' zeroed on the switch so the old layout's items are not carried over before the
             ' count is set.
+            If IsNothing(kvControlledSlab.Key.OpeningConfiguration) Then
+                Continue For
+            End If
+
             If kvControlledSlab.Key.OpeningConfiguration.SnRConfigurationType <> SnRConfigurationPanelParametric.SnRConfigurationTypes.ByRow Then
                 kvControlledSlab.Key.OpeningConfiguration.SnRConfigurationType = SnRConfigurationPanelParametric.SnRConfigurationTypes.ByRow
                 kvControlledSlab.Key.OpeningConfiguration.IntermediateItemCount = 0
             End If
 
             kvControlledSlab.Key.OpeningConfiguration.IntermediateItemCount = kvControlledSlab.Value.Count
-            For iRailIndex As Integer = 0 To kvControlledSlab.Key.OpeningConfiguration.IntermediateItems.Length - 1 Step 1
+            Dim iItemIndex As Integer = 0
+            For iRailIndex As Integer = 0 To kvControlledSlab.Value.Count - 1 Step 1
                 ' A rail that does not cross this opening yields Nothing, and the slab then
                 ' holds one intermediate item fewer.
                 Dim oIntersect As AAdvacnedDrawingParametric = kvControlledSlab.Key.OpeningConfiguration.GetIntersectionObject(kvControlledSlab.Value(iRailIndex))
 
                 If Not IsNothing(oIntersect) Then
-                    Dim oRail As SnRIntermediateRailParametric = kvControlledSlab.Key.OpeningConfiguration.IntermediateItems(iRailIndex)
+                    Dim oRail As SnRIntermediateRailParametric = kvControlledSlab.Key.OpeningConfiguration.IntermediateItems(iItemIndex)
+                    iItemIndex += 1
                     oRail.SimpleCopyFromExisting(oIntersect)
 
                     oRail.FixedPosition = True
