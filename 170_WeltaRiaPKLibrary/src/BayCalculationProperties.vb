@@ -164,7 +164,7 @@ Public Class BayCalculationProperties
                     Case KeepGrowOptions.KeepOpeningWide
                         'Set center units to fill space
                         dCenterUnitsFrameWidth = (dOverallFrameWidth - (dFlankerUnitsFrameWidth * 2)) / CenterUnitCount
-                        dCenterUnitsOpeningWidth = dCenterUnitsOpeningWidth
+                        dCenterUnitsOpeningWidth = dCenterUnitsFrameWidth
                     Case KeepGrowOptions.KeepFrameWide
                         'Set unit frame and opening to values consistent with AOD
                         dOverallFrameWidth = (dFlankerUnitsFrameWidth * 2) + (dCenterUnitsFrameWidth * CenterUnitCount)
@@ -192,7 +192,7 @@ Public Class BayCalculationProperties
 
         'Opening height
         dFlankerUnitsOpeningHeight = dFlankerUnitsFrameHeight
-        dCenterUnitsOpeningHeight = dFlankerUnitsFrameHeight
+        dCenterUnitsOpeningHeight = dCenterUnitsFrameHeight
         ' Replaces any overall opening height set directly.
         dOverallOpeningHeight = dOverallFrameHeight
 

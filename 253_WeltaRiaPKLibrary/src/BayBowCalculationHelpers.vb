@@ -168,7 +168,7 @@ Public Class BayCalculationProperties
                 Select Case Me.oCalculationOptions.KeepGrowStatus
                     Case KeepGrowOptions.KeepSize
                         Me.dCenterUnitsFrameWidth = (Me.dOverallFrameWidth - (Me.dFlankerUnitsFrameWidth * 2)) / Me.CenterUnitCount
-                        Me.dCenterUnitsOpeningWidth = Me.dCenterUnitsOpeningWidth
+                        Me.dCenterUnitsOpeningWidth = Me.dCenterUnitsFrameWidth
                     Case KeepGrowOptions.GrowSize
                         'just take the existing width, so that the overall width changes
                         Me.dOverallFrameWidth = (Me.dFlankerUnitsFrameWidth * 2) + (Me.dCenterUnitsFrameWidth * Me.CenterUnitCount)
@@ -193,7 +193,7 @@ Public Class BayCalculationProperties
 
         'regardless of situation update the following numbers
         Me.dFlankerUnitsOpeningHeight = Me.dFlankerUnitsFrameHeight
-        Me.dCenterUnitsOpeningHeight = Me.dFlankerUnitsFrameHeight
+        Me.dCenterUnitsOpeningHeight = Me.dCenterUnitsFrameHeight
         Me.dOverallOpeningHeight = Me.dOverallFrameHeight
 
         'log the updated values
