@@ -168,9 +168,14 @@ Public Class CircleInsertConfigurationParametric
         MyBase.CopyFromExisting(SourceObject)
         Dim oSource As CircleInsertConfigurationParametric = TryCast(SourceObject, CircleInsertConfigurationParametric)
         If Not oSource Is Nothing Then
+            Me.dCirclePanelRadius = oSource.dCirclePanelRadius
             If Not IsNothing(oSource.oCirclePanel) Then
-                Me.oCirclePanel = oSource.oCirclePanel.Clone
+                Dim oClone As AAdvacnedDrawingParametric = oSource.oCirclePanel.Clone
+                If Not IsNothing(Me.oCirclePanel) Then Me.oCirclePanel.Dispose()
+                Me.oCirclePanel = oClone
+                Me.OnSubParametricAdded(Me, Me.oCirclePanel)
             Else
+                If Not IsNothing(Me.oCirclePanel) Then Me.oCirclePanel.Dispose()
                 Me.oCirclePanel = Nothing
             End If
         End If
