@@ -107,14 +107,14 @@ Public Class FrameGroup
             If Not m_MullList.Contains(Key) Then
                 m_MullList.Add(Key)
             End If
-        End If
-        ' Group type follows the most recently added mull, so adding mulls of mixed types
-        ' leaves the type of the last one.
-        m_GroupType = Key.MullType
-        ' The option type changes only when the mull has a selected option. Otherwise the
-        ' earlier value is kept.
-        If Not Key.SelectedMullOption Is Nothing Then
-            m_MullOptionType = Key.SelectedMullOption.BackendName
+            ' Group type follows the most recently added mull, so adding mulls of mixed types
+            ' leaves the type of the last one.
+            m_GroupType = Key.MullType
+            ' The option type changes only when the mull has a selected option. Otherwise the
+            ' earlier value is kept.
+            If Not Key.SelectedMullOption Is Nothing Then
+                m_MullOptionType = Key.SelectedMullOption.BackendName
+            End If
         End If
     End Sub
     ''' <summary>
