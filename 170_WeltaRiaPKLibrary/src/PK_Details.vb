@@ -412,11 +412,10 @@ Public Class ComponentPairingDetail : Inherits AADPDrawingDetail
     Public Overrides Sub AppendCustomSerialization(ByVal Writer As System.Xml.XmlWriter, ByVal ForStandard As Boolean, ByVal ForHashCode As Boolean)
         MyBase.AppendCustomSerialization(Writer, ForStandard, ForHashCode)
 
-        ' The ID is written only when a reference is resolved. An ID that was loaded but never
-        ' resolved is not written back.
-        If IsNothing(Me.PairedADP) = False Then
+        ' A loaded ID that was never resolved is written back as it was read.
+        If IsNothing(Me.PairedADP) = False OrElse Me.PairedADPID <> Guid.Empty Then
             Writer.WriteStartElement("PairedADPID")
-            Writer.WriteAttributeString("Value", Me.PairedADP.ID.ToString())
+            Writer.WriteAttributeString("Value", Me.PairedADPID.ToString())
             Writer.WriteEndElement()
         End If
 

@@ -285,9 +285,9 @@ Public Class ComponentPairingDetail
   Public Overrides Sub AppendCustomSerialization(ByVal Writer As System.Xml.XmlWriter, ByVal ForStandard As Boolean, ByVal ForHashCode As Boolean)
     MyBase.AppendCustomSerialization(Writer, ForStandard, ForHashCode)
     'Save the PairedADP ID in an ID format.
-    If PairedADP IsNot Nothing Then
+    If PairedADP IsNot Nothing OrElse Me.PairedADPID <> Guid.Empty Then
       Writer.WriteStartElement("PairedADPID")
-      Writer.WriteAttributeString("Value", PairedADP.ID.ToString)
+      Writer.WriteAttributeString("Value", Me.PairedADPID.ToString)
       Writer.WriteEndElement()
     End If
     If PairingOptions IsNot Nothing Then
