@@ -383,6 +383,8 @@ Public Class CrossBuckConfigurationParametric
     Public Overloads Sub CopyFromExisting(ByVal SourceObject As CrossBuckConfigurationParametric)
         MyBase.CopyFromExisting(DirectCast(SourceObject, SpecialConfigurationParametric))
 
+        dRailThickness = SourceObject.dRailThickness
+
         If Not IsNothing(SourceObject.oAlphaRail) Then
             oAlphaRail = SourceObject.oAlphaRail.Clone()
         Else

@@ -691,6 +691,8 @@ Public Class CrossBuckConfigurationParametric
         'Find out if I have a source object
         If IsNothing(oCrossBuckSource) = False Then
 
+            Me.dRailThickness = oCrossBuckSource.dRailThickness
+
             ' Each child is cloned, so the copy never shares rails or panels with the source.
             ' A child that is Nothing in the source clears the matching one here.
             If IsNothing(oCrossBuckSource.oAlphaRail) = False Then
