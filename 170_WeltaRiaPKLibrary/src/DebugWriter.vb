@@ -139,7 +139,7 @@ Public Class DebugWriter
         FullMessageText += SourceException.Message + vbCrLf + SourceException.StackTrace
 
         If Not IsNothing(SourceException.InnerException) Then
-            FullMessageText += IndentTextBlock(GenerateFullExceptionMessage(SourceException.InnerException, True), 1)
+            FullMessageText += vbCrLf + IndentTextBlock(GenerateFullExceptionMessage(SourceException.InnerException, True), 1)
         End If
 
         Return FullMessageText
@@ -290,7 +290,7 @@ Public Class DebugWriter
     ''' glass.
     ''' </summary>
     Public Shared Sub WriteGlassInfo(ByVal window As WeltaRia.AWindow, Optional ByVal StackTrace As Boolean = False)
-        Dim Header As String = window.ShortDescription + " - Glass Information"
+        Dim Header As String = If(window Is Nothing, "", window.ShortDescription + " - Glass Information")
 
         Dim Body As New System.Text.StringBuilder()
         Dim GS As Glass

@@ -174,7 +174,7 @@ Public Class DebugWriter
 
         If Not IsNothing(SourceException.InnerException) Then
             ' Recursion ends at the first exception with no InnerException.
-            sMessage &= IndentTextBlock(GenerateFullExceptionMessage(SourceException.InnerException, True), 1)
+            sMessage &= vbCrLf & IndentTextBlock(GenerateFullExceptionMessage(SourceException.InnerException, True), 1)
         End If
 
         Return sMessage
@@ -351,7 +351,7 @@ Public Class DebugWriter
 
         Dim oGlass As Glass
         Dim sbInfo As StringBuilder
-        Dim sHeader As String = window.ShortDescription & " - Glass Information"
+        Dim sHeader As String = If(window Is Nothing, "", window.ShortDescription & " - Glass Information")
 
         sbInfo = New StringBuilder()
 
