@@ -238,6 +238,7 @@ Public MustInherit Class ADimensionComponent
         oTransliterationMatrix.Translate(oTextPoint.X - (dMinimumX + (dMaximumX - dMinimumX) / 2.0), oTextPoint.Y - (dMinimumY + (dMaximumY - dMinimumY) / 2.0))
         oTransliterationMatrix.TransformPoints(aptTextCollisionPoints)
         oTransliterationMatrix.TransformPoints(aptTextCollisionDetection)
+        oTransliterationMatrix.Dispose()
 
         oTextCollisionDetectionDrawNode.X1 = aptTextCollisionDetection(0).X
         oTextCollisionDetectionDrawNode.Y1 = aptTextCollisionDetection(0).Y
