@@ -31,10 +31,10 @@ Public Class EDXMLCustomProperty
     ''' </summary>
     Public Overrides Function LoadFromXML(ByVal oXMLNode As System.Xml.XmlNode) As Boolean
         Dim bReturn As Boolean = MyBase.LoadFromXML(oXMLNode)
-        For Each oXMLChild As XmlElement In oXMLNode
+        For Each oXMLChild As XmlNode In oXMLNode
             Select Case oXMLChild.Name
-                Case "ID" : Me.ID = oXMLChild.Value
-                Case "DefaultValue" : Me.DefaultValue = oXMLChild.Value
+                Case "ID" : Me.ID = oXMLChild.InnerText
+                Case "DefaultValue" : Me.DefaultValue = oXMLChild.InnerText
             End Select
         Next
         bReturn = True

@@ -44,10 +44,10 @@ Public Class EDXMLCustomProperty
     Public Overrides Function LoadFromXML(ByVal oXMLNode As System.Xml.XmlNode) As Boolean
 
         Dim bResult As Boolean = MyBase.LoadFromXML(oXMLNode)
-        For Each oChildNode As Xml.XmlElement In oXMLNode
+        For Each oChildNode As Xml.XmlNode In oXMLNode
             Select Case oChildNode.Name
-                Case "ID" : Me.ID = oChildNode.Value
-                Case "DefaultValue" : Me.DefaultValue = oChildNode.Value
+                Case "ID" : Me.ID = oChildNode.InnerText
+                Case "DefaultValue" : Me.DefaultValue = oChildNode.InnerText
             End Select
         Next
         bResult = True
