@@ -492,14 +492,24 @@ Public Class ELMChainParametric : Inherits AELMParametric
             End If
         Next
         Me.oELMItems.Clear()
+        ' Items keep their current orientation when they are joined again.
+        Dim dSavedAngle As Double = dRelativeRotationalAngle
+        dRelativeRotationalAngle = 0
         For Each oELM As AELMParametric In oTempItems
+            If dRunningLength > 0 Then oELM.Length = oELM.Length * SourceLength / dRunningLength
             Select Case oELM.ELMType
                 Case ELMParametricTypes.Standard
                 Case ELMParametricTypes.Dynamic
                     Dim oCurrDelm As DynamicELMParametric = DirectCast(oELM, DynamicELMParametric)
                 Case ELMParametricTypes.ELMChain
             End Select
+            If Not Me.AddELMItem(oELM) Then
+                oELM.ParentELMParametric = Me
+                Me.oELMItems.Add(oELM)
+            End If
         Next
+        dRelativeRotationalAngle = dSavedAngle
+        Me.RecalcuatePropertiesFromComponents()
     End Sub
 
     ''' <summary>

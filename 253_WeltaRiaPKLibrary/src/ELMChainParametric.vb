@@ -418,8 +418,12 @@ Public Class ELMChainParametric
         Dim oSavedList As New List(Of AELMParametric)(ELMItems)
         Dim dOriginalLength As Double = Me.Length
         oELMItems.Clear()
+        ' Items keep their current orientation when they are joined again.
+        Dim dSavedAngle As Double = dRelativeRotationalAngle
+        dRelativeRotationalAngle = 0
 
         For Each ELM As AELMParametric In oSavedList
+            If dOriginalLength > 0 Then ELM.Length = ELM.Length * SourceLength / dOriginalLength
 
             Select Case ELM.ELMType
                 Case ELMParametricTypes.Dynamic
@@ -428,8 +432,14 @@ Public Class ELMChainParametric
 
             End Select
 
+            If Not AddELMItem(ELM) Then
+                ELM.ParentELMParametric = Me
+                oELMItems.Add(ELM)
+            End If
 
         Next
+        dRelativeRotationalAngle = dSavedAngle
+        RecalcuatePropertiesFromComponents()
 
     End Sub
 
