@@ -130,8 +130,7 @@ Public Class ELMParametric
 
     ''' <summary>
     ''' When PreviousLoadedCache is given, it is consulted first and updated after a fresh load.
-    ''' Points and lines are appended to the existing collections, so the call is meant for an empty
-    ''' element.
+    ''' Points, extra details and outline lines from an earlier load are cleared first.
     ''' </summary>
     Public Sub LoadDXF(ByVal FilePath As String, ByVal PreviousLoadedCache As Dictionary(Of String, ELMParametric))
         Dim bAlreadyLoaded As Boolean = False
@@ -148,6 +147,10 @@ Public Class ELMParametric
             Dim sValueTypeName As String
             Dim oContainers As ArrayList = SharedLibrary.DrawingHelpers.LoadDXFToPrimeContainer(FilePath)
             Dim oVirtualLengthLineRefPoints As New List(Of PointD)
+            ConnectorPoints.Clear()
+            ExtenderPoints.Clear()
+            ExtraDetails.Clear()
+            Components.Clear()
 
             For Each oContainer As Primes.PrimeContainer In oContainers
                 For Each oLayer As Primes.LayerContainer In oContainer.oLayers
@@ -155,7 +158,7 @@ Public Class ELMParametric
                     ' example, X = 10 and Width = 4 give 12. Adding a name that is already present
                     ' throws, because Dictionary.Add rejects duplicate keys.
                     If oLayer.sLayerName.Contains("#Extension Point# ") Then
-                        ExtenderPoints.Add(oLayer.sLayerName.Remove(0, "#Extender Point# ".Length), New PointD(oLayer.Limits.X + oLayer.Limits.Width / 2, oLayer.Limits.Y + oLayer.Limits.Height / 2))
+                        ExtenderPoints.Add(oLayer.sLayerName.Remove(0, "#Extension Point# ".Length), New PointD(oLayer.Limits.X + oLayer.Limits.Width / 2, oLayer.Limits.Y + oLayer.Limits.Height / 2))
 
                     ElseIf oLayer.sLayerName.Contains("#Connection Point# ") Then
                         ConnectorPoints.Add(oLayer.sLayerName.Remove(0, "#Connection Point# ".Length), New PointD(oLayer.Limits.X + oLayer.Limits.Width / 2, oLayer.Limits.Y + oLayer.Limits.Height / 2))
@@ -409,8 +412,14 @@ Public Class ELMParametric
             ExtenderPoints(oKeyValuePair.Key) = New PointD(oKeyValuePair.Value.X, oKeyValuePair.Value.Y + ((ReferencePoint.Y - oKeyValuePair.Value.Y) * 2))
         Next
 
+        BottomLeftPoint = New PointD(BottomLeftPoint.X, BottomLeftPoint.Y + ((ReferencePoint.Y - BottomLeftPoint.Y) * 2))
+        TopLeftPoint = New PointD(TopLeftPoint.X, TopLeftPoint.Y + ((ReferencePoint.Y - TopLeftPoint.Y) * 2))
+        TopRightPoint = New PointD(TopRightPoint.X, TopRightPoint.Y + ((ReferencePoint.Y - TopRightPoint.Y) * 2))
+        BottomRightPoint = New PointD(BottomRightPoint.X, BottomRightPoint.Y + ((ReferencePoint.Y - BottomRightPoint.Y) * 2))
+
         LengthReferenceLine.FlipVertically(ReferencePoint)
         ThicknessReferenceLine.FlipVertically(ReferencePoint)
+        VirtualLengthReferenceLine.FlipVertically(ReferencePoint)
 
         RecalcuatePropertiesFromComponents()
 
@@ -448,8 +457,14 @@ Public Class ELMParametric
             ExtenderPoints(oKeyValuePair.Key) = New PointD(oKeyValuePair.Value.X + ((ReferencePoint.X - oKeyValuePair.Value.X) * 2), oKeyValuePair.Value.Y)
         Next
 
+        BottomLeftPoint = New PointD(BottomLeftPoint.X + ((ReferencePoint.X - BottomLeftPoint.X) * 2), BottomLeftPoint.Y)
+        TopLeftPoint = New PointD(TopLeftPoint.X + ((ReferencePoint.X - TopLeftPoint.X) * 2), TopLeftPoint.Y)
+        TopRightPoint = New PointD(TopRightPoint.X + ((ReferencePoint.X - TopRightPoint.X) * 2), TopRightPoint.Y)
+        BottomRightPoint = New PointD(BottomRightPoint.X + ((ReferencePoint.X - BottomRightPoint.X) * 2), BottomRightPoint.Y)
+
         LengthReferenceLine.FlipHorizontally(ReferencePoint)
         ThicknessReferenceLine.FlipHorizontally(ReferencePoint)
+        VirtualLengthReferenceLine.FlipHorizontally(ReferencePoint)
 
         RecalcuatePropertiesFromComponents()
 

@@ -139,9 +139,13 @@ Public Class ELMParametric
         If Not bCachingUsed Then
             'Call base detail editor functions
             Dim PrimeContainer As ArrayList = SharedLibrary.DrawingHelpers.LoadDXFToPrimeContainer(FilePath)
-            ' The point sets are added to without being cleared first. A second layer that
-            ' gives the same name, or a name left from an earlier load, makes Dictionary.Add
-            ' throw.
+            ' The point sets, extra details and outline lines are cleared first, so nothing
+            ' from an earlier load remains. A second layer that gives the same name makes
+            ' Dictionary.Add throw.
+            Me.ConnectorPoints.Clear()
+            Me.ExtenderPoints.Clear()
+            Me.ExtraDetails.Clear()
+            Components.Clear()
             Dim oTempVirtualPoints As New Generic.List(Of PointD)
 
             ' Each layer is sorted by the first marker its name contains. Layers with no
@@ -152,7 +156,7 @@ Public Class ELMParametric
                     If objLayerContainer.sLayerName.Contains("#Extension Point# ") Then
                         ' Each point is the centre of the layer's bounding limits. For
                         ' example, X=10, Width=4, Y=0, Height=6 gives (12, 3).
-                        ExtenderPoints.Add(objLayerContainer.sLayerName.Remove(0, "#Extender Point# ".Length), New PointD(objLayerContainer.Limits.X + objLayerContainer.Limits.Width / 2, objLayerContainer.Limits.Y + objLayerContainer.Limits.Height / 2))
+                        ExtenderPoints.Add(objLayerContainer.sLayerName.Remove(0, "#Extension Point# ".Length), New PointD(objLayerContainer.Limits.X + objLayerContainer.Limits.Width / 2, objLayerContainer.Limits.Y + objLayerContainer.Limits.Height / 2))
                     ElseIf objLayerContainer.sLayerName.Contains("#Connection Point# ") Then
                         ConnectorPoints.Add(objLayerContainer.sLayerName.Remove(0, "#Connection Point# ".Length), New PointD(objLayerContainer.Limits.X + objLayerContainer.Limits.Width / 2, objLayerContainer.Limits.Y + objLayerContainer.Limits.Height / 2))
                     ElseIf objLayerContainer.sLayerName.Contains("#Base Connection Point# ") Then
@@ -214,8 +218,8 @@ Public Class ELMParametric
                 VirtualLengthReferenceLine = New LineComponent(New PointD(StartX + Width / 2, StartY), New PointD(StartX + Width / 2, StartY + Height), False)
             End If
 
-            ' The corners are taken from the unrotated bounding box, so they stay valid only
-            ' until the first Rotate, Translate or flip.
+            ' The corners are taken from the unrotated bounding box, and then follow every
+            ' Rotate, Translate and flip.
             BottomLeftPoint = New PointD(StartX, StartY)
             TopLeftPoint = New PointD(StartX, StartY + Height)
             TopRightPoint = New PointD(StartX + Width, StartY + Height)
@@ -391,8 +395,14 @@ Public Class ELMParametric
             Me.ExtenderPoints(kvp.Key) = New PointD(kvp.Value.X, kvp.Value.Y + (ReferencePoint.Y - kvp.Value.Y) * 2)
         Next
 
+        Me.BottomLeftPoint = New PointD(Me.BottomLeftPoint.X, Me.BottomLeftPoint.Y + (ReferencePoint.Y - Me.BottomLeftPoint.Y) * 2)
+        Me.TopLeftPoint = New PointD(Me.TopLeftPoint.X, Me.TopLeftPoint.Y + (ReferencePoint.Y - Me.TopLeftPoint.Y) * 2)
+        Me.TopRightPoint = New PointD(Me.TopRightPoint.X, Me.TopRightPoint.Y + (ReferencePoint.Y - Me.TopRightPoint.Y) * 2)
+        Me.BottomRightPoint = New PointD(Me.BottomRightPoint.X, Me.BottomRightPoint.Y + (ReferencePoint.Y - Me.BottomRightPoint.Y) * 2)
+
         Me.LengthReferenceLine.FlipVertically(ReferencePoint)
         Me.ThicknessReferenceLine.FlipVertically(ReferencePoint)
+        Me.VirtualLengthReferenceLine.FlipVertically(ReferencePoint)
 
         RecalcuatePropertiesFromComponents()
     End Sub
@@ -423,8 +433,14 @@ Public Class ELMParametric
             Me.ExtenderPoints(kvp.Key) = New PointD(kvp.Value.X + (ReferencePoint.X - kvp.Value.X) * 2, kvp.Value.Y)
         Next
 
+        Me.BottomLeftPoint = New PointD(Me.BottomLeftPoint.X + (ReferencePoint.X - Me.BottomLeftPoint.X) * 2, Me.BottomLeftPoint.Y)
+        Me.TopLeftPoint = New PointD(Me.TopLeftPoint.X + (ReferencePoint.X - Me.TopLeftPoint.X) * 2, Me.TopLeftPoint.Y)
+        Me.TopRightPoint = New PointD(Me.TopRightPoint.X + (ReferencePoint.X - Me.TopRightPoint.X) * 2, Me.TopRightPoint.Y)
+        Me.BottomRightPoint = New PointD(Me.BottomRightPoint.X + (ReferencePoint.X - Me.BottomRightPoint.X) * 2, Me.BottomRightPoint.Y)
+
         Me.LengthReferenceLine.FlipHorizontally(ReferencePoint)
         Me.ThicknessReferenceLine.FlipHorizontally(ReferencePoint)
+        Me.VirtualLengthReferenceLine.FlipHorizontally(ReferencePoint)
 
         RecalcuatePropertiesFromComponents()
     End Sub
