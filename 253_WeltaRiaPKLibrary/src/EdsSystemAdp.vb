@@ -742,31 +742,31 @@ Public Class EdsSystemAdp
             HorizontalMulls.Clear()
             For Each mm As AMullADP In sourceSystem.HorizontalMulls
                 HorizontalMulls.Add(CType(mm.Clone(), AMullADP))
-                mm.ParentADP = Me
+                HorizontalMulls.Last().ParentADP = Me
             Next
 
             VerticalMullsBetweenDoorFrames.Clear()
             For Each mm As AMullADP In sourceSystem.VerticalMullsBetweenDoorFrames
                 VerticalMullsBetweenDoorFrames.Add(CType(mm.Clone(), AMullADP))
-                mm.ParentADP = Me
+                VerticalMullsBetweenDoorFrames.Last().ParentADP = Me
             Next
 
             VerticalMullsBetweenTransoms.Clear()
             For Each mm As AMullADP In sourceSystem.VerticalMullsBetweenTransoms
                 VerticalMullsBetweenTransoms.Add(CType(mm.Clone(), AMullADP))
-                mm.ParentADP = Me
+                VerticalMullsBetweenTransoms.Last().ParentADP = Me
             Next
 
             DoorFrameAdps.Clear()
             For Each fAdp As EdsFrameAdp In sourceSystem.DoorFrameAdps
                 DoorFrameAdps.Add(CType(fAdp.Clone(), EdsFrameAdp))
-                fAdp.ParentADP = Me
+                DoorFrameAdps.Last().ParentADP = Me
             Next
 
             TransomFrameAdps.Clear()
             For Each fAdp As EdsFrameAdp In sourceSystem.TransomFrameAdps
                 TransomFrameAdps.Add(CType(fAdp.Clone(), EdsFrameAdp))
-                fAdp.ParentADP = Me
+                TransomFrameAdps.Last().ParentADP = Me
             Next
 
             Adorners.Clear()
