@@ -751,7 +751,7 @@ Public Class EdsTransomAdp : Inherits PKLibrary.AEdsAdp
 
             Case "Eds Transom Nominal Width Offset"
                 If HistoryEnabled Then
-                    AddPkLogEntry(CreatePkLogSyncEntry(Me.GetType.Name.ToString, PropertyName, NominalWidth.ToString, TargetQuestion.CurrentFloatValue.ToString, "SyncFromAssignedQuestion"))
+                    AddPkLogEntry(CreatePkLogSyncEntry(Me.GetType.Name.ToString, PropertyName, CalculationSpecifications.NominalOffsets.WidthOffset.ToString, TargetQuestion.CurrentFloatValue.ToString, "SyncFromAssignedQuestion"))
                 End If
                 ' The whole width offset goes on the left side and the right side is zeroed,
                 ' and the height below does the same with bottom and top.
@@ -762,7 +762,7 @@ Public Class EdsTransomAdp : Inherits PKLibrary.AEdsAdp
                 CalculationSpecifications.NominalOffsets.RightSideOffset = 0
             Case "Eds Transom Nominal Height Offset"
                 If HistoryEnabled Then
-                    AddPkLogEntry(CreatePkLogSyncEntry(Me.GetType.Name.ToString, PropertyName, NominalHeight.ToString, TargetQuestion.CurrentFloatValue.ToString, "SyncFromAssignedQuestion"))
+                    AddPkLogEntry(CreatePkLogSyncEntry(Me.GetType.Name.ToString, PropertyName, CalculationSpecifications.NominalOffsets.HeightOffset.ToString, TargetQuestion.CurrentFloatValue.ToString, "SyncFromAssignedQuestion"))
                 End If
                 CalculationSpecifications.NominalOffsets.BottomOffset = TargetQuestion.CurrentFloatValue
                 CalculationSpecifications.NominalOffsets.TopOffset = 0
