@@ -54,7 +54,7 @@ Public Structure GarageDoorImageAdornerInfo
                 _size = value
                 _width = 0.0
                 _height = 0.0
-                ParseSize(_size, _width, _height)
+                ParseSize(If(_size, String.Empty), _width, _height)
             End If
         End Set
     End Property
@@ -84,7 +84,7 @@ Public Structure GarageDoorImageAdornerInfo
                 _offsetAnswer = value
                 _xOffset = 0
                 _yOffset = 0
-                ParseOffset(_offsetAnswer, _xOffset, _yOffset)
+                ParseOffset(If(_offsetAnswer, String.Empty), _xOffset, _yOffset)
             End If
         End Set
     End Property
