@@ -86,7 +86,7 @@ Public Class GarageDoorPanelParametric
     ''' </summary>
     Public Function GetParentGarageDoorAdp() As GarageDoorParametric
         Dim curParent As AAdvacnedDrawingParametric = Me
-        Do While curParent.ParentADP IsNot Nothing
+        Do While curParent IsNot Nothing
             If curParent.Type = AdvancedDrawingParametricTypes.GarageDoor Then
                 Return DirectCast(curParent, GarageDoorParametric)
             End If
