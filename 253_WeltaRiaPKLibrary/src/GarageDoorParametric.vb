@@ -942,7 +942,7 @@ Public Class GarageDoorParametric
 
         If source IsNot Nothing Then
             'load the new answers
-            Me.Sections = source.Sections
+            If source.Sections IsNot Nothing Then Me.Sections = source.Sections
             Me.NumberOfSections = source.NumberOfSections
 
             Me.FinishedOpeningOffsets = source.FinishedOpeningOffsets
