@@ -345,10 +345,10 @@ Public Class GarageDoorSectionParametric
 
         Dim oSource As GarageDoorSectionParametric = TryCast(sourceObject, GarageDoorSectionParametric)
         If oSource IsNot Nothing Then
-            Me.Panels = oSource.Panels
-            Me.NumberOfPanels = oSource.NumberOfPanels
             ' SectionNumber is read-only, so the backing field is copied directly.
             Me._sectionNumber = oSource.SectionNumber
+            If oSource.Panels IsNot Nothing Then Me.Panels = oSource.Panels
+            Me.NumberOfPanels = oSource.NumberOfPanels
         End If
     End Sub
     Protected Overrides Function GetClonedInstance() As AAdvacnedDrawingParametric
