@@ -198,11 +198,11 @@ Public Class GardenWindowCalculationProperties
                 Dim ilp As Integer
                 mw = SharedLibrary.BayBowGWHelpers.GetMullWidthByLocation(gwWindowset, listCenterLocations)
                 ' then get the overall center units width
-                tuw = SharedLibrary.BayBowGWHelpers.GetWidthByLocation(gwWindowset, listTopLocations)
+                tuw = SharedLibrary.BayBowGWHelpers.GetWidthByLocation(gwWindowset, listCenterLocations)
 
                 ' for all the center units, add the extra width to each unit
                 For ilp = 0 To UBound(dCenterUnitsFrameWidth)
-                    dCenterUnitsFrameWidth(ilp) = tuw - mw / (UBound(dCenterUnitsFrameWidth) + 1)
+                    dCenterUnitsFrameWidth(ilp) = (tuw - mw) / (UBound(dCenterUnitsFrameWidth) + 1)
                 Next
 
                 ' for the overall width, add the units width and mull width
@@ -296,7 +296,7 @@ Public Class GardenWindowCalculationProperties
         End If
 
         ' Redo the transom center unit frame height to minus the mull height
-        If dTransomCenterUnitFrameHeight > 0 Then dTransomCenterUnitFrameHeight = dTransomCenterUnitFrameHeight - Me.GetHorizontalMullHeight()
+        If dFrameWidthCos > 0 And dFlankerUnitsFrameWidth > 0 And dTransomCenterUnitFrameHeight > 0 Then dTransomCenterUnitFrameHeight = dTransomCenterUnitFrameHeight - Me.GetHorizontalMullHeight()
     End Sub
 
     Private Function GetCosineOfGardenSlope() As Double
