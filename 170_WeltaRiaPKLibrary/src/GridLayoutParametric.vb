@@ -238,36 +238,37 @@ Public Class GridLayoutParametric
 
             For iRowIndex = 0 To UBound(oGridItems, 1)
                 For iColumnIndex = 0 To UBound(oGridItems, 2)
-                    ' Cells inside both old bounds keep their existing item unchanged, including
-                    ' its position, size and hold flags. Only cells that are new get fresh items.
+                    ' Cells inside both old bounds keep their existing item and its hold flags.
+                    ' Only cells that are new get fresh items. Every item is laid out again.
+                    Dim oGridItem As GridItemParametric
+                    Dim iADPIndex As Integer
                     If Not IsNothing(oOldGridItems) AndAlso (iRowIndex <= UBound(oOldGridItems, 1) And _
                         iColumnIndex <= UBound(oOldGridItems, 2)) Then
 
-                        oGridItems(iRowIndex, iColumnIndex) = oOldGridItems(iRowIndex, iColumnIndex)
+                        oGridItem = oOldGridItems(iRowIndex, iColumnIndex)
                     Else
-                        Dim oGridItem As New GridItemParametric(Me)
-                        Dim iADPIndex As Integer
+                        oGridItem = New GridItemParametric(Me)
                         oGridItem.Row = iRowIndex + 1
                         oGridItem.Column = iColumnIndex + 1
                         oGridItem.Shape = ExtendedShapes.Rectangle
-
-                        ' Start is the origin plus the widths of the preceding columns. For
-                        ' example, StartX 10, Width 200 and 4 columns puts column 3 at 10 + 50 +
-                        ' 50 = 110.
-                        oGridItem.StartX = StartX
-                        For iADPIndex = 0 To iColumnIndex - 1
-                            oGridItem.StartX += Width * oColumnProportions(iADPIndex)
-                        Next
-
-                        oGridItem.StartY = StartY
-                        For iADPIndex = 0 To iRowIndex - 1
-                            oGridItem.StartY += Height * oRowProportions(iADPIndex)
-                        Next
-
-                        oGridItem.Width = Width * oColumnProportions(iColumnIndex)
-                        oGridItem.Height = Height * oRowProportions(iRowIndex)
-                        oGridItems(iRowIndex, iColumnIndex) = oGridItem
                     End If
+
+                    ' Start is the origin plus the widths of the preceding columns. For
+                    ' example, StartX 10, Width 200 and 4 columns puts column 3 at 10 + 50 +
+                    ' 50 = 110.
+                    oGridItem.StartX = StartX
+                    For iADPIndex = 0 To iColumnIndex - 1
+                        oGridItem.StartX += Width * oColumnProportions(iADPIndex)
+                    Next
+
+                    oGridItem.StartY = StartY
+                    For iADPIndex = 0 To iRowIndex - 1
+                        oGridItem.StartY += Height * oRowProportions(iADPIndex)
+                    Next
+
+                    oGridItem.Width = Width * oColumnProportions(iColumnIndex)
+                    oGridItem.Height = Height * oRowProportions(iRowIndex)
+                    oGridItems(iRowIndex, iColumnIndex) = oGridItem
                 Next
             Next
         End If
@@ -455,17 +456,18 @@ Public Class GridLayoutParametric
     End Sub
 
     ''' <summary>
-    ''' The RowCount and ColumnCount setters rebuild the grid after the assignments above. The
-    ''' proportions therefore end up as even shares, and the new item array holds the same item
-    ''' instances as the source.
+    ''' The arrays are copied, but they hold the same item instances as the source. The counts
+    ''' are set directly, so the grid is not rebuilt and the copied proportions are kept.
     ''' </summary>
     Public Sub CopyFromExisting(ByVal SourceObject As GridLayoutParametric)
         MyBase.CopyFromExisting(SourceObject)
-        oGridItems = SourceObject.oGridItems
-        oRowProportions = SourceObject.oRowProportions
-        oColumnProportions = SourceObject.oColumnProportions
-        RowCount = SourceObject.RowCount
-        ColumnCount = SourceObject.ColumnCount
+        oGridItems = CType(SourceObject.oGridItems.Clone(), GridItemParametric(,))
+        oRowProportions = CType(SourceObject.oRowProportions.Clone(), Double())
+        oColumnProportions = CType(SourceObject.oColumnProportions.Clone(), Double())
+        iRowCount = SourceObject.RowCount
+        iColumnCount = SourceObject.ColumnCount
+        OnPropertyChanged("RowCount")
+        OnPropertyChanged("ColumnCount")
         SizingOption = SourceObject.SizingOption
         DrawGridItems = SourceObject.DrawGridItems
 

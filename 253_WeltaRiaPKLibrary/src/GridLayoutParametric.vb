@@ -234,8 +234,7 @@ Public Class GridLayoutParametric
 
             ' ReDim without Preserve replaces the array with an empty one, so the old cells
             ' are saved above first. Existing cells in the overlapping rows and columns are
-            ' reused as they are: their position, size and Hold flags are not recomputed. Only
-            ' new cells are laid out from the even shares.
+            ' reused and keep their Hold flags. Every cell is laid out from the even shares.
             ReDim oGridItems(RowCount - 1, ColumnCount - 1)
             ReDim oRowProportions(RowCount - 1)
             ReDim oColumnProportions(ColumnCount - 1)
@@ -250,16 +249,16 @@ Public Class GridLayoutParametric
 
             For r As Integer = 0 To UBound(oGridItems, 1)
                 For c As Integer = 0 To UBound(oGridItems, 2)
+                    Dim oGridItem As GridItemParametric
                     If Not IsNothing(oPrevGridItems) AndAlso _
                         (r <= UBound(oPrevGridItems, 1) And c <= UBound(oPrevGridItems, 2)) Then
-                        Me.oGridItems(r, c) = oPrevGridItems(r, c)
-                        Continue For
+                        oGridItem = oPrevGridItems(r, c)
+                    Else
+                        oGridItem = New GridItemParametric(Me)
+                        oGridItem.Row = r + 1
+                        oGridItem.Column = c + 1
+                        oGridItem.Shape = ExtendedShapes.Rectangle
                     End If
-
-                    Dim oGridItem As New GridItemParametric(Me)
-                    oGridItem.Row = r + 1
-                    oGridItem.Column = c + 1
-                    oGridItem.Shape = ExtendedShapes.Rectangle
                     ' A cell's start is the container start plus the widths of the columns
                     ' before it. For example, Width 300 with 3 columns gives shares of 1/3, so
                     ' column index 2 starts at StartX + 200 and is 100 wide.
@@ -454,9 +453,9 @@ Public Class GridLayoutParametric
     End Sub
 
     ''' <summary>
-    ''' Assigning the source's arrays shares them with the source rather than copying. Setting
-    ''' RowCount and ColumnCount below then regenerates: the cell objects are kept and shared
-    ''' with the source, but the proportion arrays just taken are replaced with even shares.
+    ''' The source's arrays are copied, but the cell objects in them are shared with the source.
+    ''' The counts are set directly, so the grid is not regenerated and the copied proportions
+    ''' are kept.
     ''' </summary>
     Overrides Sub CopyFromExisting(ByVal SourceObject As AAdvacnedDrawingParametric)
 
@@ -464,11 +463,13 @@ Public Class GridLayoutParametric
 
         Dim oSourceLayout As GridLayoutParametric = TryCast(SourceObject, GridLayoutParametric)
         If Not (oSourceLayout Is Nothing) Then
-            Me.oGridItems = oSourceLayout.oGridItems
-            Me.oRowProportions = oSourceLayout.oRowProportions
-            Me.oColumnProportions = oSourceLayout.oColumnProportions
-            Me.RowCount = oSourceLayout.RowCount
-            Me.ColumnCount = oSourceLayout.ColumnCount
+            Me.oGridItems = CType(oSourceLayout.oGridItems.Clone(), GridItemParametric(,))
+            Me.oRowProportions = CType(oSourceLayout.oRowProportions.Clone(), Double())
+            Me.oColumnProportions = CType(oSourceLayout.oColumnProportions.Clone(), Double())
+            Me.iRowCount = oSourceLayout.RowCount
+            Me.iColumnCount = oSourceLayout.ColumnCount
+            Me.OnPropertyChanged("RowCount")
+            Me.OnPropertyChanged("ColumnCount")
             Me.SizingOption = oSourceLayout.SizingOption
             Me.DrawGridItems = oSourceLayout.DrawGridItems
         End If
