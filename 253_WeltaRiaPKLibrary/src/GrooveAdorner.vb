@@ -237,8 +237,8 @@ Public Class GrooveAdorner
                 oOverallDivisionBounds.Left += CalculationSpecifications.LeftDivisionSizeOffset
                 oOverallDivisionBounds.Right -= CalculationSpecifications.RightDivisionSizeOffset
             Case GeneralOrientations.Horizontal
-                oOverallDivisionBounds.Top += CalculationSpecifications.LeftDivisionSizeOffset
-                oOverallDivisionBounds.Bottom -= CalculationSpecifications.RightDivisionSizeOffset
+                oOverallDivisionBounds.Top -= CalculationSpecifications.LeftDivisionSizeOffset
+                oOverallDivisionBounds.Bottom += CalculationSpecifications.RightDivisionSizeOffset
             Case Else
                 Throw New NotImplementedException()
         End Select
