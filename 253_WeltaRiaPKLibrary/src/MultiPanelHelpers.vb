@@ -143,7 +143,7 @@ Public Class MultiPanelHelpers
 			If width > 0 Then width += TotalPanelPositionAdjustments()
 
 			' Make sure the result doesn't go below zero.
-			If width < 0 Then width = -1
+			If width < 0 Then width = 0
 
 			' Return the overall width.
 			Return width
