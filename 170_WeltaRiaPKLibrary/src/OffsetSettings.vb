@@ -293,8 +293,8 @@ Public Class OffsetSettings
     ''' <remarks></remarks>
     Public Overrides Function ToString() As String
         ' The order left, right, top, bottom matches the index order that Parse reads. Both
-        ' use the current culture.
-        Return dLeftSideOffset.ToString & "," & dRightSideOffset.ToString & "," & dTopOffset.ToString & "," & dBottomOffset.ToString
+        ' use the invariant culture, so a decimal comma cannot split a value.
+        Return dLeftSideOffset.ToString(CultureInfo.InvariantCulture) & "," & dRightSideOffset.ToString(CultureInfo.InvariantCulture) & "," & dTopOffset.ToString(CultureInfo.InvariantCulture) & "," & dBottomOffset.ToString(CultureInfo.InvariantCulture)
     End Function
 
 #End Region
@@ -311,13 +311,13 @@ Public Class OffsetSettings
             For Idx As Integer = 0 To arrStrVals.GetUpperBound(0)
                 Select Case Idx
                     Case 0
-                        orcNewSetting.LeftSideOffset = Double.Parse(arrStrVals(Idx))
+                        orcNewSetting.LeftSideOffset = Double.Parse(arrStrVals(Idx), CultureInfo.InvariantCulture)
                     Case 1
-                        orcNewSetting.RightSideOffset = Double.Parse(arrStrVals(Idx))
+                        orcNewSetting.RightSideOffset = Double.Parse(arrStrVals(Idx), CultureInfo.InvariantCulture)
                     Case 2
-                        orcNewSetting.TopOffset = Double.Parse(arrStrVals(Idx))
+                        orcNewSetting.TopOffset = Double.Parse(arrStrVals(Idx), CultureInfo.InvariantCulture)
                     Case 3
-                        orcNewSetting.BottomOffset = Double.Parse(arrStrVals(Idx))
+                        orcNewSetting.BottomOffset = Double.Parse(arrStrVals(Idx), CultureInfo.InvariantCulture)
                 End Select
             Next
             Return orcNewSetting

@@ -347,8 +347,8 @@ Public Class OffsetSettings
     End Operator
 
     Overrides Function ToString() As String
-        Return dLeftSideOffset.ToString & "," & dRightSideOffset.ToString & "," & dTopOffset.ToString & "," & _
-            dBottomOffset.ToString
+        Return dLeftSideOffset.ToString(Globalization.CultureInfo.InvariantCulture) & "," & dRightSideOffset.ToString(Globalization.CultureInfo.InvariantCulture) & "," & dTopOffset.ToString(Globalization.CultureInfo.InvariantCulture) & "," & _
+            dBottomOffset.ToString(Globalization.CultureInfo.InvariantCulture)
     End Function
 
 #Region "INotifyPropertyChanged Members"
