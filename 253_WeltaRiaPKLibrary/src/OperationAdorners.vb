@@ -111,9 +111,9 @@ Public Class SwingingOperationAdorner
                 'calc the 3 points of the left swing (note that the 3rd point is just the first two flipped in Y)
                 Dim p1 As New PointD(oBounds.Right, oBounds.Top)
                 Dim p2 As New PointD(oBounds.Right, oBounds.Bottom)
-                ' Bottom + (Top - Bottom) reduces to Top, so p3 starts at the top-left corner.
+                ' Bottom + (Top - Bottom) / 2 is mid-height, so p3 starts at the middle of the left edge.
                 ' It keeps that value only if the mid-height search below finds no crossing.
-                Dim p3 As New PointD(oBounds.Left, oBounds.Bottom + (oBounds.Top - oBounds.Bottom))
+                Dim p3 As New PointD(oBounds.Left, oBounds.Bottom + (oBounds.Top - oBounds.Bottom) / 2)
 
                 Dim oTempPoint As PointD
                 Dim oTempVector As VectorComponent
@@ -222,9 +222,9 @@ Public Class SwingingOperationAdorner
                 'calc the 3 points of the right swing (note that the 3rd point is just the first two flipped in Y)
                 Dim p1 As New PointD(oBounds.Left, oBounds.Top)
                 Dim p2 As New PointD(oBounds.Left, oBounds.Bottom)
-                ' As for Left, this reduces to the top-right corner and is only a fallback for
+                ' As for Left, p3 starts at the middle of the right edge and is only a fallback for
                 ' when no crossing is found.
-                Dim p3 As New PointD(oBounds.Right, oBounds.Bottom + (oBounds.Top - oBounds.Bottom))
+                Dim p3 As New PointD(oBounds.Right, oBounds.Bottom + (oBounds.Top - oBounds.Bottom) / 2)
 
                 Dim oTempPoint As PointD
                 Dim oTempVector As VectorComponent
