@@ -70,11 +70,16 @@ Public Class PKDataAccess
         If ConnectionExists() Then
             _conn.Open()
 
-            Using cmd As IDbCommand = _conn.CreateCommand
-                cmd.CommandText = SQL
-                AddParameters(cmd, Parameters)
-                dr = cmd.ExecuteReader(CommandBehavior.CloseConnection)
-            End Using
+            Try
+                Using cmd As IDbCommand = _conn.CreateCommand
+                    cmd.CommandText = SQL
+                    AddParameters(cmd, Parameters)
+                    dr = cmd.ExecuteReader(CommandBehavior.CloseConnection)
+                End Using
+            Catch
+                _conn.Close()
+                Throw
+            End Try
         Else
             Return Nothing
         End If
@@ -221,19 +226,21 @@ Public Class PKDataAccess
             ' The shared connection is opened and closed once per call.
             _conn.Open()
 
-            Using comm As IDbCommand = _conn.CreateCommand
-                comm.CommandType = CommandType.Text
-                comm.CommandText = query
+            Try
+                Using comm As IDbCommand = _conn.CreateCommand
+                    comm.CommandType = CommandType.Text
+                    comm.CommandText = query
 
-                AddParameters(comm, parameters)
+                    AddParameters(comm, parameters)
 
-                Using da As Common.DbDataAdapter = _dataAccess.CreateDataAdapterObject()
-                    da.SelectCommand = comm
-                    da.Fill(returnSet)
+                    Using da As Common.DbDataAdapter = _dataAccess.CreateDataAdapterObject()
+                        da.SelectCommand = comm
+                        da.Fill(returnSet)
+                    End Using
                 End Using
-            End Using
-
-            _conn.Close()
+            Finally
+                _conn.Close()
+            End Try
         End If
 
         Return returnSet
