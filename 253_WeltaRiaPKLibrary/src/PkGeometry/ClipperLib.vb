@@ -98,12 +98,15 @@ Namespace PkGeometry
         Public Overrides Function Compare(x As ClipperLib.IntPoint, y As ClipperLib.IntPoint) As Integer
             Dim result = Me.GetSweep(x).CompareTo(Me.GetSweep(y))
             ' Different points with the same sweep are ordered with the arc's start point first;
-            ' otherwise x is placed after y.
+            ' otherwise they are ordered by X, then by Y.
             If result = 0 AndAlso x <> y Then
                 If x = Me._arc.StartPoint Then
                     result = -1
-                Else
+                ElseIf y = Me._arc.StartPoint Then
                     result = 1
+                Else
+                    result = x.X.CompareTo(y.X)
+                    If result = 0 Then result = x.Y.CompareTo(y.Y)
                 End If
             End If
             Return result
