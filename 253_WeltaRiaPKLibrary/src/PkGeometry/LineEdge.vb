@@ -254,8 +254,8 @@ Public Class LineEdge
         Dim nX, nY As Double
         ' Cramer's rule. For lines (0,0)-(10,10) and (0,10)-(10,0): d = -200, nX = -1000 and nY =
         ' -1000, giving (5, 5).
-        nX = p0b * p1v - p1b * p0v
-        nY = p1a * p0v - p0a * p1v
+        nX = CDbl(p0b) * p1v - CDbl(p1b) * p0v
+        nY = CDbl(p1a) * p0v - CDbl(p0a) * p1v
 
         ' CLng rounds to the nearest integer with ties to even, snapping the crossing to a grid
         ' point.
