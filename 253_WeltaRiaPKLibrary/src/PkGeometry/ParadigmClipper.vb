@@ -105,7 +105,7 @@ Namespace PkGeometry
                 Dim expectOneResult = Execute(ClipperLib.ClipType.ctDifference, ClipperLib.PolyFillType.pftNonZero)
                 ' A cut that removes the subject entirely or splits it into several pieces is
                 ' recorded as an error and returns Nothing.
-                If expectOneResult.Count = 1 Then Return expectOneResult.Single
+                If expectOneResult IsNot Nothing AndAlso expectOneResult.Count = 1 Then Return expectOneResult.Single
                 _errors.Add(ParadigmClipperError.OperationExpectsSingleResult)
             End If
             Return Nothing
@@ -145,9 +145,8 @@ Namespace PkGeometry
 
         Public Overloads Function AddPaths(shapes As IEnumerable(Of IEnumerable(Of AEdge)), polyType As ClipperLib.PolyType) As IList(Of ParadigmClipperError)
             Dim result As New List(Of ParadigmClipperError)
-            ' Each shape must be a List(Of AEdge) at run time; any other sequence fails the cast
-            ' in the loop.
-            For Each Shape As List(Of AEdge) In shapes
+            ' Each shape may be any sequence of edges.
+            For Each Shape As IEnumerable(Of AEdge) In shapes
                 result.AddRange(AddPath(Shape, polyType))
             Next
             Return result
