@@ -230,7 +230,7 @@ Public Class ParadigmClipperOffset
         GenerateOffsetArcInvertCW()
         If _offsetArc.Radius < Edge.AxisTolerance Then Return False
         Dim StartAngle As Angle = _arc.StartAngle
-        If Math.Abs(StartAngle.Radians - _offsetArc.StartAngle.Radians) > Math.PI / 2 Then Return False
+        If Math.Abs(Math.IEEERemainder(StartAngle.Radians - _offsetArc.StartAngle.Radians, 2 * Math.PI)) > Math.PI / 2 Then Return False
       End If
       Return True
     End Function
@@ -532,6 +532,7 @@ Public Class ParadigmClipperOffset
     End If
     Dim oToBeRemoved As New List(Of OffsetNode)(_nodes.Where(Function(n) Not n.ValidForOffset))
     oToBeRemoved.ForEach(Sub(n) _nodes.Remove(n))
+    If _nodes.Count = 0 Then Return
 
     Dim StartPoint As ClipperLib.IntPoint = ParadigmClipper.GetLeftBottomPoint(_nodes.Select(Function(n) n.StartPoint), _nodes(0).Edge)
     Dim oNodes As New Queue(Of OffsetNode)(_nodes)
