@@ -1196,11 +1196,11 @@ Public Class RadiusComponent
 
     Public ReadOnly Property RadiusDirection() As ArcDirections
         Get
-            ' A positive sweep is reported as Clockwise, and a zero sweep gives NotSpecified.
+            ' A positive sweep is reported as CounterClockwise, and a zero sweep gives NotSpecified.
             If Me.SweepAngle > 0 Then
-                Return ArcDirections.Clockwise
-            ElseIf Me.SweepAngle < 0 Then
                 Return ArcDirections.CounterClockwise
+            ElseIf Me.SweepAngle < 0 Then
+                Return ArcDirections.Clockwise
             End If
             Return ArcDirections.NotSpecified
         End Get

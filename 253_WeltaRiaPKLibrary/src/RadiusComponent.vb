@@ -820,9 +820,9 @@ Public Class RadiusComponent
   Public ReadOnly Property RadiusDirection As ArcDirections
     Get
       If Me.SweepAngle > 0 Then
-        Return ArcDirections.Clockwise
-      ElseIf Me.SweepAngle < 0 Then
         Return ArcDirections.CounterClockwise
+      ElseIf Me.SweepAngle < 0 Then
+        Return ArcDirections.Clockwise
       Else
         Return ArcDirections.NotSpecified
       End If
