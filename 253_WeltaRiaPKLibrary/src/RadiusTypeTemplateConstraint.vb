@@ -94,9 +94,9 @@ Public MustInherit Class ARadiusTypeTemplateConstraint
             mEndRadiusVector.GenerateFromStartPointEndPoint(mRadiusLine.MidPoint, mRadiusLine.EndPoint)
 
             'Rotate the EndVector to the correct direction (set as clockwise)
-            If mRadius.SweepAngle > 0 Then
-                ' The sign of the existing sweep is kept, and only its size is replaced by the
-                ' target.
+            If (mRadius.SweepAngle > 0) Xor (Me.RadiusTypeConstraintOption = RadiusTypeConstraintOptions.InvertedHalfCircle OrElse Me.RadiusTypeConstraintOption = RadiusTypeConstraintOptions.InvertedQuarterCircle) Then
+                ' The sign of the existing sweep is kept (reversed for the inverted options), and
+                ' only its size is replaced by the target.
                 mEndRadiusVector.Direction = mStartRadiusVector.Direction + Me.GetTargetSweepAngle()
             Else
                 mEndRadiusVector.Direction = mStartRadiusVector.Direction - Me.GetTargetSweepAngle()
@@ -109,13 +109,13 @@ Public MustInherit Class ARadiusTypeTemplateConstraint
             ' circle gives 20 / sin(π/4) ≈ 28.28.
             mRadiusVector = New VectorComponent
             'Take half the length of the chord, and divide by the sin of the half sweep angle to get the radius
-            mRadiusVector.GenerateFromMagnitudeAndDirection(mRadiusLine.Length / 2 / Math.Sin(SweepAngle / 2), mStartRadiusVector.Direction + Math.PI)
+            mRadiusVector.GenerateFromMagnitudeAndDirection(mRadiusLine.Length / 2 / Math.Sin(SweepAngle / 2), mStartRadiusVector.Direction + Math.PI + Math.Sign(mEndRadiusVector.Direction - mStartRadiusVector.Direction) * (Math.PI / 2 - SweepAngle / 2))
 
             'Set the radius values
             mRadius.CenterPoint = mRadiusVector.GetDestinationPoint(mRadiusLine.StartPoint)
             mRadius.Radius = mRadiusVector.Magnitude
-            mRadius.StartAngle = mStartRadiusVector.Direction
-            mRadius.EndAngle = mEndRadiusVector.Direction
+            mRadius.StartAngle = mRadiusVector.Direction - Math.PI
+            mRadius.EndAngle = mRadiusVector.Direction - Math.PI + (mEndRadiusVector.Direction - mStartRadiusVector.Direction)
 
         Next
 
