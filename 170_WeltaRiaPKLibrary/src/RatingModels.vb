@@ -249,6 +249,7 @@ Public Class RatingQuestionFilter
     Public Function AddQuestions(ByVal SourceWindow As WeltaRia.AWindow, ByVal alQuestionList As WeltaRia.QuestionList, ByVal RuleRequirement As RatingRuleRequirement) As Boolean
         Me.AddQuestions(alQuestionList)
         Me.RelatedRequirements.Add(RuleRequirement)
+        Me.SourceWindows.Add(SourceWindow)
         _bCalculatedOrder = False
     End Function
     ''' <summary>
@@ -397,14 +398,15 @@ Public Class RatingQuestionFilterCollection
     ''' <summary>
     ''' An existing key absorbs the incoming filter and the incoming object is dropped. Rules and
     ''' requirements are appended without removing duplicates. Questions go through AddQuestions, so
-    ''' duplicates and other names are skipped and the order is recalculated. SourceWindows are not
-    ''' merged. Always returns True.
+    ''' duplicates and other names are skipped and the order is recalculated. SourceWindows are
+    ''' appended too. Always returns True.
     ''' </summary>
     Public Function AddQuestionFilter(ByVal QuestionFilter As RatingQuestionFilter) As Object
         If Me.ContainsKey(QuestionFilter.Key) Then
             Me.Item(QuestionFilter.Key).RelatedRules.AddRange(QuestionFilter.RelatedRules)
             Me.Item(QuestionFilter.Key).AddQuestions(QuestionFilter.Questions)
             Me.Item(QuestionFilter.Key).RelatedRequirements.AddRange(QuestionFilter.RelatedRequirements)
+            Me.Item(QuestionFilter.Key).SourceWindows.AddRange(QuestionFilter.SourceWindows)
             Return True
         Else
             Me.Add(QuestionFilter.Key, QuestionFilter)

@@ -119,6 +119,7 @@ Public Class RatingQuestionFilter
     Public Sub AddQuestions(ByVal SourceWindow As AWindow, ByVal alQuestionList As QuestionList, ByVal RuleRequirement As RatingRuleRequirement)
         AddQuestions(alQuestionList)
         RelatedRequirements.Add(RuleRequirement)
+        SourceWindows.Add(SourceWindow)
         _bCalculatedOrder = False
     End Sub
     Public Function AddQuestions(ByVal alQuestionList As QuestionList) As Boolean
@@ -283,6 +284,7 @@ Public Class RatingQuestionFilterCollection
             Me(QuestionFilter.Key).RelatedRules.AddRange(QuestionFilter.RelatedRules)
             Me(QuestionFilter.Key).AddQuestions(QuestionFilter.Questions)
             Me(QuestionFilter.Key).RelatedRequirements.AddRange(QuestionFilter.RelatedRequirements)
+            Me(QuestionFilter.Key).SourceWindows.AddRange(QuestionFilter.SourceWindows)
             Return True
         Else
             Me.Add(QuestionFilter.Key, QuestionFilter)
