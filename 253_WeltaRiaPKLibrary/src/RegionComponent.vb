@@ -63,17 +63,19 @@ Public Class RegionComponent
        Me.New()
 
        For Each newComponent In newComponents
-           Select Case newComponent.GetType()
+           Dim oItem As Object = newComponent
+           If TypeOf oItem Is DorroTo.RenderControl.Primes.DrawRegion.RegionItem Then
+               oItem = CType(oItem, DorroTo.RenderControl.Primes.DrawRegion.RegionItem).Item
+           End If
+           Select Case oItem.GetType()
                Case GetType(DorroTo.RenderControl.Primes.DrawRegion.RegionLine)
-                   Dim RegionItem As DorroTo.RenderControl.Primes.DrawRegion.RegionItem = newComponent
-                   Dim RegionLine As DorroTo.RenderControl.Primes.DrawRegion.RegionLine = RegionItem.Item
+                   Dim RegionLine As DorroTo.RenderControl.Primes.DrawRegion.RegionLine = CType(oItem, DorroTo.RenderControl.Primes.DrawRegion.RegionLine)
 
                    Dim NewLC As New LineComponent(New PointD(RegionLine.X1, RegionLine.Y1), New PointD(RegionLine.X2, RegionLine.Y2), Me.FillColor.ToArgb, False)
                    Me.Components.Add(NewLC)
 
                Case GetType(DorroTo.RenderControl.Primes.DrawRegion.RegionArc)
-                   Dim RegionItem As DorroTo.RenderControl.Primes.DrawRegion.RegionItem = newComponent
-                   Dim RegionArc As DorroTo.RenderControl.Primes.DrawRegion.RegionArc = RegionItem.Item
+                   Dim RegionArc As DorroTo.RenderControl.Primes.DrawRegion.RegionArc = CType(oItem, DorroTo.RenderControl.Primes.DrawRegion.RegionArc)
 
                    Dim NewRC As New RadiusComponent(RegionArc.Radius, New PointD(RegionArc.CenterX, RegionArc.CenterY), RegionArc.StartAngle, RegionArc.EndAngle, Me.FillColor.ToArgb)
                    Me.Components.Add(NewRC)
@@ -96,17 +98,19 @@ Public Class RegionComponent
        Me.FillColor = Color.FromArgb(newColor)
 
        For Each newComponent In newComponents
-           Select Case newComponent.GetType()
+           Dim oItem As Object = newComponent
+           If TypeOf oItem Is DorroTo.RenderControl.Primes.DrawRegion.RegionItem Then
+               oItem = CType(oItem, DorroTo.RenderControl.Primes.DrawRegion.RegionItem).Item
+           End If
+           Select Case oItem.GetType()
                Case GetType(DorroTo.RenderControl.Primes.DrawRegion.RegionLine)
-                   Dim RegionItem As DorroTo.RenderControl.Primes.DrawRegion.RegionItem = newComponent
-                   Dim RegionLine As DorroTo.RenderControl.Primes.DrawRegion.RegionLine = RegionItem.Item
+                   Dim RegionLine As DorroTo.RenderControl.Primes.DrawRegion.RegionLine = CType(oItem, DorroTo.RenderControl.Primes.DrawRegion.RegionLine)
 
                    Dim NewLC As New LineComponent(New PointD(RegionLine.X1, RegionLine.Y1), New PointD(RegionLine.X2, RegionLine.Y2), Me.FillColor.ToArgb, False)
                    Me.Components.Add(NewLC)
 
                Case GetType(DorroTo.RenderControl.Primes.DrawRegion.RegionArc)
-                   Dim RegionItem As DorroTo.RenderControl.Primes.DrawRegion.RegionItem = newComponent
-                   Dim RegionArc As DorroTo.RenderControl.Primes.DrawRegion.RegionArc = RegionItem.Item
+                   Dim RegionArc As DorroTo.RenderControl.Primes.DrawRegion.RegionArc = CType(oItem, DorroTo.RenderControl.Primes.DrawRegion.RegionArc)
 
                    Dim NewRC As New RadiusComponent(RegionArc.Radius, New PointD(RegionArc.CenterX, RegionArc.CenterY), RegionArc.StartAngle, RegionArc.EndAngle, Me.FillColor.ToArgb)
                    Me.Components.Add(NewRC)
@@ -123,6 +127,8 @@ Public Class RegionComponent
    Public Sub New(ByVal SourceDrawRegion As DorroTo.RenderControl.Primes.DrawRegion)
      ' Put any initialization logic in here
      Me.New()
+
+     Me.FillColor = SourceDrawRegion.Fill
 
      ' Only Line and Arc items become edges. Any other item type is skipped.
      For Each DrawRegionItem As DorroTo.RenderControl.Primes.DrawRegion.RegionItem In SourceDrawRegion.RegionItems
@@ -144,7 +150,6 @@ Public Class RegionComponent
        End Select
      Next DrawRegionItem
 
-     Me.FillColor = SourceDrawRegion.Fill
      Me.KeepColorWhenSelected = SourceDrawRegion.KeepColorWhenSelected
    End Sub
 
