@@ -309,10 +309,11 @@ Partial Public Class SharedLibrary
         Public Shared Function LoadDXFToPrimeContainer(dxfPath As String) As ArrayList
             ' A missing file, a drawing with no containers, or any exception while opening or
             ' rendering all return Nothing instead of throwing.
+            Dim stream As StreamReader = Nothing
             Try
                 Dim oFile As New FileInfo(dxfPath)
                 If oFile.Exists Then
-                    Dim stream As StreamReader = File.OpenText(dxfPath)
+                    stream = File.OpenText(dxfPath)
                     Dim oDXFPC As ArrayList = New DorroTo.RenderControl.DrawDXF.RenderDXF().RenderDXFDrawing(stream)
                     If Not oDXFPC Is Nothing AndAlso oDXFPC.Count > 0 Then
                         For Each oContainer As DorroTo.RenderControl.Primes.PrimeContainer In oDXFPC
@@ -334,6 +335,8 @@ Partial Public Class SharedLibrary
                 End If
             Catch ex As Exception
                 Return Nothing
+            Finally
+                If stream IsNot Nothing Then stream.Close()
             End Try
             Return Nothing
         End Function

@@ -445,10 +445,10 @@ Partial Public Class SharedLibrary
                                                                                 End If
                                                                             End If
 
-                                                                            FinalList = WindowOffsets.SubSet(GenericBaseWindowSeriesId, EmptyProduct, GenericProduct, EmptyBaseProduct, ProductConfiguration)
+                                                                            FinalList = GenericWinOffsets.SubSet(GenericBaseWindowSeriesId, EmptyProduct, GenericProduct, EmptyBaseProduct, ProductConfiguration)
 
                                                                             If FinalList.Count = 0 Then
-                                                                                FinalList = WindowOffsets.SubSet(GenericBaseWindowSeriesId, EmptyProduct, GenericProduct, EmptyBaseProduct, NoConfig)
+                                                                                FinalList = GenericWinOffsets.SubSet(GenericBaseWindowSeriesId, EmptyProduct, GenericProduct, EmptyBaseProduct, NoConfig)
                                                                             End If
                                                                         End If
                                                                     End If
@@ -550,10 +550,11 @@ ExitFunction:
         ''' anything in the load throws.
         ''' </summary>
         Public Shared Function LoadDXFToPrimeContainer(ByVal dxfPath As String) As ArrayList
+            Dim TempDxfStream As System.IO.StreamReader = Nothing
             Try
                 Dim TempDxfInfo As New System.IO.FileInfo(dxfPath)
                 If TempDxfInfo.Exists Then
-                    Dim TempDxfStream As System.IO.StreamReader = System.IO.File.OpenText(dxfPath)
+                    TempDxfStream = System.IO.File.OpenText(dxfPath)
 
                     Dim AllContainers As ArrayList = (New DrawDXF.RenderDXF).RenderDXFDrawing(TempDxfStream)
 
@@ -580,6 +581,8 @@ ExitFunction:
                 End If
             Catch ex As Exception
                 Return Nothing
+            Finally
+                If TempDxfStream IsNot Nothing Then TempDxfStream.Close()
             End Try
 
             Return Nothing
