@@ -566,15 +566,18 @@ Partial Public Class SharedLibrary
             Dim blnCopy As Boolean
             For Each oCmp As IComponent In SourceComponents
                 blnCopy = True
+                Dim blnPassedSelf As Boolean = False
                 For Each oCmpTest As IComponent In SourceComponents
                     ' The reference comparison skips only the component itself, so a separate but
-                    ' equal copy still counts as covering it.
+                    ' equal copy still counts as covering it; of equal copies the first is kept.
+                    If oCmp Is oCmpTest Then blnPassedSelf = True
                     If oCmp Is oCmpTest = False Then
                         If oCmp.ComponentType = ComponentTypes.Line And oCmpTest.ComponentType = ComponentTypes.Line Then
-                            ' A line is dropped when both its end points lie on another line. Two
-                            ' identical lines each cover the other, so both are dropped.
+                            ' A line is dropped when both its end points lie on another line.
                             If oCmpTest.IsPointOnLine(oCmp.StartPoint) = True And oCmpTest.IsPointOnLine(oCmp.EndPoint) Then
-                                blnCopy = False
+                                If Not blnPassedSelf Or Not (oCmp.IsPointOnLine(oCmpTest.StartPoint) = True And oCmp.IsPointOnLine(oCmpTest.EndPoint)) Then
+                                    blnCopy = False
+                                End If
                             End If
                         ElseIf oCmp.ComponentType = ComponentTypes.Radius And oCmpTest.ComponentType = ComponentTypes.Radius Then
                             If Math.Abs(CType(oCmp, RadiusComponent).CenterPoint.X - CType(oCmpTest, RadiusComponent).CenterPoint.X) < 0.001 And
@@ -582,10 +585,12 @@ Partial Public Class SharedLibrary
                                 If Math.Abs(CType(oCmp, RadiusComponent).Radius - CType(oCmpTest, RadiusComponent).Radius) < 0.001 Then
                                     ' An arc is dropped when another arc with the same center and
                                     ' radius spans its angle range, allowing 0.001 of slack.
-                                    ' Identical arcs also drop each other.
                                     If CType(oCmp, RadiusComponent).StartAngle >= CType(oCmpTest, RadiusComponent).StartAngle - 0.001 And
                                     CType(oCmp, RadiusComponent).EndAngle <= CType(oCmpTest, RadiusComponent).EndAngle + 0.001 Then
-                                        blnCopy = False
+                                        If Not blnPassedSelf Or Not (CType(oCmpTest, RadiusComponent).StartAngle >= CType(oCmp, RadiusComponent).StartAngle - 0.001 And
+                                        CType(oCmpTest, RadiusComponent).EndAngle <= CType(oCmp, RadiusComponent).EndAngle + 0.001) Then
+                                            blnCopy = False
+                                        End If
                                     End If
                                 End If
                             End If

@@ -24,12 +24,12 @@ Partial Public Class SharedLibrary
                             Dim TestVector As New VectorComponent
                             RefVector.GenerateFromStartPointEndPoint(SourceComponent.StartPoint, SourceComponent.EndPoint)
                             TestVector.GenerateFromStartPointEndPoint(SourceComponent.StartPoint, SourcePoint)
-                            Select Case TestVector.Direction
-                                ' A point counts when its direction from the start point is at
-                                ' most the reference direction plus 1e-6, or at least the
-                                ' reference plus π minus 1e-6. The 1e-6 lets points lying exactly
+                            Select Case (TestVector.Direction - RefVector.Direction + 2 * Math.PI) Mod (2 * Math.PI)
+                                ' A point counts when its direction from the start point, taken
+                                ' relative to the reference direction within 0 to 2π, is at most
+                                ' 1e-6, or at least π minus 1e-6. The 1e-6 lets points lying exactly
                                 ' on the line pass despite rounding.
-                                Case Is <= RefVector.Direction + 0.000001, Is >= RefVector.Direction + Math.PI - 0.000001
+                                Case Is <= 0.000001, Is >= Math.PI - 0.000001
                                     Count += 1
                             End Select
                         Case ComponentTypes.Radius
@@ -57,8 +57,8 @@ Partial Public Class SharedLibrary
                                 RefVector.GenerateFromStartPointEndPoint(RefLine.StartPoint, RefLine.EndPoint)
                                 TestVector.GenerateFromStartPointEndPoint(RefLine.StartPoint, SourcePoint)
                             End If
-                            Select Case TestVector.Direction
-                                Case Is <= RefVector.Direction + 0.000001, Is >= RefVector.Direction + Math.PI - 0.000001
+                            Select Case (TestVector.Direction - RefVector.Direction + 2 * Math.PI) Mod (2 * Math.PI)
+                                Case Is <= 0.000001, Is >= Math.PI - 0.000001
                                     Count += 1
                             End Select
                     End Select

@@ -169,7 +169,7 @@ Partial Public Class SharedLibrary
 
         ''' <summary>
         ''' Drops any line whose two endpoints both lie on another line, and any arc lying inside
-        ''' another arc with the same center and radius. The rest come back as new objects. Pieces
+        ''' another arc with the same center and radius; of equal copies the first is kept. The rest come back as new objects. Pieces
         ''' of other types are left out.
         ''' </summary>
         Public Shared Function SimplifyComponentList(ByVal SourceComponents() As IComponent) As IComponent()
@@ -177,16 +177,23 @@ Partial Public Class SharedLibrary
             For Each evaluationComponent As IComponent In SourceComponents
                 'determine if any other line contains this line or radius contains this radius
                 Dim AddComponent As Boolean = True
+                Dim PassedSelf As Boolean = False
                 For Each testComponent As IComponent In SourceComponents
                     ' Skips only the same instance, so a separate but equal piece is still
                     ' compared.
-                    If evaluationComponent Is testComponent Then Continue For
+                    If evaluationComponent Is testComponent Then
+                        PassedSelf = True
+                        Continue For
+                    End If
                     If evaluationComponent.ComponentType = ComponentTypes.Line And testComponent.ComponentType = ComponentTypes.Line Then
                         'if both points of the evaluation component exist on the test component
                         If testComponent.IsPointOnLine(evaluationComponent.StartPoint) = True And _
                         testComponent.IsPointOnLine(evaluationComponent.EndPoint) = True Then
                             'don't add this component into the collection
-                            AddComponent = False
+                            If Not PassedSelf Or Not (evaluationComponent.IsPointOnLine(testComponent.StartPoint) = True And _
+                            evaluationComponent.IsPointOnLine(testComponent.EndPoint) = True) Then
+                                AddComponent = False
+                            End If
                         End If
 
                     ElseIf evaluationComponent.ComponentType = ComponentTypes.Radius And testComponent.ComponentType = ComponentTypes.Radius Then
@@ -199,7 +206,10 @@ Partial Public Class SharedLibrary
                                 If DirectCast(evaluationComponent, RadiusComponent).StartAngle >= DirectCast(testComponent, RadiusComponent).StartAngle - 0.001 And _
                                 DirectCast(evaluationComponent, RadiusComponent).EndAngle <= DirectCast(testComponent, RadiusComponent).EndAngle + 0.001 Then
                                     'these components are coicidal, on is contained within the other, don't add the smaller one to the collection
-                                    AddComponent = False
+                                    If Not PassedSelf Or Not (DirectCast(testComponent, RadiusComponent).StartAngle >= DirectCast(evaluationComponent, RadiusComponent).StartAngle - 0.001 And _
+                                    DirectCast(testComponent, RadiusComponent).EndAngle <= DirectCast(evaluationComponent, RadiusComponent).EndAngle + 0.001) Then
+                                        AddComponent = False
+                                    End If
                                 End If
                             End If
                         End If
@@ -253,11 +263,13 @@ Partial Public Class SharedLibrary
                             Dim oPointVector As New VectorComponent
                             oComponentVector.GenerateFromStartPointEndPoint(aComponent.StartPoint, aComponent.EndPoint)
                             oPointVector.GenerateFromStartPointEndPoint(aComponent.StartPoint, aTestPoint)
-                            ' The point counts when the angle from the start to the point is at
-                            ' most the line's own angle, or at least that angle plus pi, each
-                            ' within 1e-6. A point on the line ahead of or behind its start has
-                            ' one of those angles and counts.
-                            If oPointVector.Direction <= oComponentVector.Direction + 0.000001 Or oPointVector.Direction >= oComponentVector.Direction + Math.PI - 0.000001 Then
+                            ' The point counts when the angle from the start to the point, taken
+                            ' relative to the line's own angle within 0 to 2 pi, is at most 0 or
+                            ' at least pi, each within 1e-6. A point on the line ahead of or
+                            ' behind its start has one of those angles and counts.
+                            Dim RelativeDirection As Double = oPointVector.Direction - oComponentVector.Direction
+                            If RelativeDirection < 0 Then RelativeDirection += 2 * Math.PI
+                            If RelativeDirection <= 0.000001 Or RelativeDirection >= Math.PI - 0.000001 Then
                                 PossitiveParings += 1
                             End If
                         Case ComponentTypes.Radius
@@ -282,8 +294,9 @@ Partial Public Class SharedLibrary
                                 LineVectorComponent.GenerateFromStartPointEndPoint(testBisector.StartPoint, testBisector.EndPoint)
                                 PointVectorComponent.GenerateFromStartPointEndPoint(testBisector.StartPoint, aTestPoint)
                             End If
-                            If PointVectorComponent.Direction <= LineVectorComponent.Direction + 0.000001 Or _
-                            PointVectorComponent.Direction >= LineVectorComponent.Direction + Math.PI - 0.000001 Then
+                            Dim RelativeArcDirection As Double = PointVectorComponent.Direction - LineVectorComponent.Direction
+                            If RelativeArcDirection < 0 Then RelativeArcDirection += 2 * Math.PI
+                            If RelativeArcDirection <= 0.000001 Or RelativeArcDirection >= Math.PI - 0.000001 Then
                                 PossitiveParings += 1
                             End If
                     End Select
