@@ -560,7 +560,7 @@ Partial Public Class SharedLibrary
                         ReferenceStartDeltaAngle = StartAngle - SourceRadius.StartAngle
                         ' A difference whose sign disagrees with the sweep direction means the
                         ' point was reached by going around, so a full turn is added.
-                        If (ReferenceStartDeltaAngle > 0) <> (SourceRadius.SweepAngle > 0) Then
+                        If ReferenceStartDeltaAngle <> 0 AndAlso (ReferenceStartDeltaAngle > 0) <> (SourceRadius.SweepAngle > 0) Then
                             ReferenceStartDeltaAngle = ReferenceStartDeltaAngle + (2 * PI)
                         End If
                     End If
