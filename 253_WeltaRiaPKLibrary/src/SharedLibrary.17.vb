@@ -768,12 +768,12 @@ Partial Public Class SharedLibrary
                                                     Offset(1) = CSettings.RightSideO + CSettings.RightSideT
                                                 End If
                                         End Select
-                                        ' This is an exact Single comparison with CSng(PI), unlike
-                                        ' the tolerance test in the side-to-radial branch. Only an
-                                        ' angle of exactly that value discards the Select result
+                                        ' This uses the same tolerance test as the side-to-radial
+                                        ' branch. Only an angle of PI within ThirtySecondAngle
+                                        ' discards the Select result
                                         ' and clears Construction, while JointType keeps its
                                         ' radial value.
-                                        If RoundAngle = CSng(PI) Then
+                                        If EqualWithinTolerance(RoundAngle, PI, ThirtySecondAngle) Then
                                             Construction = 0
                                             Offset(0) = CSettings.HeadO + CSettings.HeadT
                                             Offset(1) = CSettings.HeadO + CSettings.HeadT
