@@ -230,19 +230,15 @@ Partial Public Class SharedLibrary
                                                             ByVal SourceLineEndPoint As PointD) As Double
             Dim ResultDistance As Double = 0.0
 
-            Dim ALineCoefficient As Double = -Math.Abs(SourceLineStartPoint.Y - SourceLineEndPoint.Y)
-            Dim BLineCoefficient As Double = Math.Abs(SourceLineStartPoint.X - SourceLineEndPoint.X)
-            Dim AddLineCoefficient As Double
-
-            Dim TmpLineComponent As New LineComponent(SourceLineStartPoint, SourceLineEndPoint)
-            AddLineCoefficient = TmpLineComponent.YIntercept
+            Dim ALineCoefficient As Double = SourceLineStartPoint.Y - SourceLineEndPoint.Y
+            Dim BLineCoefficient As Double = SourceLineEndPoint.X - SourceLineStartPoint.X
+            Dim AddLineCoefficient As Double = SourceLineStartPoint.X * SourceLineEndPoint.Y - SourceLineEndPoint.X * SourceLineStartPoint.Y
 
             'Ax+By+C verson of linear equation
             ResultDistance = (ALineCoefficient * SourcePoint.X + _
                               BLineCoefficient * SourcePoint.Y + _
                               AddLineCoefficient) / Math.Sqrt(Math.Pow(Math.Abs(ALineCoefficient), 2) + Math.Pow(BLineCoefficient, 2))
-            ' The value is signed, because Abs is applied to the coefficients but not to the
-            ' numerator. When both line points coincide, A and B are zero and the divisor is
+            ' The value is signed by the side of the line. When both line points coincide, A and B are zero and the divisor is
             ' zero.
             Return ResultDistance
         End Function
@@ -312,11 +308,16 @@ Partial Public Class SharedLibrary
             ' Points end up in ascending order of VectorComponent's Direction value, so the
             ' turning sense follows how that class measures direction.
             SortedDirections.Sort()
+            Dim UsedIndexes(UBound(SourcePoints)) As Boolean
             For Each SortedDirection As Double In SortedDirections
-                ' Array.IndexOf returns the first exact match. When two points share the same
-                ' direction value, both sorted slots resolve to the first point, so it appears
-                ' twice and the other point is dropped.
-                SortedPolygon.Add(SourcePoints(Array.IndexOf(VectorDirections, SortedDirection)))
+                ' Array.IndexOf returns the first exact match not yet used, so points that share
+                ' a direction value each appear once.
+                Dim PointIndex As Integer = Array.IndexOf(VectorDirections, SortedDirection)
+                While UsedIndexes(PointIndex)
+                    PointIndex = Array.IndexOf(VectorDirections, SortedDirection, PointIndex + 1)
+                End While
+                UsedIndexes(PointIndex) = True
+                SortedPolygon.Add(SourcePoints(PointIndex))
             Next
             Return SortedPolygon.ToArray()
         End Function

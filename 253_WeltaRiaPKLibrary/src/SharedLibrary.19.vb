@@ -305,12 +305,11 @@ Partial Public Class SharedLibrary
             Dim LineCoefficient_B As Double
             Dim LineCoefficientC As Double
 
-            LineCoefficient_A = -Math.Abs(SourceLineStartPoint.Y - SourceLineEndPoint.Y)
-            LineCoefficient_B = Math.Abs(SourceLineStartPoint.X - SourceLineEndPoint.X)
+            LineCoefficient_A = SourceLineStartPoint.Y - SourceLineEndPoint.Y
+            LineCoefficient_B = SourceLineEndPoint.X - SourceLineStartPoint.X
 
-            'Calculate the Y Intercept of the source line
-            Dim MainLine As LineComponent = New LineComponent(SourceLineStartPoint, SourceLineEndPoint, False)
-            LineCoefficientC = MainLine.YIntercept
+            'Calculate the constant term of the source line equation
+            LineCoefficientC = SourceLineStartPoint.X * SourceLineEndPoint.Y - SourceLineEndPoint.X * SourceLineStartPoint.Y
 
             Distance = (LineCoefficient_A * SourcePoint.X + LineCoefficient_B * SourcePoint.Y + LineCoefficientC) / Math.Sqrt((Math.Pow(Math.Abs(LineCoefficient_A), 2) + Math.Pow(LineCoefficient_B, 2)))
 
@@ -358,10 +357,17 @@ Partial Public Class SharedLibrary
             SortedVectors = New List(Of Double)(Vectors)
             SortedVectors.Sort()
 
+            Dim UsedIndexes(UBound(SourcePoints)) As Boolean
+
             For Each SortedVector As Double In SortedVectors
                 ' Vectors keeps the input order, so IndexOf maps each sorted direction back to its
                 ' point.
-                SortedPoints.Add(SourcePoints(Array.IndexOf(Vectors, SortedVector)))
+                Dim PointIndex As Integer = Array.IndexOf(Vectors, SortedVector)
+                While UsedIndexes(PointIndex)
+                    PointIndex = Array.IndexOf(Vectors, SortedVector, PointIndex + 1)
+                End While
+                UsedIndexes(PointIndex) = True
+                SortedPoints.Add(SourcePoints(PointIndex))
             Next
 
             Return SortedPoints.ToArray
@@ -996,13 +1002,13 @@ Partial Public Class SharedLibrary
             ''' </summary>
             Public Function CalculateRise(ByVal distanceFromCenter As Double) As Double
                 ' The sign of the distance is dropped, so both sides of the centre give the same
-                ' rise. Zero returns the minor sub-axis, and a distance within 0.001 of the X
+                ' rise. Zero returns the Y sub-axis, and a distance within 0.001 of the X
                 ' sub-axis returns 0. Anything beyond the X sub-axis, or NaN or infinite, returns
                 ' -1.
                 distanceFromCenter = Abs(distanceFromCenter)
 
                 If GeneralMath.EqualWithinTolerance(distanceFromCenter, 0.0, 0.001) Then
-                    Return _minorSubAxis
+                    Return _ySubAxis
                 ElseIf Not IsFinitePositiveNumber(distanceFromCenter) Then
                     Return -1
                 ElseIf GeneralMath.EqualWithinTolerance(distanceFromCenter, _
