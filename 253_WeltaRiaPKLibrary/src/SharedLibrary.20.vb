@@ -796,7 +796,7 @@ End Class
             ' always logged at HardError level.
             Return WriteSimpleLogMessage( _
                 SourceMessage, SharedLibrary.IndentTextBlock(GenerateFullExceptionMessage(SourceException, False), 1), StatusErrorLevels.HardError, _
-                m_sFilePath, m_sBackupFilePath)
+                FileName, BackupFileName)
         End Function
         '''<summary>Quickly write a log message to the file (if logging turned on).
         '''</summary>
