@@ -211,6 +211,7 @@ Partial Public Class SharedLibrary
         TempDimension.BackendName = BackendName
         TempDimension.DisplayName = DisplayName
         TempDimension.Visible = Visible
+        TempDimension.Value = DefaultValue
         TempDimension.ConvertUOM = ConvertUOM
         TempDimension.QuestionType = QuestionType
         TempDimension.MeasurementKind = MeasurementType

@@ -223,6 +223,7 @@ Partial Public Class SharedLibrary
         DimensionToAdd.BackendName = BackendName
         DimensionToAdd.DisplayName = DisplayName
         DimensionToAdd.Visible = Visible
+        DimensionToAdd.Value = DefaultValue
         DimensionToAdd.ConvertUOM = ConvertUOM
         DimensionToAdd.QuestionType = QuestionType
         DimensionToAdd.MeasurementKind = MeasurementType
