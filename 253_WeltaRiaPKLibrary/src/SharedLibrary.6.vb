@@ -206,8 +206,10 @@ Partial Public Class SharedLibrary
                 Dim RightSideWindow As WeltaRia.AWindow = CType(SourceMull.RightWindows(0), WeltaRia.AWindow)
                 If Not LeftSideWindow Is Nothing AndAlso Not RightSideWindow Is Nothing Then
                     'Get Corner window Location
-                    answMullAngleType = LeftSideWindow.Dimensions("Corner Unit Location").CurrentAnswer
-                    Dim answCornerLoc2 As Answer = RightSideWindow.Dimensions("Corner Unit Location").CurrentAnswer
+                    Dim dimCornerLoc1 As Dimension = LeftSideWindow.Dimensions("Corner Unit Location")
+                    Dim dimCornerLoc2 As Dimension = RightSideWindow.Dimensions("Corner Unit Location")
+                    answMullAngleType = If(dimCornerLoc1 Is Nothing, Nothing, dimCornerLoc1.CurrentAnswer)
+                    Dim answCornerLoc2 As Answer = If(dimCornerLoc2 Is Nothing, Nothing, dimCornerLoc2.CurrentAnswer)
 
                     ''check if both side of the windows are for corner.....
                     If Not answMullAngleType Is Nothing AndAlso Not answCornerLoc2 Is Nothing Then
