@@ -658,7 +658,9 @@ Partial Public Class SharedLibrary
         End Property
 
         Public Function Remove(item As LimitationMetaData) As Boolean Implements ICollection(Of LimitationMetaData).Remove
+            Dim bFound As Boolean = InnerList.Contains(item)
             InnerList.Remove(item)
+            Return bFound
         End Function
 
         Public Function GetEnumerator() As IEnumerator(Of LimitationMetaData) Implements IEnumerable(Of LimitationMetaData).GetEnumerator
