@@ -113,17 +113,15 @@ Partial Public Class GP25
         Else
             'otherwise offsets were to outside passed in segs to get
             'inside segs and now we want to go back to the inside line using
-            'same offsets
-            'so make sure offsets are added together and pass back in the
-            'new ddos
-            'so add in original ddo
-            CompWidth.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
-            CompWidth.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-            CompWidth.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-            CompWidth.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
+            'the widths alone, since the offsets are already in them
+            'and pass back in the new ddos
+            CompWidth.HeadO = SurroundHeadWidth
+            CompWidth.LeftSideO = SurroundSideWidth
+            CompWidth.RightSideO = SurroundSideWidth
+            CompWidth.SillO = SurroundSillWidth
 
             ' oSegs is ByRef, so from here the caller's array also refers to the outside segments.
-            ' Both branches set the same widths. Only this assignment differs, and it makes the
+            ' This makes the
             ' inner line come from ODSegs rather than from the segments passed in.
             oSegs = ODSegs
         End If

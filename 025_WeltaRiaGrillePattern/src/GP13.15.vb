@@ -71,19 +71,19 @@ ByVal SurroundSillWidth As Single, ByVal SurroundSideWidth As Single, ByVal Surr
         CompDOSegs(0).OAStartX = CompSurroundSegs(0).OAStartX
         CompDOSegs(0).OAStartY = CompSurroundSegs(0).OAStartY
 
-        ' Both branches set the same offsets. They differ only in the Else branch, used when
-        ' CalcCompLengths changed the segment count. There the second pass starts from the
-        ' first-pass outline, and because oSegs is ByRef the caller's array is replaced by it.
+        ' The Else branch, used when
+        ' CalcCompLengths changed the segment count, starts the second pass from the
+        ' first-pass outline, which already holds the offset, so only the width is added; because oSegs is ByRef the caller's array is replaced by it.
         If UBound(oSegs) = UBound(CompSurroundSegs) Then
             compOffsets.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
             compOffsets.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
             compOffsets.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
             compOffsets.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
         Else
-            compOffsets.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
-            compOffsets.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-            compOffsets.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-            compOffsets.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
+            compOffsets.HeadO = SurroundHeadWidth
+            compOffsets.LeftSideO = SurroundSideWidth
+            compOffsets.RightSideO = SurroundSideWidth
+            compOffsets.SillO = SurroundSillWidth
 
             oSegs = CompSurroundSegs
         End If

@@ -74,9 +74,9 @@ Partial Public Class GP2
         OutSegs(0).OAStartX = ISSegs(0).OAStartX
         OutSegs(0).OAStartY = ISSegs(0).OAStartY
 
-        ' Both branches set the same offsets. When the first offset changed the segment count, the
-        ' caller's oSegs is replaced by ISSegs, and the second offset is then applied on top of
-        ' the first.
+        ' When the first offset changed the segment count, the
+        ' caller's oSegs is replaced by ISSegs, which already holds the offset, so only the width is
+        ' added to it.
         If UBound(oSegs) = UBound(ISSegs) Then
             'offset for DO
             oCS1.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
@@ -85,10 +85,10 @@ Partial Public Class GP2
             oCS1.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
         Else
             'just remove retangle from equation
-            oCS1.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
-            oCS1.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-            oCS1.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-            oCS1.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
+            oCS1.HeadO = SurroundHeadWidth
+            oCS1.LeftSideO = SurroundSideWidth
+            oCS1.RightSideO = SurroundSideWidth
+            oCS1.SillO = SurroundSillWidth
             oSegs = ISSegs
         End If
 

@@ -68,9 +68,9 @@ Partial Public Class GP12
         TempSeg(0).OAStartY = TempSeg2(0).OAStartY
 
 
-        ' Both branches set the same outer offsets. When CalcCompLengths returned a different
+        ' When CalcCompLengths returned a different
         ' segment count, oSegs is replaced by the inner ring, which the caller also sees
-        ' through ByRef. The outer ring below is then offset from that inner ring rather than
+        ' through ByRef. The outer ring below is then offset by the width alone from that inner ring rather than
         ' from the original segments.
         If UBound(oSegs) = UBound(TempSeg2) Then
             CS.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
@@ -78,10 +78,10 @@ Partial Public Class GP12
             CS.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
             CS.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
         Else
-            CS.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
-            CS.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-            CS.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-            CS.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
+            CS.HeadO = SurroundHeadWidth
+            CS.LeftSideO = SurroundSideWidth
+            CS.RightSideO = SurroundSideWidth
+            CS.SillO = SurroundSillWidth
             oSegs = TempSeg2
 
         End If

@@ -80,8 +80,8 @@ Partial Public Class GP5
         oInnerSegs(0).OAStartX = oOuterSegs(0).OAStartX
         oInnerSegs(0).OAStartY = oOuterSegs(0).OAStartY
 
-        ' Both branches set the same distances. Only when the first pass changed the segment count
-        ' is oSegs replaced by the offset result, so the second pass starts from it. oSegs is
+        ' Only when the first pass changed the segment count
+        ' is oSegs replaced by the offset result, so the second pass starts from it and adds only the width. oSegs is
         ' ByRef, so the caller's array is replaced too.
         If UBound(oSegs) = UBound(oOuterSegs) Then
             ' With an offset of 0.5 and a width of 2, the first pass used -0.5 and this one 1.5,
@@ -91,10 +91,10 @@ Partial Public Class GP5
             clCurrentSettings.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
             clCurrentSettings.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
         Else
-            clCurrentSettings.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
-            clCurrentSettings.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-            clCurrentSettings.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-            clCurrentSettings.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
+            clCurrentSettings.HeadO = SurroundHeadWidth
+            clCurrentSettings.LeftSideO = SurroundSideWidth
+            clCurrentSettings.RightSideO = SurroundSideWidth
+            clCurrentSettings.SillO = SurroundSillWidth
             oSegs = oOuterSegs
         End If
 

@@ -519,8 +519,8 @@ Partial Public Class SharedLibrary : Inherits WeltaRia.VSAPKLibrary
             oISSeg(0).OAWidth = OSOrientation(0).OAWidth
             oISSeg(0).OAHeight = OSOrientation(0).OAHeight
 
-            ' Both branches set the same outer offsets. If the counts differ, the outer edges are
-            ' built from OSOrientation, so both lists come from the same input and the loop can
+            ' If the counts differ, the outer edges are
+            ' built from OSOrientation, which already holds the offset, so only the width is added; both lists come from the same input and the loop can
             ' index oOSSeg with oISSeg's bounds.
             If UBound(oSegs) = UBound(OSOrientation) Then
                 CS.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
@@ -528,10 +528,10 @@ Partial Public Class SharedLibrary : Inherits WeltaRia.VSAPKLibrary
                 CS.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
                 CS.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
             Else
-                CS.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
-                CS.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-                CS.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-                CS.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
+                CS.HeadO = SurroundHeadWidth
+                CS.LeftSideO = SurroundSideWidth
+                CS.RightSideO = SurroundSideWidth
+                CS.SillO = SurroundSillWidth
                 oSegs = OSOrientation
             End If
 

@@ -73,9 +73,9 @@ Partial Public Class GP15
         oDO(0).OAHeight = oDOSegs(0).OAHeight
         oDO(0).OAStartX = oDOSegs(0).OAStartX
         oDO(0).OAStartY = oDOSegs(0).OAStartY
-        ' Both branches set the same outer offsets. The only difference is that when the offset
+        ' When the offset
         ' pass returned a different number of segments than it was given, oSegs is replaced by the
-        ' offset segments. The inner pass then works from them, and the caller sees the
+        ' offset segments. The inner pass then works from them, adding only the width, and the caller sees the
         ' replacement through ByRef.
         If UBound(oSegs) = UBound(oDOSegs) Then
             oSettings1.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
@@ -83,10 +83,10 @@ Partial Public Class GP15
             oSettings1.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
             oSettings1.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
         Else
-            oSettings1.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
-            oSettings1.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-            oSettings1.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-            oSettings1.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
+            oSettings1.HeadO = SurroundHeadWidth
+            oSettings1.LeftSideO = SurroundSideWidth
+            oSettings1.RightSideO = SurroundSideWidth
+            oSettings1.SillO = SurroundSillWidth
             oSegs = oDOSegs
         End If
         oIS = CalcCompLengths(oSegs, oSettings1)

@@ -581,7 +581,7 @@ Partial Public Class SharedLibrary
             oInnerSegs(0).OAWidth = oTempSegs(0).OAWidth
             oInnerSegs(0).OAHeight = oTempSegs(0).OAHeight
 
-            ' Both branches set the same outer offsets. When CalcCompLengths returned a different
+            ' Each branch sets the outer offsets for the outline it builds from. When CalcCompLengths returned a different
             ' segment count, the outer edge is built from the inner outline instead of oSegs. This
             ' keeps oOuterSegs(i) and oInnerSegs(i) in the loop below drawn from outlines with the
             ' same number of segments.
@@ -591,10 +591,10 @@ Partial Public Class SharedLibrary
                 oCompSettings.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
                 oCompSettings.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
             Else
-                oCompSettings.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
-                oCompSettings.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-                oCompSettings.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-                oCompSettings.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
+                oCompSettings.HeadO = SurroundHeadWidth
+                oCompSettings.LeftSideO = SurroundSideWidth
+                oCompSettings.RightSideO = SurroundSideWidth
+                oCompSettings.SillO = SurroundSillWidth
 
                 oSegs = oTempSegs
             End If

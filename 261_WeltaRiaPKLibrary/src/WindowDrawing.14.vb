@@ -428,10 +428,10 @@ Partial Public Class WindowDrawing
       Comp.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
       Comp.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
     Else
-      Comp.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
-      Comp.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-      Comp.RightSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
-      Comp.SillO = SurroundSillWidth - SurroundSillOffsetfromDLO
+      Comp.HeadO = SurroundHeadWidth
+      Comp.LeftSideO = SurroundSideWidth
+      Comp.RightSideO = SurroundSideWidth
+      Comp.SillO = SurroundSillWidth
       oSegs = OldSurrOSComps
     End If
 
