@@ -861,7 +861,7 @@ Public Class SkywallUnit
         Next
 
         'if we dont have a skywall, or it is a square window - quit
-        If rAngle = 0 Then Return
+        If rAngle <= 0 Then Return
 
         For Each currentWindow In sourceCommon.Windows
             ' Only one window per row is kept: the first column-zero window at each StartY, in
