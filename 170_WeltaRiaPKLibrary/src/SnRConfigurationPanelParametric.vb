@@ -245,13 +245,13 @@ Public Class SnRConfigurationPanelParametric
                 ' pairing holds while at least one panel remains.
                 For i = PanelCount To oPanels.Length - 1
                     lstPanels.RemoveAt(lstPanels.Count - 1)
-                    lstIntermediateItems.RemoveAt(lstIntermediateItems.Count - 1)
+                    If lstIntermediateItems.Count > 0 Then lstIntermediateItems.RemoveAt(lstIntermediateItems.Count - 1)
                 Next
             End If
-            ' Panels is assigned first and IntermediateItems second, so the final count comes from
-            ' the intermediate items (Length + 1).
-            Panels = lstPanels.ToArray
+            ' IntermediateItems is assigned first and Panels second, so the final count comes from
+            ' the panels, which stays 0 when no panel is left.
             IntermediateItems = lstIntermediateItems.ToArray
+            Panels = lstPanels.ToArray
         End If
 
         ' Always runs, even when no items changed, so any panel count of 1 or more forces the
@@ -583,7 +583,7 @@ Public Class SnRConfigurationPanelParametric
                     oAL.AddRange(oIntermediateRail.DrawComponentBreakout(XLocation, YLocation, DrawReporting, ReportingSettings))
                 Next
             Case SnRConfigurationTypes.ByColumn
-                Dim oIntermediateStile As SnRWoodPanelParametric
+                Dim oIntermediateStile As SnRIntermediateStileParametric
                 For Each oIntermediateStile In oParametric.IntermediateItems
                     YLocation -= (oIntermediateStile.Height + 5)
                     oAL.AddRange(oIntermediateStile.DrawComponentBreakout(XLocation, YLocation, DrawReporting, ReportingSettings))

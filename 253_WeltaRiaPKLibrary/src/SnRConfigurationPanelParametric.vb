@@ -244,13 +244,13 @@ Public Class SnRConfigurationPanelParametric
                 For iCount As Integer = PanelCount To oPanels.Length - 1
                     oPanelList.RemoveAt(oPanelList.Count - 1)
                     ' Sub-panels and dividers are removed in pairs from the end.
-                    oIntermediateItemList.RemoveAt(oIntermediateItemList.Count - 1)
+                    If oIntermediateItemList.Count > 0 Then oIntermediateItemList.RemoveAt(oIntermediateItemList.Count - 1)
                 Next
             End If
-            Panels = oPanelList.ToArray()
-            ' IntermediateItems is assigned last. Its setter resets the count to Length + 1, which
-            ' equals the Panels length set just before.
+            ' Panels is assigned last. Its setter resets the count to the Panels length, which
+            ' stays 0 when no sub-panel is left, where the IntermediateItems setter would give 1.
             IntermediateItems = oIntermediateItemList.ToArray()
+            Panels = oPanelList.ToArray()
         End If
         RegenerateAssignedPanel()
     End Sub
@@ -728,7 +728,7 @@ Public Class SnRConfigurationPanelParametric
                     oBreakoutLayers.AddRange(oSnRIntermediateItem.DrawComponentBreakout(XLocation, YLocation, DrawReporting, ReportingSettings))
                 Next
             Case SnRConfigurationTypes.ByColumn
-                For Each oSnRIntermediateItem As SnRWoodPanelParametric In oNewSnR.IntermediateItems
+                For Each oSnRIntermediateItem As SnRIntermediateStileParametric In oNewSnR.IntermediateItems
                     YLocation -= oSnRIntermediateItem.Height + 5
                     oBreakoutLayers.AddRange(oSnRIntermediateItem.DrawComponentBreakout(XLocation, YLocation, DrawReporting, ReportingSettings))
                 Next
