@@ -115,8 +115,9 @@ Public Class SnRIntermediateRailParametric
     ''' <remarks></remarks>
     Public Property RailLocation() As Double
         Get
-            ' The getter always subtracts half of FaceDimension, whatever the Height.
-            Return StartY - (FaceDimension / 2)
+            ' The getter undoes the setter, so the value set is the value read back.
+            If Height > FaceDimension Then Return StartY + (Height / 2)
+            Return StartY + (FaceDimension / 2)
         End Get
         Set(ByVal value As Double)
             ' The rail is centred on value using the larger of Height and FaceDimension. With

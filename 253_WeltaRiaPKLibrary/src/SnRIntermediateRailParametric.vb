@@ -200,6 +200,7 @@ Public Class SnRIntermediateRailParametric
     Dim SourceParametric As SnRIntermediateRailParametric = TryCast(SourceObject, SnRIntermediateRailParametric)
     If SourceParametric IsNot Nothing Then
       RailConfigurationType = SourceParametric.RailConfigurationType
+      dConfigurationFace = SourceParametric.dConfigurationFace
       RailConfigurationItems.Clear()
       For Each ke In SourceParametric.RailConfigurationItems
         ' The items are copied by reference, so the copy and the source share the same bullet
@@ -299,7 +300,9 @@ Public Class SnRIntermediateRailParametric
   ''' <remarks></remarks>
   Public Property RailLocation() As Double
     Get
-      Return StartY - FaceDimension / 2.0
+      ' The getter undoes the setter, so the value set is the value read back.
+      If Height > FaceDimension Then Return StartY + Height / 2.0
+      Return StartY + FaceDimension / 2.0
     End Get
     Set(ByVal value As Double)
       ' The setter centres whichever is larger, Height or FaceDimension, on the value. For
