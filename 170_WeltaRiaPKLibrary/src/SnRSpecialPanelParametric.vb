@@ -71,10 +71,11 @@ Public Class SnRSpecialPanelParametric : Inherits AStileAndRailPanelParametric
             Return oInsideSpecialConfigurationStandardType
         End Get
         Set(ByVal value As SpecialConfigurationParametric.StandardSpecialTypes)
+            If value <> oInsideSpecialConfigurationStandardType Then oInsideSpecialConfiguration = Nothing
             oInsideSpecialConfigurationStandardType = value
 
-            ' A configuration is created only when none exists. Changing the type on a panel
-            ' that already has one keeps the existing object.
+            ' A configuration is created only when none exists. Changing the type to a different
+            ' one clears the existing object first, so the matching class is built here.
             RegenerateInsideSpecialConfiguration()
 
             OnPropertyChanged("StandardSpecialPanelType")
@@ -130,9 +131,10 @@ Public Class SnRSpecialPanelParametric : Inherits AStileAndRailPanelParametric
         MyBase.Recalculate(RecalculationSource, LastRecalculationSource, RecalculationDirection)
 
         'recalc and then draw the panel
+        If IsNothing(oInsideSpecialConfiguration) Then RegenerateInsideSpecialConfiguration()
         InsideSpecialConfiguration.CopyFromExisting(Me)
         ' CopyFromExisting(Me) runs first so the configuration recalculates from this panel's
-        ' updated values. Both calls need InsideSpecialConfiguration to be set.
+        ' updated values.
         InsideSpecialConfiguration.Recalculate(RecalculationSource, LastRecalculationSource, RecalculationDirection)
 
     End Sub
@@ -142,6 +144,7 @@ Public Class SnRSpecialPanelParametric : Inherits AStileAndRailPanelParametric
 
         ' Only the configuration's layers are returned; this panel adds no base outline of its
         ' own.
+        If IsNothing(oInsideSpecialConfiguration) Then RegenerateInsideSpecialConfiguration()
         oALComponents.AddRange(InsideSpecialConfiguration.DrawMeLayers(oALLayers))
         Return oALComponents
     End Function
@@ -183,12 +186,17 @@ Public Class SnRSpecialPanelParametric : Inherits AStileAndRailPanelParametric
     ''' <remarks></remarks>
     Public Overloads Sub CopyFromExisting(ByVal SourceObject As SnRSpecialPanelParametric)
         ' The cloned configuration goes straight into the field, so no change event fires and
-        ' ParentParametric is not re-pointed here. The source must have a configuration, since
-        ' Clone is called on it.
+        ' ParentParametric is not re-pointed here. A source without a configuration gives a copy
+        ' without one.
         Me.CopyFromExisting(CType(SourceObject, AStileAndRailPanelParametric))
 
         'get the interior configuration and clone it
-        Me.oInsideSpecialConfiguration = SourceObject.oInsideSpecialConfiguration.Clone
+        Me.oInsideSpecialConfigurationStandardType = SourceObject.oInsideSpecialConfigurationStandardType
+        If SourceObject.oInsideSpecialConfiguration IsNot Nothing Then
+            Me.oInsideSpecialConfiguration = SourceObject.oInsideSpecialConfiguration.Clone
+        Else
+            Me.oInsideSpecialConfiguration = Nothing
+        End If
 
     End Sub
 

@@ -71,6 +71,7 @@ Public Class SnRSpecialPanelParametric
     Set(ByVal value As SpecialConfigurationParametric.StandardSpecialTypes)
       ' Store the new type before regenerating so that the Select Case below reads the new
       ' value.
+      If value <> oInsideSpecialConfigurationStandardType Then oInsideSpecialConfiguration = Nothing
       oInsideSpecialConfigurationStandardType = value
       RegenerateInsideSpecialConfiguration()
       OnPropertyChanged("StandardSpecialPanelType")
@@ -84,7 +85,7 @@ Public Class SnRSpecialPanelParametric
   ''' <remarks></remarks>
   Private Sub RegenerateInsideSpecialConfiguration()
     ' A new configuration is built only when none exists yet. Changing StandardSpecialPanelType
-    ' after a configuration is attached keeps the existing object and its class.
+    ' to a different type clears the existing object first, so the matching class is built here.
     If IsNothing(InsideSpecialConfiguration) Then
       Select Case StandardSpecialPanelType
         Case SpecialConfigurationParametric.StandardSpecialTypes.CrossBuck
@@ -141,6 +142,7 @@ Public Class SnRSpecialPanelParametric
     ' The base recalculation runs first, so the inside configuration copies this panel's final
     ' geometry and not the previous one.
     MyBase.Recalculate(RecalculationSource, LastRecalculationSource, RecalculationDirection)
+    If IsNothing(oInsideSpecialConfiguration) Then RegenerateInsideSpecialConfiguration()
     InsideSpecialConfiguration.SimpleCopyFromExisting(Me, True)
     InsideSpecialConfiguration.Recalculate(RecalculationSource, LastRecalculationSource, RecalculationDirection)
   End Sub
@@ -155,6 +157,7 @@ Public Class SnRSpecialPanelParametric
     Dim olist As New System.Collections.ArrayList
     ' Only the inside configuration's layers are returned. The panel itself adds no primitives
     ' here.
+    If IsNothing(oInsideSpecialConfiguration) Then RegenerateInsideSpecialConfiguration()
     olist.AddRange(InsideSpecialConfiguration.DrawMeLayers(oALLayers))
     Return olist
   End Function
@@ -202,8 +205,13 @@ Public Class SnRSpecialPanelParametric
     Dim SourceParametric As SnRSpecialPanelParametric = TryCast(SourceObject, SnRSpecialPanelParametric)
     If SourceParametric IsNot Nothing Then
       ' The inside configuration is deep-cloned, so the copy can be moved or recalculated
-      ' without affecting the source. The source must already hold a configuration.
-      oInsideSpecialConfiguration = DirectCast(SourceParametric.oInsideSpecialConfiguration.Clone, SpecialConfigurationParametric)
+      ' without affecting the source. A source without a configuration gives a copy without one.
+      oInsideSpecialConfigurationStandardType = SourceParametric.oInsideSpecialConfigurationStandardType
+      If SourceParametric.oInsideSpecialConfiguration IsNot Nothing Then
+        oInsideSpecialConfiguration = DirectCast(SourceParametric.oInsideSpecialConfiguration.Clone, SpecialConfigurationParametric)
+      Else
+        oInsideSpecialConfiguration = Nothing
+      End If
     End If
   End Sub
 
