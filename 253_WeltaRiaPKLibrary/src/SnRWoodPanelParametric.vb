@@ -190,7 +190,7 @@ Public Class SnRWoodPanelParametric
         MyBase.CopyFromExisting(SourceObject)
         Dim oSource As SnRWoodPanelParametric = TryCast(SourceObject, SnRWoodPanelParametric)
         If Not IsNothing(oSource) Then
-            oWoodDetail = oSource.oWoodDetail
+            oWoodDetail.CopyFromExisting(oSource.oWoodDetail)
         End If
     End Sub
 
