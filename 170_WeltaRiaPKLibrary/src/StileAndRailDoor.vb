@@ -107,12 +107,11 @@ Public Class StileAndRailDoor
 
 #Region "Methods - Public"
    ''' <summary>
-   ''' Only adds items, up to SlabCount; existing slabs and interlocks are kept and none are
-   ''' removed. For example, going from 1 to 3 slabs adds two slabs and two interlocks.
+   ''' Adds or removes items so the slabs match SlabCount. For example, going from 1 to 3 slabs
+   ''' adds two slabs and two interlocks.
    ''' </summary>
    Private Sub RegenerateInsideItems()
-      If Slabs.Count <> SlabCount _
-            AndAlso SlabCount > Slabs.Count Then
+      If Slabs.Count <> SlabCount Then
          Dim i As Integer
          For i = Slabs.Count To SlabCount - 1
             Dim oSlab As StileAndRailSlab = New StileAndRailSlab()
@@ -130,6 +129,17 @@ Public Class StileAndRailDoor
                OnSubParametricAdded(Me, oInterlock)
             End If
          Next
+         ' Each removed slab and interlock is announced, as each added one is.
+         Do While Slabs.Count > SlabCount
+            Dim oSlab As StileAndRailSlab = Slabs(Slabs.Count - 1)
+            Slabs.RemoveAt(Slabs.Count - 1)
+            OnSubParametricRemoved(oSlab)
+         Loop
+         Do While Interlocks.Count > Math.Max(SlabCount - 1, 0)
+            Dim oInterlock As AAdvacnedDrawingParametric = Interlocks(Interlocks.Count - 1)
+            Interlocks.RemoveAt(Interlocks.Count - 1)
+            OnSubParametricRemoved(oInterlock)
+         Loop
          ' Keeps existing widths and gives new entries 0. With no interlocks this leaves an
          ' empty array.
          ReDim Preserve CalculationSpecifications.InterlockWidths(Interlocks.Count - 1)

@@ -111,7 +111,7 @@ Public Class StileAndRailDoor
 #Region " Methods "
 
     ''' <summary>
-    ''' Only adds slabs when SlabCount exceeds the list. Every slab after the first brings one
+    ''' Adds or removes slabs so the list matches SlabCount. Every slab after the first brings one
     ''' interlock, which keeps interlocks one fewer than slabs.
     ''' </summary>
     Private Sub RegenerateInsideItems()
@@ -130,13 +130,25 @@ Public Class StileAndRailDoor
                         Me.OnSubParametricAdded(Me, oInterlock)
                     End If
                 Next
-
-                With Me.CalculationSpecifications
-                    ' Preserve keeps the existing widths, and new entries start at 0. With no
-                    ' interlocks the bound is -1, which gives an empty array.
-                    ReDim Preserve .InterlockWidths(Me.Interlocks.Count - 1)
-                End With
+            Else
+                ' Each removed slab and interlock is announced, as each added one is.
+                Do While Me.Slabs.Count > Me.SlabCount
+                    Dim oSlab As StileAndRailSlab = Me.Slabs(Me.Slabs.Count - 1)
+                    Me.Slabs.RemoveAt(Me.Slabs.Count - 1)
+                    Me.OnSubParametricRemoved(oSlab)
+                Loop
+                Do While Me.Interlocks.Count > Math.Max(Me.SlabCount - 1, 0)
+                    Dim oInterlock As AAdvacnedDrawingParametric = Me.Interlocks(Me.Interlocks.Count - 1)
+                    Me.Interlocks.RemoveAt(Me.Interlocks.Count - 1)
+                    Me.OnSubParametricRemoved(oInterlock)
+                Loop
             End If
+
+            With Me.CalculationSpecifications
+                ' Preserve keeps the existing widths, and new entries start at 0. With no
+                ' interlocks the bound is -1, which gives an empty array.
+                ReDim Preserve .InterlockWidths(Me.Interlocks.Count - 1)
+            End With
         End If
     End Sub
     ''' <summary>
