@@ -412,17 +412,16 @@ Public Class StileAndRailSlab
             Dim dOffset As Double = 4
             Select Case oTestComponent.ComponentLocation
                 ' This first pass copies the face dimension of the existing head, sill or side
-                ' member into the shared AutoGenerateOffsets. The matching member must therefore
-                ' already be set before a component at that location is met. These offsets are
-                ' also the ones later written to XML.
+                ' member into the shared AutoGenerateOffsets. A member not set yet keeps the stored
+                ' offset. These offsets are also the ones later written to XML.
                 Case ComponentLocations.Head, ComponentLocations.LeftHead, ComponentLocations.RightHead
-                    AutoGenerateOffsets.TopOffset = HeadRail.FaceDimension
+                    If HeadRail IsNot Nothing Then AutoGenerateOffsets.TopOffset = HeadRail.FaceDimension
                 Case ComponentLocations.Sill, ComponentLocations.LeftSill, ComponentLocations.RightSill
-                    AutoGenerateOffsets.BottomOffset = SillRail.FaceDimension
+                    If SillRail IsNot Nothing Then AutoGenerateOffsets.BottomOffset = SillRail.FaceDimension
                 Case ComponentLocations.LeftSide
-                    AutoGenerateOffsets.LeftSideOffset = LeftStile.FaceDimension
+                    If LeftStile IsNot Nothing Then AutoGenerateOffsets.LeftSideOffset = LeftStile.FaceDimension
                 Case ComponentLocations.RightSide
-                    AutoGenerateOffsets.RightSideOffset = RightStile.FaceDimension
+                    If RightStile IsNot Nothing Then AutoGenerateOffsets.RightSideOffset = RightStile.FaceDimension
             End Select
 
             Select Case oTestComponent.ComponentLocation
@@ -557,10 +556,13 @@ Public Class StileAndRailSlab
                     ' This is assigned after RecalcuatePropertiesFromComponents, so the offset
                     ' used to build the loop is the face dimension that stays on the member.
                     oNewRecparm.FaceDimension = dOffset
-                    ' Every radius-built member goes into the horizontal rail list, including the
-                    ' StileAndRailStile made for side arcs. So these members are never used to
-                    ' carve others.
-                    oGeneratedHorizontalRails.Add(oNewRecparm)
+                    ' Radius-built rails go into the horizontal rail list, so they are never used
+                    ' to carve others. The StileAndRailStile made for a side arc goes with the stiles.
+                    If TypeOf oNewRecparm Is StileAndRailStile Then
+                        oGeneratedVerticalStiles.Add(oNewRecparm)
+                    Else
+                        oGeneratedHorizontalRails.Add(oNewRecparm)
+                    End If
             End Select
             ' Only the first member found at each location becomes the supporting head, sill or
             ' side member. The head and sill variants share the Head and Sill keys. Later members

@@ -1370,17 +1370,25 @@ Public Class StileAndRailSlab
             ' keep the stored offset.
             Select Case cComponent.ComponentLocation
                 Case ComponentLocations.LeftHead, ComponentLocations.Head, ComponentLocations.RightHead
-                    HeadRail.RequestDefaultFaceDimensionIfNotSet()
-                    AutoGenerateOffsets.TopOffset = HeadRail.FaceDimension
+                    If HeadRail IsNot Nothing Then
+                        HeadRail.RequestDefaultFaceDimensionIfNotSet()
+                        AutoGenerateOffsets.TopOffset = HeadRail.FaceDimension
+                    End If
                 Case ComponentLocations.LeftSill, ComponentLocations.Sill, ComponentLocations.RightSill
-                    SillRail.RequestDefaultFaceDimensionIfNotSet()
-                    AutoGenerateOffsets.BottomOffset = SillRail.FaceDimension
+                    If SillRail IsNot Nothing Then
+                        SillRail.RequestDefaultFaceDimensionIfNotSet()
+                        AutoGenerateOffsets.BottomOffset = SillRail.FaceDimension
+                    End If
                 Case ComponentLocations.LeftSide
-                    LeftStile.RequestDefaultFaceDimensionIfNotSet()
-                    AutoGenerateOffsets.LeftSideOffset = LeftStile.FaceDimension
+                    If LeftStile IsNot Nothing Then
+                        LeftStile.RequestDefaultFaceDimensionIfNotSet()
+                        AutoGenerateOffsets.LeftSideOffset = LeftStile.FaceDimension
+                    End If
                 Case ComponentLocations.RightSide
-                    RightStile.RequestDefaultFaceDimensionIfNotSet()
-                    AutoGenerateOffsets.RightSideOffset = RightStile.FaceDimension
+                    If RightStile IsNot Nothing Then
+                        RightStile.RequestDefaultFaceDimensionIfNotSet()
+                        AutoGenerateOffsets.RightSideOffset = RightStile.FaceDimension
+                    End If
             End Select
             Select Case cComponent.ComponentLocation
                 Case ComponentLocations.LeftHead, ComponentLocations.Head, ComponentLocations.RightHead
@@ -1528,7 +1536,11 @@ Public Class StileAndRailSlab
                     ' The face dimension is set after the properties are rebuilt from the
                     ' outline, so the rebuild cannot overwrite it.
                     adp.FaceDimension = dFaceDimension
-                    rlGeneratedRails.Add(CType(adp, StileAndRailRail))
+                    If TypeOf adp Is StileAndRailStile Then
+                        slGeneratedStiles.Add(CType(adp, StileAndRailStile))
+                    Else
+                        rlGeneratedRails.Add(CType(adp, StileAndRailRail))
+                    End If
             End Select
 
             If Not IsNothing(adp) Then
