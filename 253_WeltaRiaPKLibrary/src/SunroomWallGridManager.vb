@@ -77,6 +77,7 @@ Public Class SunroomWallGridManager
         lphPost.Height = Me.Height
         lphPost.Shape = ExtendedShapes.Rectangle
         lphPost.SetMeasurementSizingMethod(ExtendedMeasurementTypes.Width, MeasurementSizingMethods.Fixed, MeasurementSizingMethodReasons.Locked)
+        CType(windowGroup.mulls, ArrayList).Add(lphPost.AssignedMull)
 
         For intRow As Integer = m_nBottomRow + 1 To RowCount - 1
           SetCellADP(intRow, intColumn, lphPost)
@@ -87,6 +88,7 @@ Public Class SunroomWallGridManager
             Dim lpzPost As New SunroomPostManager(MullOrientations.Horizontal)
             lpzPost.SetMeasurementSizingMethod(ExtendedMeasurementTypes.Height, MeasurementSizingMethods.Fixed, MeasurementSizingMethodReasons.Locked)
             lpzPost.Shape = ExtendedShapes.Rectangle
+            CType(windowGroup.mulls, ArrayList).Add(lpzPost.AssignedMull)
             SetCellADP(intRow, intColumn, lpzPost)
           Else
             Dim nRow As Integer = SunroomRowIndexToWindowGroupRowIndex(intRow)
