@@ -96,8 +96,8 @@ Friend Class SurroundAdornerCalculationSpecification
         With GetApplicableParameters(params, matchPattern)
             ' SingleOrDefault throws if two parameters give the same side name, and gives 0 when
             ' none match.
-            offsets.LeftSideOffset = (From ofp In .Where(Function(ofp) ofp.Item1 = "Left Side") Select CDbl(ofp.Item2.FloatValue)).SingleOrDefault
-            offsets.RightSideOffset = (From ofp In .Where(Function(ofp) ofp.Item1 = "Right Side") Select CDbl(ofp.Item2.FloatValue)).SingleOrDefault
+            offsets.LeftSideOffset = (From ofp In .Where(Function(ofp) ofp.Item1 = "Left Side") Select CDbl(ofp.Item2.FloatValue)).DefaultIfEmpty((From ofp In .Where(Function(ofp) ofp.Item1 = "Side") Select CDbl(ofp.Item2.FloatValue)).SingleOrDefault).SingleOrDefault
+            offsets.RightSideOffset = (From ofp In .Where(Function(ofp) ofp.Item1 = "Right Side") Select CDbl(ofp.Item2.FloatValue)).DefaultIfEmpty((From ofp In .Where(Function(ofp) ofp.Item1 = "Side") Select CDbl(ofp.Item2.FloatValue)).SingleOrDefault).SingleOrDefault
             offsets.TopOffset = (From ofp In .Where(Function(ofp) ofp.Item1 = "Head") Select CDbl(ofp.Item2.FloatValue)).SingleOrDefault
             offsets.BottomOffset = (From ofp In .Where(Function(ofp) ofp.Item1 = "Sill") Select CDbl(ofp.Item2.FloatValue)).SingleOrDefault
         End With
@@ -107,8 +107,8 @@ Friend Class SurroundAdornerCalculationSpecification
         With GetApplicableParameters(params, matchPattern)
             ' A side with no matching parameter gets an empty string rather than Nothing. Two
             ' matches for one side throw.
-            SideColors.LeftFill = (From ofp In .Where(Function(ofp) ofp.Item1 = "Left Side") Select ofp.Item2.StringValue).DefaultIfEmpty(String.Empty).SingleOrDefault
-            SideColors.RightFill = (From ofp In .Where(Function(ofp) ofp.Item1 = "Right Side") Select ofp.Item2.StringValue).DefaultIfEmpty(String.Empty).SingleOrDefault
+            SideColors.LeftFill = (From ofp In .Where(Function(ofp) ofp.Item1 = "Left Side") Select ofp.Item2.StringValue).DefaultIfEmpty((From ofp In .Where(Function(ofp) ofp.Item1 = "Side") Select ofp.Item2.StringValue).DefaultIfEmpty(String.Empty).SingleOrDefault).SingleOrDefault
+            SideColors.RightFill = (From ofp In .Where(Function(ofp) ofp.Item1 = "Right Side") Select ofp.Item2.StringValue).DefaultIfEmpty((From ofp In .Where(Function(ofp) ofp.Item1 = "Side") Select ofp.Item2.StringValue).DefaultIfEmpty(String.Empty).SingleOrDefault).SingleOrDefault
             SideColors.HeadFill = (From ofp In .Where(Function(ofp) ofp.Item1 = "Head") Select ofp.Item2.StringValue).DefaultIfEmpty(String.Empty).SingleOrDefault
             SideColors.SillFill = (From ofp In .Where(Function(ofp) ofp.Item1 = "Sill") Select ofp.Item2.StringValue).DefaultIfEmpty(String.Empty).SingleOrDefault
         End With
@@ -144,7 +144,7 @@ Friend Class SurroundAdornerCalculationSpecification
             ' SurroundParameterType is placed into the pattern as raw regex text, so characters
             ' such as "." or "(" in it act as regex syntax. Group 1 is the side name: with type
             ' "Trim", "Trim Left Side Offset" yields "Left Side". A plain "Trim Side Offset"
-            ' yields "Side", which no caller's filter looks for, so it is ignored.
+            ' yields "Side", which fills both sides when no left or right value is given.
             matches = Regex.Match(p.Name, matchPattern)
             If matches.Success Then
                 results.Add(New Tuple(Of String, ParametricParameter)(matches.Groups(1).Value, p))
