@@ -71,7 +71,7 @@ Public Class TextComponent
         MyClass.new()
         Me.StartPoint = New PointD(SourceDrawDimensionLine.X1 - SourceDrawDimensionLine.Size, SourceDrawDimensionLine.Y1 - SourceDrawDimensionLine.Size)
         Me.Text = SourceDrawDimensionLine.DimensionText
-        Me.Angle = Math.Atan((SourceDrawDimensionLine.X2 - SourceDrawDimensionLine.X1) / (SourceDrawDimensionLine.Y2 - SourceDrawDimensionLine.Y1))
+        Me.Angle = CInt(Math.Atan2(SourceDrawDimensionLine.Y2 - SourceDrawDimensionLine.Y1, SourceDrawDimensionLine.X2 - SourceDrawDimensionLine.X1) * 180 / Math.PI)
         Me.Size = SourceDrawDimensionLine.Size
         Me.Color = SourceDrawDimensionLine.FontColor
     End Sub
