@@ -380,6 +380,15 @@ Public Class ThreeBottomTwoTopConfigurationParametric
 
                     If blnProceedWithThisPoint AndAlso IsNothing(oCurrentParametric) Then
                         oCurrentParametric = New SnRGlassPanelParametric
+                        Select Case strCurValue
+                            Case "Bottom Left" : Me.BottomLeftParametric = oCurrentParametric
+                            Case "Center Left" : Me.CenterLeftParametric = oCurrentParametric
+                            Case "Top Left" : Me.TopLeftParametric = oCurrentParametric
+                            Case "Bottom Right" : Me.BottomRightParametric = oCurrentParametric
+                            Case "Center Right" : Me.CenterRightParametric = oCurrentParametric
+                            Case "Top Right" : Me.TopRightParametric = oCurrentParametric
+                            Case "Bottom Center" : Me.BottomCenterParametric = oCurrentParametric
+                        End Select
                         Me.OnSubParametricAdded(Me, oCurrentParametric)
                     End If
 
