@@ -814,8 +814,14 @@ Public Class TwoDimensionalShapeMetadata
 
         nTwoDimensionalShapeMetadata = New TwoDimensionalShapeMetadata
         nTwoDimensionalShapeMetadata.LineCount = 4
-        nTwoDimensionalShapeMetadata.StraightLineCount = 2
+        nTwoDimensionalShapeMetadata.StraightLineCount = 4
+        nTwoDimensionalShapeMetadata.HorizontalLineCount = 2
         nTwoDimensionalShapeMetadata.SlopedLineCount = 2
+        ' The two sides run in opposite X directions, which keeps the truncated hip below, whose
+        ' sides share one X direction, from matching here first.
+        nTwoDimensionalShapeMetadata.CompairPositiveNegativeSlopedXLineCount = True
+        nTwoDimensionalShapeMetadata.PositiveXSlopedLineCount = 1
+        nTwoDimensionalShapeMetadata.NegativeXSlopedLineCount = 1
         oDictionary.Add(ExtendedShapes.Parallelogram, nTwoDimensionalShapeMetadata)
 
         ' Requires LeftSide, RightSide, Head and Sill with one component each, and equal scanline
