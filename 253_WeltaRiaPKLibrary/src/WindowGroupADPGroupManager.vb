@@ -212,6 +212,7 @@ Public Class WindowGroupADPGroupManager
       ' Answers are looked up by the FacingTypes member names, which IsSyncRequiredForDimension
       ' also relies on through Facing.ToString.
       Case "WrapperFacing"
+        If WrapperADPs.ContainsKey(TargetWrapperADPKey) Then
         Select Case WrapperADPs(TargetWrapperADPKey).Facing
           Case FacingTypes.Left
             DesiredAnswer = TargetDimension.Answers.ItemByName("Left")
@@ -229,6 +230,7 @@ Public Class WindowGroupADPGroupManager
               TargetDimension.SetCurrentAnswerAndAnsweredBy(DesiredAnswer, AnsweredBy.PKManaged)
             End If
         End Select
+        End If
 
       Case "CurrentTipToTipLayerType"
         ' The first answer whose BackendName maps to the current type wins. If none match, the
@@ -368,7 +370,9 @@ Public Class WindowGroupADPGroupManager
           WrapperADPs(TargetWrapperADPKey).YAxis = TargetDimension.Value
         End If
       Case "WrapperFacing"
-        If TargetDimension.CurrentAnswer IsNot Nothing Then
+        If Not WrapperADPs.ContainsKey(TargetWrapperADPKey) Then
+          ' No target wrapper is loaded, so there is nothing to update.
+        ElseIf TargetDimension.CurrentAnswer IsNot Nothing Then
           Select Case TargetDimension.CurrentAnswer.BackendName
             Case "Left"
               WrapperADPs(TargetWrapperADPKey).Facing = FacingTypes.Left
@@ -946,8 +950,8 @@ Public Class WindowGroupADPGroupManager
              "TipToTip Minor Radius", "TipToTip Major Radius", "TipToTip X-Axis", "TipToTip Y-Axis", "TipToTip Facing"
 
           ' Tip-to-tip dimensions route to the target wrapper only when the base finds no ADP.
-          ' Dictionary.Item throws if TargetWrapperADPKey is not present.
-          TargetADP = WrapperADPs.Item(TargetWrapperADPKey)
+          ' No sub-ADP is returned if TargetWrapperADPKey is not present.
+          If WrapperADPs.ContainsKey(TargetWrapperADPKey) Then TargetADP = WrapperADPs.Item(TargetWrapperADPKey)
       End Select
     End If
 
