@@ -389,9 +389,9 @@ Partial Public Class GeneratedScript_CalcLimitations
 
 		' Under the default Option Compare Binary, "=" is exact and case-sensitive, so the glass
 		' answer must match character for character, including "TIlt". The answer comes from QV95,
-		' while the limitation is keyed to Q47. Unlike the French rule below, this rule does not
-		' require Q95 to be visible.
-		bMatch = (winProps.QV95_Glass_GlassTypeAnswer = "Internal Blinds (Raise/Lower, TIlt)") AndAlso (winProps.QV16_ColorFinish_PaintAnswer <> "Unanswered") AndAlso (winProps.QV16_ColorFinish_PaintAnswer <> "No")
+		' while the limitation is keyed to Q47. Like the French rule below, this rule requires
+		' Q95 to be visible.
+		bMatch = (winProps.QV95_Glass_GlassTypeAnswer = "Internal Blinds (Raise/Lower, TIlt)") AndAlso IsVisible(winProps.Q95_Glass_GlassType) AndAlso (winProps.QV16_ColorFinish_PaintAnswer <> "Unanswered") AndAlso (winProps.QV16_ColorFinish_PaintAnswer <> "No")
 		If bMatch Then
 			If winProps.CFNotSet_IsEnglish Then
 				winProps.CF_IsEnglish = CustomCondition("IsEnglish", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow))
@@ -403,8 +403,8 @@ Partial Public Class GeneratedScript_CalcLimitations
 			Dim oLimit As Limitations = CreateLimitation(GetRuleMessage_57861(), LimitationLevels.Sash, LimitationTypes.InformationOnly, winProps.Q47_Glass_GlassType) : oLimit.SetSourceWindowQuestions(New Question(){winProps.Q47_Glass_GlassType, winProps.Q16_ColorFinish_Paint}) : If Not SourceCommon.LimitationErrors.Contains(oLimit) Then SourceCommon.LimitationErrors.Add(oLimit)
 		End If
 
-		' This rule requires IsVisible(Q95), so for a unit with Q95 hidden only the English rule
-		' above can still match.
+		' This rule requires IsVisible(Q95), as the English rule above does, so neither rule
+		' matches a unit with Q95 hidden.
 		bMatch = (winProps.QV95_Glass_GlassTypeAnswer = "Internal Blinds (Raise/Lower, TIlt)") AndAlso IsVisible(winProps.Q95_Glass_GlassType) AndAlso (winProps.QV16_ColorFinish_PaintAnswer <> "Unanswered") AndAlso (winProps.QV16_ColorFinish_PaintAnswer <> "No")
 		If bMatch Then
 			If winProps.CFNotSet_IsFrench Then
