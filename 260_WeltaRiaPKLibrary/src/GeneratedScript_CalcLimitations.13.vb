@@ -235,27 +235,36 @@ Partial Public Class GeneratedScript_CalcLimitations
 				lim = CreateLimitation(GetRuleMessage_66592(), LimitationLevels.Window, LimitationTypes.FrameWidth, winProps.D38_FrameWidthFree)
 				lim.SetSourceWindowQuestions(New Question() {winProps.Q108_UnitType_OperatingPanelExteriorView, winProps.Q37_UnitType_ShowAdditionalOptionsInternalOnly})
 				If Not SourceCommon.LimitationErrors.Contains(lim) Then SourceCommon.LimitationErrors.Add(lim)
-				' This French block adds two different messages to the list, each checked for
-				' duplicates on its own.
-				lim = CreateLimitation(GetRuleMessage_86720(), LimitationLevels.Window, LimitationTypes.FrameWidth, winProps.D38_FrameWidthFree)
+			End If
+			' The English message for this limit is added by its own language check.
+			If winProps.CFNotSet_IsEnglish Then
+				winProps.CF_IsEnglish = CustomCondition("IsEnglish", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow))
+				winProps.CFNotSet_IsEnglish = False
+			End If
+			If winProps.CF_IsEnglish Then
+				lim = CreateLimitation(GetRuleMessage_66593(), LimitationLevels.Window, LimitationTypes.FrameWidth, winProps.D38_FrameWidthFree)
 				lim.SetSourceWindowQuestions(New Question() {winProps.Q108_UnitType_OperatingPanelExteriorView, winProps.Q37_UnitType_ShowAdditionalOptionsInternalOnly})
 				If Not SourceCommon.LimitationErrors.Contains(lim) Then SourceCommon.LimitationErrors.Add(lim)
 			End If
 		End If
 		' With internal options set to "Yes", the center-panel limit is 177.25, which is 1.4375
 		' wider than the 175.8125 limit for other layouts.
-		If winProps.DV84_FrameWidthValue > 177.25 AndAlso winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Left" AndAlso IsVisible(winProps.Q108_UnitType_OperatingPanelExteriorView) AndAlso winProps.QV37_UnitType_ShowAdditionalOptionsInternalOnlyAnswer = "Yes" OrElse winProps.DV84_FrameWidthValue > 177.25 AndAlso winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Left" AndAlso IsVisible(winProps.Q108_UnitType_OperatingPanelExteriorView) AndAlso winProps.QV37_UnitType_ShowAdditionalOptionsInternalOnlyAnswer = "Yes" Then
+		If winProps.DV84_FrameWidthValue > 177.25 AndAlso winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Left" AndAlso IsVisible(winProps.Q108_UnitType_OperatingPanelExteriorView) AndAlso winProps.QV37_UnitType_ShowAdditionalOptionsInternalOnlyAnswer = "Yes" OrElse winProps.DV84_FrameWidthValue > 177.25 AndAlso winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Right" AndAlso IsVisible(winProps.Q108_UnitType_OperatingPanelExteriorView) AndAlso winProps.QV37_UnitType_ShowAdditionalOptionsInternalOnlyAnswer = "Yes" Then
+			If winProps.CFNotSet_IsFrench Then
+				winProps.CF_IsFrench = CustomCondition("IsFrench", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow))
+				winProps.CFNotSet_IsFrench = False
+			End If
+			If winProps.CF_IsFrench Then
+				lim = CreateLimitation(GetRuleMessage_86720(), LimitationLevels.Window, LimitationTypes.FrameWidth, winProps.D38_FrameWidthFree)
+				lim.SetSourceWindowQuestions(New Question() {winProps.Q108_UnitType_OperatingPanelExteriorView, winProps.Q37_UnitType_ShowAdditionalOptionsInternalOnly})
+				If Not SourceCommon.LimitationErrors.Contains(lim) Then SourceCommon.LimitationErrors.Add(lim)
+			End If
 			If winProps.CFNotSet_IsEnglish Then
 				winProps.CF_IsEnglish = CustomCondition("IsEnglish", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow))
 				winProps.CFNotSet_IsEnglish = False
 			End If
 			If winProps.CF_IsEnglish Then
 				lim = CreateLimitation(GetRuleMessage_86719(), LimitationLevels.Window, LimitationTypes.FrameWidth, winProps.D38_FrameWidthFree)
-				lim.SetSourceWindowQuestions(New Question() {winProps.Q108_UnitType_OperatingPanelExteriorView, winProps.Q37_UnitType_ShowAdditionalOptionsInternalOnly})
-				If Not SourceCommon.LimitationErrors.Contains(lim) Then SourceCommon.LimitationErrors.Add(lim)
-				' This English block also adds a second message, checked for duplicates like the
-				' first.
-				lim = CreateLimitation(GetRuleMessage_66593(), LimitationLevels.Window, LimitationTypes.FrameWidth, winProps.D38_FrameWidthFree)
 				lim.SetSourceWindowQuestions(New Question() {winProps.Q108_UnitType_OperatingPanelExteriorView, winProps.Q37_UnitType_ShowAdditionalOptionsInternalOnly})
 				If Not SourceCommon.LimitationErrors.Contains(lim) Then SourceCommon.LimitationErrors.Add(lim)
 			End If
