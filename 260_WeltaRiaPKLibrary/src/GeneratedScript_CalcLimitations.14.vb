@@ -86,60 +86,67 @@ Partial Public Class GeneratedScript_CalcLimitations
         ' Only the two center-panel answers reach this group. The limit is 141.25, and 177.125
         ' with internal-only options (35.875 more).
         If ((winProps.DV84_FrameWidthValue > 141.25) AndAlso (winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Left") AndAlso IsVisible(winProps.Q108_UnitType_OperatingPanelExteriorView) AndAlso (winProps.QV37_UnitType_ShowAdditionalOptionsInternalOnlyAnswer <> "Yes")) Then
-            If winProps.CFNotSet_IsFrench Then
-                winProps.CF_IsFrench = CustomCondition("IsFrench", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow))
-                winProps.CFNotSet_IsFrench = False
-            End If
-            ' On a French order, this becomes False and the Right test below still runs. On a
-            ' match, the Right test is skipped.
-            ruleApplies = winProps.CF_IsFrench
+            ' On a match, the Right test below is skipped.
+            ruleApplies = True
         End If
         ' Left and Right are different answers to one question, so at most one of these two tests
         ' can pass.
         If ((Not ruleApplies) AndAlso (winProps.DV84_FrameWidthValue > 141.25) AndAlso (winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Right") AndAlso IsVisible(winProps.Q108_UnitType_OperatingPanelExteriorView) AndAlso (winProps.QV37_UnitType_ShowAdditionalOptionsInternalOnlyAnswer <> "Yes")) Then
+            ruleApplies = True
+        End If
+        ' A matching center-panel window gets the French message and the English one, each by its
+        ' own language check.
+        If ruleApplies Then
             If winProps.CFNotSet_IsFrench Then
                 winProps.CF_IsFrench = CustomCondition("IsFrench", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow))
                 winProps.CFNotSet_IsFrench = False
             End If
-            ruleApplies = winProps.CF_IsFrench
-        End If
-        ' A matching center-panel window gets two messages. Each has its own duplicate check, so
-        ' one can be added even if the other is already present.
-        If ruleApplies Then
-            ' l1 is reused; each CreateLimitation call gives the object that is checked and added.
-            l1 = CreateLimitation(GetRuleMessage_88519(), LimitationLevels.WindowLevel, LimitationTypes.Ignore, winProps.D38_FrameWidthFree)
-            ' This ties the message to the panel-view and internal-options questions that decide
-            ' it.
-            l1.SetSourceWindowQuestions(New Question() {winProps.Q108_UnitType_OperatingPanelExteriorView, winProps.Q37_UnitType_ShowAdditionalOptionsInternalOnly})
-            If Not SourceCommon.LimitationErrors.Contains(l1) Then SourceCommon.LimitationErrors.Add(l1)
-            l1 = CreateLimitation(GetRuleMessage_88520(), LimitationLevels.WindowLevel, LimitationTypes.Ignore, winProps.D38_FrameWidthFree)
-            l1.SetSourceWindowQuestions(New Question() {winProps.Q108_UnitType_OperatingPanelExteriorView, winProps.Q37_UnitType_ShowAdditionalOptionsInternalOnly})
-            If Not SourceCommon.LimitationErrors.Contains(l1) Then SourceCommon.LimitationErrors.Add(l1)
+            If winProps.CF_IsFrench Then
+                ' l1 is reused; each CreateLimitation call gives the object that is checked and added.
+                l1 = CreateLimitation(GetRuleMessage_88519(), LimitationLevels.WindowLevel, LimitationTypes.Ignore, winProps.D38_FrameWidthFree)
+                ' This ties the message to the panel-view and internal-options questions that decide
+                ' it.
+                l1.SetSourceWindowQuestions(New Question() {winProps.Q108_UnitType_OperatingPanelExteriorView, winProps.Q37_UnitType_ShowAdditionalOptionsInternalOnly})
+                If Not SourceCommon.LimitationErrors.Contains(l1) Then SourceCommon.LimitationErrors.Add(l1)
+            End If
+            If winProps.CFNotSet_IsEnglish Then
+                winProps.CF_IsEnglish = CustomCondition("IsEnglish", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow))
+                winProps.CFNotSet_IsEnglish = False
+            End If
+            If winProps.CF_IsEnglish Then
+                l1 = CreateLimitation(GetRuleMessage_88522(), LimitationLevels.WindowLevel, LimitationTypes.Ignore, winProps.D38_FrameWidthFree)
+                l1.SetSourceWindowQuestions(New Question() {winProps.Q108_UnitType_OperatingPanelExteriorView, winProps.Q37_UnitType_ShowAdditionalOptionsInternalOnly})
+                If Not SourceCommon.LimitationErrors.Contains(l1) Then SourceCommon.LimitationErrors.Add(l1)
+            End If
         End If
 
         ruleApplies = False
         If ((winProps.DV84_FrameWidthValue > 177.125) AndAlso (winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Left") AndAlso IsVisible(winProps.Q108_UnitType_OperatingPanelExteriorView) AndAlso (winProps.QV37_UnitType_ShowAdditionalOptionsInternalOnlyAnswer = "Yes")) Then
-            If winProps.CFNotSet_IsEnglish Then
-                winProps.CF_IsEnglish = CustomCondition("IsEnglish", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow))
-                winProps.CFNotSet_IsEnglish = False
-            End If
-            ruleApplies = winProps.CF_IsEnglish
+            ruleApplies = True
         End If
-        If ((Not ruleApplies) AndAlso (winProps.DV84_FrameWidthValue > 177.125) AndAlso (winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Left") AndAlso IsVisible(winProps.Q108_UnitType_OperatingPanelExteriorView) AndAlso (winProps.QV37_UnitType_ShowAdditionalOptionsInternalOnlyAnswer = "Yes")) Then
-            If winProps.CFNotSet_IsEnglish Then
-                winProps.CF_IsEnglish = CustomCondition("IsEnglish", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow))
-                winProps.CFNotSet_IsEnglish = False
-            End If
-            ruleApplies = winProps.CF_IsEnglish
+        If ((Not ruleApplies) AndAlso (winProps.DV84_FrameWidthValue > 177.125) AndAlso (winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Right") AndAlso IsVisible(winProps.Q108_UnitType_OperatingPanelExteriorView) AndAlso (winProps.QV37_UnitType_ShowAdditionalOptionsInternalOnlyAnswer = "Yes")) Then
+            ruleApplies = True
         End If
-        ' As with the group above, both messages are added independently.
+        ' As with the group above, each language adds its own message.
         If ruleApplies Then
-            l1 = CreateLimitation(GetRuleMessage_88521(), LimitationLevels.WindowLevel, LimitationTypes.Ignore, winProps.D38_FrameWidthFree)
-            l1.SetSourceWindowQuestions(New Question() {winProps.Q108_UnitType_OperatingPanelExteriorView, winProps.Q37_UnitType_ShowAdditionalOptionsInternalOnly})
-            If Not SourceCommon.LimitationErrors.Contains(l1) Then SourceCommon.LimitationErrors.Add(l1)
-            l1 = CreateLimitation(GetRuleMessage_88522(), LimitationLevels.WindowLevel, LimitationTypes.Ignore, winProps.D38_FrameWidthFree)
-            l1.SetSourceWindowQuestions(New Question() {winProps.Q108_UnitType_OperatingPanelExteriorView, winProps.Q37_UnitType_ShowAdditionalOptionsInternalOnly})
-            If Not SourceCommon.LimitationErrors.Contains(l1) Then SourceCommon.LimitationErrors.Add(l1)
+            If winProps.CFNotSet_IsFrench Then
+                winProps.CF_IsFrench = CustomCondition("IsFrench", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow))
+                winProps.CFNotSet_IsFrench = False
+            End If
+            If winProps.CF_IsFrench Then
+                l1 = CreateLimitation(GetRuleMessage_88520(), LimitationLevels.WindowLevel, LimitationTypes.Ignore, winProps.D38_FrameWidthFree)
+                l1.SetSourceWindowQuestions(New Question() {winProps.Q108_UnitType_OperatingPanelExteriorView, winProps.Q37_UnitType_ShowAdditionalOptionsInternalOnly})
+                If Not SourceCommon.LimitationErrors.Contains(l1) Then SourceCommon.LimitationErrors.Add(l1)
+            End If
+            If winProps.CFNotSet_IsEnglish Then
+                winProps.CF_IsEnglish = CustomCondition("IsEnglish", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow))
+                winProps.CFNotSet_IsEnglish = False
+            End If
+            If winProps.CF_IsEnglish Then
+                l1 = CreateLimitation(GetRuleMessage_88521(), LimitationLevels.WindowLevel, LimitationTypes.Ignore, winProps.D38_FrameWidthFree)
+                l1.SetSourceWindowQuestions(New Question() {winProps.Q108_UnitType_OperatingPanelExteriorView, winProps.Q37_UnitType_ShowAdditionalOptionsInternalOnly})
+                If Not SourceCommon.LimitationErrors.Contains(l1) Then SourceCommon.LimitationErrors.Add(l1)
+            End If
         End If
 
     End Sub
