@@ -206,7 +206,7 @@ Partial Public Class GeneratedScript_CalcLimitations
             End If
         End If
 
-        If winProps.DV84_FrameWidthValue > 178.25 AndAlso winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Left" AndAlso _
+        If winProps.DV84_FrameWidthValue > 178.25 AndAlso winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Right" AndAlso _
     IsVisible(winProps.Q108_UnitType_OperatingPanelExteriorView) AndAlso winProps.QV37_UnitType_ShowAdditionalOptionsInternalOnlyAnswer = "Yes" Then
             If winProps.CFNotSet_IsEnglish Then
                 winProps.CF_IsEnglish = CustomCondition("IsEnglish", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow))
@@ -217,7 +217,7 @@ Partial Public Class GeneratedScript_CalcLimitations
         If (winProps.DV84_FrameWidthValue > 178.25 AndAlso winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Left" AndAlso _
     IsVisible(winProps.Q108_UnitType_OperatingPanelExteriorView) AndAlso winProps.QV37_UnitType_ShowAdditionalOptionsInternalOnlyAnswer = "Yes" AndAlso _
     winProps.CF_IsEnglish) OrElse _
-    (winProps.DV84_FrameWidthValue > 178.25 AndAlso winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Left" AndAlso _
+    (winProps.DV84_FrameWidthValue > 178.25 AndAlso winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Right" AndAlso _
     IsVisible(winProps.Q108_UnitType_OperatingPanelExteriorView) AndAlso winProps.QV37_UnitType_ShowAdditionalOptionsInternalOnlyAnswer = "Yes" AndAlso _
     winProps.CF_IsEnglish) Then
             clt = CreateLimitation(GetRuleMessage_86723, LimitationLevels.Product, LimitationTypes.Both, winProps.D38_FrameWidthFree)
@@ -237,7 +237,7 @@ Partial Public Class GeneratedScript_CalcLimitations
             End If
         End If
 
-        If winProps.DV84_FrameWidthValue > 142.5 AndAlso winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Left" AndAlso _
+        If winProps.DV84_FrameWidthValue > 142.5 AndAlso winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Right" AndAlso _
     IsVisible(winProps.Q108_UnitType_OperatingPanelExteriorView) AndAlso winProps.QV37_UnitType_ShowAdditionalOptionsInternalOnlyAnswer <> "Yes" Then
             If winProps.CFNotSet_IsEnglish Then
                 winProps.CF_IsEnglish = CustomCondition("IsEnglish", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow))
@@ -248,7 +248,7 @@ Partial Public Class GeneratedScript_CalcLimitations
         If (winProps.DV84_FrameWidthValue > 142.5 AndAlso winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Left" AndAlso _
     IsVisible(winProps.Q108_UnitType_OperatingPanelExteriorView) AndAlso winProps.QV37_UnitType_ShowAdditionalOptionsInternalOnlyAnswer <> "Yes" AndAlso _
     winProps.CF_IsEnglish) OrElse _
-    (winProps.DV84_FrameWidthValue > 142.5 AndAlso winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Left" AndAlso _
+    (winProps.DV84_FrameWidthValue > 142.5 AndAlso winProps.QV108_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Right" AndAlso _
     IsVisible(winProps.Q108_UnitType_OperatingPanelExteriorView) AndAlso winProps.QV37_UnitType_ShowAdditionalOptionsInternalOnlyAnswer <> "Yes" AndAlso _
     winProps.CF_IsEnglish) Then
             clt = CreateLimitation(GetRuleMessage_66595, LimitationLevels.Product, LimitationTypes.Both, winProps.D38_FrameWidthFree)
