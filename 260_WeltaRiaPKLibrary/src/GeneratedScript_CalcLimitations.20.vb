@@ -224,11 +224,11 @@ Partial Public Class GeneratedScript_CalcLimitations
                 If Not SourceCommon.LimitationErrors.Contains(limitation) Then SourceCommon.LimitationErrors.Add(limitation)
             End If
         End If
-        ' Base colour "Clear Anodized" allows only the three lock colours listed. This test does
-        ' not include the lock colour's visibility.
+        ' Base colour "Clear Anodized" allows only the three lock colours listed.
         If (winProps.QV91_BaseColor_ExteriorAluminumBaseColorAnswer = "Clear Anodized" _
         AndAlso IsVisible(winProps.Q91_BaseColor_ExteriorAluminumBaseColor)) _
         AndAlso (winProps.QV97_Hardware_LockColorAnswer <> "Brushed Chrome") _
+        AndAlso IsVisible(winProps.Q97_Hardware_LockColor) _
         AndAlso (winProps.QV97_Hardware_LockColorAnswer <> "Euro Satin Nickle") _
         AndAlso (winProps.QV97_Hardware_LockColorAnswer <> "Contemporary Satin Nickle") Then
 
@@ -247,8 +247,10 @@ Partial Public Class GeneratedScript_CalcLimitations
         ' locks. "White ext White Int" is not in this list, so it is flagged.
         If (winProps.QV91_BaseColor_ExteriorAluminumBaseColorAnswer = "White #137 (Cream)" _
         AndAlso IsVisible(winProps.Q91_BaseColor_ExteriorAluminumBaseColor)) _
-        AndAlso (winProps.QV97_Hardware_LockColorAnswer <> "Euro White Ext White Int") _
-        AndAlso (winProps.QV97_Hardware_LockColorAnswer <> "Contemporary White Ext White Int") Then
+        AndAlso (winProps.QV97_Hardware_LockColorAnswer <> "Euro White Ext White Int" _
+        AndAlso IsVisible(winProps.Q97_Hardware_LockColor)) _
+        AndAlso (winProps.QV97_Hardware_LockColorAnswer <> "Contemporary White Ext White Int" _
+        AndAlso IsVisible(winProps.Q97_Hardware_LockColor)) Then
 
             If winProps.CFNotSet_IsEnglish Then
                 winProps.CF_IsEnglish = CustomCondition("IsEnglish", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow))
