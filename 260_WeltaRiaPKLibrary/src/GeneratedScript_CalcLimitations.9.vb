@@ -421,8 +421,8 @@ endLbl_53_27:
         ' is never called on Nothing. The match is a case-insensitive substring search, and the
         ' doubled quote in each literal is a single inch mark. An answer such as Sill W/ 4"
         ' Extended passes, while 4" Extended without the "w/ " prefix does not. Visibility is
-        ' tested on Q29_Frame_SillDepth in both branches.
-        If Not (Not String.IsNullOrEmpty(winProps.QV29_Frame_SillDepthAnswer) AndAlso winProps.QV29_Frame_SillDepthAnswer.IndexOf("w/ 2 1/2"" Extended", System.StringComparison.InvariantCultureIgnoreCase) >= 0 AndAlso IsVisible(winProps.Q29_Frame_SillDepth) OrElse Not String.IsNullOrEmpty(winProps.QV29_Frame_SillDepthAnswer) AndAlso winProps.QV29_Frame_SillDepthAnswer.IndexOf("w/ 4"" Extended", System.StringComparison.InvariantCultureIgnoreCase) >= 0 AndAlso IsVisible(winProps.Q29_Frame_SillDepth)) Then GoTo endLbl_172_27
+        ' tested on the frame width dimension in both branches.
+        If Not (Not String.IsNullOrEmpty(winProps.QV29_Frame_SillDepthAnswer) AndAlso winProps.QV29_Frame_SillDepthAnswer.IndexOf("w/ 2 1/2"" Extended", System.StringComparison.InvariantCultureIgnoreCase) >= 0 AndAlso IsVisible(winProps.D84_FrameWidthFree) OrElse Not String.IsNullOrEmpty(winProps.QV29_Frame_SillDepthAnswer) AndAlso winProps.QV29_Frame_SillDepthAnswer.IndexOf("w/ 4"" Extended", System.StringComparison.InvariantCultureIgnoreCase) >= 0 AndAlso IsVisible(winProps.D84_FrameWidthFree)) Then GoTo endLbl_172_27
         ' The frame width limitations of R74070 are applied only when one of the two extended-sill
         ' matches holds.
         ApplyRuleBasedLimitations_R74070(SourceCommon, gaProps, wrapProps, winProps, wsProps, wgProps)
