@@ -637,13 +637,13 @@ Partial Public Class GeneratedScript_CalcLimitations
 		Return "La largeur maximale de nos portes patio est 141 1/2"""
 	End Function
 	Private Function GetRuleMessage_86720() As String
-		Return "La largeur maximale de nos portes patio est 141 1/2"""
+		Return "La largeur maximale de nos portes patio est 177 1/4"""
 	End Function
 	Private Function GetRuleMessage_86719() As String
 		Return "The maximum width or our patio doors is 177 1/4"""
 	End Function
 	Private Function GetRuleMessage_66593() As String
-		Return "The maximum width or our patio doors is 177 1/4"""
+		Return "The maximum width or our patio doors is 141 1/2"""
 	End Function
 	Private Function GetRuleMessage_88515() As String
 		Return "La largeur maximale de nos portes patio est 139 7/8"""
@@ -661,13 +661,13 @@ Partial Public Class GeneratedScript_CalcLimitations
 		Return "La largeur maximale de nos portes patio est 141 1/4"""
 	End Function
 	Private Function GetRuleMessage_88520() As String
-		Return "La largeur maximale de nos portes patio est 141 1/4"""
+		Return "La largeur maximale de nos portes patio est 177 1/8"""
 	End Function
 	Private Function GetRuleMessage_88521() As String
 		Return "The maximum width or our patio doors is 177 1/8"""
 	End Function
 	Private Function GetRuleMessage_88522() As String
-		Return "The maximum width or our patio doors is 177 1/8"""
+		Return "The maximum width or our patio doors is 141 1/4"""
 	End Function
 	Private Function GetRuleMessage_66173() As String
 		Return "La largeur maximale de nos portes patio est 174 1/16"""
