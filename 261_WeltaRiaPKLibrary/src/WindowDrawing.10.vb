@@ -733,6 +733,7 @@ Partial Public Class WindowDrawing
                 ' bar's own center. One off-center arc sets sF and skips the bar.
                 If sF = False Then
                     'Find an Arch with a radius over the bars radius.
+                    startDimAngle = 0
                     For Each oSeg As WeltaRia.ISegment In GBBom(ptIndex).GrilleBar.GrilleBarSegments
                         If oSeg.SegmentType = SegmentTypes.Arc Then
                             rSeg = oSeg
