@@ -566,9 +566,9 @@ Partial Public Class GP25
                                         fSettings(1) = CSettings.SillO + CSettings.SillT
                                     Case ConstructionType.LapSillThrough
                                         If oCompSeg1.Orientation = CSOrientation.LeftSide Then
-                                            fSettings(0) = CSettings.LeftSideO
+                                            fSettings(0) = CSettings.LeftSideO + CSettings.LeftSideT
                                         Else
-                                            fSettings(0) = CSettings.RightSideO
+                                            fSettings(0) = CSettings.RightSideO + CSettings.RightSideT
                                         End If
                                         fSettings(1) = CSettings.SillO
                                     Case ConstructionType.Miter

@@ -248,9 +248,9 @@ Partial Public Class GP13
                                         LocOffset(1) = CSettings.SillO + CSettings.SillT
                                     Case ConstructionType.LapSillThrough
                                         If oCompSeg1.Orientation = CSOrientation.LeftSide Then
-                                            LocOffset(0) = CSettings.LeftSideO
+                                            LocOffset(0) = CSettings.LeftSideO + CSettings.LeftSideT
                                         Else
-                                            LocOffset(0) = CSettings.RightSideO
+                                            LocOffset(0) = CSettings.RightSideO + CSettings.RightSideT
                                         End If
                                         LocOffset(1) = CSettings.SillO
                                     Case ConstructionType.Miter

@@ -203,7 +203,7 @@ Partial Public Class GP2
                                         oCompSettings(1) = CSettings.SillO + CSettings.SillT
 
                                     Case ConstructionType.LapSillThrough
-                                        If oCompSeg1.Orientation = CSOrientation.LeftSide Then oCompSettings(0) = CSettings.LeftSideO Else : oCompSettings(0) = CSettings.RightSideO
+                                        If oCompSeg1.Orientation = CSOrientation.LeftSide Then oCompSettings(0) = CSettings.LeftSideO + CSettings.LeftSideT Else : oCompSettings(0) = CSettings.RightSideO + CSettings.RightSideT
                                         oCompSettings(1) = CSettings.SillO
 
                                     Case ConstructionType.Miter

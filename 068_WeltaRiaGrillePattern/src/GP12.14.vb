@@ -240,8 +240,6 @@ Partial Public Class GP12 : Inherits clsGrillePattern
                             ElseIf angle > PI / 2 Then
                                 ' Polygon Parabolic Sill
                                 [CType] = CSettings.PolyParaSill
-                                ' In PolyParaSill, LapSillThrough keeps both members at O with no
-                                ' T, unlike the square case.
                                 Select Case [CType]
                                     Case ConstructionType.LapSideThrough
                                         If oCompSeg1.Orientation = CSOrientation.LeftSide Then
@@ -252,9 +250,9 @@ Partial Public Class GP12 : Inherits clsGrillePattern
                                         Details(1) = CSettings.SillO + CSettings.SillT
                                     Case ConstructionType.LapSillThrough
                                         If oCompSeg1.Orientation = CSOrientation.LeftSide Then
-                                            Details(0) = CSettings.LeftSideO
+                                            Details(0) = CSettings.LeftSideO + CSettings.LeftSideT
                                         Else
-                                            Details(0) = CSettings.RightSideO
+                                            Details(0) = CSettings.RightSideO + CSettings.RightSideT
                                         End If
                                         Details(1) = CSettings.SillO
                                     Case ConstructionType.LapHeadThrough

@@ -209,9 +209,9 @@ Partial Public Class GP15
                                         Dist(1) = CSettings.SillO + CSettings.SillT
                                     Case ConstructionType.LapSillThrough
                                         If oCompSeg1.Orientation = CSOrientation.LeftSide Then
-                                            Dist(0) = CSettings.LeftSideO
+                                            Dist(0) = CSettings.LeftSideO + CSettings.LeftSideT
                                         Else
-                                            Dist(0) = CSettings.RightSideO
+                                            Dist(0) = CSettings.RightSideO + CSettings.RightSideT
                                         End If
                                         Dist(1) = CSettings.SillO
                                     Case ConstructionType.Miter

@@ -219,9 +219,9 @@ Partial Public Class GP3
                                         oArray(1) = CSettings.SillO + CSettings.SillT
                                     Case ConstructionType.LapSillThrough
                                         If oCompSeg1.Orientation = CSOrientation.LeftSide Then
-                                            oArray(0) = CSettings.LeftSideO
+                                            oArray(0) = CSettings.LeftSideO + CSettings.LeftSideT
                                         Else
-                                            oArray(0) = CSettings.RightSideO
+                                            oArray(0) = CSettings.RightSideO + CSettings.RightSideT
                                         End If
                                         oArray(1) = CSettings.SillO
                                     Case ConstructionType.Miter

@@ -239,9 +239,9 @@ Partial Public Class WindowDrawing
                                         sConnect(1) = CSettings.SillO + CSettings.SillT
                                     Case ConstructionType.LapSillThrough
                                         If oCompSeg1.Orientation = CSOrientation.LeftSide Then
-                                            sConnect(0) = CSettings.LeftSideO
+                                            sConnect(0) = CSettings.LeftSideO + CSettings.LeftSideT
                                         Else
-                                            sConnect(0) = CSettings.RightSideO
+                                            sConnect(0) = CSettings.RightSideO + CSettings.RightSideT
                                         End If
                                         sConnect(1) = CSettings.SillO
                                     Case ConstructionType.Miter
