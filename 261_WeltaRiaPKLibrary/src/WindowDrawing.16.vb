@@ -85,10 +85,10 @@ Partial Public Class WindowDrawing
                 dOffset += 0
             Next
 
-            ' The minimums start at 100 and the maximums at their default of 0, so the combined
-            ' box always reaches at least to those seed values.
-            dMinX = 100
-            dMinY = 100
+            ' The minimums start at the largest Single and the maximums at their default of 0, so
+            ' the combined box always reaches at least to the maximum seed values.
+            dMinX = Single.MaxValue
+            dMinY = Single.MaxValue
 
             For i = 0 To UBound(oSegLists)
                 ' dX, dY, dWidth and dHeight are read back as the box of this segment list.
