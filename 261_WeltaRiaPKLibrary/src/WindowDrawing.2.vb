@@ -399,7 +399,7 @@ Partial Public Class WindowDrawing : Inherits GeneratedScript_Drawing
 
                             Case "Vitre-Art Quick Ship Glass"
                                 GlazingName = "Vitre-Art Glass Name"
-                                ReturnVal = "Vitre-Art Glass"
+                                ReturnVal = "Vitre-Art Glass Quick Ship"
 
                             Case "Vitre-Art Complete Line Glass"
                                 GlazingName = "Vitre-Art Glass Name"
