@@ -39,8 +39,8 @@ Partial Public Class WindowDrawing
             Case WindowTypes.FTC, WindowTypes.FTF
                 oParametric.AddParameter("Frame Radius", window.Dimensions("Frame Radius").Value)
                 oParametric.AddParameter("Frame Short Side", window.Dimensions("Frame Short Side").Value)
-                If Not window.Dimensions("Radius Point Offset") Is Nothing Then
-                    If window.Dimensions("Radius Point Offset").Value > 0 Then
+                If Not window.Dimensions("Frame Radius Point Offset") Is Nothing Then
+                    If window.Dimensions("Frame Radius Point Offset").Value > 0 Then
                         oParametric.AddParameter("Radius Point Offset", window.Dimensions("Frame Radius Point Offset").Value)
                     End If
                 End If
