@@ -187,11 +187,11 @@ Partial Public Class WindowDrawing
                 Me.FillAttributeDataset(SQLStr, odtAttributesTable)
                 If Not odtAttributesTable Is Nothing Then
                     For Each dr As DataRow In odtAttributesTable.Rows
-                        ' Only the first row whose Attr1 contains the frame key is considered.
-                        ' If that row lacks the style, the search stops and Rtn stays empty.
+                        ' The first row whose Attr1 contains both the frame key and the style is
+                        ' used. If no row matches, Rtn stays empty.
                         If Not dr Is Nothing AndAlso dr.Item("Attr1").ToString.Contains(strFrameHt) Then
                             If Not dr.Item("Attr1").ToString.Contains(strSteelStyle) Then
-                                Exit For
+                                Continue For
                             Else
                                 Rtn = dr.Item("AttrValue").ToString
                                 Exit For
@@ -227,15 +227,16 @@ Partial Public Class WindowDrawing
                 oQ = oQG.Questions(strQ)
 
                 If Not oQ Is Nothing Then
-                    ' ValidateCurrentAnswer may set an answer here, but this call still
-                    ' returns "". The new value is only seen on a later call.
+                    ' ValidateCurrentAnswer may set an answer here, and that answer is then
+                    ' used by this call.
                     If oQ.CurrentAnswer Is Nothing Then
                         'If current answer is nothing, then try to validate it
                         'one more time
                         ValidateCurrentAnswer(oQ)
 
                         'If it's still nothing - return empty result
-                    Else
+                    End If
+                    If Not oQ.CurrentAnswer Is Nothing Then
                         ' strStringValue receives the backend name even when the question is
                         ' hidden and "" is returned.
                         strStringValue = oQ.CurrentAnswer.BackendName
