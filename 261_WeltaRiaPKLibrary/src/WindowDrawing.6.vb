@@ -278,6 +278,7 @@ Partial Public Class WindowDrawing
         ' If several units are inswing, the last one in the collection sets sngGrilleWidth.
         ' Product types not listed leave the width as it was.
         For Each lostwndw As Window In SourceCommon.Windows
+            qst = Nothing
             If Not lostwndw.QuestionGroups("Unit Type") Is Nothing Then
                 qst = lostwndw.QuestionGroups("Unit Type").Questions("Swing Orientation")
             End If
