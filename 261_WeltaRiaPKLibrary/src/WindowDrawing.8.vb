@@ -190,7 +190,7 @@ Partial Public Class WindowDrawing : Inherits GeneratedScript_Drawing
 
                         Dim tempLen1 As Double = CalcLength(GrilleBar1.DrawStartX, GrilleBar1.DrawStartY, TempPoint(0), TempPoint(1))
                         If IsPointOnBar(TempPoint(0), TempPoint(1), GrilleBar1, -1) And _
-                            IsPointOnBar(TempPoint(0), TempPoint(1), GrilleBar1, -1) Then
+                            IsPointOnBar(TempPoint(0), TempPoint(1), GrilleBar2, -1) Then
                         Else
                             TempPoint(0) = -999
                             TempPoint(1) = -999
@@ -373,8 +373,8 @@ Partial Public Class WindowDrawing : Inherits GeneratedScript_Drawing
                     Else
                         P1 = Nothing
                     End If
-                    JP(0) = -1
-                    JP(1) = -1
+                    JP(0) = -999
+                    JP(1) = -999
 
                     ' A crossing with a zero coordinate is treated as no crossing.
                     If Not P1 Is Nothing AndAlso (P1.X <> 0 And P1.Y <> 0) Then
