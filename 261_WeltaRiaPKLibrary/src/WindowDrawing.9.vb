@@ -82,7 +82,8 @@ Partial Public Class WindowDrawing
                 'Initialize the radius segment
                 oRS = CType(oSeg, RadiusSegment)
                 'check to see if the radius segment shares the center of the grilleBar
-                If oRS.CenterX + dTolerance > oGB.CenterX And oRS.CenterX - dTolerance < oGB.CenterX Then
+                If oRS.CenterX + dTolerance > oGB.CenterX And oRS.CenterX - dTolerance < oGB.CenterX And
+                    oRS.CenterY + dTolerance > oGB.CenterY And oRS.CenterY - dTolerance < oGB.CenterY Then
                     ' A negative EndAngle is turned into a positive sweep ending where the old
                     ' one started. Example: StartAngle 1.0 with EndAngle -0.5 gives StartAngle
                     ' 0.5 and EndAngle 0.5.
@@ -129,7 +130,7 @@ Partial Public Class WindowDrawing
                     BarWidth = Math.Abs(oSegs(0).EndX - oSegs(1).EndX)
                 Else
                     Dim m As Single = deltaY / deltaX
-                    Dim b As Single = (oSegs(0).EndY - (oSegs(0).StartY * oSegs(0).EndX / oSegs(0).StartX)) / (1 - (oSegs(0).EndX / oSegs(0).StartX))
+                    Dim b As Single = oSegs(0).StartY - (m * oSegs(0).StartX)
                     Dim x1 As Single = oSegs(1).StartY + (oSegs(1).StartX / m)
                     Dim x2 As Single = (x1 - b) / (m + (1 / m))
                     Dim y2 As Single = (m * x2) + b
@@ -458,7 +459,9 @@ Partial Public Class WindowDrawing
         'Call the split on the recently split bar
         If SplitGrilleBarBOMAtWideCR Then
             ' Splits the remaining piece again at its next wide checkrail, until none is left.
+            Dim iSplit As Integer = UBound(SplitGBBoms)
             SplitGrilleBarBOMAtWideCR(CRGB, SplitGBBoms)
+            SplitGBBoms(iSplit) = CRGB
         End If
     End Function
 
@@ -592,6 +595,13 @@ Partial Public Class WindowDrawing
 
             'Calculate the x and y values for the corresponding Vertical line segment
             oP = New Point(oLineV.StartX, dMV * oLineV.StartX + dBV)
+        Else
+            Dim dM1, dB1, dM2, dB2 As Double
+            Calculate_m_b(oLine1.StartX, oLine1.StartY, oLine1.EndX, oLine1.EndY, dM1, dB1)
+            Calculate_m_b(oLine2.StartX, oLine2.StartY, oLine2.EndX, oLine2.EndY, dM2, dB2)
+            If dM1 = dM2 Then Return False
+            Dim dXI As Double = (dB2 - dB1) / (dM1 - dM2)
+            oP = New Point(dXI, dM1 * dXI + dB1)
         End If
 
         'if no x or y has been found then the lines do not intersect at allow
