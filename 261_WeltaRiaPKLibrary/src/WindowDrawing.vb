@@ -299,21 +299,26 @@ Partial Public Class WindowDrawing
                     And SourceWindow.ProductType <> ProductTypes.SlidingPatioDoor Then
                         If Not SourceWindow.QuestionGroups("Door Panel").Questions(qDOORPANELFIBERGLASSSLAB) Is Nothing Then
                             panelstyle = SourceWindow.QuestionGroups("Door Panel").Questions(qDOORPANELFIBERGLASSSLAB).CurrentAnswerBackendName
-                            executivepaneldesign = SourceWindow.QuestionGroups("Door Panel").Questions(qDOORPANELFIBERGLASSSLABTEXTURE).CurrentAnswerBackendName
+                            If Not SourceWindow.QuestionGroups("Door Panel").Questions(qDOORPANELFIBERGLASSSLABTEXTURE) Is Nothing Then
+                                executivepaneldesign = SourceWindow.QuestionGroups("Door Panel").Questions(qDOORPANELFIBERGLASSSLABTEXTURE).CurrentAnswerBackendName
+                            End If
                         End If
                     Else 'sidelite have their own props
                         'get panel style
                         If Not SourceWindow.QuestionGroups("Sidelite Panel") Is Nothing AndAlso _
                         Not SourceWindow.QuestionGroups("Sidelite Panel").Questions(qSIDELITEFIBERGLASSSLAB) Is Nothing Then
                             panelstyle = SourceWindow.QuestionGroups("Sidelite Panel").Questions(qSIDELITEFIBERGLASSSLAB).CurrentAnswerBackendName
-                            executivepaneldesign = SourceWindow.QuestionGroups("Sidelite Panel").Questions(qSIDELITEFIBERGLASSSLABTEXTURE).CurrentAnswerBackendName
+                            If Not SourceWindow.QuestionGroups("Sidelite Panel").Questions(qSIDELITEFIBERGLASSSLABTEXTURE) Is Nothing Then
+                                executivepaneldesign = SourceWindow.QuestionGroups("Sidelite Panel").Questions(qSIDELITEFIBERGLASSSLABTEXTURE).CurrentAnswerBackendName
+                            End If
                         End If
                     End If
 
                 End If
 
                 'added the slab "Demo Door" notification
-                Dim slabQuestionObj As Question = SourceWindow.QuestionGroups(qgUNITTYPE).Questions("Demo Door")
+                Dim slabQuestionObj As Question = Nothing
+                If Not SourceWindow.QuestionGroups(qgUNITTYPE) Is Nothing Then slabQuestionObj = SourceWindow.QuestionGroups(qgUNITTYPE).Questions("Demo Door")
                 ' The match is case-insensitive and by substring, so any answer containing "yes"
                 ' adds the Demo text.
                 If Not slabQuestionObj Is Nothing AndAlso slabQuestionObj.CurrentAnswerBackendName.ToUpper().Contains("YES") Then
@@ -367,8 +372,11 @@ Partial Public Class WindowDrawing
 
                 'settle with the swings
                 'swing value
-                Dim swing As String
-                swing = SourceWindow.QuestionGroups(qgUNITTYPE).Questions("Swing Orientation").CurrentAnswerBackendName
+                Dim swing As String = ""
+                If Not SourceWindow.QuestionGroups(qgUNITTYPE) Is Nothing AndAlso _
+                Not SourceWindow.QuestionGroups(qgUNITTYPE).Questions("Swing Orientation") Is Nothing Then
+                    swing = SourceWindow.QuestionGroups(qgUNITTYPE).Questions("Swing Orientation").CurrentAnswerBackendName
+                End If
                 ' A type name containing Inswing or Outswing wins over the Swing Orientation
                 ' answer.
                 If InStr(CustomDrawString, "Inswing") > 0 Then
