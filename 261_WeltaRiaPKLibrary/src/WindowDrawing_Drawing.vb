@@ -59,7 +59,7 @@ Partial Public Class WindowDrawing
                                 Else
                                     ' Connection points at or below CenterY use this formula
                                     ' instead of the plain chord-to-arc conversion.
-                                    NotchDistance = System.Math.PI * GBBom.OSRadius * ((2 * System.Math.PI) - (2 * Asin(DX / 2 / GBBom.OSRadius)))
+                                    NotchDistance = GBBom.OSRadius * ((2 * System.Math.PI) - (2 * Asin(DX / 2 / GBBom.OSRadius)))
                                 End If
                                 'Dev 359 - ensure grille bar and connected grille bar donot build notches in the width area of radius
                                 If oGB.DrawStartY > oGB.DrawEndY Then
@@ -104,7 +104,7 @@ Partial Public Class WindowDrawing
                                     If ConnectionPoint(1) > oGB.CenterY Then
                                         oNotchArray(UBound(oNotchArray)).Length = 2 * GBBom.OSRadius * Asin(DX / 2 / GBBom.OSRadius)
                                     Else
-                                        oNotchArray(UBound(oNotchArray)).Length = System.Math.PI * GBBom.OSRadius * ((2 * System.Math.PI) - (2 * Asin(DX / 2 / GBBom.OSRadius)))
+                                        oNotchArray(UBound(oNotchArray)).Length = GBBom.OSRadius * ((2 * System.Math.PI) - (2 * Asin(DX / 2 / GBBom.OSRadius)))
                                     End If
                                 Else
                                     ' For straight bars, Length is the direct distance to the
@@ -211,7 +211,7 @@ Partial Public Class WindowDrawing
                                 If Not oGB.GrilleBarType = GrilleBarTypes.RadiusCheckRail And Not oGBBomList(i).GrilleBar.GrilleBarType = GrilleBarTypes.RadiusCheckRail Then
                                     b1Angle = GetAngle(oGB) * 180 / PI
                                     b2Angle = GetAngle(oGBBomList(i).GrilleBar) * 180 / PI
-                                    If (Abs(b1Angle - b2Angle)) / 90 + 1 >= CInt(Abs(b1Angle - b2Angle) / 90) And (Abs(b1Angle - b2Angle)) / 90 - 1 <= CInt(Abs(b1Angle - b2Angle) / 90) Then
+                                    If (Abs(b1Angle - b2Angle) + 1) / 90 >= CInt(Abs(b1Angle - b2Angle) / 90) And (Abs(b1Angle - b2Angle) - 1) / 90 <= CInt(Abs(b1Angle - b2Angle) / 90) Then
                                         If bIsButtJoint Then
                                             GBBom.NumberOfNotches.StraightStraight90ButtJoint += 1
                                         Else
