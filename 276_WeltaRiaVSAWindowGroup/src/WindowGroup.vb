@@ -8,11 +8,12 @@ Public Class WindowGroup
     Public Overrides Sub CalculateBOM()
         MyBase.CalculateBOM()
         
-        ' Declared outside the loop, so a group without CommonDLL passes the previous group's
-        ' flag, or False for the first group, to its sub-groups.
+        ' Declared outside the loop and reset for each group, so a group without CommonDLL
+        ' passes False to its sub-groups.
         Dim CustomProcess As Boolean = False
         
         For Each m As AMullWindowGroup In Me.mullWindowGroups
+            CustomProcess = False
             If Not m.CommonDLL Is Nothing Then
                 LibraryObject.RunPKLibraryClassFunction(235, "Pricing", "Pricing", New Object() {m.CommonDLL})
                 LibraryObject.RunPKLibraryClassFunction(235, "Pricing", "SetCustomProcess", New Object() {m.CommonDLL})
