@@ -343,6 +343,7 @@ Public Class EyebrowFrench
             ' Frame details draw an inset copy of the outline using the detail's own side,
             ' sill and head offsets. Any other type draws interlock lines.
             If InStr(m_AL("Additional Detail " & CStr(iCnt) & " Type").sB, "Frame") > 0 Then
+                oGlassRegion = New DorroTo.RenderControl.Primes.DrawRegion(oGlassPrimes)
                 dStartOfInside = dStartX + m_AL("Additional Detail " & CStr(iCnt) & " Side Offset").f
                 dStartOfShortSide = dStartY + m_AL("Additional Detail " & CStr(iCnt) & " Sill Offset").f
                 dEyebrowHeadHgt = m_AL("Additional Detail " & CStr(iCnt) & " Head Offset").f
@@ -381,7 +382,7 @@ Public Class EyebrowFrench
                 oGlassRegion.AddLine(CSng(dStartOfInside + dEyebrowFrameRise), CSng(dStartOfShortSide), _
                                      CSng(dStartOfInside), CSng(dStartOfShortSide))
                 oGlassLayer.AddPrime(oGlassRegion)
-                oALLayers.Add(oGlassLayer)
+                If Not oALLayers.Contains(oGlassLayer) Then oALLayers.Add(oGlassLayer)
             Else
                 ' Adding the left daylight-opening and glass head offsets back restores the
                 ' frame head, StartY + Frame Height, as the top of the interlock lines.
@@ -391,7 +392,7 @@ Public Class EyebrowFrench
                         ' For an operating first leaf the line sits the given offset from the
                         ' frame centre. Otherwise it sits that far left of the right daylight
                         ' opening.
-                        dInterlock = CDbl(dFrWid / 2 + m_AL("Additional Detail " & CStr(iCnt) & " Interlock Offset from Operating").f)
+                        dInterlock = CDbl(dStartX + dFrWid / 2 + m_AL("Additional Detail " & CStr(iCnt) & " Interlock Offset from Operating").f)
                     Else
                         dInterlock = daStartXLeft(1) - m_AL("Additional Detail " & CStr(iCnt) & " Interlock Offset from Operating").f
                     End If
@@ -459,8 +460,8 @@ Public Class EyebrowFrench
                 oGlass.Width = CDbl(daEndXGlass(iCnt) - daStartXGlass(iCnt))
                 oGlass.Height = CDbl(daEndYGlass(iCnt) - daStartYGlass(iCnt))
 
-                dStartOfInside = dStartX + daStartXGlass(iCnt)
-                dStartOfShortSide = dStartY + daStartYGlass(iCnt)
+                dStartOfInside = daStartXGlass(iCnt)
+                dStartOfShortSide = daStartYGlass(iCnt)
 
                 '----------------------------
                 ' This builds the side
@@ -569,8 +570,8 @@ Public Class EyebrowFrench
                 oGlass.DOWidth = CDbl(daEndXLeft(iCnt) - daStartXLeft(iCnt))
                 oGlass.DOHeight = CDbl(daEndYLeft(iCnt) - daStartYLeft(iCnt))
 
-                dStartOfInside = dStartX + daStartXLeft(iCnt)
-                dStartOfShortSide = dStartY + daStartYLeft(iCnt)
+                dStartOfInside = daStartXLeft(iCnt)
+                dStartOfShortSide = daStartYLeft(iCnt)
                 ' The daylight-opening insets from the frame are the glass offsets plus the
                 ' daylight-opening offsets from glass.
                 dEyebrowHeadHgt = dOffset7(iCnt) + dOffset8(iCnt)
@@ -622,7 +623,7 @@ Public Class EyebrowFrench
                 oDORegion.AddArc(CSng(dStartX + dFrWid / 2), CSng(dStartY - dBottomOfRadius), CSng(dFrRad - dOffset8(iCnt) - dOffset7(iCnt)), CSng(dAngleFromCenter), CSng(dFrStartX - dAngleFromCenter))
                 oGlass.DOSegments.AddRadiusSegment(CSng(dFrRad - dOffset8(iCnt) - dOffset7(iCnt)), CSng(dStartX + dFrWid / 2), CSng(dStartY - dBottomOfRadius), CSng(dAngleFromCenter), CSng(dFrStartX - dAngleFromCenter))
 
-                If dEyebrowFrameLength > 0 Then
+                If dShortSideRad > 0 Then
                     '----------------------------
                     ' Draws the right side line
                     '----------------------------
@@ -649,13 +650,13 @@ Public Class EyebrowFrench
                 oDOGlassLayer.AddPrime(oDORegion)
 
             End If
-
-            ' Add the layer to the collection
-            If Not oGlassLayer Is Nothing Then
-                oALLayers.Add(oGlassLayer)
-                oALLayers.Add(oDOGlassLayer)
-            End If
         Next
+
+        ' Add the layer to the collection
+        If Not oGlassLayer Is Nothing Then
+            oALLayers.Add(oGlassLayer)
+            oALLayers.Add(oDOGlassLayer)
+        End If
 
 
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -758,7 +759,7 @@ Public Class EyebrowFrench
                 ' spacing 1, this gives 48.5.
                 daStartXLeft(1) = dStartX + dFrWid - (dInterlock - dStartX) + dDOInterlock / 2
                 daStartYLeft(1) = dStartOfShortSide
-                daEndXLeft(1) = dWidthOfInside
+                daEndXLeft(1) = dStartX + dFrWid - (dStartOfInside - dStartX)
                 daEndYLeft(1) = dStartOfInsideHead
             End If
 
