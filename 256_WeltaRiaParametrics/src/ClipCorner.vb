@@ -395,7 +395,7 @@ Public Class ClipCorner
                 oGlass.DOStartY = Start_Y + FrameSill
                 oGlass.DOWidth = sWidth
                 If Operation = "DoubleHung" Then
-                    oGlass.DOHeight = FrameShortSide - FrameSill - FrameHead - ProportionValue
+                    oGlass.DOHeight = FrameShortSide - FrameSill - FrameHead
                 Else
                     ' The single sash records the taller jamb as its height, so the box covers the
                     ' full clipped outline.
