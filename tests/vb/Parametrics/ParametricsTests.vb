@@ -126,4 +126,25 @@ Public Class ParametricsTests
         Assert.Equal(New Single() {73.75F, 25.25F}, New Single() {g.StartX, g.Width})
         Assert.Equal(New Single() {74.25F, 24.25F}, New Single() {g.DOStartX, g.DOWidth})
     End Sub
+
+    ' A French eyebrow drawn away from the origin: its glass starts at the start plus the glass offset, and each layer is
+    ' drawn once.
+    <Fact>
+    Public Sub EyebrowFrench_DrawnAwayFromTheOrigin_PlacesItsGlassOnceAtTheStart()
+        Dim p = Load("EyebrowFrench")
+        p.AddParameter("Operation", "XO")
+        p.AddParameter("Proportion Type", "Proportion Left")
+        For Each edge In {"Sill", "Side", "Interlock", "Head"}
+            p.AddParameter("Glass Fixed " & edge & " Offset", 1.0F)
+            p.AddParameter("Daylight Opening Fixed " & edge & " Offset from Glass", 0.5F)
+        Next
+        Dim layers = Draw(p, "StartX", 100, "StartY", 50, "Frame Width", 96, "Frame Height", 50, "Frame Radius", 60,
+                          "Frame X-Axis", 0, "Proportion", 48)
+        Assert.Equal(New String() {"Outside Frame", "Glass", "Daylight Opening"}, layers.ToArray())
+        ' the left glass's frame side rises from (100 + 1, 50 + 1), its opening's from (101 + 0.5, 51 + 0.5)
+        Dim side = DirectCast(p.glass(0).GlassSegments(0), LineSegment)
+        Assert.Equal(New Single() {101, 51}, New Single() {side.StartX, side.StartY})
+        Dim doSide = DirectCast(p.glass(0).DOSegments(0), LineSegment)
+        Assert.Equal(New Single() {101.5F, 51.5F}, New Single() {doSide.StartX, doSide.StartY})
+    End Sub
 End Class
