@@ -851,9 +851,9 @@ Partial Public Class SharedLibrary
                         End If
 
                     Case ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.Up
-                        dblRoundedValue = dblLowerRoundedValue
-                    Case ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.Down
                         dblRoundedValue = dblUpperRoundedValue
+                    Case ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.Down
+                        dblRoundedValue = dblLowerRoundedValue
                 End Select
 
             End If
