@@ -55,4 +55,32 @@ Public Class SharedLibraryGeometryTests
         Assert.Equal("0", cells(0).Attributes("Column").Value)
         Assert.Equal("1", cells(1).Attributes("Column").Value)
     End Sub
+
+    ' A custom size is stepped to the manufacturer's rounding: Up goes to the next step above, Down to the one below.
+    <Fact>
+    Public Sub Round_UpGivesTheStepAbove_DownTheStepBelow()
+        Assert.Equal(1.3, SharedLibrary.MathHelpers.Round(1.23, 0.1, ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.Up), 6)
+        Assert.Equal(1.2, SharedLibrary.MathHelpers.Round(1.23, 0.1, ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.Down), 6)
+    End Sub
+
+    ' A window turned into a window set keeps its frame sizes as the set's overall sizes.
+    <Fact>
+    Public Sub WindowToWindowset_KeepsTheFrameSizesAsOverallSizes()
+        Dim source As New WeltaRia.Window()
+        source.Dimensions.Add(New WeltaRia.Dimension("Frame Width") With {.BackendName = "Frame Width", .Value = 30, .Visible = True})
+        source.Dimensions.Add(New WeltaRia.Dimension("Frame Height") With {.BackendName = "Frame Height", .Value = 50, .Visible = True})
+        Dim converted = SharedLibrary.GenerateWindowsetFromWindow(source)
+        Assert.Equal(30.0F, converted.Dimensions("Overall Frame Width").Value)
+        Assert.Equal(50.0F, converted.Dimensions("Overall Frame Height").Value)
+    End Sub
+
+    ' An outline that holds the same edge twice keeps that edge once.
+    <Fact>
+    Public Sub SimplifyComponentList_KeepsOneOfTwoEqualEdges()
+        Dim first As New LineComponent(New PointD(0, 0), New PointD(10, 0))
+        Dim second As New LineComponent(New PointD(0, 0), New PointD(10, 0))
+        Dim side As New LineComponent(New PointD(10, 0), New PointD(10, 10))
+        Dim result = SharedLibrary.DrawingHelpers.SimplifyComponentList(New IComponent() {first, second, side})
+        Assert.Equal(2, result.Length)
+    End Sub
 End Class
