@@ -41,10 +41,10 @@ Public MustInherit Class AContainerParametric
     End Sub
 
     ''' <summary>
-    ''' Always throws, so no copy can be obtained through this member.
+    ''' Copies through the base Clone, which builds the derived type from GetClonedInstance.
     ''' </summary>
     Public Function Clone() As AContainerParametric
-        Throw New Exception("Cannot Clone Abstract Class ""AContainerParametric""")
+        Return DirectCast(MyBase.Clone(), AContainerParametric)
     End Function
 
 End Class
