@@ -112,7 +112,7 @@ Public Class MelleRix
         Try
 
             ' Stores the control numbers this file used, before they are advanced. Terms is
-            ' the code Format_ITD last put in myITD; Nothing is stored as an empty string.
+            ' this invoice's ITD code, kept in myITD; Nothing is stored as an empty string.
             sqlf = "Insert into STD_InvoicesToEDI (InvoiceID,PartnerID,TransactionControlNumber,GroupControlNumber,InterchangeControlNumber,Terms) values (@InvoiceID,'TIMBRMART'," & Me.lEDITransactionControlNumber.ToString & "," & Me.lEDIGroupControlNumber.ToString & "," & Me.lEDIInterchangeControlNumber & ",@Terms)"
             sqlc = New SqlCommand(sqlf, sqlconn)
             sqlc.Parameters.AddWithValue("@InvoiceID", If(invoiceID, ""))
@@ -315,6 +315,7 @@ Public Class MelleRix
         If IsCreditMade = True Then
             ' Credit memos always carry terms 14, with no date or discount.
             invoice &= "ITD" & Delimiter & "14" & vbCrLf
+            myITD = "14"
             lineCount += 1
         Else
             invoice &= Format_ITD(myinvoicerow("PayTermsCode").ToString, CDate(myinvoicerow("InvoiceDate")), CDate(myinvoicerow("FirstOrderDate")), Val(myinvoicerow("SubTotal").ToString.Replace(",", ".")), False)
@@ -377,7 +378,7 @@ Public Class MelleRix
             ' Units ordered but not on this invoice. Ordered 10 and invoiced 6 gives 4, which
             ' is sent as an IT3 line below.
             PODiscountValue = ListPrice - qty
-            TotalQty += (qty - PODiscountValue)
+            TotalQty += qty
             'SO FOR NOW LET'S UPDATE SUBTOTAL
             subtotal += (actualPrice * qty)
 
@@ -397,7 +398,7 @@ Public Class MelleRix
 
             'IT1 BLOCK
 
-            IT1Line = "IT1" & Delimiter & Delimiter & qty.ToString & Delimiter & "EA" & Delimiter & Format(moneyoff, "0.000") & Delimiter & Delimiter & "VN" & Delimiter & ItemCode
+            IT1Line = "IT1" & Delimiter & Delimiter & qty.ToString & Delimiter & "EA" & Delimiter & moneyoff.ToString("0.000", InvariantCulture) & Delimiter & Delimiter & "VN" & Delimiter & ItemCode
 
             ' IT101 is left empty, and the unit price element carries the list price to three
             ' decimals. Qty 6 at a list price of 125.5 gives "IT1**6*EA*125.500**VN*" followed
@@ -421,7 +422,7 @@ Public Class MelleRix
 
 
             ' Extended dealer amount: 80.00 × 6 gives "480.00".
-            CTPLine = "CTP" & Delimiter & Delimiter & Delimiter & Format((actualPrice * qty), "0.00") & Delimiter & qty.ToString & Delimiter & "EA" & Delimiter & "SEL" & Delimiter & Format(itemDiscountPrct, "0.000") & Delimiter & Format(moneyoff - actualPrice, "0.00") & vbCrLf
+            CTPLine = "CTP" & Delimiter & Delimiter & Delimiter & (actualPrice * qty).ToString("0.00", InvariantCulture) & Delimiter & qty.ToString & Delimiter & "EA" & Delimiter & "SEL" & Delimiter & itemDiscountPrct.ToString("0.000", InvariantCulture) & Delimiter & (moneyoff - actualPrice).ToString("0.00", InvariantCulture) & vbCrLf
             invoice &= CTPLine
 
             lineCount += 1
@@ -492,7 +493,7 @@ Public Class MelleRix
         SubTotalAmount = Val(myinvoicerow("SubTotal").ToString.Replace(",", "."))
         ' A mismatch still writes and records the file. It only adds a line to the mailed
         ' error text.
-        If SubTotalAmount <> subtotal Then
+        If Math.Round(SubTotalAmount, 2) <> Math.Round(subtotal, 2) Then
             Me.RaiseErrorFlag = True
             EDIErrorMessage &= vbCrLf & "Subtotal = " & SubTotalAmount.ToString & " vs calculated subtotal : " & subtotal.ToString
         End If
@@ -513,15 +514,15 @@ Public Class MelleRix
         ' HST is always sent as a single TXI OH with Tax1, even when zero. Otherwise Tax1 goes
         ' as GS and Tax2 as PS, each only when non-zero.
         If bIshst = True Then ' TXI* OH*2.0000
-            invoice &= "TXI" & Delimiter & "OH" & Delimiter & Format(Tax1Amount, "0.0000") & vbCrLf
+            invoice &= "TXI" & Delimiter & "OH" & Delimiter & Tax1Amount.ToString("0.0000", InvariantCulture) & vbCrLf
             lineCount += 1
         Else
             If Tax1Amount <> 0 Then
-                invoice &= "TXI" & Delimiter & "GS" & Delimiter & Format(Tax1Amount, "0.0000") & vbCrLf
+                invoice &= "TXI" & Delimiter & "GS" & Delimiter & Tax1Amount.ToString("0.0000", InvariantCulture) & vbCrLf
                 lineCount += 1
             End If
             If Tax2Amount <> 0 Then
-                invoice &= "TXI" & Delimiter & "PS" & Delimiter & Format(Tax2Amount, "0.0000") & vbCrLf
+                invoice &= "TXI" & Delimiter & "PS" & Delimiter & Tax2Amount.ToString("0.0000", InvariantCulture) & vbCrLf
                 lineCount += 1
             End If
         End If
@@ -605,7 +606,7 @@ Public Class MelleRix
             sw = Nothing
 
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
@@ -659,8 +660,9 @@ Public Class MelleRix
     ''' console, so a mail problem never stops the export.
     ''' </summary>
     Public Shared Sub SendMail(ByVal strFrom As String, ByVal strTo As String, ByVal strCC As String, ByVal strSubject As String, ByVal strBody As String, ByVal strAttachments As String)
+        Dim mailMsg As MailMessage = Nothing
+        Dim SMTP As SmtpClient = Nothing
         Try
-            Dim mailMsg As MailMessage
             mailMsg = New MailMessage(New MailAddress(strFrom), New MailAddress(strTo))
 
             With mailMsg
@@ -673,7 +675,7 @@ Public Class MelleRix
                     Next
                 End If
             End With
-            Dim SMTP As New SmtpClient
+            SMTP = New SmtpClient
             Dim theCredential As New System.Net.NetworkCredential("<smtp-user>", "<smtp-password>")
             SMTP.Credentials = theCredential
             SMTP.Host = "10.12.23.5"
@@ -681,6 +683,9 @@ Public Class MelleRix
             SMTP.Send(mailMsg)
         Catch ex As Exception
             Console.WriteLine(ex.Message)
+        Finally
+            If SMTP IsNot Nothing Then SMTP.Dispose()
+            If mailMsg IsNot Nothing Then mailMsg.Dispose()
         End Try
     End Sub
     Public Function EncodeToAscii(ByVal str As String) As String
@@ -744,7 +749,7 @@ Public Class MelleRix
         Dim u As String
         u = "ISS"
         ' Weight defaults to 0 and prints as "0.00", so 12 units gives "ISS*12*EA*0.00*PN".
-        u &= Delimiter & QTY.ToString & Delimiter & "EA" & Delimiter & Format(weight, "0.00") & Delimiter & "PN"
+        u &= Delimiter & QTY.ToString & Delimiter & "EA" & Delimiter & weight.ToString("0.00", InvariantCulture) & Delimiter & "PN"
         Return u
     End Function
 
@@ -1141,7 +1146,7 @@ Public Class MelleRix
         Dim temp As String = ""
         ' Rounds to two decimals and drops the point: 1234.5 gives "123450", and -12.3 gives
         ' "-1230".
-        temp = Format(x, "0.00")
+        temp = x.ToString("0.00", InvariantCulture)
         Return temp.Replace(".", "")
     End Function
 
