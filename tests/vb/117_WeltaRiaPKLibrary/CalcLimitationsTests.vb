@@ -91,6 +91,71 @@ Public Class CalcLimitationsTests
         Assert.DoesNotContain(min614, internal65)
         Assert.Contains(min614, messages(6.0F, "Yes"))
     End Sub
+
+    ''' <summary>A unit of that product type and series, in a window set of the same type, that wide, its questions
+    ''' answered (group, question, answer, shown or hidden).</summary>
+    Private Shared Function Unit(productType As Integer, series As Integer, frameWidth As Single, ParamArray answers As Object()()) As VSACommon
+        Dim w As New Window()
+        w.ProductType = CType(productType, ProductTypes)
+        w.SeriesID = series
+        w.Dimensions.Add(New Dimension("Frame Width", MeasurementTypes.Width, QuestionTypes.FreeNumeric) With {.BackendName = "Frame Width", .Value = frameWidth, .Visible = True})
+        For Each a In answers
+            Dim g = w.QuestionGroups(CStr(a(0)))
+            If g Is Nothing Then
+                g = New QuestionGroup(CStr(a(0))) With {.BackendName = CStr(a(0))}
+                w.QuestionGroups.Add(g)
+            End If
+            Dim q As New Question() With {.BackendName = CStr(a(1)), .DisplayName = CStr(a(1)), .Visible = CBool(a(3))}
+            q.Answers.Add(New Answer() With {.BackendName = CStr(a(2))})
+            q.CurrentAnswer = q.Answers(0)
+            g.Questions.Add(q)
+        Next
+        Dim ws As New Windowset() With {.ProductType = CType(productType, ProductTypes)}
+        ws.Windows.Add(w)
+        w.ParentWindowset = ws
+        Dim common As New VSACommon()
+        common.LimitationErrors = New LimitationList()
+        common.WindowSets.Add(ws)
+        common.Windows.Add(w)
+        Return common
+    End Function
+
+    ''' <summary>The limitation messages of that unit, in debug mode (both languages).</summary>
+    Private Shared Function Messages(common As VSACommon) As List(Of String)
+        Dim limits As Object = PKChainTests.LoadPK(225, "CalcLimitations")
+        limits.DebugMode = True
+        limits.DataAccess = New NoLimitValuesDataAccess().Access
+        limits.CalculateLimitations(common)
+        Return common.LimitationErrors.Cast(Of Limitations).Select(Function(l) l.Message).ToList()
+    End Function
+
+    <Fact>
+    Public Sub RuleBasedLimitations_ACenterPanelPatioDoorTooWideGetsItsSeriesLimitInFrenchAndEnglish()
+        Const fr = "La largeur maximale de nos portes patio est "
+        Const en = "The maximum width or our patio doors is "
+        Const enType = "The maximum width of this type of patio door is "
+        ' series (5 wood, 21 swing door, 2 wood casement), internal options, width, the limit and its English text
+        For Each c In {({5, "No", 150, "141 1/2", en}), ({5, "Yes", 180, "177 1/4", en}),
+                       ({21, "No", 150, "141 1/4", en}), ({21, "Yes", 180, "177 1/8", en}),
+                       ({2, "No", 150, "142 1/2", enType}), ({2, "Yes", 180, "178 1/4", enType})}
+            Dim found = Messages(Unit(25, CInt(c(0)), CSng(c(2)),
+                                      {"Unit Type", "Operating Panel (Exterior View)", "Center Panel Operating Right", True},
+                                      {"Unit Type", "Show Additional Options  (Internal Only)", c(1), True}))
+            Assert.Contains(fr & CStr(c(3)) & """", found)
+            Assert.Contains(CStr(c(4)) & CStr(c(3)) & """", found)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub RuleBasedLimitations_ACreamWhiteDoorsLockColourIsCheckedOnlyWhenShown()
+        Const notMatching = "You have selected a Cream White color for your door while you handle color is not. Please validate that this is what you want."
+        Dim messagesWith = Function(shown As Boolean) Messages(Unit(1, 19, 36,
+                                                                    {"Hardware", "Lock Type", "Mortise One Point", True},
+                                                                    {"Base Color", "Exterior Aluminum Base Color", "White #137 (Cream)", True},
+                                                                    {"Hardware", "Lock Color", "Brass", shown}))
+        Assert.Contains(notMatching, messagesWith(True))
+        Assert.DoesNotContain(notMatching, messagesWith(False))
+    End Sub
 End Class
 
 ''' <summary>The message data layer, for a product that has no limitation values of its own.</summary>
