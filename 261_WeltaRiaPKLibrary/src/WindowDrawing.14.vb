@@ -231,6 +231,7 @@ Partial Public Class WindowDrawing
 
           'trim the radius segment
           TrimRadiusSegment(RadSeg, BasePoint, TrimStart)
+          TrimLineSegment(LineSeg, BasePoint, Not TrimStart)
 
           'get the new line angle
           FinalLineAngle = GetAngle(LineSeg)
