@@ -551,6 +551,7 @@ Partial Public Class GP13
                 End If
                 If Not ConnectionPoint Is Nothing Then
                     TrimRadiusSegment(oRad, ConnectionPoint, ISstart)
+                    TrimLineSegment(oLine, ConnectionPoint, Not ISstart)
                     Dim newangle As Double = GetAngle(oLine)
                     If oSegs(i).Seg.SegmentType = SegmentTypes.Line Then
                         ' A line is written back only if its direction stays within one degree

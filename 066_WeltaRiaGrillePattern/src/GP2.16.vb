@@ -777,6 +777,7 @@ Partial Public Class GP2
                 If Not (oPoint Is Nothing) Then
                     'Valid Point
                     Call TrimRadiusSegment(oArc, oPoint, bTrimLine)
+                    Call TrimLineSegment(oLine, oPoint, Not bTrimLine)
                     sEndAngle = GetAngle(oLine)
                     If oSegs(iSeg).Seg.SegmentType = SegmentTypes.Linear Then
                         'trim the line here { ..on both broadsides }

@@ -744,6 +744,7 @@ Partial Public Class GP15
 
                 If Not oConnectionPoint Is Nothing Then
                     Call TrimRadiusSegment(oArc, oConnectionPoint, bStartPoint)
+                    Call TrimLineSegment(oLine, oConnectionPoint, Not bStartPoint)
                     dAngle = GetAngle(oLine)
                     If oSegs(iCtr).Seg.SegmentType = SegmentTypes.Line Then
                         ' The line is written back only when its direction is within one degree

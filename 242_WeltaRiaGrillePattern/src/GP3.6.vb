@@ -730,6 +730,7 @@ Partial Public Class GP3
                     ' start angle and its end moves to the point; otherwise its end stays and its
                     ' start moves.
                     TrimRadiusSegment(oRad, oPoint, bLine)
+                    TrimLineSegment(oLine, oPoint, Not bLine)
 
                     dAngle = GetAngle(oLine)
                     If oSegs(i).Seg.SegmentType = SegmentTypes.Line Then
