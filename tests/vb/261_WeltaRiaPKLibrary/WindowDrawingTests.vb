@@ -54,6 +54,25 @@ Partial Public Class PKChainTests
         Assert.Equal("C", drawings.Single(Function(d) d.ImageName = "knob.png").WindowDisplayString)
     End Sub
 
+    <Fact>
+    Public Sub PK220_BeforeWindowDrawMe_DrawsACustomDrawnDoorThatAsksNoSwingOrientation()
+        Dim drawing As Object = LoadPK(220, "WindowDrawing")
+        Dim door As New DoorParametric()
+        Dim data = New DoorDataAccess(door).Access
+        DirectCast(drawing, VSAPKLibrary).DataAccess = data
+        ' a vertical pocket bifold is drawn by the custom door drawing; its unit type group asks no swing orientation
+        Dim bifold = NewWindow(ProductTypes.VerticalPocketBifold)
+        bifold.Dimensions.Add(New Dimension() With {.BackendName = "Width", .MeasurementKind = MeasurementTypes.Width, .QuestionType = QuestionTypes.FreeNumeric, .Value = 36})
+        bifold.Dimensions.Add(New Dimension() With {.BackendName = "Height", .MeasurementKind = MeasurementTypes.Height, .QuestionType = QuestionTypes.FreeNumeric, .Value = 80})
+        bifold.QuestionGroups.Add(New QuestionGroup("Unit Type") With {.BackendName = "Unit Type"})
+        bifold.DataAccess = data
+
+        drawing.BeforeWindowDrawMe(bifold)
+        ' the door is drawn, with no swing
+        Assert.True(door.Drawn)
+        Assert.Equal("", door.Parameters("Swing"))
+    End Sub
+
     ' GetParametricName fills the drawing information (PK1's structure) it is handed by reference; held as a ValueType,
     ' which VB does not copy when it is passed on as an Object.
     Private Shared Function ParametricName(drawing As Object, unit As Window, shape As WindowTypes) As String
@@ -70,5 +89,58 @@ Partial Public Class PKChainTests
         Dim section As New DrawingSection(7, name) With {.Image = New System.Drawing.Bitmap(1, 1), .ImageName = imageName}
         section.Windows.Add(unit)
         Return section
+    End Function
+End Class
+
+''' <summary>The door parametric the custom door drawing draws with: it keeps the parameters handed to it.</summary>
+Friend Class DoorParametric : Inherits Parametric
+    Public ReadOnly Parameters As New Dictionary(Of String, String)
+    Public Drawn As Boolean
+
+    Public Sub New()
+        glass = New GlassList()
+    End Sub
+
+    Public Overrides Sub AddParameter(name As String, value As String)
+        Parameters(name) = value
+    End Sub
+
+    Public Overrides Sub AddParameter(name As String, value As Single)
+        Parameters(name) = CStr(value)
+    End Sub
+
+    Public Overrides Function DrawMeLayers(ByRef layers As ArrayList) As ArrayList
+        Drawn = True
+        Return New ArrayList()
+    End Function
+End Class
+
+''' <summary>A data layer with no data that hands out the door parametric.</summary>
+Friend Class DoorDataAccess : Inherits System.Runtime.Remoting.Proxies.RealProxy
+    Private ReadOnly door As Parametric
+
+    Public Sub New(door As Parametric)
+        MyBase.New(GetType(WeltaRia.Data.IDataAccess))
+        Me.door = door
+    End Sub
+
+    Public ReadOnly Property Access As WeltaRia.Data.IDataAccess
+        Get
+            Return DirectCast(GetTransparentProxy(), WeltaRia.Data.IDataAccess)
+        End Get
+    End Property
+
+    Public Overrides Function Invoke(msg As System.Runtime.Remoting.Messaging.IMessage) As System.Runtime.Remoting.Messaging.IMessage
+        Dim c = DirectCast(msg, System.Runtime.Remoting.Messaging.IMethodCallMessage)
+        Dim returns = DirectCast(c.MethodBase, System.Reflection.MethodInfo).ReturnType
+        Dim value As Object = Nothing
+        If c.MethodName = "GetParametric" Then
+            value = door
+        ElseIf returns Is GetType(String) Then
+            value = ""
+        ElseIf returns.IsValueType AndAlso returns IsNot GetType(Void) Then
+            value = Activator.CreateInstance(returns)
+        End If
+        Return New System.Runtime.Remoting.Messaging.ReturnMessage(value, Nothing, 0, c.LogicalCallContext, c)
     End Function
 End Class
