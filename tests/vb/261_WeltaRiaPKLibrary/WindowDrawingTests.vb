@@ -57,7 +57,7 @@ Partial Public Class PKChainTests
     <Fact>
     Public Sub PK220_BeforeWindowDrawMe_DrawsACustomDrawnDoorThatAsksNoSwingOrientation()
         Dim drawing As Object = LoadPK(220, "WindowDrawing")
-        Dim door As New DoorParametric()
+        Dim door As New RecordingParametric()
         Dim data = New DoorDataAccess(door).Access
         DirectCast(drawing, VSAPKLibrary).DataAccess = data
         ' a vertical pocket bifold is drawn by the custom door drawing; its unit type group asks no swing orientation
@@ -71,6 +71,20 @@ Partial Public Class PKChainTests
         ' the door is drawn, with no swing
         Assert.True(door.Drawn)
         Assert.Equal("", door.Parameters("Swing"))
+    End Sub
+
+    <Fact>
+    Public Sub PK220_Drawing_AddDimensionParameters_HandsAQuarterCircleItsRadiusPointOffset()
+        Dim drawing As Object = LoadPK(220, "WindowDrawing")
+        Dim shape = NewWindow(ProductTypes.Casement)
+        shape.WindowType = WindowTypes.FTC
+        shape.Dimensions.Add(New Dimension() With {.BackendName = "Frame Radius", .Value = 30})
+        shape.Dimensions.Add(New Dimension() With {.BackendName = "Frame Short Side", .Value = 12})
+        shape.Dimensions.Add(New Dimension() With {.BackendName = "Frame Radius Point Offset", .Value = 4})
+        Dim parametric As New RecordingParametric()
+
+        drawing.Drawing_AddDimensionParameters(shape, parametric)
+        Assert.Equal("4", parametric.Parameters("Radius Point Offset"))
     End Sub
 
     ' GetParametricName fills the drawing information (PK1's structure) it is handed by reference; held as a ValueType,
@@ -92,8 +106,8 @@ Partial Public Class PKChainTests
     End Function
 End Class
 
-''' <summary>The door parametric the custom door drawing draws with: it keeps the parameters handed to it.</summary>
-Friend Class DoorParametric : Inherits Parametric
+''' <summary>A parametric that keeps the parameters handed to it, and whether it was drawn.</summary>
+Friend Class RecordingParametric : Inherits Parametric
     Public ReadOnly Parameters As New Dictionary(Of String, String)
     Public Drawn As Boolean
 
