@@ -121,8 +121,7 @@ Partial Public Class GP25
             CompWidth.SillO = SurroundSillWidth
 
             ' oSegs is ByRef, so from here the caller's array also refers to the outside segments.
-            ' This makes the
-            ' inner line come from ODSegs rather than from the segments passed in.
+            ' This makes the inner line come from ODSegs rather than from the segments passed in.
             oSegs = ODSegs
         End If
 

@@ -71,9 +71,9 @@ ByVal SurroundSillWidth As Single, ByVal SurroundSideWidth As Single, ByVal Surr
         CompDOSegs(0).OAStartX = CompSurroundSegs(0).OAStartX
         CompDOSegs(0).OAStartY = CompSurroundSegs(0).OAStartY
 
-        ' The Else branch, used when
-        ' CalcCompLengths changed the segment count, starts the second pass from the
-        ' first-pass outline, which already holds the offset, so only the width is added; because oSegs is ByRef the caller's array is replaced by it.
+        ' The Else branch, used when CalcCompLengths changed the segment count, starts the second
+        ' pass from the first-pass outline, which already holds the offset, so only the width is
+        ' added; because oSegs is ByRef the caller's array is replaced by it.
         If UBound(oSegs) = UBound(CompSurroundSegs) Then
             compOffsets.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
             compOffsets.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO

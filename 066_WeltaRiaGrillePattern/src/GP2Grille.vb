@@ -74,9 +74,8 @@ Partial Public Class GP2
         OutSegs(0).OAStartX = ISSegs(0).OAStartX
         OutSegs(0).OAStartY = ISSegs(0).OAStartY
 
-        ' When the first offset changed the segment count, the
-        ' caller's oSegs is replaced by ISSegs, which already holds the offset, so only the width is
-        ' added to it.
+        ' When the first offset changed the segment count, the caller's oSegs is replaced by ISSegs,
+        ' which already holds the offset, so only the width is added to it.
         If UBound(oSegs) = UBound(ISSegs) Then
             'offset for DO
             oCS1.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO

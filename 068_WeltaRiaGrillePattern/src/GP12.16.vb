@@ -68,10 +68,9 @@ Partial Public Class GP12
         TempSeg(0).OAStartY = TempSeg2(0).OAStartY
 
 
-        ' When CalcCompLengths returned a different
-        ' segment count, oSegs is replaced by the inner ring, which the caller also sees
-        ' through ByRef. The outer ring below is then offset by the width alone from that inner ring rather than
-        ' from the original segments.
+        ' When CalcCompLengths returned a different segment count, oSegs is replaced by the inner
+        ' ring, which the caller also sees through ByRef. The outer ring below is then offset by the
+        ' width alone from that inner ring rather than from the original segments.
         If UBound(oSegs) = UBound(TempSeg2) Then
             CS.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
             CS.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO

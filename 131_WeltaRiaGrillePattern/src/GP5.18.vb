@@ -80,9 +80,9 @@ Partial Public Class GP5
         oInnerSegs(0).OAStartX = oOuterSegs(0).OAStartX
         oInnerSegs(0).OAStartY = oOuterSegs(0).OAStartY
 
-        ' Only when the first pass changed the segment count
-        ' is oSegs replaced by the offset result, so the second pass starts from it and adds only the width. oSegs is
-        ' ByRef, so the caller's array is replaced too.
+        ' Only when the first pass changed the segment count is oSegs replaced by the offset result,
+        ' so the second pass starts from it and adds only the width. oSegs is ByRef, so the caller's
+        ' array is replaced too.
         If UBound(oSegs) = UBound(oOuterSegs) Then
             ' With an offset of 0.5 and a width of 2, the first pass used -0.5 and this one 1.5,
             ' so the two outlines lie 2 apart.

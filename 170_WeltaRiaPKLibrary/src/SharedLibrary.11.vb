@@ -238,8 +238,8 @@ Partial Public Class SharedLibrary
             ResultDistance = (ALineCoefficient * SourcePoint.X + _
                               BLineCoefficient * SourcePoint.Y + _
                               AddLineCoefficient) / Math.Sqrt(Math.Pow(Math.Abs(ALineCoefficient), 2) + Math.Pow(BLineCoefficient, 2))
-            ' The value is signed by the side of the line. When both line points coincide, A and B are zero and the divisor is
-            ' zero.
+            ' The value is signed by the side of the line. When both line points coincide, A and B
+            ' are zero and the divisor is zero.
             Return ResultDistance
         End Function
 

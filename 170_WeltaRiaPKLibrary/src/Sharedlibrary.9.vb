@@ -519,9 +519,9 @@ Partial Public Class SharedLibrary : Inherits WeltaRia.VSAPKLibrary
             oISSeg(0).OAWidth = OSOrientation(0).OAWidth
             oISSeg(0).OAHeight = OSOrientation(0).OAHeight
 
-            ' If the counts differ, the outer edges are
-            ' built from OSOrientation, which already holds the offset, so only the width is added; both lists come from the same input and the loop can
-            ' index oOSSeg with oISSeg's bounds.
+            ' If the counts differ, the outer edges are built from OSOrientation, which already
+            ' holds the offset, so only the width is added; both lists come from the same input and
+            ' the loop can index oOSSeg with oISSeg's bounds.
             If UBound(oSegs) = UBound(OSOrientation) Then
                 CS.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
                 CS.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO

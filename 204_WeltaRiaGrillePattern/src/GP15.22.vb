@@ -73,10 +73,9 @@ Partial Public Class GP15
         oDO(0).OAHeight = oDOSegs(0).OAHeight
         oDO(0).OAStartX = oDOSegs(0).OAStartX
         oDO(0).OAStartY = oDOSegs(0).OAStartY
-        ' When the offset
-        ' pass returned a different number of segments than it was given, oSegs is replaced by the
-        ' offset segments. The inner pass then works from them, adding only the width, and the caller sees the
-        ' replacement through ByRef.
+        ' When the offset pass returned a different number of segments than it was given, oSegs is
+        ' replaced by the offset segments. The inner pass then works from them, adding only the
+        ' width, and the caller sees the replacement through ByRef.
         If UBound(oSegs) = UBound(oDOSegs) Then
             oSettings1.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
             oSettings1.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO

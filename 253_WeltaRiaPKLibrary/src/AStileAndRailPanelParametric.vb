@@ -616,8 +616,8 @@ Public Class StileAndRailDoorSystem
 
         Next
 
-        ' Each slab collects every continuous rail linked to it, in the order of
-        ' oContinuousRails, so the rails that cross its opening fill the intermediate items below in that order.
+        ' Each slab collects every continuous rail linked to it, in the order of oContinuousRails,
+        ' so the rails that cross its opening fill the intermediate items below in that order.
         Dim oRailSlabDictionary As Dictionary(Of StileAndRailSlab, List(Of SnRContinuousIntermediateRailParametric)) = New Dictionary(Of StileAndRailSlab, List(Of SnRContinuousIntermediateRailParametric))
 
 

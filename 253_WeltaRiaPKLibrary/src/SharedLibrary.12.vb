@@ -169,8 +169,8 @@ Partial Public Class SharedLibrary
 
         ''' <summary>
         ''' Drops any line whose two endpoints both lie on another line, and any arc lying inside
-        ''' another arc with the same center and radius; of equal copies the first is kept. The rest come back as new objects. Pieces
-        ''' of other types are left out.
+        ''' another arc with the same center and radius; of equal copies the first is kept. The
+        ''' rest come back as new objects. Pieces of other types are left out.
         ''' </summary>
         Public Shared Function SimplifyComponentList(ByVal SourceComponents() As IComponent) As IComponent()
             Dim ReturnComponents As New List(Of IComponent)

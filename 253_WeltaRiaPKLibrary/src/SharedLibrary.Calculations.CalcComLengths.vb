@@ -581,10 +581,10 @@ Partial Public Class SharedLibrary
             oInnerSegs(0).OAWidth = oTempSegs(0).OAWidth
             oInnerSegs(0).OAHeight = oTempSegs(0).OAHeight
 
-            ' Each branch sets the outer offsets for the outline it builds from. When CalcCompLengths returned a different
-            ' segment count, the outer edge is built from the inner outline instead of oSegs. This
-            ' keeps oOuterSegs(i) and oInnerSegs(i) in the loop below drawn from outlines with the
-            ' same number of segments.
+            ' Each branch sets the outer offsets for the outline it builds from. When
+            ' CalcCompLengths returned a different segment count, the outer edge is built from the
+            ' inner outline instead of oSegs. This keeps oOuterSegs(i) and oInnerSegs(i) in the loop
+            ' below drawn from outlines with the same number of segments.
             If UBound(oSegs) = UBound(oTempSegs) Then
                 oCompSettings.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
                 oCompSettings.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO

@@ -95,9 +95,10 @@ Friend Class SurroundAdornerCalculationSpecification
     Protected Overridable Sub FillOffsetsFromParameters(offsets As OffsetSettings, params As ParametricParameterList, matchPattern As String)
         With GetApplicableParameters(params, matchPattern)
             ' SingleOrDefault throws if two parameters give the same side name, and gives 0 when
-            ' none match.
-            offsets.LeftSideOffset = (From ofp In .Where(Function(ofp) ofp.Item1 = "Left Side") Select CDbl(ofp.Item2.FloatValue)).DefaultIfEmpty((From ofp In .Where(Function(ofp) ofp.Item1 = "Side") Select CDbl(ofp.Item2.FloatValue)).SingleOrDefault).SingleOrDefault
-            offsets.RightSideOffset = (From ofp In .Where(Function(ofp) ofp.Item1 = "Right Side") Select CDbl(ofp.Item2.FloatValue)).DefaultIfEmpty((From ofp In .Where(Function(ofp) ofp.Item1 = "Side") Select CDbl(ofp.Item2.FloatValue)).SingleOrDefault).SingleOrDefault
+            ' none match. A "Side" value fills both sides that have no value of their own.
+            Dim dSideOffset As Double = (From ofp In .Where(Function(ofp) ofp.Item1 = "Side") Select CDbl(ofp.Item2.FloatValue)).SingleOrDefault
+            offsets.LeftSideOffset = (From ofp In .Where(Function(ofp) ofp.Item1 = "Left Side") Select CDbl(ofp.Item2.FloatValue)).DefaultIfEmpty(dSideOffset).SingleOrDefault
+            offsets.RightSideOffset = (From ofp In .Where(Function(ofp) ofp.Item1 = "Right Side") Select CDbl(ofp.Item2.FloatValue)).DefaultIfEmpty(dSideOffset).SingleOrDefault
             offsets.TopOffset = (From ofp In .Where(Function(ofp) ofp.Item1 = "Head") Select CDbl(ofp.Item2.FloatValue)).SingleOrDefault
             offsets.BottomOffset = (From ofp In .Where(Function(ofp) ofp.Item1 = "Sill") Select CDbl(ofp.Item2.FloatValue)).SingleOrDefault
         End With
@@ -107,8 +108,9 @@ Friend Class SurroundAdornerCalculationSpecification
         With GetApplicableParameters(params, matchPattern)
             ' A side with no matching parameter gets an empty string rather than Nothing. Two
             ' matches for one side throw.
-            SideColors.LeftFill = (From ofp In .Where(Function(ofp) ofp.Item1 = "Left Side") Select ofp.Item2.StringValue).DefaultIfEmpty((From ofp In .Where(Function(ofp) ofp.Item1 = "Side") Select ofp.Item2.StringValue).DefaultIfEmpty(String.Empty).SingleOrDefault).SingleOrDefault
-            SideColors.RightFill = (From ofp In .Where(Function(ofp) ofp.Item1 = "Right Side") Select ofp.Item2.StringValue).DefaultIfEmpty((From ofp In .Where(Function(ofp) ofp.Item1 = "Side") Select ofp.Item2.StringValue).DefaultIfEmpty(String.Empty).SingleOrDefault).SingleOrDefault
+            Dim sSideFill As String = (From ofp In .Where(Function(ofp) ofp.Item1 = "Side") Select ofp.Item2.StringValue).DefaultIfEmpty(String.Empty).SingleOrDefault
+            SideColors.LeftFill = (From ofp In .Where(Function(ofp) ofp.Item1 = "Left Side") Select ofp.Item2.StringValue).DefaultIfEmpty(sSideFill).SingleOrDefault
+            SideColors.RightFill = (From ofp In .Where(Function(ofp) ofp.Item1 = "Right Side") Select ofp.Item2.StringValue).DefaultIfEmpty(sSideFill).SingleOrDefault
             SideColors.HeadFill = (From ofp In .Where(Function(ofp) ofp.Item1 = "Head") Select ofp.Item2.StringValue).DefaultIfEmpty(String.Empty).SingleOrDefault
             SideColors.SillFill = (From ofp In .Where(Function(ofp) ofp.Item1 = "Sill") Select ofp.Item2.StringValue).DefaultIfEmpty(String.Empty).SingleOrDefault
         End With

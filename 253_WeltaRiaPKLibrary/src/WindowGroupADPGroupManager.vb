@@ -213,23 +213,23 @@ Public Class WindowGroupADPGroupManager
       ' also relies on through Facing.ToString.
       Case "WrapperFacing"
         If WrapperADPs.ContainsKey(TargetWrapperADPKey) Then
-        Select Case WrapperADPs(TargetWrapperADPKey).Facing
-          Case FacingTypes.Left
-            DesiredAnswer = TargetDimension.Answers.ItemByName("Left")
-            If DesiredAnswer IsNot Nothing Then
-              TargetDimension.SetCurrentAnswerAndAnsweredBy(DesiredAnswer, AnsweredBy.PKManaged)
-            End If
-          Case FacingTypes.Right
-            DesiredAnswer = TargetDimension.Answers.ItemByName("Right")
-            If DesiredAnswer IsNot Nothing Then
-              TargetDimension.SetCurrentAnswerAndAnsweredBy(DesiredAnswer, AnsweredBy.PKManaged)
-            End If
-          Case FacingTypes.NotSupported
-            DesiredAnswer = TargetDimension.Answers.ItemByName("NotSupported")
-            If DesiredAnswer IsNot Nothing Then
-              TargetDimension.SetCurrentAnswerAndAnsweredBy(DesiredAnswer, AnsweredBy.PKManaged)
-            End If
-        End Select
+          Select Case WrapperADPs(TargetWrapperADPKey).Facing
+            Case FacingTypes.Left
+              DesiredAnswer = TargetDimension.Answers.ItemByName("Left")
+              If DesiredAnswer IsNot Nothing Then
+                TargetDimension.SetCurrentAnswerAndAnsweredBy(DesiredAnswer, AnsweredBy.PKManaged)
+              End If
+            Case FacingTypes.Right
+              DesiredAnswer = TargetDimension.Answers.ItemByName("Right")
+              If DesiredAnswer IsNot Nothing Then
+                TargetDimension.SetCurrentAnswerAndAnsweredBy(DesiredAnswer, AnsweredBy.PKManaged)
+              End If
+            Case FacingTypes.NotSupported
+              DesiredAnswer = TargetDimension.Answers.ItemByName("NotSupported")
+              If DesiredAnswer IsNot Nothing Then
+                TargetDimension.SetCurrentAnswerAndAnsweredBy(DesiredAnswer, AnsweredBy.PKManaged)
+              End If
+          End Select
         End If
 
       Case "CurrentTipToTipLayerType"
