@@ -149,18 +149,17 @@ namespace WeltaRia.Data
                 {
                     while (reader.Read())
                     {
-                        // A database NULL comes back as DBNull.Value, not null, so these null
-                        // checks never catch it. A NULL ID or WindowSetID makes Int32.Parse throw
-                        // on an empty string, and a NULL Active makes Boolean.Parse throw. Active
-                        // must read as "True" or "False", so a provider that returns 1 or 0 for
-                        // that column will throw here.
+                        // A database NULL comes back as DBNull.Value, not null, so the ID, Active
+                        // and WindowSetID checks compare against DBNull.Value and read a NULL as 0
+                        // or false. Active is read with Convert.ToBoolean, so a provider that
+                        // returns 1 or 0 for that column works as well as one returning a bool.
                         retValue.Add(new SeriesWindowSetInfo
                         {
-                            iSeriesID = reader["ID"] != null ? Int32.Parse(reader["ID"].ToString()) : 0,
-                            bActiveSeries = reader["Active"] != null && Boolean.Parse(reader["Active"].ToString()),
+                            iSeriesID = reader["ID"] != DBNull.Value ? Int32.Parse(reader["ID"].ToString()) : 0,
+                            bActiveSeries = reader["Active"] != DBNull.Value && Convert.ToBoolean(reader["Active"]),
                             sSeriesDisplayName = reader["DisplayName"] != null ? reader["DisplayName"].ToString() : String.Empty,
                             sSeriesBackEndName = reader["BackEndName"] != null ? reader["BackEndName"].ToString() : String.Empty,
-                            iWindowSetID = reader["WindowSetID"] != null ? Int32.Parse(reader["WindowSetID"].ToString()) : 0,
+                            iWindowSetID = reader["WindowSetID"] != DBNull.Value ? Int32.Parse(reader["WindowSetID"].ToString()) : 0,
                             sWindowSetName = reader["Name"] != null ? reader["Name"].ToString() : String.Empty
                         });
                     }
