@@ -492,7 +492,7 @@ namespace WeltaRia.Data
                             // A link row is used only when its mull, question and answer were all
                             // loaded earlier. Any other row is skipped.
                             if (dicMullID.ContainsKey(intMullID) && dicQuestions.ContainsKey(intQuestionID) &&
-                                dicAnswerInfo.ContainsKey(intAnswerID) && dicQuestionInfo[intMullID].ContainsKey(intQuestionID))
+                                dicAnswerInfo.ContainsKey(intAnswerID) && dicQuestionInfo.ContainsKey(intMullID) && dicQuestionInfo[intMullID].ContainsKey(intQuestionID))
                             {
                                 dicQuestionInfo[intMullID][intQuestionID].Answers.Add(dicAnswerInfo[intAnswerID].Clone());
                                 // Answer rules are applied only when the owning question is not
