@@ -125,6 +125,7 @@ namespace WeltaRia.Data
 											{
 												MemoryStream oMS = new MemoryStream(oImgComp, true);
 												oMS.Write(oImgComp, 0, oImgComp.Length);
+												oMS.Position = 0;
 												oPiece.Image = new Bitmap(oMS);
 											}
 										}
@@ -228,6 +229,7 @@ namespace WeltaRia.Data
 											{
 												MemoryStream oMS = new MemoryStream(oImgComp, true);
 												oMS.Write(oImgComp, 0, oImgComp.Length);
+												oMS.Position = 0;
 												oPiece.Image = new Bitmap(oMS);
 											}
 										}
