@@ -678,7 +678,7 @@ namespace WeltaRia.Data
                         }
                     }
                 }
-                catch { }
+                catch { retVal = null; }
             }
 
             return retVal;
