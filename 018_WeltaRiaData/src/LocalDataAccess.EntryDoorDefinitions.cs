@@ -240,7 +240,20 @@ namespace WeltaRia.Data
             {
                 // One query fetches all cache misses together. Its results fill the empty lists
                 // that were just added and are appended to the result list after any cached hits.
-                var entryDoorGlassDefinitionEntries = GetEntryDoorGlassDefinitionsUncached(QuestionID, uncachedAnswerIDs, GroupID);
+                // If it fails, those empty lists are removed again so a later call queries again.
+                Dictionary<Guid, List<EntryDoorGlassDefinition>> entryDoorGlassDefinitionEntries;
+                try
+                {
+                    entryDoorGlassDefinitionEntries = GetEntryDoorGlassDefinitionsUncached(QuestionID, uncachedAnswerIDs, GroupID);
+                }
+                catch
+                {
+                    foreach (Guid uncachedAnswerID in uncachedAnswerIDs)
+                    {
+                        entryDoorGlassDefinitionListByAnswerIDs.Remove(uncachedAnswerID);
+                    }
+                    throw;
+                }
                 foreach (var entryDoorGlassDefinitionEntry in entryDoorGlassDefinitionEntries)
                 {
                     foreach (var mainGlassQuestionWithAnswerIDs in entryDoorGlassDefinitionEntry.Value)
@@ -266,6 +279,7 @@ namespace WeltaRia.Data
         {
             //The dictionary we will store our results in
             var dicEntryDoorGlassDefinitionsPerMainAnswerID = new Dictionary<Guid, List<EntryDoorGlassDefinition>>();
+            var dicDefinitionByID = new Dictionary<int, EntryDoorGlassDefinition>();
 
             System.Text.StringBuilder builder = new System.Text.StringBuilder();
             builder.AppendLine("SELECT GDTA.AnswerID, GD.* ");
@@ -297,11 +311,17 @@ namespace WeltaRia.Data
                 {
                     while (reader.Read())
                     {
-                        EntryDoorGlassDefinition definition = new EntryDoorGlassDefinition();
-                        definition.ID = int.Parse(reader["ID"].ToString());
-                        definition.Name = reader["Name"].ToString();
+                        int definitionID = int.Parse(reader["ID"].ToString());
+                        EntryDoorGlassDefinition definition;
+                        if (!dicDefinitionByID.TryGetValue(definitionID, out definition))
+                        {
+                            definition = new EntryDoorGlassDefinition();
+                            definition.ID = definitionID;
+                            definition.Name = reader["Name"].ToString();
+                            dicDefinitionByID.Add(definitionID, definition);
+                        }
                         // A definition joined to several of the requested answers is read once per
-                        // answer, and each time a separate object is created for it.
+                        // answer, and the same object is listed under each of them.
                         Guid mainGlassAnswerID = new Guid(reader["AnswerID"].ToString());
                         if (!dicEntryDoorGlassDefinitionsPerMainAnswerID.ContainsKey(mainGlassAnswerID))
                         {
@@ -359,13 +379,15 @@ namespace WeltaRia.Data
             builder.AppendLine("FROM EntryDoorGlassDefinitionToAnswer");
             builder.Append("WHERE [GlassDefinitionID] IN (");
 
-            // Maps each ID back to its object. Add throws if the same definition ID appears under
-            // two answers, which can happen when one definition matches several requested answers.
+            // Maps each ID back to its object. A definition ID that appears under several answers
+            // is added once.
             var dicDefinition = new Dictionary<int, EntryDoorGlassDefinition>();
             foreach (var mainGlassAnswerIDList in Definition.Values)
             {
                 foreach (var definition in mainGlassAnswerIDList)
                 {
+                    if (dicDefinition.ContainsKey(definition.ID))
+                        continue;
                     if (dicDefinition.Count > 0)
                     {
                         builder.Append(", ");
@@ -457,6 +479,8 @@ namespace WeltaRia.Data
             {
                 foreach (var definition in mainGlassDefinitionList)
                 {
+                    if (dicDefinition.ContainsKey(definition.ID))
+                        continue;
                     if (dicDefinition.Count > 0)
                     {
                         builder.Append(", ");
