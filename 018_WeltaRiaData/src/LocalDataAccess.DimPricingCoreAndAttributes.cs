@@ -576,16 +576,15 @@ namespace WeltaRia.Data
     {
       // This per-instance table never expires and is not cleared here. Results stay fixed for the
       // lifetime of the object.
-      if (null == m_QuestionFilteringLookupTable)
+      lock (m_oLocker)
       {
-        m_QuestionFilteringLookupTable = new Dictionary<int, List<List<string>>>();
-      }
-      List<List<string>> retVal = null;
-      // The check and the add run outside any single lock. Two threads missing together could both
-      // reach Add, and the second Add throws on the duplicate key.
-      if (!m_QuestionFilteringLookupTable.TryGetValue(GroupID, out retVal))
-      {
-        lock (m_oLocker)
+        if (null == m_QuestionFilteringLookupTable)
+        {
+          m_QuestionFilteringLookupTable = new Dictionary<int, List<List<string>>>();
+        }
+        List<List<string>> retVal = null;
+        // The check and the add run under the same lock, so only one thread can add a given group.
+        if (!m_QuestionFilteringLookupTable.TryGetValue(GroupID, out retVal))
         {
           retVal = DataAccessStatic.LookupQAFilteringTableLegacy(
             pplusConn,
@@ -595,8 +594,8 @@ namespace WeltaRia.Data
             m_oCacheSettings);
           m_QuestionFilteringLookupTable.Add(GroupID, retVal);
         }
+        return retVal;
       }
-      return retVal;
     }
 
     public string[][] LookupQAFilteringTable(int groupId)
