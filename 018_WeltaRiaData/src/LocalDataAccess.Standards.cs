@@ -153,7 +153,7 @@ namespace WeltaRia.Data
 							else
 							{
 								//Column not in this DB schema version.
-								oSL.Visible = false;
+								oSL.Visible = true;
 							}
                             SL.Add(oSL);
 						}
