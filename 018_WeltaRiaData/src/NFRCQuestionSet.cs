@@ -601,10 +601,11 @@ namespace WeltaRia.Data
                 var properties = this.GetType().GetProperties();
                 foreach (var property in properties)
                 {
-                    // Null properties convert to an empty string. Numbers use the current
-                    // culture's formatting, and the result only has to stay consistent within one
-                    // process.
-                    sValues += Convert.ToString(property.GetValue(this, null));
+                    // Null properties convert to an empty string. Ints use the current culture's
+                    // formatting and decimals add their value-based hash, so 1.0m and 1.00m match;
+                    // the result only has to stay consistent within one process.
+                    object oValue = property.GetValue(this, null);
+                    sValues += oValue is decimal ? ((decimal)oValue).GetHashCode().ToString() : Convert.ToString(oValue);
                 }
                 // String.GetHashCode is only stable within one process on .NET Framework. The
                 // cached value must not be saved or compared across runs.
