@@ -176,8 +176,8 @@ namespace WeltaRia.Data
 
 		private void LoadRoomQuestionAnswers(QuestionInt oQuestion)
 		{
-			// An exception anywhere in this load is caught here and never reaches the caller. The
-			// question keeps whatever answers were added before it.
+			// An exception anywhere in this load is passed on to the caller, as in the local
+			// load, so no room is built on a question with missing or partial answers.
 			try
 			{
 				SqlCommand oCom;
@@ -285,6 +285,7 @@ namespace WeltaRia.Data
 			}//end try..
 			catch
 			{
+				throw;
 			}
 		}//end LoadRoomQuestionAnswers
 		[Obsolete]
