@@ -223,7 +223,19 @@ namespace WeltaRia.Data
 			// added to the results above.
 			if (uncachedAnswerIds.Count > 0)
 			{
-				Dictionary<Guid, List<EntryDoorGlassDefinition>> lookup = GetEntryDoorGlassDefinitionsUncached(QuestionID, uncachedAnswerIds, GroupID);
+				Dictionary<Guid, List<EntryDoorGlassDefinition>> lookup;
+				try
+				{
+					lookup = GetEntryDoorGlassDefinitionsUncached(QuestionID, uncachedAnswerIds, GroupID);
+				}
+				catch
+				{
+					foreach(Guid uncachedId in uncachedAnswerIds)
+					{
+						oCachedEntriesForThisQuestionID.Remove(uncachedId);
+					}
+					throw;
+				}
 				foreach(KeyValuePair<Guid, List<EntryDoorGlassDefinition>> kvp in lookup)
 				{
 					Guid answerId = kvp.Key;
@@ -248,6 +260,7 @@ namespace WeltaRia.Data
 		private Dictionary<Guid, List<EntryDoorGlassDefinition>> GetEntryDoorGlassDefinitionsUncached(Guid QuestionID, IEnumerable<Guid> AnswerIDs, int GroupID)
 		{
 			Dictionary<Guid, List<EntryDoorGlassDefinition>> dictGlassDefsPerAnswer = new Dictionary<Guid, List<EntryDoorGlassDefinition>>();
+			Dictionary<int, EntryDoorGlassDefinition> dictGlassDefsById = new Dictionary<int, EntryDoorGlassDefinition>();
             StringBuilder			   oQueryBuilder = new StringBuilder();
 			oQueryBuilder.AppendLine("SELECT GDTA.AnswerID, GD.* ");
 			oQueryBuilder.AppendLine("FROM   EntryDoorGlassDefinitionToAnswer GDTA ");
@@ -291,7 +304,15 @@ namespace WeltaRia.Data
 						edefGlass.ID	= Int32.Parse(Convert.ToString(oDataReader["ID"]));
 						edefGlass.Name	= Convert.ToString(oDataReader["Name"]);
 						// A definition linked to several of the answers comes back once per
-						// answer. Each copy is a separate object.
+						// answer. Every row with the same ID shares one object.
+						if (dictGlassDefsById.ContainsKey(edefGlass.ID))
+						{
+							edefGlass = dictGlassDefsById[edefGlass.ID];
+						}
+						else
+						{
+							dictGlassDefsById.Add(edefGlass.ID, edefGlass);
+						}
 						Guid answerId	= new Guid(oDataReader["AnswerID"].ToString());
 						if (!dictGlassDefsPerAnswer.ContainsKey(answerId))
 						{
@@ -378,8 +399,12 @@ namespace WeltaRia.Data
             {
                 foreach(EntryDoorGlassDefinition edefGlass in def)
                 {
-                    // The comma is written before every ID but the first. Definition IDs must be
-                    // unique across all lists, because lookup.Add throws on a repeated key.
+                    // The comma is written before every ID but the first. A definition that
+                    // appears in several lists is written and added only once.
+                    if (lookup.ContainsKey(edefGlass.ID))
+                    {
+                        continue;
+                    }
                     if (lookup.Count > 0)
 					{
 						oQueryBuilder.Append(", ");
@@ -475,8 +500,8 @@ namespace WeltaRia.Data
 			}
 		}
 		/// <summary>
-		/// Fills the images for every definition in the dictionary using one query. IDs must be
-		/// unique, as in the question-answer load.
+		/// Fills the images for every definition in the dictionary using one query. A repeated
+		/// ID is added once, as in the question-answer load.
 		/// </summary>
 		private void LoadEntryDoorGlassDefinitionImages(IDictionary<Guid, List<EntryDoorGlassDefinition>> Definition)
 		{
@@ -494,6 +519,10 @@ namespace WeltaRia.Data
 			{
 				foreach(EntryDoorGlassDefinition edefGlass in def)
 				{
+					if (lookup.ContainsKey(edefGlass.ID))
+					{
+						continue;
+					}
 					if (lookup.Count > 0)
 					{
 						oQueryBuilder.Append(", ");
