@@ -448,8 +448,11 @@ namespace WeltaRia.Data
 				{
 					if (m_bNewDimPricingTable)
 					{
-						double dTotalWH = double.Parse(Width) + double.Parse(Height);
-						returnValue = LookupDimAttrBestFitMatch(pplusConn, Code, Group, Width, Height, dTotalWH, bizSegment, ref ReturnCode);
+						double dWidth = double.Parse(Width);
+						double dHeight = double.Parse(Height);
+						double dTotalWH = dWidth + dHeight;
+						returnValue = LookupDimAttrBestFitMatch(pplusConn, Code, Group, dWidth.ToString(CultureInfo.InvariantCulture),
+							dHeight.ToString(CultureInfo.InvariantCulture), dTotalWH, bizSegment, ref ReturnCode);
 					}
 					else
 					{
