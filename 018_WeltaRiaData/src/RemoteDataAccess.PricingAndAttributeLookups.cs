@@ -243,7 +243,7 @@ namespace WeltaRia.Data
                     getDataForCalc.CommandText = "DimPriceInterpolateMaxWMaxH";
                     getDataForCalc.CommandType = System.Data.CommandType.StoredProcedure;
                     // A blank price code is sent as null rather than as an empty string.
-                    getDataForCalc.Parameters.AddWithValue("@PriceCode", PriceCode.Trim().Length == 0 ? null : SafeString(PriceCode));
+                    getDataForCalc.Parameters.AddWithValue("@PriceCode", PriceCode.Trim().Length == 0 ? (object)DBNull.Value : SafeString(PriceCode));
                     getDataForCalc.Parameters.AddWithValue("@PriceGroup", PriceGroup);
                     getDataForCalc.Parameters.AddWithValue("@Width", Width);
                     getDataForCalc.Parameters.AddWithValue("@Height", Height);
@@ -517,20 +517,19 @@ namespace WeltaRia.Data
         public List<List<string>> LookupFilteringTable(int GroupID)
         {
             //first try in local dictionary
-            if (m_QuestionFilteringLookupTable == null)
-            {
-                // This per-instance dictionary never expires; it is filled under the lock, but the
-                // read above is outside the lock.
-                m_QuestionFilteringLookupTable = new Dictionary<int, List<List<string>>>();
-            }
-            List<List<string>> AttributeValues = null;
-            if (m_QuestionFilteringLookupTable.TryGetValue(GroupID, out AttributeValues))
-            {
-                return AttributeValues;
-            }
-
             lock (m_sLocker)
             {
+                if (m_QuestionFilteringLookupTable == null)
+                {
+                    // This per-instance dictionary never expires; it is read and filled under the lock.
+                    m_QuestionFilteringLookupTable = new Dictionary<int, List<List<string>>>();
+                }
+                List<List<string>> AttributeValues = null;
+                if (m_QuestionFilteringLookupTable.TryGetValue(GroupID, out AttributeValues))
+                {
+                    return AttributeValues;
+                }
+
                 using (SqlConnection pplusConn = GetSQLConnection())
                 {
                     AttributeValues = DataAccessStatic.LookupQAFilteringTableLegacy(pplusConn, GroupID, m_eCurrentSchemaVersion, m_oCache, m_oCacheSettings);
@@ -538,8 +537,8 @@ namespace WeltaRia.Data
 
                 //add to local dictionary
                 m_QuestionFilteringLookupTable.Add(GroupID, AttributeValues);
+                return AttributeValues;
             }
-            return AttributeValues;
         }
 
 		/// <summary>
