@@ -65,16 +65,19 @@ namespace WeltaRia.Data
         #region public WindowSetImagesList GetWindowSetImages(int treeID, StackingInclusionFilterList filters) 
 
         /// <summary>
-        /// This overload takes no lock on m_sLocker, unlike the wsid overloads, but it still passes
+        /// This overload takes the lock on m_sLocker, like the wsid overloads, because it passes
         /// m_FilteredWindowSetsCache by ref.
         /// </summary>
         public WindowSetImagesList GetWindowSetImages(int treeID, StackingInclusionFilterList filters)
         {
-            return m_Retry.ExecuteWithRetry(pplusConn =>
+            lock (m_sLocker)
             {
-                HashSet<int> filteredWindowSetIDs = DataAccessStatic.RunInclusionsQuery(GetInclusionsQuery(filters), pplusConn, m_oCache, m_oCacheSettings);
-                return DataAccessStatic.GetWindowSetImages(treeID, filteredWindowSetIDs, true, sSecurityXML, null, pplusConn, m_oAppConfig, UsedProductGroupObjectFilterTypes, m_oProductGroupHelper, ProductGroups, oClientInfo, oUser, m_eWebContext, m_sBizSegmentCode, m_iCurrentBrandID, m_bEnableTranslator, m_oTranslator, CurrentSchemaVersion, ref m_FilteredWindowSetsCache, CentralizedProductFilterRules, m_oCache, m_oCacheSettings);
-            });
+                return m_Retry.ExecuteWithRetry(pplusConn =>
+                {
+                    HashSet<int> filteredWindowSetIDs = DataAccessStatic.RunInclusionsQuery(GetInclusionsQuery(filters), pplusConn, m_oCache, m_oCacheSettings);
+                    return DataAccessStatic.GetWindowSetImages(treeID, filteredWindowSetIDs, true, sSecurityXML, null, pplusConn, m_oAppConfig, UsedProductGroupObjectFilterTypes, m_oProductGroupHelper, ProductGroups, oClientInfo, oUser, m_eWebContext, m_sBizSegmentCode, m_iCurrentBrandID, m_bEnableTranslator, m_oTranslator, CurrentSchemaVersion, ref m_FilteredWindowSetsCache, CentralizedProductFilterRules, m_oCache, m_oCacheSettings);
+                });
+            }
         }
 
         #endregion
