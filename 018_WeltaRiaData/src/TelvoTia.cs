@@ -111,13 +111,14 @@ namespace WeltaRia.Data
         /// <summary>
         /// Builds a new cache in two passes over the brands. First it records MRU entries, then
         /// SetupMRUInformation evicts and builds the preload lists, and then the assemblies are
-        /// loaded. GeneratePKCacheForBrand overwrites m_sBrandFolder, so the caller's brand state
-        /// is saved first and restored at the end.
+        /// loaded. GeneratePKCacheForBrand overwrites m_sBrandFolder and m_sBrandDllPrefix, so the
+        /// caller's brand state is saved first and restored at the end.
         /// </summary>
         public PKDataCache GeneratePKCache(List<PKDLLTypes> lstPKCacheExclusion, ZALDETIA.CommonLibrary.Brands.BrandList brandsToCache, int windowLimit, int grilleAppLimit, int grillePatternLimit, int pkLibraryLimit, object mruInformation, bool allowLimitedCache)
         {
             //snapshot the current brand folder and brand id so we can restore them after generating the cache
             string currentBrandFolder = this.m_sBrandFolder;
+            string currentBrandDllPrefix = this.m_sBrandDllPrefix;
             int currentBrand = this.m_iCurrentBrandID;
 
             PKDataCache dataCache = new PKDataCache(m_eTraceLog);
@@ -194,6 +195,7 @@ namespace WeltaRia.Data
 
             //restore the current brand specific info
             this.m_sBrandFolder = currentBrandFolder;
+            this.m_sBrandDllPrefix = currentBrandDllPrefix;
             // Restores the brand state so that later GetObject calls are not left pointing at the
             // last brand cached.
             this.m_iCurrentBrandID = currentBrand;
@@ -295,14 +297,15 @@ namespace WeltaRia.Data
 
         /// <summary>
         /// Loads every DLL listed for this brand whose type is not excluded and files it in
-        /// pkCache. This method sets m_sBrandFolder as a side effect, and LoadVBNETAssembly reads
-        /// it to build the path. lstPKCacheExclusion must be non-null whenever DLL info is present.
+        /// pkCache. This method sets m_sBrandFolder and clears m_sBrandDllPrefix as a side effect,
+        /// and LoadVBNETAssembly reads both to build the path. lstPKCacheExclusion must be non-null whenever DLL info is present.
         /// </summary>
         private void GeneratePKCacheForBrand(List<PKDLLTypes> lstPKCacheExclusion, Brand oCurrentBrand, PKCachedData pkCache, PKDataCache dataCache)
         {
-            // Only the brand folder is set here, not m_sBrandDllPrefix. The versioned-path lookup
-            // key therefore uses whatever prefix was last set by SetBrandInformation.
+            // The base DLL names in the version list already carry the brand prefix, so the
+            // prefix is cleared here and the versioned-path lookup key is the base name alone.
             m_sBrandFolder = string.Empty;
+            m_sBrandDllPrefix = string.Empty;
             int iBrandID = 0;
             if (oCurrentBrand != null)
             {

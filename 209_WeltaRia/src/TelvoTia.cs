@@ -201,6 +201,7 @@ namespace WeltaRia
         public PKDataCache GeneratePKCache(List<PKCommonLibrary.PKDLLTypes> lstPKCacheExclusion, ZALDETIA.CommonLibrary.Brands.BrandList brandsToCache, int windowLimit, int grilleAppLimit, int grillePatternLimit, int pkLibraryLimit, object MRUInformation, bool allowLimitedCache)
         {
             string origBrandFolder = m_sBrandFolder;
+            string origBrandDllPrefix = m_sBrandDllPrefix;
             int origBrandID = m_iCurrentBrandID;
             
             PKDataCache pkdataCache = new PKDataCache(m_eTraceLog);
@@ -265,6 +266,7 @@ namespace WeltaRia
             }
 
             m_sBrandFolder = origBrandFolder;
+            m_sBrandDllPrefix = origBrandDllPrefix;
             m_iCurrentBrandID = origBrandID;
             
             return pkdataCache;
@@ -364,13 +366,14 @@ namespace WeltaRia
         /// </summary>
         private void GeneratePKCacheForBrand(List<PKCommonLibrary.PKDLLTypes> lstPKCacheExclusion, ZALDETIA.CommonLibrary.Brands.Brand oCurrentBrand, PKCachedData pkCache, PKDataCache dataCache)
         {
+            // The base DLL names in the version list already carry the brand prefix, so the
+            // prefix is cleared here and the versioned-path lookup key is the base name alone.
             m_sBrandFolder = string.Empty;           
+            m_sBrandDllPrefix = string.Empty;
             int currentBrandID = 0;
 
             if (oCurrentBrand != null)
             {
-                // The brand prefix is not changed here. LoadVBNETAssembly builds its lookup key
-                // with whatever prefix the last SetBrandInformation call left.
                 m_sBrandFolder = string.IsNullOrEmpty(oCurrentBrand.BackendName) ? string.Empty : @"\" + oCurrentBrand.BackendName;
                 currentBrandID = oCurrentBrand.BrandID;
             }
