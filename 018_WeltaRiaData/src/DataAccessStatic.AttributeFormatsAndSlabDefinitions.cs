@@ -251,10 +251,10 @@ namespace WeltaRia.Data
             string attr1, string attr2, string attr3, int groupId, DateTime effectiveDate,
             FENMEROObjectCache cache, DataAccessCacheTimeToLiveSettings cacheSettings)
         {
-            // Any provider type means the call comes from the network side; a null provider means
-            // it comes from local data access, and then blank attr2/attr3 are not widened to also
-            // match a single space.
-            bool callingFromLocalDataAccess = !(localDataProviderType != null);
+            // A provider type means the call comes from local data access; the network side passes
+            // null. Only local calls widen a blank attr2/attr3 to also match a single space: SQL
+            // Server ignores trailing spaces when it compares, a local database file may not.
+            bool callingFromLocalDataAccess = localDataProviderType != null;
             string attriValue = string.Empty;
             using (IDbCommand cmd = connection.CreateCommand())
             {
@@ -265,7 +265,7 @@ namespace WeltaRia.Data
                 // contain this result alias. In the event that the set of attribute columns is changed, we should change
                 // the attrlookup files as well.
                 string sql = "SELECT attrvalue FROM {0} WHERE groupId = @groupId AND attr1 = @attr1 ";
-                if (!callingFromLocalDataAccess && string.IsNullOrEmpty(attr2))
+                if (callingFromLocalDataAccess && string.IsNullOrEmpty(attr2))
                 {
                     // An empty attr2 is bound as an empty string, so rows that store a single
                     // space for "no value" are matched too.
@@ -275,7 +275,7 @@ namespace WeltaRia.Data
                 {
                     sql += "AND attr2 = @attr2 ";
                 }
-                if (!callingFromLocalDataAccess && string.IsNullOrEmpty(attr3))
+                if (callingFromLocalDataAccess && string.IsNullOrEmpty(attr3))
                 {
                     // Same widening for attr3: an empty or null value also matches rows that hold
                     // a single space.
