@@ -229,8 +229,10 @@ namespace WeltaRia.PKManagement
                             REPARSE_GUID_DATA_BUFFER buffer = (REPARSE_GUID_DATA_BUFFER)Marshal.PtrToStructure(outBuffer, typeof(REPARSE_GUID_DATA_BUFFER));
                             // The name is read at the offset given in the header, plus 4 to step
                             // over the Flags field that symbolic-link reparse data holds before
-                            // its path buffer, which this struct does not declare.
-                            targetDir = Encoding.Unicode.GetString(buffer.PathBuffer, buffer.SubstituteNameOffset + 4, buffer.SubstituteNameLength);
+                            // its path buffer, which this struct does not declare. Junction
+                            // (mount point) reparse data has no Flags field.
+                            int flagsSize = buffer.ReparseTag == IO_REPARSE_TAG_MOUNT_POINT ? 0 : 4;
+                            targetDir = Encoding.Unicode.GetString(buffer.PathBuffer, buffer.SubstituteNameOffset + flagsSize, buffer.SubstituteNameLength);
                             // The substitute name is in NT form; dropping this prefix leaves a
                             // path that Directory.Exists can check.
                             if (targetDir.StartsWith(@"\??\"))
@@ -265,6 +267,8 @@ namespace WeltaRia.PKManagement
         const int FILE_FLAG_OPEN_REPARSE_POINT = 0x200000;
 
         const int FSCTL_GET_REPARSE_POINT = 0x900A8;
+
+        const uint IO_REPARSE_TAG_MOUNT_POINT = 0xA0000003;
 
         const int OPEN_EXISTING = 3;
 
