@@ -218,7 +218,7 @@ namespace ZALDETIA.Autoloader
 					returnCode = AutoloaderCacheCode.MaybeWriter;
 
 					// Check the total size of the cached file(s).
-					if (!fileChunkSize.HasValue || cacheValidationErrors == null)
+					if (!fileChunkSize.HasValue)
 					{
 						returnCode = AutoloaderCacheCode.MaybeWriter;
 					}
@@ -298,7 +298,7 @@ namespace ZALDETIA.Autoloader
 					returnCode = AutoloaderCacheCode.MaybeWriter;
 
 					// Check the total file chunk size(s)
-					if (!fileChunkSize.HasValue || cacheValidationErrors == null)
+					if (!fileChunkSize.HasValue)
 					{
 						returnCode = AutoloaderCacheCode.MaybeWriter;
 					}
@@ -397,6 +397,12 @@ namespace ZALDETIA.Autoloader
 				while (returnCode == AutoloaderCacheCode.Unknown)
 				{
 					String sFileName = string.Empty;
+					if (!Directory.Exists(sTargetCachePath))
+					{
+						returnCode = AutoloaderCacheCode.NoCacheOrError;
+						this.PostMessage("Error: The cache directory is no longer available.", "GetReadLock");
+						break;
+					}
 					// This is checked before any file is created, so a reader never adds a lock to
 					// a folder that is already being written.
 					if (this.WriteLockExists(sTargetCachePath))
