@@ -43,7 +43,7 @@ namespace WeltaRia.CentralizedContacts
                     {
                         // Every search parameter is sent, including empty ones, so the stored
                         // procedure must accept every name listed in GetSearchParms.
-                        cmd.Parameters.AddWithValue(iSearchParm.SPValueName, SearchString(iSearchParm.Value));
+                        cmd.Parameters.AddWithValue(iSearchParm.SPValueName, (object)SearchString(iSearchParm.Value) ?? DBNull.Value);
                     }
 
                     using (SqlDataReader dr = cmd.ExecuteReader())
