@@ -482,7 +482,16 @@ namespace WeltaRia.CentralizedContacts
 			listViewSearch.ListViewItemSorter = null;
 			listViewSearch.Items.Clear();
 
-			ClientsStructList data = m_oDataAccess.Search(list);
+			ClientsStructList data;
+			try
+			{
+				data = m_oDataAccess.Search(list);
+			}
+			catch
+			{
+				listViewSearch.EndUpdate();
+				throw;
+			}
 			// With no matches the list is left empty. EndUpdate still has to run so the list
 			// repaints.
 			if(data.Count==0)
