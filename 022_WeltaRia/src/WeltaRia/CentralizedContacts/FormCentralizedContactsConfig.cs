@@ -42,8 +42,8 @@ namespace WeltaRia.CentralizedContacts
 
         /// <summary>
         /// Builds the dialog with its help link and loads the stored configuration. If loading
-        /// throws, the exception is swallowed and the configuration field stays null, so the later
-        /// load and save steps that read it would fail.
+        /// throws, the exception is passed on to the caller, so the dialog is never shown without
+        /// a configuration.
         /// </summary>
         public FormCentralizedContactsConfig(System.Drawing.Icon icon, clsApplicationObject appObj)
         {
@@ -61,13 +61,7 @@ namespace WeltaRia.CentralizedContacts
 
             this.Icon = icon;
 
-            try
-            {
-                m_oCentralizedContactsConfiguration = new CentralizedContactsConfiguration(appObj.AppConfig.DebugAppPath);
-            }
-            catch
-            {
-            }
+            m_oCentralizedContactsConfiguration = new CentralizedContactsConfiguration(appObj.AppConfig.DebugAppPath);
         }
 
         /// <summary>
