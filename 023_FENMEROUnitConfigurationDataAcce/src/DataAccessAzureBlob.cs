@@ -287,8 +287,9 @@ namespace FENMERO.UnitConfigurationDataAccess
 			if(string.IsNullOrEmpty(hashCode))
 				return;
 
-			// Unlike the configuration, an empty but non-null history array is still uploaded.
-			if(data == null)
+			// As with the configuration, a null or empty history array is not uploaded.
+			if(data == null
+				|| data.Length <= 0)
 				return;
 
 			SetupContainers();
