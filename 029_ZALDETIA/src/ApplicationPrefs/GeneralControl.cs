@@ -319,7 +319,11 @@ namespace ZALDETIA.ApplicationPrefs
                 m_oAppPrefs.ResolutionHeight = -1;
             }
 
-            m_oAppPrefs.ImagePPI = int.Parse(cbImagePPI.Text);
+            int ppiValue;
+            if (int.TryParse(cbImagePPI.Text, out ppiValue))
+            {
+                m_oAppPrefs.ImagePPI = ppiValue;
+            }
 
             m_oAppPrefs.CalculateDPRatings = comboDPRating.SelectedItem.Equals(Strings.True);
             if (comboInvoiceReport.Visible && comboInvoiceReport.SelectedItem != null)
@@ -557,7 +561,8 @@ namespace ZALDETIA.ApplicationPrefs
                 return;
             }
 
-            if (Convert.ToInt32(txtOpenQuoteLimit.Text) >
+            int enteredLimit;
+            if (int.TryParse(txtOpenQuoteLimit.Text, out enteredLimit) && enteredLimit >
                 (TerminalServer.IsTerminalSession() ? m_oAppConfig.TerminalQuoteOpenLimit : m_oAppConfig.QuoteOpenLimit))
             {
                 MessageBox.Show("The maximum number of quotes allowed open must be a minimum of 1, up to a maximum of " +
