@@ -91,7 +91,7 @@ namespace ZALDETIA.ApplicationPrefs
 				//Try to find the correct tab.  If its hidden, then we may not have been able to find it.
 				switch (this.m_oAppPrefs.DefaultStartTab)
 				{
-					case QuoteTabs.Required:
+					case QuoteTabs.RequiredData:
 						if(cmboDefaultStartTab.Items.Contains(this.m_oAppConfig.RequiredDataTabName))
 						{
 							cmboDefaultStartTab.SelectedItem = this.m_oAppConfig.RequiredDataTabName;   
@@ -105,7 +105,7 @@ namespace ZALDETIA.ApplicationPrefs
 							bSet = true;
 						}
 						break;
-					case QuoteTabs.LineItem:
+					case QuoteTabs.LineItems:
 						if(cmboDefaultStartTab.Items.Contains(this.m_oAppConfig.LineItemsTabName))
 						{
 							cmboDefaultStartTab.SelectedItem = this.m_oAppConfig.LineItemsTabName;  
@@ -163,7 +163,13 @@ namespace ZALDETIA.ApplicationPrefs
 
 		public void Save()
 		{
-			m_oAppPrefs.DefaultStartTab = (QuoteTabs)cmboDefaultStartTab.SelectedIndex;
+			// The start tab is matched by its configured tab name, not by its position in the list.
+			if (object.Equals(cmboDefaultStartTab.SelectedItem, m_oAppConfig.RequiredDataTabName))
+				m_oAppPrefs.DefaultStartTab = QuoteTabs.RequiredData;
+			else if (object.Equals(cmboDefaultStartTab.SelectedItem, m_oAppConfig.SoldToTabName))
+				m_oAppPrefs.DefaultStartTab = QuoteTabs.SoldTo;
+			else if (object.Equals(cmboDefaultStartTab.SelectedItem, m_oAppConfig.LineItemsTabName))
+				m_oAppPrefs.DefaultStartTab = QuoteTabs.LineItems;
 			// The None entry is stored as an ordinary ConfiguratorChoice.
 			m_oAppPrefs.DefaultConfiguratorChoice = (ConfiguratorChoice)cmboDefaultConfigurator.SelectedItem;
 
