@@ -198,10 +198,11 @@ namespace ZALDETIA.GeneralUI
                 this.Cursor = Cursors.WaitCursor;;
             }
 
-            // Maximum is set before Value, so the value stays within the bar's range.
+            // Maximum is set before Value, and Value is capped at Maximum, so the value stays
+            // within the bar's range.
             this.pbMain.Maximum = Convert.ToInt32(e.MaximumProgress);
             if (e.CurrentProgress != -1)
-                this.pbMain.Value = Convert.ToInt32(e.CurrentProgress); 
+                this.pbMain.Value = Convert.ToInt32(Math.Min(e.CurrentProgress, e.MaximumProgress)); 
         }
         #endregion
 
