@@ -20,6 +20,7 @@ namespace ZALDETIA.GeneralUI
         private QuotePrintHeaderList m_lQuotePrintHeaders;
         private QuotePrintHeaderList m_lSelectedHeaders = new QuotePrintHeaderList();
         private UserDataMgtList m_lControllableUsers;
+        private QuotePrintHeader m_oShownHeader;
 
         private IContainer components;
         private Label lbQuoteHeader;
@@ -183,10 +184,15 @@ namespace ZALDETIA.GeneralUI
         {
             QuotePrintHeader qph = this.cboQuoteHeader.SelectedItem as QuotePrintHeader;
 
-            if (qph != null && qph.RelatedUsers != null)
+            if (qph != null)
             {
                 // Both lists are rebuilt from the header's stored users. A header with null
-                // RelatedUsers leaves the lists as they were.
+                // RelatedUsers starts with none assigned.
+                if (qph.RelatedUsers == null)
+                    qph.RelatedUsers = new List<Guid>();
+                if (Visible)
+                    CollectUsers();
+                m_oShownHeader = qph;
                 lsbAssignedUsers.Items.Clear();
                 lsbAvailableUsers.Items.Clear();
 
@@ -242,7 +248,7 @@ namespace ZALDETIA.GeneralUI
         /// </summary>
         private void CollectUsers()
         {
-            QuotePrintHeader qph = this.cboQuoteHeader.SelectedItem as QuotePrintHeader;
+            QuotePrintHeader qph = m_oShownHeader;
 
             if (qph != null)
             {
