@@ -850,7 +850,7 @@ namespace ZALDETIA.GeneralUI
                 if (m_bSignOffMode && m_alInconsistentCols.Contains(sCol))
                 {
                     iGridAttributes.Rows[0].Cells[oCol.Index].Style = m_oCheckBoxStyle;
-                    iGridAttributes.Rows[0].Cells[oCol.Index].ReadOnly = iGBool.True;
+                    iGridAttributes.Rows[0].Cells[oCol.Index].ReadOnly = iGBool.False;
                 }
 
                 AddColumnToSettingsGrid(oCol, sCol);
@@ -1040,6 +1040,11 @@ namespace ZALDETIA.GeneralUI
         private void CheckAllAttributesSignedOff()
         {
             bool bEnabled = true;
+            if (iGridAttributes.Rows.Count == 0)
+            {
+                btnContinue.Enabled = bEnabled;
+                return;
+            }
             foreach (iGCell cell in iGridAttributes.Rows[0].Cells)
             {
                 // Only checkbox cells count, and an unset value counts as not signed. With no
