@@ -81,10 +81,10 @@ namespace ZALDETIA.GeneralUI
                                                 msg = null;
                                                 break;
                                             case "message":
-                                                // ReadElementContentAsString consumes the message
-                                                // end tag, so the EndElement case below only sees
-                                                // the enclosing tags.
-                                                msg = xreader.ReadElementContentAsString();
+                                                // ReadString stops on the message end tag, so the
+                                                // loop's next Read still reaches the enclosing
+                                                // limitation end tag.
+                                                msg = xreader.ReadString();
                                                 break;
                                         }
                                         break;
