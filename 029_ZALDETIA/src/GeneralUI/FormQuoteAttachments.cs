@@ -228,6 +228,7 @@ namespace ZALDETIA.GeneralUI
             {
                 if (m_bReadOnly)
                 {
+                    this.contextMenuStripViews.Items["mnuAddInternal"].Enabled = false;
                     if (listViewData.SelectedItems.Count > 0)
                     {
                         this.contextMenuStripViews.Items["mnuAdd"].Enabled = false;
@@ -329,6 +330,7 @@ namespace ZALDETIA.GeneralUI
         {
             if (m_bReadOnly)
             {
+                tsbAddInternal.Enabled = false;
                 if (Enable)
                 {
                     toolStripButtonAdd.Enabled = false;
@@ -392,10 +394,19 @@ namespace ZALDETIA.GeneralUI
                 if (oAttachment.AttachmentData != null)
                 {
                     byte[] bytData = ZALDETIA.CommonLibrary.Zip.UnZipDataByte(oAttachment.AttachmentData);
-                    FileStream stmData = new FileStream(sTempName, FileMode.Create, FileAccess.Write);
-                    stmData.Write(bytData, 0, bytData.Length);
-                    stmData.Close();
-                    stmData.Dispose();
+                    try
+                    {
+                        using (FileStream stmData = new FileStream(sTempName, FileMode.Create, FileAccess.Write))
+                        {
+                            stmData.Write(bytData, 0, bytData.Length);
+                            stmData.Close();
+                        }
+                    }
+                    catch (IOException ex)
+                    {
+                        MessageBox.Show(ex.Message, Strings.OpenAttachmentError, MessageBoxButtons.OK, MessageBoxIcon.Hand);
+                        return;
+                    }
                     System.Diagnostics.Process prcExecuteAttachment = new System.Diagnostics.Process();
                     prcExecuteAttachment.StartInfo.FileName = sTempName;
                     prcExecuteAttachment.EnableRaisingEvents = false;
