@@ -130,6 +130,7 @@ namespace ZALDETIA.GeneralUI
             this.listViewFaxNumbers.FullRowSelect = true;
             resources.ApplyResources(this.listViewFaxNumbers, "listViewFaxNumbers");
             this.listViewFaxNumbers.Name = "listViewFaxNumbers";
+            this.listViewFaxNumbers.MultiSelect = false;
             this.listViewFaxNumbers.UseCompatibleStateImageBehavior = false;
             this.listViewFaxNumbers.View = System.Windows.Forms.View.Details;
             // 
