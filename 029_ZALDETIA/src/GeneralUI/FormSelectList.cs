@@ -125,7 +125,7 @@ namespace ZALDETIA.GeneralUI
 
         /// <summary>
         /// Returns the SelectedItems collection in multi-select mode. Otherwise it returns the Data
-        /// element at SelectedIndex, which is -1 when nothing is selected.
+        /// element at SelectedIndex, or null when nothing is selected.
         /// </summary>
         public object SelectedObject
         {
@@ -137,6 +137,10 @@ namespace ZALDETIA.GeneralUI
                 }
                 else
                 {
+                    if (lbxData.SelectedIndex < 0)
+                    {
+                        return null;
+                    }
                     return m_alData[lbxData.SelectedIndex];
                 }
             }
