@@ -254,7 +254,7 @@ namespace ZALDETIA.GeneralUI
 
             // Filters always start from the full list, so each Apply replaces the previous filter
             // instead of narrowing it. With both boxes blank, the full list is shown again.
-            List<clsTemplate> lstDisplay = m_oTemplateList;
+            List<clsTemplate> lstDisplay = m_oTemplateList ?? new List<clsTemplate>();
 
             Cursor.Current = Cursors.WaitCursor;
             try
