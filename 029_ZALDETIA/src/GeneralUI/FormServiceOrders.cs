@@ -332,6 +332,7 @@ namespace ZALDETIA.GeneralUI
 
 			foreach (DataRow row in dsClientsLockup.Tables[0].Rows)
 			{
+				dtExpirationDate = DateTime.MinValue;
 				if (row["ExpirationDate"] != System.DBNull.Value)
 				{
 					dtExpirationDate = Convert.ToDateTime(row["ExpirationDate"]);
@@ -393,7 +394,7 @@ namespace ZALDETIA.GeneralUI
 
 			foreach (DataRow row in dsClientsLockup.Tables[0].Rows)
 			{
-				dtExpirationDate = Convert.ToDateTime(row["ExpirationDate"]);
+				dtExpirationDate = row["ExpirationDate"] != DBNull.Value ? Convert.ToDateTime(row["ExpirationDate"]) : DateTime.MinValue;
 
 				if (dtExpirationDate >= DateTime.Today.Date)
 				{
@@ -420,7 +421,10 @@ namespace ZALDETIA.GeneralUI
 					}
 
 					oClientsLockup.ExpirationDate = dtExpirationDate;
-					oClientsLockup.Lockup = (Lockup)Convert.ToInt32(row["Lockup"]);
+					if (row["Lockup"] != DBNull.Value)
+					{
+						oClientsLockup.Lockup = (Lockup)Convert.ToInt32(row["Lockup"]);
+					}
 					m_lstClientsLockup.Add(oClientsLockup);
 					iCount++;
 				}
