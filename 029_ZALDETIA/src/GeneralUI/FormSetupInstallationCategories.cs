@@ -573,6 +573,7 @@ namespace ZALDETIA.GeneralUI
                         // made for.
                         cboClient.SelectedIndex = this.m_iClientSelectedIndex;
                         SaveCategories();
+                        cboClient.SelectedItem = client;
                     }
                     else if (strMessageBoxResult == "Cancel")
                     {
@@ -582,6 +583,7 @@ namespace ZALDETIA.GeneralUI
                     //If they select no, everything will be overwritten.
                 }
 
+                m_alDeletedCategories.Clear();
                 ProcessLock(client);
             }
         }
