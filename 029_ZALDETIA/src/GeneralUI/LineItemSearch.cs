@@ -289,7 +289,9 @@ namespace ZALDETIA.GeneralUI
             // second copy of every field.
             propctlSearch.ClearMe();
             propctlSearch.SetupStyle(false);
+            propctlSearch.PropertyChanged -= new PropControl.OnPropertyChangeHandler(OnPropChangedMe);
             propctlSearch.PropertyChanged += new PropControl.OnPropertyChangeHandler(OnPropChangedMe);
+            propctlSearch.ActiveComboBox.KeyDown -= new KeyEventHandler(activeComboBox_KeyDown);
             propctlSearch.ActiveComboBox.KeyDown += new KeyEventHandler(activeComboBox_KeyDown);
 
             Guid guidCategory = propctlSearch.AddCategory("Search Fields");
@@ -731,7 +733,7 @@ namespace ZALDETIA.GeneralUI
                         // There is no break, so if two clients share a name the last match wins.
                         // Text that matches no name is kept as typed, which is what a plain string
                         // item passes on.
-                        for (int i = 0; i < m_alClients.Count; i++)
+                        for (int i = 0; m_alClients != null && i < m_alClients.Count; i++)
                         {
                             NameGUID oClient = m_alClients[i];
                             if (strAnswer == oClient.Name)
@@ -741,7 +743,7 @@ namespace ZALDETIA.GeneralUI
                         }
                         break;
                     case FieldType.DropDownUser:
-                        for (int i = 0; i < m_alUsers.Count; i++)
+                        for (int i = 0; m_alUsers != null && i < m_alUsers.Count; i++)
                         {
                             UserDataMgt oUser = (UserDataMgt)m_alUsers[i];
                             if (strAnswer == oUser.UserName)
