@@ -572,6 +572,9 @@ namespace ZALDETIA.GeneralUI
             // expected to be non-null here.
             iGRow oRowSelected = m_PrevCheckedCell.Row;
 
+            // Pending text is committed before the rows are written back.
+            iGridPricingProfile.CommitEditCurCell();
+
             //no session, so populate object from grid.
             int iEndIndex = GetLastChildRow(iGridPricingProfile, oRowSelected.Index);    //Save the order of grid to data object.
             // The source group's edited cells are written back to its data objects first, so the
