@@ -149,14 +149,14 @@ namespace ZALDETIA.GeneralUI
             {
                 bool bCheck = true;
                 // Decimal test on the typed text: "3" and "3.00" pass as whole, "3.5" fails when
-                // the hidden flag is false. The fraction is read with Convert.ToInt32, so a
-                // fraction too long for an int throws here.
+                // the hidden flag is false. A fraction of only zeros, or an empty one after a
+                // trailing point, counts as whole.
                 string[] strSplit = strQty.Split('.');
                 if (strSplit.Length == 1)
                 {
                     bCheck = false;
                 }
-                else if (Convert.ToInt32(strSplit[1]) == 0)
+                else if (strSplit[1].Trim('0').Length == 0)
                 {
                     bCheck = false;
                 }
@@ -705,10 +705,13 @@ namespace ZALDETIA.GeneralUI
         public override void SaveData(DataGridViewRow r, clsLineItem oUnselLI, clsLineItem oSelLI)
         {
             //if the selected quantity is 0 then the amount is also 0
-            Dol2Val(r.Cells[DataFieldColumn.Name].Value.ToString(), ref m_dValue);
+            if (!Dol2Val(r.Cells[DataFieldColumn.Name].Value.ToString(), ref m_dValue))
+            {
+                m_dValue = 0;
+            }
 
-            // Parsed as int, so a decimal quantity such as "2.5" throws here.
-            int iSelectedQty = int.Parse(r.Cells["columnSelectedQuantity"].Value.ToString());
+            // Parsed as float, so a decimal quantity such as "2.5" is accepted.
+            float iSelectedQty = float.Parse(r.Cells["columnSelectedQuantity"].Value.ToString());
 
             // A quantity of 0 saves both prices as 0, which avoids dividing by zero.
             if (iSelectedQty > 0)
@@ -739,8 +742,8 @@ namespace ZALDETIA.GeneralUI
                     //make sure price does not exceed the original total
                     double dPrice = 0;
                     Dol2Val(r.Cells["columnPrice"].Value.ToString(), ref dPrice);
-                    int iQuantity = 0;
-                    iQuantity = int.Parse(r.Cells["columnSelectedQuantity"].Value.ToString());
+                    float iQuantity = 0;
+                    iQuantity = float.Parse(r.Cells["columnSelectedQuantity"].Value.ToString());
                     dPrice *= iQuantity;
 
                     bValid = (m_dValue <= dPrice);
@@ -753,7 +756,10 @@ namespace ZALDETIA.GeneralUI
 
             if (bValid)
             {
-                r.Cells[DataFieldColumn.Name].Value = m_dValue.ToString("C");
+                if (r.Cells[DataFieldColumn.Name].Value != null)
+                {
+                    r.Cells[DataFieldColumn.Name].Value = m_dValue.ToString("C");
+                }
                 CalculateNet(r);
             }
             else

@@ -48,7 +48,7 @@ namespace ZALDETIA.GeneralUI
 			{
 				if (!double.IsNaN(dValue))
 				{
-					r.Cells["columnRGAExtendedNetPrice"].Value	= Convert.ToDouble(Cur2Dbl(r.Cells["columnRGANetPrice"].Value) * int.Parse(r.Cells["columnSelectedQuantity"].Value.ToString())).ToString("C");
+					r.Cells["columnRGAExtendedNetPrice"].Value	= Convert.ToDouble(Cur2Dbl(r.Cells["columnRGANetPrice"].Value) * float.Parse(r.Cells["columnSelectedQuantity"].Value.ToString())).ToString("C");
 				}
 			}
 			catch { }
