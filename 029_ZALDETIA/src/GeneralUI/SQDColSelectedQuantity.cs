@@ -78,7 +78,7 @@ namespace ZALDETIA.GeneralUI
             }
             if (m_bForTemplateOption)
             {
-                r.Cells[this.DataFieldColumn.Name].Value = oUnselLI.Quantity;
+                r.Cells[this.DataFieldColumn.Name].Value = oUnselLI.Quantity + oSelLI.Quantity;
             }
             else
             {
