@@ -91,7 +91,7 @@ namespace ZALDETIA.GeneralUI
             pbMain.Maximum = Convert.ToInt32(e.MaximumProgress);
             if (e.CurrentProgress != -1)
             {
-                pbMain.Value = Convert.ToInt32(e.CurrentProgress);
+                pbMain.Value = Math.Min(Convert.ToInt32(e.CurrentProgress), pbMain.Maximum);
             }
         }
 
