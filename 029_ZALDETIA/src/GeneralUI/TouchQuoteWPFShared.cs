@@ -4,6 +4,7 @@ namespace ZALDETIA.GeneralUI
     using System.Windows;
     using System.Windows.Media;
     using System.Windows.Media.Imaging;
+    using System.Windows.Media.Media3D;
     using System.Text.RegularExpressions;
 
     public static class TouchQuoteWPFShared
@@ -85,7 +86,7 @@ namespace ZALDETIA.GeneralUI
             T Found = null;
 
             DependencyObject oInBranch = oSource as DependencyObject;
-            for (; oInBranch != null; oInBranch = VisualTreeHelper.GetParent(oInBranch))
+            for (; oInBranch != null; oInBranch = (oInBranch is Visual || oInBranch is Visual3D) ? VisualTreeHelper.GetParent(oInBranch) : LogicalTreeHelper.GetParent(oInBranch))
             {
                 Found = oInBranch as T;
                 if (Found != null)
