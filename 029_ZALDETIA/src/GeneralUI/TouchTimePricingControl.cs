@@ -733,11 +733,18 @@ namespace ZALDETIA.GeneralUI
         }
 
         /// <summary>
-        /// Reads the row straight from the cells. Empty cells convert to 0 or false, but quantity
-        /// text that is not a number makes Convert.ToInt32 throw.
+        /// Reads the row straight from the cells. Empty cells convert to 0 or false; a row whose
+        /// quantity text is not a whole number is left unpriced.
         /// </summary>
         private void UpdatePricing(int RowIndex)
         {
+            int iQty;
+            object oQty = dgvTouchTimes.Rows[RowIndex].Cells[colQty.Name].Value;
+            if (oQty != null && !int.TryParse(oQty.ToString(), out iQty))
+            {
+                return;
+            }
+
             // Set so that writing the result cells does not re-enter CellValueChanged.
             m_bLoading = true;
             DataGridViewRow currentRow = dgvTouchTimes.Rows[RowIndex];
@@ -962,6 +969,7 @@ namespace ZALDETIA.GeneralUI
             // Stops the Complete All sync below from writing to the rows.
             m_bUpdateCompleteGridCheckBox = false;
             chkCompleteAll.Checked = IsCompleteAllCheck();
+            m_bUpdateCompleteGridCheckBox = true;
         }
 
         private void dgvTouchTimes_CellEnter(object sender, DataGridViewCellEventArgs e)
@@ -1199,6 +1207,7 @@ namespace ZALDETIA.GeneralUI
                     //When the check box is changed in the grid.  Setting chkCompleteAll.Checked to false if a single
                     //row is false, or true if all rows are set to relevant value.
                     chkCompleteAll.Checked = IsCompleteAllCheck();
+                    m_bUpdateCompleteGridCheckBox = true;
                 }
             }
         }
