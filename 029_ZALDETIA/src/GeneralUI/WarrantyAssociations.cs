@@ -42,13 +42,17 @@ namespace ZALDETIA.GeneralUI
         }
 
         /// <summary>
-        /// Rebuilt from the list on every read. CheckedItems also holds Indeterminate
+        /// Rebuilt from the list on every read when warranties are available. CheckedItems also holds Indeterminate
         /// (for-all-clients) items, so their IDs are returned too.
         /// </summary>
         public List<Int32> AssociatedWarranties
         {
             get
             {
+                if (m_lAvailableWarranties.Count == 0)
+                {
+                    return m_lAssociatedWarranties;
+                }
                 m_lAssociatedWarranties.Clear();
                 foreach (Warranty oWarranty in chklstWarranties.CheckedItems)
                 {
