@@ -342,7 +342,7 @@ namespace ZALDETIA.GeneralUI
                 // Active rows are shown in gray text, and so is every row when not editing.
                 if (Convert.ToBoolean(gvr.Cells[colStatus.Index].Value) || m_eEditMode == EditMode.None)
                 {
-                    gvr.ReadOnly = false;
+                    gvr.ReadOnly = true;
                     gvr.DefaultCellStyle.ForeColor = SystemColors.GrayText;
                 }
                 else
