@@ -140,10 +140,12 @@ namespace ZALDETIA.GeneralUI
                     // REPORT_FIELDS so that updates and deletes can find the row.
                     SqlDataAdapter da = new SqlDataAdapter(new SqlCommand(string.Format("SELECT {0} FROM DashboardReportSetup WHERE 1=0", REPORT_FIELDS), conn, trans));
                     new SqlCommandBuilder(da);
-                    // On success the adapter accepts the changes, so DataHasBeenModified returns
-                    // false afterwards.
+                    da.AcceptChangesDuringUpdate = false;
+                    // On success the changes are accepted after the transaction, so
+                    // DataHasBeenModified returns false afterwards.
                     da.Update(m_dtReports);
                 });
+                m_dtReports.AcceptChanges();
             }
             catch (Exception ex)
             {
