@@ -507,6 +507,11 @@ namespace ZALDETIA.GeneralUI
             if (MessageBox.Show(string.Format(string.Format(GeneralUIResources.Strings.AreYouSureYouWantToDeleteTheSelectedInstallationCharges, this.lvInstallationCharges.SelectedItems.Count, this.m_oAppObject.AppConfig.InstallationChargeLabel.ToLower())), GeneralUIResources.Strings.ConfirmDeletion, MessageBoxButton.OKCancel, MessageBoxImage.Hand) == MessageBoxResult.OK)
             {
                 ChargeBindingModel chargeBindingModel = this.lvInstallationCharges.SelectedItem as ChargeBindingModel;
+                if (chargeBindingModel == null)
+                {
+                    return;
+                }
+
                 this.DeleteChargeFromGrid(m_oDataSourceMap[chargeBindingModel]);
 
                 if (this.ChargeDeleted != null)
@@ -537,7 +542,6 @@ namespace ZALDETIA.GeneralUI
             if (cboClients.SelectedItem != null && cboClients.SelectedItem is NameGUID)
             {
                 NameGUID item = this.cboClients.SelectedItem as NameGUID;
-                this.ClientID = item.ID;
 
                 // The new client's lock is taken before the old one is released. On failure the
                 // user keeps the lock and the charges they already hold.
@@ -570,6 +574,7 @@ namespace ZALDETIA.GeneralUI
                 // lock is held.
                 InstallationChargeHelper.RemoveLock(this.m_oAppObject, this.m_oLock);
                 this.m_oLock = newLock;
+                this.ClientID = item.ID;
                 this.m_iClientSelectedIndex = cboClients.SelectedIndex;
 
                 this.LoadInstallCategories(item.ID);
