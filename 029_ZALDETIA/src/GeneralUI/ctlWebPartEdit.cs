@@ -213,13 +213,17 @@ namespace ZALDETIA.GeneralUI
                     // Creating the builder is what attaches it to the adapter. Update then uses
                     // the commands it generates, even though oSQLCB is never read.
                     oSQLCB = new SqlCommandBuilder(oSQLDA);
+                    oSQLDA.AcceptChangesDuringUpdate = false;
                     oSQLDA.Update(m_dtWebParts);
 
                     //Save the WebPartsToUsers table.
                     oSQLDA = new SqlDataAdapter(new SqlCommand("SELECT DashboardPartID, UserID FROM DashboardPartsToUsers WHERE 1=0", conn, trans));
                     oSQLCB = new SqlCommandBuilder(oSQLDA);
+                    oSQLDA.AcceptChangesDuringUpdate = false;
                     oSQLDA.Update(m_dtWebPartsToUsers);
                 });
+                m_dtWebParts.AcceptChanges();
+                m_dtWebPartsToUsers.AcceptChanges();
             }
             catch (Exception oExc)
             {
@@ -237,7 +241,7 @@ namespace ZALDETIA.GeneralUI
         {
             try
             {
-                if (e.ColumnIndex == 0)
+                if (e.ColumnIndex >= 0 && dgvUsers.Columns[e.ColumnIndex].Name == "dgvcUserChecked")
                 {
                     if (e.RowIndex >= 0)
                     {
