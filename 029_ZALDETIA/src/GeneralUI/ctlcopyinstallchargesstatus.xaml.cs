@@ -67,7 +67,7 @@ namespace ZALDETIA.GeneralUI
         {
             // The copy starts only after the status messages are shown. Loaded can fire again on
             // reload, and starting an already started Thread throws ThreadStateException.
-            if (this.CopyThread != null)
+            if (this.CopyThread != null && (this.CopyThread.ThreadState & ThreadState.Unstarted) != 0)
             {
                 DisplayMessage(GeneralUIResources.Strings.StatusesToDisplay);
                 DisplayMessage(GeneralUIResources.Strings.CopyInProgress);
