@@ -110,20 +110,24 @@ namespace ZALDETIA.GeneralUI
             FieldList oFieldList = m_oAdvancedSearch.SearchObject.FieldsList;
            
             // For the combos, index 0 is the blank row and SelectedIndex is -1 when nothing is
-            // selected or the list was never filled. Only indexes above 0 hold a DictionaryEntry.
+            // selected or the list was never filled. Only indexes above 0 hold a DictionaryEntry,
+            // except a status list restricted to one status, whose index 0 holds it.
             // Casting the blank string row would throw InvalidCastException.
             for (int index = 0; index < oFieldList.Count; index++)
             {
                 Field oField = oFieldList[index];
 
-                // An unselected or blank status is sent as "-1"; an unselected client or user is
-                // sent as an empty string. The creation date is sent as "<start> - <end>" in the
-                // current culture's short date form, and only when both pickers are checked.
+                // An unselected or blank status is sent as "-1", or as the one status of a
+                // restricted list; an unselected client or user is sent as an empty string. The
+                // creation date is sent as "<start> - <end>" in the current culture's short date
+                // form, and only when both pickers are checked.
                 if (oField.FieldName == "Status")
                 {
                     // -1 indicates "all statuses" (indexZero)
                     if (cboStatus.SelectedIndex > 0)
                         oField.Value = ((DictionaryEntry)cboStatus.SelectedItem).Key.ToString();
+                    else if (cboStatus.Items.Count > 0 && cboStatus.Items[0] is DictionaryEntry)
+                        oField.Value = ((DictionaryEntry)cboStatus.Items[0]).Key.ToString();
                     else
                         oField.Value = "-1";
                 }
@@ -191,8 +195,9 @@ namespace ZALDETIA.GeneralUI
             cboUserName.SelectedIndex = -1;
 
             //reset creation date
-            dtpStartCreationDate.MaxDate = DateTime.Now;
-            dtpStartCreationDate.Value = DateTime.Now;
+            DateTime dtNow = DateTime.Now;
+            dtpStartCreationDate.MaxDate = dtNow;
+            dtpStartCreationDate.Value = dtNow;
 
             // Until the end picker takes focus again, its earliest allowed date is the moment of
             // clearing. The Enter handler then sets it to the start value.
