@@ -549,7 +549,10 @@ namespace ZALDETIA.GeneralUI
         private void butClear_Click(object sender, System.EventArgs e)
         {
             // This raises SelectedIndexChanged only if the index actually changes.
-            this.comboCreditCardType.SelectedIndex = 0;
+            if (m_bDisplayCreditCardType)
+            {
+                this.comboCreditCardType.SelectedIndex = 0;
+            }
             mskTxtCCNumber.Text = string.Empty;
             mskTxtExpirationDate.Text = string.Empty;
             txtVerificationNumber.Text = string.Empty;
