@@ -365,7 +365,8 @@ namespace ZALDETIA.GeneralUI
                             m_oAppObject.RemoteDataAccess.SaveInstallationCategoryList(saveCat);
                         }
                         // Get the reloaded category id after adding
-                        category.CategoryID = InstallationChargeHelper.GetInstallationCategories(m_oAppObject, client.ID, category.CategoryName, false).First().CategoryID;
+                        category.CategoryID = InstallationChargeHelper.GetInstallationCategories(m_oAppObject, client.ID, category.CategoryName, false).Where(
+                            c => c.CategoryName == category.CategoryName).First().CategoryID;
 
                         // Each charge is pointed at the category id that was reloaded for this
                         // client. Its ChargeID is reset to 0, which creates a new charge unless
