@@ -52,13 +52,22 @@ namespace ZALDETIA.GeneralUI
             // untouched.
             if (dlgImport.ShowDialog(this) == System.Windows.Forms.DialogResult.OK)
             {
-                Cursor.Current = System.Windows.Forms.Cursors.WaitCursor;
-                string sXML = GetFile(dlgImport.FileName);
-                ParadigmPlus.WebCommon.LimitedActionsList lal = GetLimitedActionsFromXML(sXML);
-                // Receives null when the file is empty.
-                m_oAppObj.RemoteDataAccessSQL.SaveAllLimitedActionInformation(lal);
-                Cursor.Current = System.Windows.Forms.Cursors.Default;
-                System.Windows.Forms.MessageBox.Show(GeneralUIResources.Strings.ImportSuccessful, GeneralUIResources.Strings.LimitedActionsImport);
+                try
+                {
+                    Cursor.Current = System.Windows.Forms.Cursors.WaitCursor;
+                    string sXML = GetFile(dlgImport.FileName);
+                    ParadigmPlus.WebCommon.LimitedActionsList lal = GetLimitedActionsFromXML(sXML);
+                    // Receives null when the file is empty.
+                    m_oAppObj.RemoteDataAccessSQL.SaveAllLimitedActionInformation(lal);
+                    Cursor.Current = System.Windows.Forms.Cursors.Default;
+                    System.Windows.Forms.MessageBox.Show(GeneralUIResources.Strings.ImportSuccessful, GeneralUIResources.Strings.LimitedActionsImport);
+                }
+                catch (Exception exc)
+                {
+                    Cursor.Current = System.Windows.Forms.Cursors.Default;
+                    Errhandler.ErrorHandler f = new Errhandler.ErrorHandler(exc);
+                    f.ShowDialog(this);
+                }
             }
         }
 
