@@ -83,7 +83,7 @@ namespace ZALDETIA.GeneralUI
             m_eNotesStuctureVersion = NotesHelper.GetDataStructure(Document);
             m_oAssessmentColumnsWithAssociatedNotes = NotesHelper.GetAssessmentColumnsFromXML(Document);
 
-            // Holds the first visible note that already has data, or -1 if there is none.
+            // Holds the child position of the first visible note that already has data, or -1 if there is none.
             int i = -1; // Current index to enable;
             int ButtonIndex = 0, h;
             NoteRuntimeInformation oNoteRuntimeInformation;
@@ -129,15 +129,14 @@ namespace ZALDETIA.GeneralUI
                     ButtonIndex++;
                     if (i == -1 && hasNoteInfo)
                     {
-                        i = h;
+                        i = ButtonIndex - 1;
                     }
                 }
             }
 
-            // This is a position in spButtons.Children, not a note index. If note 2 is the first
-            // visible note with data and notes 0 and 1 are visible too, i = 2 selects the third
-            // child, whose Tag is 2. If any earlier note is hidden, the position and the tag
-            // differ.
+            // This is a position in spButtons.Children, not a note index: the button's Tag gives
+            // the note. If notes 0 and 2 are visible, note 1 is hidden and note 2 is the first
+            // with data, i = 1 selects the second child, whose Tag is 2.
             int CurrentNoteIndex = i >= 0 ? i : 0;
 
             // Set and Show Selected Note info
