@@ -33,6 +33,29 @@ namespace ZALDETIA.GeneralUI
             DependencyPropertyDescriptor.FromProperty(ScrollViewer.VerticalOffsetProperty, typeof(ScrollViewer)).AddValueChanged(this.sv, new EventHandler(this.RefreshScrollBarUI));
             DependencyPropertyDescriptor.FromProperty(ScrollViewer.ViewportHeightProperty, typeof(ScrollViewer)).AddValueChanged(this.sv, new EventHandler(this.RefreshScrollBarUI));
             DependencyPropertyDescriptor.FromProperty(FrameworkElement.ActualHeightProperty, typeof(ScrollViewer)).AddValueChanged(this.sv, new EventHandler(this.RefreshScrollBarUI));
+            this.bScrollBarHandlersAttached = true;
+            this.Loaded += (s, e) => this.SetScrollBarHandlers(true);
+            this.Unloaded += (s, e) => this.SetScrollBarHandlers(false);
+        }
+
+        private bool bScrollBarHandlersAttached;
+
+        private void SetScrollBarHandlers(bool bAttach)
+        {
+            if (bAttach == this.bScrollBarHandlersAttached)
+                return;
+            this.bScrollBarHandlersAttached = bAttach;
+            DependencyProperty[] aProperties = { ScrollViewer.ExtentHeightProperty, ScrollViewer.VerticalOffsetProperty, ScrollViewer.ViewportHeightProperty, FrameworkElement.ActualHeightProperty };
+            foreach (DependencyProperty oProperty in aProperties)
+            {
+                DependencyPropertyDescriptor oDescriptor = DependencyPropertyDescriptor.FromProperty(oProperty, typeof(ScrollViewer));
+                if (bAttach)
+                    oDescriptor.AddValueChanged(this.sv, new EventHandler(this.RefreshScrollBarUI));
+                else
+                    oDescriptor.RemoveValueChanged(this.sv, new EventHandler(this.RefreshScrollBarUI));
+            }
+            if (bAttach)
+                this.RefreshScrollBarUI(this, EventArgs.Empty);
         }
 
         /// <summary>
