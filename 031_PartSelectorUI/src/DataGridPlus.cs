@@ -16,9 +16,19 @@ namespace PartSelectorUI
             DataGridRow row = dataGrid.GetRow(rowIndex);
             if (row != null)
             {
-                // This assumes the row template contains a DataGridCellsPresenter. If none is
-                // found, the next line throws.
+                // This assumes the row template contains a DataGridCellsPresenter. A newly created
+                // row may not have its template applied yet, so it is applied and the search retried.
                 DataGridCellsPresenter presenter = DataGridPlus.GetVisualChild<DataGridCellsPresenter>(row);
+                if (presenter == null)
+                {
+                    row.ApplyTemplate();
+                    dataGrid.ScrollIntoView(row, dataGrid.Columns[columnIndex]);
+                    presenter = DataGridPlus.GetVisualChild<DataGridCellsPresenter>(row);
+                    if (presenter == null)
+                    {
+                        return null;
+                    }
+                }
                 DataGridCell cell = (DataGridCell)presenter.ItemContainerGenerator.ContainerFromIndex(columnIndex);
                 if (cell == null)
                 {
