@@ -19,6 +19,7 @@ namespace PartSelectorUI
         private string _partsImagePath;
         private bool _hidePrice;
         private bool _hidePriceInGrid;
+        private static bool _classHandlersRegistered;
 
         /// <summary>
         /// The dictionaries are loaded from the folder of the executing assembly and merged in the
@@ -69,31 +70,35 @@ namespace PartSelectorUI
         private void Window_Loaded(object sender, RoutedEventArgs e)
         {
             // Loaded can fire more than once. Class handlers apply to every TextBox in the process
-            // and cannot be removed, so the guard keeps data loading and handler registration to a
-            // single run.
+            // and cannot be removed, so they are registered once per process and the guard keeps
+            // data loading to a single run.
             if (!this._isLoaded)
             {
                 partsMainControl.Initialize(this);
                 _mainContext = new PartSelectorMainContext(_dataAccess.GetAllParts(), _dataAccess.GetFullTree(), _hidePrice, _hidePriceInGrid, _partsImagePath, _partsAppConfig.EnableFractionalQuantityParts);
                 this.DataContext = _mainContext;
                 _isLoaded = true;
-                EventManager.RegisterClassHandler(typeof(TextBox),
-                TextBox.GotFocusEvent, new RoutedEventHandler(TextBox_GotFocus));
-                EventManager.RegisterClassHandler(typeof(Window),
-                TextBox.GotMouseCaptureEvent, new RoutedEventHandler(Window_MouseCapture));
+                if (!_classHandlersRegistered)
+                {
+                    _classHandlersRegistered = true;
+                    EventManager.RegisterClassHandler(typeof(TextBox),
+                    TextBox.GotFocusEvent, new RoutedEventHandler(TextBox_GotFocus));
+                    EventManager.RegisterClassHandler(typeof(Window),
+                    TextBox.GotMouseCaptureEvent, new RoutedEventHandler(Window_MouseCapture));
+                }
             }
         }
 
         /// <summary>
         /// Selects all text whenever any TextBox gets keyboard focus.
         /// </summary>
-        void TextBox_GotFocus(object sender, RoutedEventArgs e)
+        static void TextBox_GotFocus(object sender, RoutedEventArgs e)
         {
             TextBox textBox = sender as TextBox;
             textBox.SelectAll();
         }
 
-        void Window_MouseCapture(object sender, RoutedEventArgs e)
+        static void Window_MouseCapture(object sender, RoutedEventArgs e)
         {
             // The class handler is on Window, so it sees mouse capture for any element. Only
             // TextBox sources are handled.
