@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using System.Globalization;
 
 namespace WeltaRiaEditor.TemplatesLogicCore
 {
@@ -135,9 +136,9 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             if (SourceRule.MultiplierExists)
             {
                 Fields.Add("Multiplier");
-                // ToString on a numeric value follows the current culture, so the text placed in
-                // the SQL depends on the machine's regional settings.
-                Values.Add(SourceRule.Multiplier.ToString());
+                // The invariant culture is used so the text placed in the SQL does not depend on
+                // the machine's regional settings.
+                Values.Add(SourceRule.Multiplier.ToString(CultureInfo.InvariantCulture));
             }
             else
             {
@@ -150,7 +151,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             if (SourceRule.Adder != 0)
             {
                 Fields.Add("Adder");
-                Values.Add(SourceRule.Adder.ToString());
+                Values.Add(SourceRule.Adder.ToString(CultureInfo.InvariantCulture));
             }
             else
             {
@@ -171,7 +172,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             if (SourceRule.RoundingPrecision > 0)
             {
                 Fields.Add("RoundingPrecision");
-                Values.Add(SourceRule.RoundingPrecision.ToString());
+                Values.Add(SourceRule.RoundingPrecision.ToString(CultureInfo.InvariantCulture));
             }
             else
             {
@@ -260,7 +261,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             if (SourceRule.DrawingRuleType == PKScriptGenerator.DrawingRuleTypes.SetParameterValue)
             {
                 Values.Add(((PKScriptGenerator.SetParameterValueDrawingRule)
-                    SourceRule).FloatValue.ToString());
+                    SourceRule).FloatValue.ToString(CultureInfo.InvariantCulture));
             }
             else
             {

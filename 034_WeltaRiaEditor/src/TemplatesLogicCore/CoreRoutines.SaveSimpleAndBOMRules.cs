@@ -684,7 +684,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
       if (SourceRule.RoundingPrecision > 0)
       {
         Fields.Add("br_RoundingPrecision");
-        Values.Add(SourceRule.RoundingPrecision.ToString());
+        Values.Add(SourceRule.RoundingPrecision.ToString(CultureInfo.InvariantCulture));
       }
       else
       {
