@@ -288,7 +288,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             /// These names are used for data binding. DisplayMember must match a public property of
             /// this class to take effect; the shown property is named DisplayName.
             /// </summary>
-            public const string DisplayMember = "DisplayValue";
+            public const string DisplayMember = "DisplayName";
             public const string ValueMember = "EnumValue";
 
             #endregion
@@ -564,9 +564,9 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                     {
                         foreach (ADrawingOffset CurrOffset in SourceGroup.DrawingOffsets)
                         {
-                            // Values are joined into the SQL text using the current culture. A
-                            // decimal comma in OffsetValue, for example "1,5", would be read by
-                            // SQL Server as two separate values.
+                            // Values are joined into the SQL text. OffsetValue is written with the
+                            // invariant culture, because a decimal comma, for example "1,5", would
+                            // be read by SQL Server as two separate values.
                             SqlCommand InsertCommand = new SqlCommand("INSERT INTO DrawingOffsets (SeriesID, ShapeID, ProductTypeID, BaseProductTypeID, ProductConfigurationID, OffsetTypeID, OffsetValue, GroupID) VALUES ("
                                                                                                         + CurrCase.SeriesID.ToString() + ", "
                                                                                                         + Convert.ToInt32(CurrCase.Shape).ToString() + ", "
@@ -574,7 +574,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                                                                                                         + Convert.ToInt32(CurrCase.BaseProductType).ToString() + ", "
                                                                                                         + Convert.ToInt32(CurrCase.ProductConfiguration).ToString() + ", "
                                                                                                         + CurrOffset.OffsetType.ID.ToString() + ", "
-                                                                                                        + CurrOffset.Value.ToString() + ", "
+                                                                                                        + CurrOffset.Value.ToString(System.Globalization.CultureInfo.InvariantCulture) + ", "
                                                                                                         + SourceGroup.ID.ToString() + ")",Connection);
                             if (InsertCommand.ExecuteNonQuery() <= 0)
                                 ReturnSuccess = false;
