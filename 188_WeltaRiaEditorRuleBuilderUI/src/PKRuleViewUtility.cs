@@ -78,9 +78,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             }
             else if (Type == SimpleRuleTypes.SetDrawingParameterValue)
             {
-                // Passing -1 here requests drawing-parameter rules without naming one parametric
-                // ID, unlike the single-rule lookup.
-                foreach (SetParameterValueDrawingRule rule in CoreRoutines.GetSetParametricValueRules(-1))
+                // All drawing-parameter rules are loaded, whatever parametric each one is assigned to,
+                // unlike the single-rule lookup.
+                foreach (SetParameterValueDrawingRule rule in CoreRoutines.GetRulesByType(Type))
                 {
                     rules.Add(rule);
                 }

@@ -82,9 +82,10 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 
                 case SimpleRuleTypes.SetDrawingParameterValue:
                     {
-                        // Passing 0 keeps only rules whose assigned parametric ID is 0, not all
-                        // set-parameter rules.
-                        foreach (SetParameterValueDrawingRule Rule in GetSetParametricValueRules(0))
+                        // All set-parameter rules are loaded, whatever parametric each one is
+                        // assigned to.
+                        foreach (SetParameterValueDrawingRule Rule in ADrawingRule.GetAllFromDatabase(
+                            CoreSettings.CurrentSystemSettings.ParadigmPlusConnectionString, SimpleRuleTypes.SetDrawingParameterValue))
                         {
                             TempList.Add(Rule);
                         }
