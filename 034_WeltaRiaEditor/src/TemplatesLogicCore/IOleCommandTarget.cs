@@ -12,16 +12,17 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 		public uint cmdf;
 	}
 
-	[StructLayout(LayoutKind.Sequential, CharSet=CharSet.Unicode)]
+	[StructLayout(LayoutKind.Sequential, CharSet=CharSet.Unicode, Size=12 + 100 * 2)]
 	public struct OLECMDTEXT 
 	{
 		public uint cmdtextf;
 		public uint cwActual;
 		public uint cwBuf;
 		/// <summary>
-		/// Marshalled as an inline, fixed buffer of 100 characters.
+		/// The first character of an inline, fixed buffer of 100 characters; the struct's Size
+		/// reserves the rest.
 		/// </summary>
-		[MarshalAs(UnmanagedType.ByValTStr, SizeConst=100)]  
+		[MarshalAs(UnmanagedType.U2)]  
 		public char rgwz;
 	}
 		
