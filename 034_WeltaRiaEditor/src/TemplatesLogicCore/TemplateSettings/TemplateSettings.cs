@@ -152,6 +152,9 @@ namespace WeltaRiaEditor.TemplatesLogicCore.TemplateSettings
                     case "ComplexGCPreferences":
                         bComplexGCPreferences = bool.Parse(strValue);
                         break;
+                    case "AutoSaveSettingsOnChange":
+                        AutoSaveSettingsOnChange = bool.Parse(strValue);
+                        break;
 				};
 			}
 			while (SourceReader.Read());
