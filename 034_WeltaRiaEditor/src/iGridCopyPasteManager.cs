@@ -203,6 +203,7 @@ namespace WeltaRiaEditor
             if (CopiedCells != null)
             {
                 if (CopiedCells.Count == 0) { return; }
+                if (grid.SelectedCells.Count == 0) { PasteCopiedCells(CopiedCells, StartPaste); return; }
                 if (CopiedCells.Count == 1)
                 {
                     // A single copied cell is repeated into every selected cell. Each selected
