@@ -315,7 +315,7 @@ public LineItemOptionsDataAccess(string centerpointOrFENMEROConnectionString, st
             // ReSharper disable once ObjectCreationAsStatement
             new SqlCommandBuilder(sqlDataAdapter);
             sqlDataAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey;
-            var sqlDataTable = new DataTable();
+            var sqlDataTable = new DataTable("BOMAssemblies");
             sqlDataAdapter.Fill(sqlDataTable);
             bomTables.Tables.Add(sqlDataTable);
 
@@ -425,7 +425,7 @@ public LineItemOptionsDataAccess(string centerpointOrFENMEROConnectionString, st
 
                 foreach(DataRow drLIOptions in dtLIOptions.Rows)
                 {
-                    string id = GetFieldValue(drLIOptions.ItemArray[0]);
+                    string id = GetFieldValue(drLIOptions.RowState == DataRowState.Deleted ? drLIOptions[0, DataRowVersion.Original] : drLIOptions.ItemArray[0]);
 
                     switch(drLIOptions.RowState)
                     {
@@ -630,7 +630,7 @@ public LineItemOptionsDataAccess(string centerpointOrFENMEROConnectionString, st
             {
                 // Dates use the invariant culture so the literal does not depend on the server's
                 // regional settings.
-                return "'" + SQLHelper.MakeSQLStatementSafeQuotesAllowed(((DateTime)Field).ToString(CultureInfo.InvariantCulture)) + "'";
+                return "'" + SQLHelper.MakeSQLStatementSafeQuotesAllowed(((DateTime)Field).ToString("yyyyMMdd HH:mm:ss.fff", CultureInfo.InvariantCulture)) + "'";
             }
 
             return "'" + SQLHelper.MakeSQLStatementSafeQuotesAllowed(Field.ToString()) + "'";
@@ -923,7 +923,10 @@ public LineItemOptionsDataAccess(string centerpointOrFENMEROConnectionString, st
                     }
 
                     Image image = new Bitmap(configurationData.ExportLineItemImagesResolutionWidth, configurationData.ExportLineItemImagesResolutionHeight);
-                    oDrawer.DrawOnMe(Graphics.FromImage(image), image.Width, image.Height, true, true);
+                    using(Graphics graphics = Graphics.FromImage(image))
+                    {
+                        oDrawer.DrawOnMe(graphics, image.Width, image.Height, true, true);
+                    }
 
                     try
                     {
@@ -937,6 +940,10 @@ public LineItemOptionsDataAccess(string centerpointOrFENMEROConnectionString, st
                     catch(Exception ex)
                     {
                         LogError("Exception while saving image", ex);
+                    }
+                    finally
+                    {
+                        image.Dispose();
                     }
                     break;
 
@@ -1074,7 +1081,7 @@ public LineItemOptionsDataAccess(string centerpointOrFENMEROConnectionString, st
                                               SqlCommand command,
                                               ref DataSet bomTables)
         {
-            DataTable sqlDataTable = new DataTable();
+            DataTable sqlDataTable = new DataTable(tableName);
             command.CommandText = baseQuery.Replace("{0}", tableName);
             sqlDataAdapter.SelectCommand = command;
             sqlDataAdapter.Fill(sqlDataTable);
