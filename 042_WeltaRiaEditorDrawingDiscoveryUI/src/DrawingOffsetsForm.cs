@@ -153,6 +153,8 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
                         MessageBox.Show("This will override the current drawing offset groups in the system.  Are you sure you want to do this?", "Confirm Override"
                         , MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.Yes)
                     {
+                        CoreRoutines.DeleteAllDrawingOffsetGroupData();
+
                         foreach (DrawingOffsetGroup Group in SourceList)
                         {
                             Group.SaveToDatabase(
@@ -225,6 +227,7 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
             }
             else
             {
+                oSaveDrawingOffsetsThread = null;
                 this.Close();
             }
         }
@@ -415,6 +418,12 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
 
         private void DrawingOffsetsForm_FormClosing(object sender, FormClosingEventArgs e)
         {
+            if ((oSaveDrawingOffsetsThread != null && oSaveDrawingOffsetsThread.IsAlive)
+                || (oReloadFromLegacyOffsetsThread != null && oReloadFromLegacyOffsetsThread.IsAlive))
+            {
+                e.Cancel = true;
+                return;
+            }
             // Pending edits in the listing are validated before the flag is checked, so they can
             // count toward the import prompt.
             this.ctlDrawingOffsetGroupListing.Validate();
