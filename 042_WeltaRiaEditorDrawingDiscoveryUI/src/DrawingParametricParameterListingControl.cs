@@ -21,14 +21,24 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
             oFlowPanel.Controls.Add(oParameterControl);
         }
 
+        private System.Action oDetachListChanged;
+
         protected override void OnDataContextChanged()
         {
+            if (oDetachListChanged != null)
+            {
+                oDetachListChanged();
+                oDetachListChanged = null;
+            }
+
             if (this.DataContext != null)
             {
-                // The handler is attached each time a non-null list is set and is never detached
-                // from earlier lists. ResetBindings then raises Reset, which builds the first set
+                // The handler is attached each time a non-null list is set and is detached
+                // from the earlier list first. ResetBindings then raises Reset, which builds the first set
                 // of child controls.
-                this.DataContext.ListChanged += new ListChangedEventHandler(DataContext_ListChanged);
+                var oList = this.DataContext;
+                oList.ListChanged += new ListChangedEventHandler(DataContext_ListChanged);
+                oDetachListChanged = () => { oList.ListChanged -= new ListChangedEventHandler(DataContext_ListChanged); };
                 this.DataContext.ResetBindings();
 
             }
