@@ -618,7 +618,7 @@ namespace ZALDETIA.AdvancedSearch
                 string sInIDs = twoStepCompaniesForUser.GetTwoStepCompanyIDsForSQL(DataProviderType.SqlServer);
                 if (!m_bIsTwoStepUser)
                 {
-                    searchParams.WhereClauses.Add(archiveTable + ".TwoStepCompanyID IS NULL OR " + archiveTable + ".TwoStepCompanyID IN (" + sInIDs + ") ");
+                    searchParams.WhereClauses.Add("(" + archiveTable + ".TwoStepCompanyID IS NULL OR " + archiveTable + ".TwoStepCompanyID IN (" + sInIDs + ")) ");
                 }
                 else
                 {
@@ -987,17 +987,17 @@ namespace ZALDETIA.AdvancedSearch
                     SqlParameterInfo parameterInfo = new SqlParameterInfo();
 
                     parameterInfo.Type = SqlDbType.DateTime;
-                    parameterInfo.Name = "@StartDate";
+                    parameterInfo.Name = "@SiteMeasurementStartDate";
                     parameterInfo.Value = dtStart;
                     searchParams.SqlParameters.Add(parameterInfo);
 
                     parameterInfo = new SqlParameterInfo();
                     parameterInfo.Type = SqlDbType.DateTime;
-                    parameterInfo.Name = "@EndDate";
+                    parameterInfo.Name = "@SiteMeasurementEndDate";
                     parameterInfo.Value = dtEnd;
                     searchParams.SqlParameters.Add(parameterInfo);
 
-                    searchParams.WhereClauses.Add(archiveTable + ".SiteMeasurementDate Between @StartDate AND @EndDate");
+                    searchParams.WhereClauses.Add(archiveTable + ".SiteMeasurementDate Between @SiteMeasurementStartDate AND @SiteMeasurementEndDate");
                 }
             }
 
@@ -1015,17 +1015,17 @@ namespace ZALDETIA.AdvancedSearch
                     SqlParameterInfo parameterInfo = new SqlParameterInfo();
 
                     parameterInfo.Type = SqlDbType.DateTime;
-                    parameterInfo.Name = "@StartDate";
+                    parameterInfo.Name = "@FollowupStartDate";
                     parameterInfo.Value = dtStart;
                     searchParams.SqlParameters.Add(parameterInfo);
 
                     parameterInfo = new SqlParameterInfo();
                     parameterInfo.Type = SqlDbType.DateTime;
-                    parameterInfo.Name = "@EndDate";
+                    parameterInfo.Name = "@FollowupEndDate";
                     parameterInfo.Value = dtEnd;
                     searchParams.SqlParameters.Add(parameterInfo);
 
-                    searchParams.WhereClauses.Add(archiveTable + ".FollowupDate Between @StartDate AND @EndDate");
+                    searchParams.WhereClauses.Add(archiveTable + ".FollowupDate Between @FollowupStartDate AND @FollowupEndDate");
                 }
             }
 
@@ -1044,17 +1044,17 @@ namespace ZALDETIA.AdvancedSearch
                     SqlParameterInfo parameterInfo = new SqlParameterInfo();
 
                     parameterInfo.Type = SqlDbType.DateTime;
-                    parameterInfo.Name = "@StartDate";
+                    parameterInfo.Name = "@YearBuiltStartDate";
                     parameterInfo.Value = dtStart;
                     searchParams.SqlParameters.Add(parameterInfo);
 
                     parameterInfo = new SqlParameterInfo();
                     parameterInfo.Type = SqlDbType.DateTime;
-                    parameterInfo.Name = "@EndDate";
+                    parameterInfo.Name = "@YearBuiltEndDate";
                     parameterInfo.Value = dtEnd;
                     searchParams.SqlParameters.Add(parameterInfo);
 
-                    searchParams.WhereClauses.Add(archiveTable + ".YearBuilt Between @StartDate AND @EndDate");
+                    searchParams.WhereClauses.Add(archiveTable + ".YearBuilt Between @YearBuiltStartDate AND @YearBuiltEndDate");
                 }
             }
 
@@ -1164,6 +1164,7 @@ namespace ZALDETIA.AdvancedSearch
                 {
                     DateTime dtStart = Convert.ToDateTime(moveDateStrings[0]);
                     DateTime dtEnd = Convert.ToDateTime(moveDateStrings[2]);
+                    dtEnd = dtEnd.AddDays(1).AddSeconds(-1);
 
                     SqlParameterInfo parameterInfo = new SqlParameterInfo();
 
