@@ -461,9 +461,8 @@ namespace ZALDETIA.AdvancedSearch
                     if (m_oAppConfig != null
                         && !m_oAppConfig.DealerSystem)
                     {
-                        // If the chosen ContactName is null, this length check throws, since only
-                        // BillName and ShipName were tested for null.
-                        if (sContactName.Length == 0)
+                        // A null or empty chosen ContactName is shown as "None".
+                        if (string.IsNullOrEmpty(sContactName))
                         {
                             fields.Add(new Field("ContactName", "None"));
                         }
