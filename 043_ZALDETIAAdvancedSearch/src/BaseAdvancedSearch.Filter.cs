@@ -851,8 +851,8 @@ namespace ZALDETIA.AdvancedSearch
 			{
 				string[] arrayOfDates = sAdvCreationDate.Trim().Split(' ');
 				// Keeps only the date part before the first space. A creation date with no space
-				// throws here, because IndexOf returns -1 and Substring is given a length of -1.
-				string sServerDate = sCreationDate.Trim().Substring(0,sCreationDate.IndexOf(' '));
+				// is kept whole.
+				string sServerDate = sCreationDate.Trim().Split(' ')[0];
 				if(arrayOfDates.Length > 2)
 				{
 					//For now don't allow date wild cards, "YYYY-MM-DD >= 1961-04-10"
@@ -883,11 +883,11 @@ namespace ZALDETIA.AdvancedSearch
 			}
 			// Unlike the creation-date check, this runs whenever the document has a last-updated
 			// value, even if no filter was given. The split then yields one token and the range is
-			// skipped, but a value with no space still throws in Substring.
+			// skipped.
 			if(sLastUpdated.Trim().Length > 0)
 			{
 				string[] arrayOfDates = sAdvLastServerUpdate.Trim().Split(' ');
-				string sServerDate = sLastUpdated.Trim().Substring(0,sLastUpdated.IndexOf(' '));
+				string sServerDate = sLastUpdated.Trim().Split(' ')[0];
 				if(arrayOfDates.Length > 2)
 				{
 					DateTime sTimeUpperLimit = DateTime.Parse(arrayOfDates[0]);
