@@ -131,9 +131,9 @@ namespace ZALDETIA.AdvancedSearch
 
 			if (m_oAppConfig != null && m_oAppConfig.ShowClientIntegrationID2FieldInAdvancedSearch)
 			{
-				// Uses the same column name as the first client integration ID, with a different
-				// label.
-				m_oResult.Add(new Field(BaseAdvancedSearchResources.Strings.ClientIntegrationID2, "ClientIntegrationID", "Clients", "", false, true, false));
+				// Uses its own column name, with a label distinct from the first client
+				// integration ID.
+				m_oResult.Add(new Field(BaseAdvancedSearchResources.Strings.ClientIntegrationID2, "ClientIntegrationID2", "Clients", "", false, true, false));
 			}
 
 			m_oResult.Add(new Field(BaseAdvancedSearchResources.Strings.QuoteAddress, "QuoteAddress", "Quotes", "", false, true, true));
