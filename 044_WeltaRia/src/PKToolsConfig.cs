@@ -375,7 +375,8 @@ namespace WeltaRia
                     // A directory set by the TerminalServerDatabaseDirectory attribute is used
                     // unless TerminalServerPaths.xml supplies a tsdatabasepath, which overwrites
                     // it.
-                    m_sCenterPointMDB = Path.Combine(m_sTerminalServerDatabaseDirectory, "Centerpoint.mdb");
+                    if (!string.IsNullOrEmpty(m_sTerminalServerDatabaseDirectory))
+                        m_sCenterPointMDB = Path.Combine(m_sTerminalServerDatabaseDirectory, "Centerpoint.mdb");
                 }
             }
         }
