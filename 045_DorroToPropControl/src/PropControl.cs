@@ -240,6 +240,8 @@ namespace DorroTo.PropControl
         }
         private void OnTxtTextBoxWithCheckBoxTextChanged(object o, EventArgs e)
         {
+            if (m_fInternalUpdate == true)
+                return;
             m_cbxTextBoxWithCheckBox.Checked = true;
         }
         private void m_dtDateTimePickerTo_Enter(object sender, EventArgs e)
@@ -597,9 +599,11 @@ namespace DorroTo.PropControl
                             // throws and is swallowed below, which leaves the box empty and
                             // unchecked.
                             if (oPAI.Attribute != null && oPAI.Attribute.Length > 0)
-                                arrayStrings = oPAI.Attribute.Split(' ');
+                                arrayStrings = oPAI.Attribute.Split(new char[] { ' ' }, 3);
    
                             m_fInternalUpdate = true;
+                            m_txtTextBoxWithCheckBox.Text = string.Empty;
+                            m_cbxTextBoxWithCheckBox.Checked = false;
                             m_cbxTextBoxWithCheckBox.Bounds = new Rectangle(oRC.X + nControlStart, oRC.Y, 24, oRC.Height);
                             m_cbxTextBoxWithCheckBox.Tag = oPAI;
 
@@ -654,6 +658,8 @@ namespace DorroTo.PropControl
                         // wide, the label sits at 191 + 90 = 281, and To starts at 191 + 96 + 8 =
                         // 295, also 90 wide.
                         m_dtDateTimePickerFrom.Bounds = new Rectangle(oRC.X + nControlStart, oRC.Y, (oRC.Width - nControlStart - nScrollWidth) / 2 - 6, oRC.Height);
+                        m_dtDateTimePickerFrom.Checked = false;
+                        m_dtDateTimePickerTo.Checked = false;
 
                         if (oPAI.Attribute != null && oPAI.Attribute.Length > 0)
                         {
@@ -973,7 +979,8 @@ namespace DorroTo.PropControl
 						if (e.X >= infoLinkLeft && e.X <= infoLinkRight)
 						{
 							fItemClicked = true;
-							PropAttributeInfoLinkClicked(oFoundPAI.InfoLinkURL);
+							if (PropAttributeInfoLinkClicked != null)
+								PropAttributeInfoLinkClicked(oFoundPAI.InfoLinkURL);
 						}
 					}
 					if (!fItemClicked)
@@ -993,7 +1000,10 @@ namespace DorroTo.PropControl
                     // left edge and inside the bar.
                     int squareLeft = (squareRight - oRC.Height);
                     if (e.X >= squareLeft && e.Y <= (oRC.Height + oRC.Y) && oFoundPCI.InfoLinkIcon != null && oFoundPCI.InfoLinkURL != null)
-                        PropCategoryInfoLinkClicked(oFoundPCI.InfoLinkURL);
+                    {
+                        if (PropCategoryInfoLinkClicked != null)
+                            PropCategoryInfoLinkClicked(oFoundPCI.InfoLinkURL);
+                    }
                     else
 					    DoHitCategory( oFoundPCI, oRC, (e.X < oRC.X + m_StartGreyWidth) );
 				}				
@@ -1052,7 +1062,8 @@ namespace DorroTo.PropControl
 						if (oPoint.X >= infoLinkLeft && oPoint.X <= infoLinkRight)
 						{
 							fItemClicked = true;
-							PropCategoryInfoLinkClicked(oFoundPCI.InfoLinkURL);
+							if (PropCategoryInfoLinkClicked != null)
+								PropCategoryInfoLinkClicked(oFoundPCI.InfoLinkURL);
 						}
 					}
 
@@ -1068,7 +1079,7 @@ namespace DorroTo.PropControl
 						int infoLinkRight = oRC.X + nControlStart;
 						int infoLinkLeft  = (int)(infoLinkRight - oRC.Height);
 
-						if (oPoint.X >= infoLinkLeft && oPoint.X <= infoLinkRight)
+						if (oPoint.X >= infoLinkLeft && oPoint.X <= infoLinkRight && PropAttributeInfoLinkClicked != null)
 							PropAttributeInfoLinkClicked(oFoundPAI.InfoLinkURL);
 					}
 				}
@@ -1202,7 +1213,8 @@ namespace DorroTo.PropControl
 				PropAttributeItem oPAI = (PropAttributeItem) m_btnEdit.Tag;
 
 				PropChangeEventArgs oPCEA = new PropChangeEventArgs(oPAI, oPAI.Attribute);
-				ButtonClick(o, oPCEA);
+				if (ButtonClick != null)
+					ButtonClick(o, oPCEA);
 			}
 		}
 
@@ -1346,11 +1358,12 @@ namespace DorroTo.PropControl
             //Paint Info Icon if any
             if (!string.IsNullOrEmpty(oPCI.InfoLinkIcon) && File.Exists(oPCI.InfoLinkIcon))
             {
-                g.DrawImage(Image.FromFile(oPCI.InfoLinkIcon), 
-                    oRC.X + oRC.Width - oRC.Height - nScrollBarWidth, 
-                    oRC.Y + 1, 
-                    oRC.Height, 
-                    oRC.Height);
+                using (Image oInfoIcon = Image.FromFile(oPCI.InfoLinkIcon))
+                    g.DrawImage(oInfoIcon, 
+                        oRC.X + oRC.Width - oRC.Height - nScrollBarWidth, 
+                        oRC.Y + 1, 
+                        oRC.Height, 
+                        oRC.Height);
             }
 
    
@@ -1455,7 +1468,8 @@ namespace DorroTo.PropControl
 						//Paint Info Icon if any
 						if (!string.IsNullOrEmpty(oPAI.InfoLinkIcon) && File.Exists(oPAI.InfoLinkIcon) )
 						{
-							g.DrawImage(Image.FromFile(oPAI.InfoLinkIcon), nControlStart - oRC.Height, oRC.Y + 1, oRC.Height, oRC.Height);							
+							using (Image oInfoIcon = Image.FromFile(oPAI.InfoLinkIcon))
+								g.DrawImage(oInfoIcon, nControlStart - oRC.Height, oRC.Y + 1, oRC.Height, oRC.Height);
 						}
 
 						// Paint each of the alternate attributes
@@ -1829,7 +1843,7 @@ namespace DorroTo.PropControl
                         {
                             // The probe at Width - 1 stays inside every row's rectangle, including
                             // indented sub-category rows, which still run to the right edge.
-                            oPoint = new Point(this.Width - 1, oRect.Y + 1 + Convert.ToInt32(nControlHeight * g.DpiY / 96f));
+                            oPoint = new Point(this.Width - 1, oRect.Y + 1 + Convert.ToInt32(nControlHeight * g.DpiY / 96f) + (oFoundPAI != null ? oFoundPAI.GetAlternateAttributesTotalHeight() : 0));
                         }
                         else
                         {
@@ -2058,7 +2072,9 @@ namespace DorroTo.PropControl
                     {
                         // Unchecking discards the text as well, and the stored answer becomes an
                         // empty string.
+                        m_fInternalUpdate = true;
                         m_txtTextBoxWithCheckBox.Text = "";
+                        m_fInternalUpdate = false;
                         if (oFoundPAI.Attribute != "")
                         {
                             oFoundPAI.Attribute = "";
@@ -3238,8 +3254,8 @@ namespace DorroTo.PropControl
 		}
 		
 		/// <summary>
-		/// Total scrollable height of all visible categories. It counts only rows;
-		/// alternate-attribute lines are left out.
+		/// Total scrollable height of all visible categories. It counts rows together
+		/// with their alternate-attribute lines.
 		/// </summary>
 		private int CalculateTotalDrawingHeight()
 		{
@@ -3256,7 +3272,8 @@ namespace DorroTo.PropControl
 	
 		/// <summary>
 		/// Mirrors PaintCategory's layout: one bar row when categories are shown, plus one row per
-		/// attribute and the full height of each visible sub-category, counted only while expanded.
+		/// attribute with its alternate-attribute lines and the full height of each visible
+		/// sub-category, counted only while expanded.
 		/// </summary>
 		private int CalculateHeight( PropCategoryItem oPCI)
 		{
@@ -3282,6 +3299,7 @@ namespace DorroTo.PropControl
 						else 
 						{
 							nTotalHeight += Convert.ToInt32(this.nControlHeight * g.DpiY / 96f);
+							nTotalHeight += oPAI.GetAlternateAttributesTotalHeight();
 						}
 					} // for each
 				} // if expanded
