@@ -39,8 +39,8 @@ namespace ElviVik
 
 					oConn = new SqlConnection(ConnectionString);
 					oConn.Open();
-					// The three control numbers are read once per call, so every invoice file
-					// written in this call carries the same ISA, GS and ST numbers.
+					// The three control numbers are read once per call and raised by one, in the
+					// table and in memory, after each invoice file is written.
 					if (GetSequentialNumbers(ref InterchangeControlNumber, ref GroupControlNumber, ref TransactionControlNumber, oConn) == false)
 						throw new Exception("There must be valid entries in the SequentialNumbers table for SyvalixInvoiceEDIInterchangeControlNumber, SyvalixInvoiceEDIGroupControlNumber, and SyvalixInvoiceEDITransactionControlNumber.");
 
@@ -53,6 +53,14 @@ namespace ElviVik
                         if (dsTemp.Tables["Invoice"].Rows.Count > 0) // Prevent a blank invoice file from being created when no invoice data was found
                         {
                             CreateEDIFileForInvoice(dsTemp, InterchangeControlNumber.Value, GroupControlNumber.Value, TransactionControlNumber.Value, Path);
+                            SqlCommand commIncrement = new SqlCommand("UPDATE SequentialNumbers SET SequenceNumber = SequenceNumber + 1 WHERE IndexKey = @Interchange OR IndexKey = @Group OR IndexKey = @Transaction", oConn);
+                            commIncrement.Parameters.AddWithValue("@Interchange", m_sInterchangeControlNumberIndex);
+                            commIncrement.Parameters.AddWithValue("@Group", m_sGroupControlNumberIndex);
+                            commIncrement.Parameters.AddWithValue("@Transaction", m_sTransactionControlNumberIndex);
+                            commIncrement.ExecuteNonQuery();
+                            InterchangeControlNumber++;
+                            GroupControlNumber++;
+                            TransactionControlNumber++;
                         }
 					}
 				}
@@ -768,13 +776,16 @@ namespace ElviVik
 		}
 
 		/// <summary>
-		/// Removes "!" and the "*" element delimiter, then cuts to MaxLength. A value shorter than
+		/// Removes "!" and the "*" element delimiter, drops carriage returns and turns line feeds,
+		/// which end a segment, into spaces, then cuts to MaxLength. A value shorter than
 		/// MinLength is right-padded with spaces, so "AB" with min 5 becomes "AB   ".
 		/// </summary>
 		string MakeSafeString(string Input, int MinLength, int MaxLength)
 		{
 			Input = Input.Replace("!", "");
 			Input = Input.Replace("*", "");
+			Input = Input.Replace("\r", "");
+			Input = Input.Replace("\n", " ");
 			if (Input.Length > MaxLength)
 				Input = Input.Substring(0, MaxLength);
 			if (Input.Length < MinLength)
