@@ -223,10 +223,10 @@ namespace ZALDETIA.SchedulerNET
                 Cmd.Append("END\r\n");
                 // Reuse a pooled key that is free or whose hold is older than ExpirationHour
                 // hours. If none qualifies, @NextKey stays NULL and a new batch is made below.
-                Cmd.AppendFormat("SELECT TOP 1 @NextKey = LastKey FROM KeysPool WHERE MasterTableName = @MasterTableName AND (ISNULL(InUse, 0) = 0 OR DATEDIFF(hh, CONVERT(DATETIME, LastRead) , GetDate()) > {0})\r\n", _ExpirationHour);
+                Cmd.AppendFormat("SELECT TOP 1 @NextKey = LastKey FROM KeysPool WITH (UPDLOCK, READPAST, ROWLOCK) WHERE MasterTableName = @MasterTableName AND (ISNULL(InUse, 0) = 0 OR DATEDIFF(hh, CONVERT(DATETIME, LastRead) , GetDate()) > {0})\r\n", _ExpirationHour);
                 Cmd.Append("IF @NextKey IS NULL\r\n");
                 Cmd.Append("BEGIN\r\n");
-                Cmd.Append("SELECT @LoopCount = LastKey, @Prefix = Prefix FROM MasterKey WHERE MasterTableName = @MasterTableName\r\n");
+                Cmd.Append("SELECT @LoopCount = LastKey, @Prefix = Prefix FROM MasterKey WITH (UPDLOCK, HOLDLOCK) WHERE MasterTableName = @MasterTableName\r\n");
                 Cmd.Append("SET @NextKey = @LoopCount + 1\r\n");
                 // Make a batch of PoolSize keys after MasterKey.LastKey. With LastKey 40 and
                 // PoolSize 10, rows 41 to 50 are inserted, 41 is handed out and MasterKey.LastKey
