@@ -5,6 +5,7 @@ using WeltaRia.WebCommon;
 using ZALDETIA.CommonLibrary;
 using System.Threading;
 using System.IO;
+using System.Globalization;
 using ZALDETIA.ApplicationObject;
 using Resources = QuickBooksMerchantServicesIntegrationResources.Strings;
 
@@ -224,8 +225,8 @@ namespace ZALDETIA.QuickBooksMerchantServicesIntegration
                 {
                     oTransaction.CardSecurityCode = oPayment.CreditCardVerificationNumber;
                 }
-                // Two decimals with the current culture's separator, e.g. 125.5 becomes "125.50".
-                oTransaction.TransactionAmount = oPayment.Amount.ToString("F2");
+                // Two decimals with a period separator, e.g. 125.5 becomes "125.50".
+                oTransaction.TransactionAmount = oPayment.Amount.ToString("F2", CultureInfo.InvariantCulture);
 
                 // Ends on success, on any terminal code, or after Constants.Retries connection
                 // failures. Only eFailure increments iTries.
@@ -442,7 +443,13 @@ namespace ZALDETIA.QuickBooksMerchantServicesIntegration
                         case ReturnCodes.eTransactionNotFoundProcessRefund:
                         {
                             // 10405 switches the next attempt from void to refund without using a
-                            // try.
+                            // try. A payment that is itself a refund is not refunded again, so its
+                            // void ends here.
+                            if (oPayment.IsRefund)
+                            {
+                                bTransactionComplete = true;
+                                g_sErrorMessage = oTransaction.ResponseMessage;
+                            }
                             bCallRefund = true;
                             break;
                         }
@@ -560,7 +567,7 @@ namespace ZALDETIA.QuickBooksMerchantServicesIntegration
         /// </summary>
         private static void ProcessCreditCardRefundTransaction(nsoftware.IBizQB.Qbmsauthorize transaction, QuotePayment payment)
         {
-            transaction.TransactionAmount = payment.Amount.ToString("F2");
+            transaction.TransactionAmount = payment.Amount.ToString("F2", CultureInfo.InvariantCulture);
             transaction.CardExpMonth = payment.CreditCardExpirationDate.Substring(0, 2);
             transaction.CardExpYear = payment.CreditCardExpirationDate.Substring(3);
             transaction.CardNumber = payment.CreditCardNumber;
