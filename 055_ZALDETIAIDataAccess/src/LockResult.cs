@@ -166,9 +166,8 @@ namespace ZALDETIA.IDataAccess
                     oklWriter.WriteEndElement();
                 }
 
-                // A null UserName is not equal to String.Empty, so it reaches UserName.ToString()
-                // and throws.
-                if (UserName != String.Empty)
+                // A null or empty UserName is omitted.
+                if (!String.IsNullOrEmpty(UserName))
                 {
                     oklWriter.WriteStartElement("UserName");
                     oklWriter.WriteString(UserName.ToString());
