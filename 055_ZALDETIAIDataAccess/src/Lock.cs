@@ -30,7 +30,7 @@ namespace ZALDETIA.IDataAccess
                 if (!m_iID.Equals(value))
                 {
                     m_iID = value;
-                    // Keeps every LockToRecord ID in step with this lock's ID; with no list
+                    // Keeps every LockToRecord's LockID in step with this lock's ID; with no list
                     // attached only the lock's own field changes.
                     if (LockToRecords != null)
                         LockToRecords.UpdateLockID(m_iID);

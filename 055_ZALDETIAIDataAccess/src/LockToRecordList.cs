@@ -53,11 +53,11 @@ namespace ZALDETIA.IDataAccess
         /// <param name="ID">New parent ID.</param>
         public void UpdateLockID(int ID)
         {
-            // Writes the new lock ID into each entry's ID, not into LockID, and leaves LockID
+            // Writes the new lock ID into each entry's LockID and leaves each entry's own ID
             // unchanged.
             foreach (LockToRecord oLockToRecord in this)
             {
-                oLockToRecord.ID = ID;
+                oLockToRecord.LockID = ID;
             }
         }
     }
