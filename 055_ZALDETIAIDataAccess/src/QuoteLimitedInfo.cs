@@ -277,6 +277,10 @@ namespace ZALDETIA.IDataAccess
 			writer.WriteStartElement("HasLinesThatHaveNotBeenOrdered");
 			writer.WriteString(HasLinesThatHaveNotBeenOrdered.ToString());
 			writer.WriteEndElement();
+
+			writer.WriteStartElement("HasNoManufacturerLines");
+			writer.WriteString(HasNoManufacturerLines.ToString());
+			writer.WriteEndElement();
 			
 			writer.WriteStartElement("Invoiced");
 			writer.WriteString(Invoiced.ToString());
@@ -434,6 +438,12 @@ namespace ZALDETIA.IDataAccess
 
 			childNode = node.SelectSingleNode("HasLinesThatHaveNotBeenOrdered");
 			HasLinesThatHaveNotBeenOrdered = bool.Parse(childNode.InnerText);
+
+			childNode = node.SelectSingleNode("HasNoManufacturerLines");
+			if (childNode != null)
+			{
+				HasNoManufacturerLines = bool.Parse(childNode.InnerText);
+			}
 
 			childNode = node.SelectSingleNode("Invoiced");
 			Invoiced = bool.Parse(childNode.InnerText);
