@@ -76,8 +76,9 @@ namespace DorroTo
             }
             set
             {
-                // The value is checked against the table bound at the time it is set. With no
-                // table bound, or an index at or past the column count, it falls back to 0.
+                // The value is checked against the table bound at the time it is set. With a
+                // table bound, an index at or past the column count falls back to 0; with no
+                // table bound, the value is kept as given.
                 // Negative values pass unchanged while a table is bound.
                 if (this.GetDataSource() != null)
                 {
@@ -92,7 +93,7 @@ namespace DorroTo
                 }
                 else
                 {
-                    m_iUIColumnDisplay = 0;
+                    m_iUIColumnDisplay = value;
                 }
             }
         }
@@ -155,8 +156,9 @@ namespace DorroTo
 			try
 			{
                 DataGrid.HitTestInfo hitTest = this.HitTest(new Point(e.X, e.Y));
-				// The tooltip is rebuilt only when the pointer enters a different row, so moving
-				// across cells of the same row keeps the current tooltip and never re-reads the
+				// The tooltip is rebuilt only when the pointer enters a different row, or reaches
+				// the display column of a row first entered on another column, so moving across
+				// cells of a row already shown keeps the current tooltip and never re-reads the
 				// text.
 				if (hitTest.Type == DataGrid.HitTestType.Cell && m_iHitRow != hitTest.Row)
 				{   
@@ -196,6 +198,7 @@ namespace DorroTo
                         else
                         {
                             this.toolTip1.Active = false;
+                            m_iHitRow = -1;
                         }
                     }
 				}
@@ -213,9 +216,9 @@ namespace DorroTo
             if (this.DataSource != null)
             {
                 String strType = this.DataSource.GetType().FullName.ToString();
-                // The type name is matched exactly, so only a plain DataSet, read through
-                // DataMember, or a plain DataTable yields a table. Any other source, including a
-                // subclass of either, gives null.
+                // A plain DataSet, read through DataMember, or a plain DataTable is matched by
+                // type name; a subclass of either, or a DataView through its table, is found by
+                // type test. Any other source gives null.
                 switch (strType)
                 {
                     case "System.Data.DataSet":
@@ -225,6 +228,18 @@ namespace DorroTo
                         dataTable = (System.Data.DataTable)this.DataSource;
                         break;
                     default:
+                        if (this.DataSource is DataSet)
+                        {
+                            dataTable = (this.DataSource as DataSet).Tables[this.DataMember];
+                        }
+                        else if (this.DataSource is DataTable)
+                        {
+                            dataTable = (System.Data.DataTable)this.DataSource;
+                        }
+                        else if (this.DataSource is DataView)
+                        {
+                            dataTable = (this.DataSource as DataView).Table;
+                        }
                         break;
                 }
             }
