@@ -1698,7 +1698,7 @@ namespace PKConformanceRulesLibrary
 
                 // The decode happens inside EndInit while the stream is open. The stream is closed
                 // afterwards, and the image is frozen so its size and DPI can be read.
-                using (Stream fileStream = new FileStream(filePath, FileMode.Open))
+                using (Stream fileStream = new FileStream(filePath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
                 {
                     ReturnImage.BeginInit();
                     ReturnImage.StreamSource = fileStream;
