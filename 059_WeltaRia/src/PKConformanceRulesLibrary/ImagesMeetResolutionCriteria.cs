@@ -297,6 +297,8 @@ namespace PKConformanceRulesLibrary
                                             {
                                                 issue = true;
                                             }
+
+                                            bm.Dispose();
                                         }
 
                                         if (issue || loadingIssue)
