@@ -139,7 +139,7 @@ namespace PKConformanceRulesLibrary
                             }
                             else
                             {
-                                message += sb.ToString();
+                                message = sb.ToString();
                             }
                         }
                     }
