@@ -352,7 +352,7 @@ namespace WeltaRia
 							}
 						}
 
-						if (window.Grilleapp != null)
+						if (window.Grilleapp != null && window.GrilleQuestionGroup != null)
 						{
 							if (window.Grilleapp.DisplayName != window.GrilleQuestionGroup.GrilleTypeQuestion.NoneSelectedName)
 							{
