@@ -114,10 +114,12 @@ namespace WeltaRia
                 if (appConfig.SharedDatabasesForTerminalServices.HasFlag(SharedDatabasesForTerminalServices.PK) == false ||
                     appConfig.TerminalServicesSharedPKDatabaseMinimumPKVersion > pkversionnum ||
                     pkversionnum <= 0)
+                {
                     PKMDBPath =  appConfig.TerminalServerDatabaseDirectory + "\\" + sprivatepath + "\\PK";
 
-                if (this.UseBrandPKVersions == false)
-                    PKMDBPath += pkversionnum.ToString();
+                    if (this.UseBrandPKVersions == false)
+                        PKMDBPath += pkversionnum.ToString();
+                }
 
                 // A negative version always takes the per-session path above, so the DLL folder is
                 // pointed at the same folder.
