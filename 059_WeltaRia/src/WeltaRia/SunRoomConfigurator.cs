@@ -230,9 +230,8 @@ namespace WeltaRia
                 ARoom oRoom = convertor.ConvertLIMToRoom(LIM, GetConverionParametersForUpdateCopy(copyParams));
                 if (oRoom != null)
                 {
-                    // The converted line is kept only in the local variable;
-                    // copyParams.LineItemMaster is not reassigned here.
-                    LIM = ConvertRoomToLIMForExistingLine(LIM, oRoom, true, true, false, false);
+                    // The converted line is assigned back to copyParams.LineItemMaster.
+                    copyParams.LineItemMaster = ConvertRoomToLIMForExistingLine(LIM, oRoom, true, true, false, false);
                 }
                 else
                 {
