@@ -469,9 +469,9 @@ namespace WeltaRia
 								}
 							}
 
-							// Windows are paired by index with the old windowset, which assumes
-							// the new windowset has no more windows than the old one.
-							for (int i = 0; i < oWSNew.Windows.Count; i++)
+							// Windows are paired by index with the old windowset. Extra new
+							// windows have no old counterpart and are left as they are.
+							for (int i = 0; i < oWSNew.Windows.Count && i < oWSOld.Windows.Count; i++)
 							{
 								AWindow oWNew = oWSNew.Windows[i];
 								AWindow oWOld = oWSOld.Windows[i];
@@ -577,14 +577,14 @@ namespace WeltaRia
 						bool bLimitsError = false;
 						ArrayList limitationsMessages = null;
 						limitationsMessages = oCreateWG.CalcAllLimitations(true, false);
-						// Only limitations below HardLimitation are collected as errors here. They
+						// Only HardLimitation messages are collected as errors here. They
 						// make the method return false, but the new group is still built and
 						// written to the line.
 						if (limitationsMessages != null && limitationsMessages.Count > 0 && !hasHardLimitatoinOverrideSecurity)
 						{
 							foreach (Limitations limitation in limitationsMessages)
 							{
-								if (limitation.LimitationLevel != LimitationLevels.HardLimitation)
+								if (limitation.LimitationLevel == LimitationLevels.HardLimitation)
 								{
 									ErrorMessage += limitation.Message + Environment.NewLine;
 									bLimitsError = true;
