@@ -416,7 +416,7 @@ namespace WeltaRia
                 }
 
                 UpdateGlobalChangesResult(oXmlTextWriter, "Grille Type", 
-                    oNewWindow.Grilleapp.DisplayName, "Could Not Sync", sPreferenceApplied);
+                    oNewWindow.Grilleapp != null ? oNewWindow.Grilleapp.DisplayName : string.Empty, "Could Not Sync", sPreferenceApplied);
             }
 
             return bGrilleAppFound;
@@ -469,7 +469,7 @@ namespace WeltaRia
                 }
 
                 UpdateGlobalChangesResult(oXmlTextWriter, "Grille Pattern",
-                    oNewWindow.Grillepattern.DisplayName, "Could Not Sync", sPreferenceApplied);
+                    oNewWindow.Grillepattern != null ? oNewWindow.Grillepattern.DisplayName : string.Empty, "Could Not Sync", sPreferenceApplied);
             }
 
             return bGrillePatternFound;
