@@ -260,6 +260,7 @@ namespace WeltaRia
                     if (matchWindowset == null)
                     {
                         parameters.AddResult(GlobalChangeResult.NoResult);
+                        return false;
                     }
 
                     BusinessLogicLayoutQuestions oBLLayoutQuestions = new BusinessLogicLayoutQuestions(ConfigAppObject, false);
