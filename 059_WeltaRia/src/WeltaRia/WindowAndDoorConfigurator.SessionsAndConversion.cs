@@ -383,9 +383,10 @@ namespace WeltaRia
                 windowgroup.Context = WindowGroupContexts.New;
                 windowgroup.BaseNumber = lom.Number;
 
-                // The incoming line was only needed for its ID and number, which are now copied
-                // onto the group. lom is cleared so that a failure returns null, and it is then
-                // passed as the shell for the new line.
+                // The incoming line's ID and number are now copied onto the group. The line is
+                // kept as the shell for the new line, and lom is cleared so that a failure
+                // returns null.
+                clsLineItemMaster shellLIM = lom;
                 lom = null;
 
         
@@ -395,7 +396,7 @@ namespace WeltaRia
                 // stays null.
                 if (!cEDI.NewWindowGroup(windowgroup, oEdiData, ref ErrorMessage, blnSpecialOrder))
                 {
-                    lom = this.ConvertWGToLIMForNewLine(lom, windowgroup, ConfigurationStatus.Incomplete, false, true);
+                    lom = this.ConvertWGToLIMForNewLine(shellLIM, windowgroup, ConfigurationStatus.Incomplete, false, true);
                     ReturnStatus = true;
                 }
             }
