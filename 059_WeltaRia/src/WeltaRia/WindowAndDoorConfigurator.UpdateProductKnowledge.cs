@@ -69,7 +69,7 @@ namespace WeltaRia
                 }
 
                 AWindowGroup assessmentWindowGroup = null;
-                if (!bLineHasAssessmentWithoutConfiguration && lineItemMaster.TouchQuote.HasAssessmentUnitConfiguration()
+                if (!bLineHasAssessmentWithoutConfiguration && lineItemMaster.TouchQuote != null && lineItemMaster.TouchQuote.HasAssessmentUnitConfiguration()
                     && lineItemMaster.ConfiguratorID == lineItemMaster.TouchQuote.AssessmentConfiguratorID)
                 {
                     //Pull the assessment brand here, since once a line is upgraded from assessments
@@ -280,7 +280,7 @@ namespace WeltaRia
                 // Lines configured through the assessment configurator are converted a second time
                 // against the assessment brand, so assessment answers are captured before the
                 // upgrade makes them unreachable. Messages from both conversions are merged.
-                if (!blnLineHasAssessmentWithoutConfiguration && oLIM.TouchQuote.HasAssessmentUnitConfiguration()
+                if (!blnLineHasAssessmentWithoutConfiguration && oLIM.TouchQuote != null && oLIM.TouchQuote.HasAssessmentUnitConfiguration()
                     && oLIM.ConfiguratorID == oLIM.TouchQuote.AssessmentConfiguratorID)
                 {
                     //Pull the assessment brand here, since once a line is upgraded from assessments
