@@ -188,6 +188,7 @@ namespace WeltaRia
             }
 
             // Remove the non selected Wrap Questions.
+            arrToRemove = new ArrayList();
             foreach (QuestionGroup oQG in m_oW.ParentWrapping.QuestionGroups)
                 foreach (Question oQ in oQG.Questions)
                 {
