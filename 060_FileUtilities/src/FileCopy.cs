@@ -554,6 +554,13 @@ namespace FileUtilities
 			{
 				// Example: for "C:\a\b\f.txt" the parts are "C:", "a" and "b". Combining gives
 				// "C:", then "C:\a", then "C:\a\b".
+				// Empty parts come from the leading "\\" of a network path. They are kept as
+				// backslashes so the next part joins as "\\server".
+				if (dir.Length == 0)
+				{
+					parentDirectories += "\\";
+					continue;
+				}
 				parentDirectories = Path.Combine(parentDirectories, dir);
 				// Path.Combine("C:", "a") would give the drive-relative "C:a". Adding the
 				// backslash after the drive makes the next step "C:\a".
@@ -563,7 +570,8 @@ namespace FileUtilities
 				}
 				// Folders that already exist are skipped, so calling this again for the same path
 				// causes no error.
-				if (!Directory.Exists(parentDirectories))
+				// A bare "\\server" is not a folder and cannot be created, so it is skipped.
+				if (!Directory.Exists(parentDirectories) && !(parentDirectories.StartsWith("\\\\") && parentDirectories.IndexOf('\\', 2) < 0))
 				{
 					LongPathDirectory.Create(parentDirectories);
 				}
