@@ -44,6 +44,7 @@ namespace FileUtilities
 		private const string ENTERING_PASSIVE_MODE = "entering passive mode";
 		private const string TYPE_SET_SUCCESSFUL = "type set";
 		private const string REST_SUPPORTED = "rest supported";
+		private const string REST_PENDING_CODE = "350";
 		private const string REQUESTED_FILE_ACTION_OK = "requested file action okay";
 		private const string FILE_ACTION_PENDING_FURTHER_INFO = "file action pending";
 		private const string FILE_EXISTS_READY_FOR_DESTINATION_NAME = "file exists, ready for destination name";
@@ -724,7 +725,9 @@ namespace FileUtilities
 		{
 			LogInfo("In Login");
 
-			this.m_oClientSocket				= new Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp);
+			// Resolve the host name so that we have an ip address for our client socket.
+			IPEndPoint serverEndPoint	= new IPEndPoint(Dns.GetHostAddresses(this.m_sRemoteHost)[0], this.m_iRemotePort);
+			this.m_oClientSocket				= new Socket(serverEndPoint.AddressFamily, SocketType.Stream, ProtocolType.Tcp);
 			this.m_oClientSocket.ReceiveTimeout	= this.m_iMessageReceiveTimeoutSeconds * 1000;
 			this.m_oClientSocket.SendTimeout	= this.m_iMessageSendTimeoutSeconds * 1000;
 			LogInfo("m_iMessageReceiveTimeoutSeconds: " + m_iMessageReceiveTimeoutSeconds.ToString());
@@ -732,8 +735,6 @@ namespace FileUtilities
 			LogInfo("Client socket receive timeout: " + this.m_oClientSocket.ReceiveTimeout.ToString());
 			LogInfo("Client socket send timeout: " + this.m_oClientSocket.SendTimeout.ToString());
 
-			// Resolve the host name so that we have an ip address for our client socket.
-			IPEndPoint serverEndPoint	= new IPEndPoint(Dns.GetHostAddresses(this.m_sRemoteHost)[0], this.m_iRemotePort);
 			try
 			{
 				// Connect to the remote ftp server with the client socket.
@@ -1003,7 +1004,7 @@ namespace FileUtilities
 			bool bRequestedActionOkay = false;
 			try
 			{
-				ostream = new FileStream(LocalFileName, FileMode.Open);
+				ostream = new FileStream(LocalFileName, Resume ? FileMode.Open : FileMode.Create);
 				cSocket = CreateDataSocket();
 				
 				long iSize = 0;
@@ -1023,7 +1024,7 @@ namespace FileUtilities
 						{
 							if (!string.IsNullOrEmpty(sTemp)) 
 							{
-								if (sTemp.ToLower().Contains(REST_SUPPORTED))
+								if (sTemp.StartsWith(REST_PENDING_CODE) || sTemp.ToLower().Contains(REST_SUPPORTED))
 								{
 									bRestSupported = true;
 								}
@@ -1211,7 +1212,7 @@ namespace FileUtilities
 					try
 					{
 						SetBinaryMode(m_bBinaryMode);
-						iSize = GetFileSize(FileName);
+						iSize = GetFileSize(string.IsNullOrEmpty(RemoteFileName) ? Path.GetFileName(FileName) : RemoteFileName);
 					}
 					catch(Exception)
 					{
@@ -1226,7 +1227,7 @@ namespace FileUtilities
 					{
 						if (!string.IsNullOrEmpty(sTemp)) 
 						{
-							if (sTemp.ToLower().Contains(REST_SUPPORTED))
+							if (sTemp.StartsWith(REST_PENDING_CODE) || sTemp.ToLower().Contains(REST_SUPPORTED))
 							{
 								bRestSupported = true;
 							}
@@ -1268,7 +1269,7 @@ namespace FileUtilities
 				//
 				// Open the file to be sent.
 				//
-				istream = new FileStream(FileName, FileMode.Open);
+				istream = new FileStream(FileName, FileMode.Open, FileAccess.Read);
 				
 				//
 				// If Resume is set then seek to the end of the file we are restarting.
@@ -1724,6 +1725,12 @@ namespace FileUtilities
 
 			if (m_sMessage == null || m_sMessage.Length < 4 || !m_sMessage.Substring(3, 1).Equals(" ")) 
 			{
+				if (m_iBytes == 0)
+				{
+					string errorMessage = "ReadLine(): The connection was closed by the remote server.";
+					LogInfo(errorMessage);
+					throw new System.IO.IOException(errorMessage);
+				}
 				LogInfo("ReadLine(): Invalid response, clearing message and trying to obtain another valid response");
 				m_sMessage = "";
 				return this.ReadLine();
@@ -1900,7 +1907,6 @@ namespace FileUtilities
 			{
 				Console.WriteLine(datahost.ToString());
 			}
-			Socket cSocket = new Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp);
 			IPEndPoint cEndPoint = null;
 			try
 			{
@@ -1910,6 +1916,7 @@ namespace FileUtilities
 			{
 				cEndPoint = new IPEndPoint(datahost, iPort);
 			}
+			Socket cSocket = new Socket(cEndPoint.AddressFamily, SocketType.Stream, ProtocolType.Tcp);
 
 			// Connect to the host.
 			try
