@@ -223,15 +223,21 @@ namespace FileUtilities
 
         if (fileList)
         {
-          winZipArguments = " -min -a " + folderPath + recursiveOption + ZipFileName +
+          winZipArguments = " -min -a " + folderPath + recursiveOption + "\"" + ZipFileName + "\"" +
                             " " + DirectoryOrFileToZip;
           
-          using (TextWriter tw = File.AppendText(@"C:\Build\Utilities\FileUtilities.log"))
+          try
           {
-            tw.Write(DateTime.Now.ToString());
-            tw.WriteLine(": File List - sArguments: " + winZipArguments);
-            tw.WriteLine("FinalZipLocation: " + FinalZipLocation);
-            tw.WriteLine();
+            using (TextWriter tw = File.AppendText(@"C:\Build\Utilities\FileUtilities.log"))
+            {
+              tw.Write(DateTime.Now.ToString());
+              tw.WriteLine(": File List - sArguments: " + winZipArguments);
+              tw.WriteLine("FinalZipLocation: " + FinalZipLocation);
+              tw.WriteLine();
+            }
+          }
+          catch (IOException)
+          {
           }
         }
         else
@@ -239,15 +245,21 @@ namespace FileUtilities
            // The folder and a trailing "*" are quoted together so WinZip takes every entry in the
            // folder even when the path has spaces; the folder should end with a separator for the
            // wildcard to land inside it.
-           winZipArguments = " -min -a " + folderPath + recursiveOption + ZipFileName +
+           winZipArguments = " -min -a " + folderPath + recursiveOption + "\"" + ZipFileName + "\"" +
                              " \"" + DirectoryOrFileToZip + "*\" ";
 
-          using (TextWriter tw = File.AppendText(@"C:\Build\Utilities\FileUtilities.log"))
+          try
           {
-            tw.Write(DateTime.Now.ToString());
-            tw.WriteLine(": Directory - sArguments: " + winZipArguments);
-            tw.WriteLine("\tFinalZipLocation: " + FinalZipLocation);
-            tw.WriteLine();
+            using (TextWriter tw = File.AppendText(@"C:\Build\Utilities\FileUtilities.log"))
+            {
+              tw.Write(DateTime.Now.ToString());
+              tw.WriteLine(": Directory - sArguments: " + winZipArguments);
+              tw.WriteLine("\tFinalZipLocation: " + FinalZipLocation);
+              tw.WriteLine();
+            }
+          }
+          catch (IOException)
+          {
           }
         }
 
@@ -265,12 +277,18 @@ namespace FileUtilities
         }
         catch (Exception up)
         {
-               using (TextWriter tw = File.AppendText(@"C:\Build\Utilities\FileUtilities.log"))
+               try
                {
-                 tw.Write(DateTime.Now.ToString());
-                 tw.WriteLine(": error: " + up.Message);
-                 tw.WriteLine(up.ToString());
-                 tw.WriteLine();
+                 using (TextWriter tw = File.AppendText(@"C:\Build\Utilities\FileUtilities.log"))
+                 {
+                   tw.Write(DateTime.Now.ToString());
+                   tw.WriteLine(": error: " + up.Message);
+                   tw.WriteLine(up.ToString());
+                   tw.WriteLine();
+                 }
+               }
+               catch (IOException)
+               {
                }
                
              throw new ApplicationException(up.Message, up);
@@ -366,7 +384,7 @@ namespace FileUtilities
          string folderPath = string.Empty;
 
          // -min = minimized, -e extract, -o overwrite existing files.
-         winZipArguments = " -min -e -o " + ZipFileName + " \"" + Directory + "\"";
+         winZipArguments = " -min -e -o \"" + ZipFileName + "\" \"" + Directory + "\"";
 
          try
          {
@@ -435,9 +453,16 @@ namespace FileUtilities
             {
               rk = rk.OpenSubKey(@"Applications\WINZIP32.EXE\Shell\Open\Command");
 
-              sReturnPath = (string)rk.GetValue("");
-              // parse the path out to be what we want.
-              sReturnPath = sReturnPath.Substring(0, sReturnPath.IndexOf("\"") - 1);
+              sTemp = (string)rk.GetValue("");
+              // parse the path out to be what we want; a quoted path is taken from between its quotes.
+              if (sTemp.StartsWith("\""))
+              {
+                sReturnPath = sTemp.Substring(1, sTemp.IndexOf("\"", 1) - 1);
+              }
+              else
+              {
+                sReturnPath = sTemp.Substring(0, sTemp.IndexOf("\"") - 1);
+              }
             }
             catch
             {
@@ -610,6 +635,7 @@ namespace FileUtilities
         catch(Exception fe)
         {
           Console.WriteLine(fe.ToString());
+          throw;
         }
       }
 
@@ -658,6 +684,7 @@ namespace FileUtilities
         catch(Exception fe)
         {
           Console.WriteLine(fe.ToString());
+          throw;
         }
       }
       
@@ -686,7 +713,7 @@ namespace FileUtilities
            DirectoryInfo d = new DirectoryInfo(directory);
            // Each subfolder is created and entered relative to the current remote folder, then
            // left with ".." so that sibling folders start from the parent again.
-           UploadAllFilesInDirectory(ftp, "." + Path.DirectorySeparatorChar + d.Name, 
+           UploadAllFilesInDirectory(ftp, "./" + d.Name, 
                                      d.FullName);  
            ftp.ChangeDirectory("..");                       
          }        
