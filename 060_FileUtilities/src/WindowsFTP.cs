@@ -146,14 +146,14 @@ namespace FileUtilities
                 return;
             }
 
-            string sLocalDirectory = EnsureFTPLoggingDirectoryExists();
-            if (!sLocalDirectory.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
-            {
-                sLocalDirectory += System.IO.Path.DirectorySeparatorChar;
-            }
-
             try
             {
+                string sLocalDirectory = EnsureFTPLoggingDirectoryExists();
+                if (!sLocalDirectory.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
+                {
+                    sLocalDirectory += System.IO.Path.DirectorySeparatorChar;
+                }
+
                 using (StreamWriter sw = new StreamWriter(sLocalDirectory + "FTPDebugLogging.txt", true))
                 {
                     sw.WriteLine("");
@@ -358,6 +358,10 @@ namespace FileUtilities
                 return (string.Empty);
             }
             #endregion
+            if (string.IsNullOrEmpty(sMessage))
+            {
+                return ("The ftp client run failed and produced no output.");
+            }
             string sCessationLogMessage = sMessage.ToLower();
             if (sCessationLogMessage.Contains(m_sTransferOkayOnDownload) || sCessationLogMessage.Contains(m_sTransferOkayOnDownload2))
             {
