@@ -76,9 +76,9 @@ namespace ZALDETIA.QuoteDataControl
                 SetClientDisclaimer();
             }
 						
-			// Seeding the field first lets the setter below see no change on the first load, so
+			// Seeding the field first lets the setter below see no change on any load, so
 			// the quote's saved disclaimer is kept rather than reset to -1.
-			if(m_gClientID==System.Guid.Empty)
+			if(m_gClientID!=oQuote.ClientID)
 			{
 				m_gClientID = oQuote.ClientID;
 			}
