@@ -569,6 +569,7 @@ namespace ZALDETIA.SchedulerNET
             using (XmlWriter xml = XmlWriter.Create(buf, XmlSettingHelper.GetSettings()))
             {
                 xml.WriteStartElement("Component");
+                xml.WriteAttributeString("CultureInfo", System.Globalization.CultureInfo.CurrentCulture.Name);
 
                 xml.WriteStartElement("LineItemID");
                 xml.WriteString(this.LineItemID.ToString());
@@ -709,7 +710,7 @@ namespace ZALDETIA.SchedulerNET
                 // The children are written inside ComponentCollection as a "Components" element.
                 // This is the layout ComponentCollection.LoadSerialization looks for under the
                 // node it is given.
-                if (WithComponentCollection)
+                if (WithComponentCollection && m_oComponents != null)
                 {
                     xml.WriteStartElement("ComponentCollection");
                     xml.WriteRaw(m_oComponents.GetSerialization());
@@ -795,10 +796,10 @@ namespace ZALDETIA.SchedulerNET
                 Description = node.InnerText;
 
                 node = Node.SelectSingleNode("ShipmentNumber");
-                ShipmentNumber = Int32.Parse(node.InnerText);
+                ShipmentNumber = node.InnerText.Length == 0 ? -1 : Int32.Parse(node.InnerText);
 
                 node = Node.SelectSingleNode("ShipDate");
-                this.ShipDate = DateTime.Parse(node.InnerText, culture);
+                this.ShipDate = node.InnerText.Length == 0 ? DateTime.MinValue : DateTime.Parse(node.InnerText, culture);
 
                 node = Node.SelectSingleNode("ProductCode");
                 ProductCode = node.InnerText;
@@ -807,16 +808,16 @@ namespace ZALDETIA.SchedulerNET
                 PurchaseOrderNumber = node.InnerText;
 
                 node = Node.SelectSingleNode("ManufacturingStatus");
-                ManufacturingStatus = (ScheduledStatus)int.Parse(node.InnerText);
+                ManufacturingStatus = (ScheduledStatus)Enum.Parse(typeof(ScheduledStatus), node.InnerText);
 
                 node = Node.SelectSingleNode("StartByDate");
-                StartByDate = DateTime.Parse(node.InnerText, culture);
+                StartByDate = node.InnerText.Length == 0 ? DateTime.MinValue : DateTime.Parse(node.InnerText, culture);
 
                 node = Node.SelectSingleNode("CategoryCode");
                 CategoryCode = node.InnerText;
 
                 node = Node.SelectSingleNode("ConfiguratorType");
-                ConfiguratorType = (ConfiguratorTypes)int.Parse(node.InnerText);
+                ConfiguratorType = (ConfiguratorTypes)Enum.Parse(typeof(ConfiguratorTypes), node.InnerText);
 
                 node = Node.SelectSingleNode("RushOrder");
                 if (node.InnerText.Equals("Yes"))
@@ -825,13 +826,13 @@ namespace ZALDETIA.SchedulerNET
                     RushOrder = false;
 
                 node = Node.SelectSingleNode("ShippingMethodID");
-                ShippingMethodID = new Guid(node.InnerText);
+                ShippingMethodID = node.InnerText.Length == 0 ? Guid.Empty : new Guid(node.InnerText);
 
                 node = Node.SelectSingleNode("ShippingMethodName");
                 ShippingMethodName = node.InnerText;
 
                 node = Node.SelectSingleNode("ShippingZoneID");
-                ShippingZoneID = new Guid(node.InnerText);
+                ShippingZoneID = node.InnerText.Length == 0 ? Guid.Empty : new Guid(node.InnerText);
 
                 node = Node.SelectSingleNode("ShippingZoneName");
                 ShippingZoneName = node.InnerText;
@@ -840,7 +841,7 @@ namespace ZALDETIA.SchedulerNET
                 QuoteName = node.InnerText;
 
                 node = Node.SelectSingleNode("OrderDate");
-                OrderDate = DateTime.Parse(node.InnerText, culture);
+                OrderDate = node.InnerText.Length == 0 ? DateTime.MinValue : DateTime.Parse(node.InnerText, culture);
 
                 node = Node.SelectSingleNode("ClientName");
                 ClientName = node.InnerText;
