@@ -121,6 +121,8 @@ namespace ZALDETIA.SchedulerNET
                     // Only searched when the client differs from the one held in ca.
                     if (ca.ClientID != gClientID)
                     {
+                        ca = new ClientAddress();
+
                         for (Int32 i = 0; i < oClients.Count; i++)
                         {
                             ClientAddress found = (ClientAddress)oClients[i];
