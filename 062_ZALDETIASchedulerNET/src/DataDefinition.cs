@@ -249,8 +249,8 @@ namespace ZALDETIA.SchedulerNET
             oNextNode = oRootNode.SelectSingleNode("datadefinitionassemblies");
             this.LoadSerializedAssemblies(oNextNode.OuterXml);
 
-            // Parts are optional, and LoadSerializedParts appends to the current Parts rather than
-            // replacing them.
+            // Parts are optional, and LoadSerializedParts replaces the current Parts rather than
+            // appending to them.
             oNextNode = oRootNode.SelectSingleNode("parts");
             if (oNextNode != null)
             {
@@ -413,8 +413,10 @@ namespace ZALDETIA.SchedulerNET
             oXmlDoc.LoadXml(PartsXml);
             oRootNode = oXmlDoc.DocumentElement;
 
-            // Unlike the other two lists, parts are added to the existing list, so loading into a
-            // used object keeps its old parts.
+            // Like the other two lists, parts are replaced, so loading into a used object does not
+            // keep its old parts.
+            this.Parts = new List<DataDefinitionPart>();
+
             foreach (XmlNode oNode in oRootNode.ChildNodes)
             {
                 oDataDefinitionPart = new DataDefinitionPart();
