@@ -162,14 +162,11 @@ namespace ZALDETIA.SchedulerNET
 			//Loop through available shipping zone list trying to find the matching entry 
 			if(alShippingZones != null && alShippingZones.Count > 0)
 			{
-				// objShippingZoneToReturn is set before the test, so when nothing matches the last
-				// zone is returned rather than null. Null is returned only for a null or empty
-				// list.
 				for(int i=0;i<alShippingZones.Count;i++)
 				{
-					objShippingZoneToReturn = alShippingZones[i];
-					if(objShippingZoneToReturn.Name.ToUpper().Trim() == selectedName.ToUpper().Trim())
+					if(alShippingZones[i].Name.ToUpper().Trim() == selectedName.ToUpper().Trim())
 					{
+						objShippingZoneToReturn = alShippingZones[i];
 						break;
 					}
 				}//End of Loop
@@ -191,9 +188,9 @@ namespace ZALDETIA.SchedulerNET
 			{
 				for(int i=0;i<alShippingMethods.Count;i++)
 				{
-					objShippingMethodToReturn = alShippingMethods[i];
-					if(objShippingMethodToReturn.Name.ToUpper().Trim() == selectedName.ToUpper().Trim())
+					if(alShippingMethods[i].Name.ToUpper().Trim() == selectedName.ToUpper().Trim())
 					{
+						objShippingMethodToReturn = alShippingMethods[i];
 						break;
 					}
 				}
