@@ -90,11 +90,17 @@ namespace ZALDETIA.SchedulerNET
 			oXMLW.WriteString(this.Name);
 			oXMLW.WriteEndElement();
 			oXMLW.WriteStartElement("Price");
-			// Price is written with the current culture and no CultureInfo attribute, so a reader
-			// in another culture falls back to the invariant format.
-			oXMLW.WriteString(this.Price.ToString());
+			// Price is written with the invariant culture and no CultureInfo attribute, so a reader
+			// falls back to the invariant format.
+			oXMLW.WriteString(this.Price.ToString(CultureInfo.InvariantCulture));
 			oXMLW.WriteEndElement();
-			// UOM is not written here, so a round trip leaves UOM null.
+			// UOM is written only when set, so a null UOM stays null after a round trip.
+			if(this.UOM != null)
+			{
+				oXMLW.WriteStartElement("UOM");
+				oXMLW.WriteString(this.UOM);
+				oXMLW.WriteEndElement();
+			}
 			oXMLW.WriteEndElement();
 			oXMLW.Flush();
 			oXMLW.Close();
