@@ -488,7 +488,7 @@ namespace ZALDETIA.SchedulerNET
             PropertyInfo[] oPropertyInfoCol;
 
             oPropertyInfoCol = this.GetType().GetProperties();
-            base.LoadSerialization(sXml, this.GetType(), this, oPropertyInfoCol);
+            LoadSerialization(sXml, this.GetType(), this, oPropertyInfoCol);
             // A blank string is skipped, since LoadXml would throw on it.
             if (sXml.Trim().Length > 0)
             {               
