@@ -265,12 +265,11 @@ namespace ZALDETIA.IASIQuoteHeader
     }
 
     /// <summary>
-    /// Name must not be null, so this is unsafe on a placeholder built with a null element before
-    /// Name is set. Comparison is ordinal and case-sensitive.
+    /// A null Name matches only a null argument. Comparison is ordinal and case-sensitive.
     /// </summary>
     public bool MatchesName( string Name )
     {
-      if( this.Name.Equals( Name ) )
+      if( string.Equals( this.Name, Name ) )
       {
         return true;
       }
