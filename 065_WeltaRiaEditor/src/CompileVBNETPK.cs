@@ -150,10 +150,14 @@ namespace WeltaRiaEditor
             oRDA.NoPkDLLs = true;
 
             // The translator is only created when translations are on. A translator from a
-            // previous brand is neither disposed nor cleared when the new options turn
-            // translations off, so it may still be passed to GetVSAScript.
+            // previous brand is disposed and cleared when the new options turn translations off.
             if (m_oOptions.IncludeTranslations)
                 m_oTranslator = new Translator(sSqlConnectionString, true);
+            else if (m_oTranslator != null)
+            {
+                m_oTranslator.Dispose();
+                m_oTranslator = null;
+            }
         }
 
         #endregion
@@ -316,7 +320,7 @@ namespace WeltaRiaEditor
             }
 
             // dll
-            FS = new System.IO.FileStream(dllpath, System.IO.FileMode.OpenOrCreate);
+            FS = new System.IO.FileStream(dllpath, System.IO.FileMode.Create);
 
             for (int x = 0; x < code.GetLength(0); x++)
             {
@@ -325,7 +329,7 @@ namespace WeltaRiaEditor
             FS.Close();
 
             // pdb
-            FS = new System.IO.FileStream(debugpath, System.IO.FileMode.OpenOrCreate);
+            FS = new System.IO.FileStream(debugpath, System.IO.FileMode.Create);
 
             for (int x = 0; x < debuginfo.GetLength(0); x++)
             {
