@@ -257,9 +257,9 @@ namespace ZALDETIA.PriceMods
 			if(!propControlData.FindSelectedIndex(m_gPriceModCategoryID, ref iSelectIndex, ref selectedItem))
 				return;
 
-			// The selected row's position is used directly as the list index, so rows in this
-			// category must be added and removed in step with m_alPriceModifiers.
-			clsNameValueVisible priceMod = ((List<clsNameValueVisible>)m_alPriceModifiers)[iSelectIndex];
+			// The selected row's position is mapped to the list index, skipping entries hidden from
+			// this user, so rows in this category must be added and removed in step with m_alPriceModifiers.
+			clsNameValueVisible priceMod = ((List<clsNameValueVisible>)m_alPriceModifiers)[GetListIndex(m_alPriceModifiers, iSelectIndex)];
 
 			FormAddEditPriceMods frmPriceMods = new FormAddEditPriceMods();
 			// The form edits the entry in place, so the row's label and value are copied back from
@@ -291,9 +291,9 @@ namespace ZALDETIA.PriceMods
 			if(!propControlData.FindSelectedIndex(m_gDiscountCategoryID, ref iSelectIndex, ref selectedItem))
 				return;
 
-			// The selected row's position is used directly as the list index into m_alDiscounts,
-			// so rows and entries must stay in the same order.
-			clsNameValueVisible priceMod = ((List<clsNameValueVisible>)m_alDiscounts)[iSelectIndex];
+			// The selected row's position is mapped to the list index into m_alDiscounts, skipping
+			// entries hidden from this user, so rows and entries must stay in the same order.
+			clsNameValueVisible priceMod = ((List<clsNameValueVisible>)m_alDiscounts)[GetListIndex(m_alDiscounts, iSelectIndex)];
 
 			FormAddEditPriceMods frmPriceMods = new FormAddEditPriceMods();
 			frmPriceMods.Initialize(priceMod, true, m_fMaxDealerCustomPricingNegativeValue);
@@ -330,11 +330,11 @@ namespace ZALDETIA.PriceMods
 				MessageBoxButtons.OKCancel) != DialogResult.OK)
 				return;
 
-			// The list entry is removed first, then the grid row at the same position, so the two
+			// The matching list entry is removed first, then the selected grid row, so the two
 			// stay aligned.
 			if(iSelectIndex != -1 && selectedItem != null)
 			{
-				((List<clsNameValueVisible>)m_alPriceModifiers).RemoveAt(iSelectIndex);
+				((List<clsNameValueVisible>)m_alPriceModifiers).RemoveAt(GetListIndex(m_alPriceModifiers, iSelectIndex));
 				propControlData.RemoveSelectedCategoryAttribute(m_gPriceModCategoryID);
 				propControlData.UpdateMe();
 				Refresh();
@@ -358,7 +358,7 @@ namespace ZALDETIA.PriceMods
 
 			if(iSelectIndex != -1 && selectedItem != null)
 			{
-				((List<clsNameValueVisible>)m_alDiscounts).RemoveAt(iSelectIndex);
+				((List<clsNameValueVisible>)m_alDiscounts).RemoveAt(GetListIndex(m_alDiscounts, iSelectIndex));
 				propControlData.RemoveSelectedCategoryAttribute(m_gDiscountCategoryID);
 				propControlData.UpdateMe();
 				Refresh();
@@ -383,7 +383,7 @@ namespace ZALDETIA.PriceMods
 
 				if(iSelectIndex != -1 && selectedItem != null)
 				{
-					clsNameValueVisible priceMod = ((List<clsNameValueVisible>)m_alPriceModifiers)[iSelectIndex];
+					clsNameValueVisible priceMod = ((List<clsNameValueVisible>)m_alPriceModifiers)[GetListIndex(m_alPriceModifiers, iSelectIndex)];
 					miEditPriceMods.Enabled = true;
 
 					// Any selected entry can be edited, but only entries whose Name contains
@@ -408,7 +408,7 @@ namespace ZALDETIA.PriceMods
 
 				if(iSelectIndex != -1 && selectedItem != null)
 				{
-					clsNameValueVisible discount = ((List<clsNameValueVisible>)m_alDiscounts)[iSelectIndex];
+					clsNameValueVisible discount = ((List<clsNameValueVisible>)m_alDiscounts)[GetListIndex(m_alDiscounts, iSelectIndex)];
 					miEditDiscount.Enabled = true;
 
 					// As with price modifiers, only entries whose Name contains "(Custom)" can be
@@ -521,6 +521,20 @@ namespace ZALDETIA.PriceMods
 			}
 	
 			return strAmount;
+		}
+
+		private int GetListIndex(clsNameValueVisibleList list, int rowIndex)
+		{
+			if(m_bViewAllModifiers)
+				return rowIndex;
+
+			List<clsNameValueVisible> items = (List<clsNameValueVisible>)list;
+			for(int i = 0; i < items.Count; i++)
+			{
+				if(items[i].Visible && rowIndex-- == 0)
+					return i;
+			}
+			return -1;
 		}
 
 		private ArrayList ConvertListToArrayList(List<clsNameValueVisible> data)
