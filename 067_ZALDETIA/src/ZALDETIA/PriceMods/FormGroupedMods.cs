@@ -834,7 +834,7 @@ namespace ZALDETIA.PriceMods
                 {
                     double Pct = Math.Round( tag.Group.DiscountPercent, PCT_ROUND );
                     row.Cells[COL_DISCPCT].Value = Pct.ToString( PCT_FORMAT );
-                    row.Cells[COL_DISCPCT].ReadOnly = !m_CanEditDealerDiscounts;
+                    row.Cells[COL_DISCPCT].ReadOnly = !m_CanEditDealerDiscounts || this.m_HasOverrideDiscount;
                 }
             }
         }
