@@ -277,7 +277,7 @@ namespace DorroTo.LimitationControl
 
             // Stores the real bottom of the last entry, without the 75-pixel padding AddLimitation
             // adds.
-            this.m_ptEndLocation.Y = ptStart.Y;
+            this.m_ptEndLocation.Y = ptStart.Y + this.vScrollBar1.Value;
         }
 
         private void DrawImages(Graphics g, LimitationControl ctlLimitation)
