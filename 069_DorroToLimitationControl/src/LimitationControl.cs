@@ -198,9 +198,9 @@ namespace DorroTo.LimitationControl
             }
             else
             {
-                // Without an icon the entry keeps a fixed height of 15 pixels, whatever the text
+                // Without an icon the entry keeps a fixed height of 15 pixels at 96 DPI, whatever the text
                 // length.
-                this.m_nHeight = MyConstants.MAX_MESSAGE_HEIGHT;
+                this.m_nHeight = Convert.ToInt32(MyConstants.MAX_MESSAGE_HEIGHT * Graphics.DpiX / 96);
 
                 this.RC_Limitation = new Rectangle(m_ptStartLocation, new Size(this.m_nWidth, this.m_nHeight));
                 this.RC_Message = new Rectangle(m_ptStartLocation, new Size(this.m_nWidth, this.m_nHeight));
@@ -215,9 +215,9 @@ namespace DorroTo.LimitationControl
                 format.Alignment = StringAlignment.Near;
                 format.LineAlignment = StringAlignment.Near;
 
-                // The wrap width subtracts the unscaled WARNING_WIDTH, while the message rectangle
-                // subtracts the DPI-scaled one.
-                SizeF contentSize = Graphics.MeasureString(this.MessageText, new Font(MyConstants.FONT_FAMILY, MyConstants.FONT_SIZE, FontStyle.Regular), this.m_nWidth - MyConstants.WARNING_WIDTH, format);
+                // The wrap width subtracts the DPI-scaled WARNING_WIDTH, as the message rectangle
+                // does.
+                SizeF contentSize = Graphics.MeasureString(this.MessageText, new Font(MyConstants.FONT_FAMILY, MyConstants.FONT_SIZE, FontStyle.Regular), this.m_nWidth - Convert.ToInt32(MyConstants.WARNING_WIDTH * Graphics.DpiX / 96), format);
 
                 // The entry is never shorter than the scaled icon cell, so one-line messages still
                 // fit the icon.
