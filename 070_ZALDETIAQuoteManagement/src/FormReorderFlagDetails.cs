@@ -213,9 +213,10 @@ namespace ZALDETIA.QuoteManagement
                 return;
             }
 
-            // Only 9 or 10 characters pass. For example, "123456789" is accepted and an
-            // 8-character entry is rejected.
-            if (this.txtPreviousOrderNumber.Text.Length < 9 || this.txtPreviousOrderNumber.Text.Length > 10)
+            // Only 9 or 10 characters pass, apart from the labor keyword. For example, "123456789"
+            // is accepted and an 8-character entry is rejected.
+            if ((this.txtPreviousOrderNumber.Text.Length < 9 || this.txtPreviousOrderNumber.Text.Length > 10) &&
+                this.txtPreviousOrderNumber.Text.ToUpper() != "NALABOR")
             {
                 MessageBox.Show(QuoteManagementResources.Strings.OrderNumberMustBe9Or10DigitsLong, QuoteManagementResources.Strings.ReorderFlagDetailsTitle, MessageBoxButtons.OK, MessageBoxIcon.Error);
                 txtPreviousOrderNumber.Focus();
