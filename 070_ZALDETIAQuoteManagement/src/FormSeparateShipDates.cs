@@ -599,12 +599,12 @@ namespace ZALDETIA.QuoteManagement
       if (!m_bLoading)
       {
         // With the revision-date lock, clicks on the check column change nothing.
-        if (e.ColumnIndex == m_oDataSource.Columns[COLUMN_NAME_CHECK].Ordinal &&
+        if (e.ColumnIndex == dgvAccessories.Columns[COLUMN_NAME_CHECK].Index &&
           this.m_bLockChecks)
         {
           return;
         }
-        else if (e.ColumnIndex == m_oDataSource.Columns[COLUMN_NAME_CHECK].Ordinal && !this.m_bIsPOView)
+        else if (e.ColumnIndex == dgvAccessories.Columns[COLUMN_NAME_CHECK].Index && !this.m_bIsPOView)
         {
           this.m_bDirty = true;
 
@@ -635,7 +635,7 @@ namespace ZALDETIA.QuoteManagement
             }
           }
         }
-        else if (e.ColumnIndex == m_oDataSource.Columns[COLUMN_NAME_CHECK].Ordinal && this.m_bIsPOView)
+        else if (e.ColumnIndex == dgvAccessories.Columns[COLUMN_NAME_CHECK].Index && this.m_bIsPOView)
         {
           this.m_bDirty = true;
 
@@ -817,13 +817,14 @@ namespace ZALDETIA.QuoteManagement
     /// </summary>
     private void cboPackageSeparate_SelectedIndexChanged(object sender, EventArgs e)
     {
+      bool bWasOpen = !m_bChangePckSep;
       StorePackageSeparate();
       if (!m_bInitializing)
       {
         m_bDirty = true;
         // Mirrors the package-separate choice onto the lock-out flag by opening the lock-out combo
         // on the same row and copying the selected index.
-        if (m_oConfig.EnableLockOutServiceFlag)
+        if (m_oConfig.EnableLockOutServiceFlag && bWasOpen)
         {
           DataGridViewCellEventArgs de = new DataGridViewCellEventArgs(m_oDataSource.Columns[COLUMN_NAME_LCKOUTSRVFLG].Ordinal, m_iRow);
           this.dgvAccessories_CellClick(this.cboLockOutService, de);
@@ -838,6 +839,7 @@ namespace ZALDETIA.QuoteManagement
     /// </summary>
     private void cboLockOutService_SelectedIndexChanged(object sender, EventArgs e)
     {
+      bool bWasOpen = !m_bChangeLckOutSrv;
       StoreLockOutServiceFlag();
       if (!m_oConfig.EnableLockOutServiceFlag)
       {
@@ -846,6 +848,10 @@ namespace ZALDETIA.QuoteManagement
       if (!m_bInitializing)
       {
         m_bDirty = true;
+      }
+      if (!bWasOpen)
+      {
+        return;
       }
       // Lock-out sets both dates to the date returned by DetermineFutureLockOutServiceShipDate.
       // Clearing it resets both dates to the quote ship date, or to now when none is set; only the
