@@ -389,8 +389,9 @@ namespace ZALDETIA.QuoteManagement
 				if (bReadOnly && m_oAppObject.User.ValidateSecurity("CanEditPricingAfterBooking")
 					&& (enginCode == null
 						|| lrdCode == null
-						|| this.m_oLineItem.POLineItem.StatusCode1 == lrdCode.ID
-						|| this.m_oLineItem.POLineItem.StatusCode1 == enginCode.ID))
+						|| (this.m_oLineItem.POLineItem != null
+							&& (this.m_oLineItem.POLineItem.StatusCode1 == lrdCode.ID
+								|| this.m_oLineItem.POLineItem.StatusCode1 == enginCode.ID))))
 				{
 					this.gbPricing.Enabled = true;
 				}
@@ -1179,7 +1180,8 @@ namespace ZALDETIA.QuoteManagement
 				m_oLineItem.SetAllRoom(this.txtLocation.Text);
 				// ValidateData already ran ValidateQuantity under the same condition before
 				// SaveData was called.
-				float orderQty = float.Parse(this.txtQuantity.Text);
+				float orderQty = 0;
+				float.TryParse(this.txtQuantity.Text, out orderQty);
 				if (this.cbTaskID.SelectedItem != null)
 					m_oLineItem.TaskID = ((FENMEROTask)this.cbTaskID.SelectedItem).TaskID;
 
@@ -1650,7 +1652,7 @@ namespace ZALDETIA.QuoteManagement
 				if(Math.Abs(this.m_dAppliedMarkupPct) <= 1.0)
 				{
 					ZALDETIA.CommonLibrary.Pricing.GetNetTargetFromAppliedDisc(this.m_oQuote.MarkupType == MarkupTypes.CostBasedMarkup,
-						m_oAppObject.AppConfig.PercentRoundingPrecision, dTmpListPrice, dTmpDiscount, m_dAppliedMarkupPct,
+						m_oAppObject.AppConfig.PercentRoundingPrecision, dTmpExtNetTotal, dTmpListPrice, m_dAppliedMarkupPct,
 						ref m_dEffectiveMarkupPct, ref m_dNetPrice);
 
 					// The net price is rounded to cents away from zero, e.g. 123.455 becomes
@@ -1660,7 +1662,7 @@ namespace ZALDETIA.QuoteManagement
 
 					ZALDETIA.CommonLibrary.Pricing.GetMarkupPctForNetTarget(this.m_oQuote.MarkupType == MarkupTypes.CostBasedMarkup,
 						m_oAppObject.AppConfig.PercentRoundingPrecision,
-						dTmpListPrice, m_dNetPrice, dTmpDiscount,
+						dTmpExtNetTotal, m_dNetPrice, dTmpListPrice,
 						ref m_dEffectiveMarkupPct, ref m_dAppliedMarkupPct);
 
 					// A precision of -1 keeps the percentages unrounded.
@@ -2109,8 +2111,8 @@ namespace ZALDETIA.QuoteManagement
 				this.m_bPercentChange = false;
 
 				// Also marks the entry invalid when the applied percentage computed from the net
-				// is over 100 in size.
-				if(Math.Abs(this.m_dAppliedMarkupPct) > 100)
+				// is over 100 percent in size (a fraction above 1.0).
+				if(Math.Abs(this.m_dAppliedMarkupPct) > 1.0)
 				{
 					this.txtAppDiscount.BackColor = Color.Red;
 					this.txtNetPrice.BackColor = Color.Red;
