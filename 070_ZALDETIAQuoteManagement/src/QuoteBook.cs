@@ -107,8 +107,24 @@ namespace ZALDETIA.QuoteManagement
                 
                 // Same ordering as the first step: queue the worker, then block on the modal
                 // dialog until the worker terminates it.
-                System.Threading.ThreadPool.QueueUserWorkItem(new System.Threading.WaitCallback(PerformThreadedServerClientCommunicationForBook), TB4);
+                System.Threading.ManualResetEvent oBookDone = new System.Threading.ManualResetEvent(false);
+                System.Threading.ThreadPool.QueueUserWorkItem(delegate(object oState)
+                {
+                    try
+                    {
+                        PerformThreadedServerClientCommunicationForBook(oState);
+                    }
+                    finally
+                    {
+                        oBookDone.Set();
+                    }
+                }, TB4);
                 rc = TB4.ShowDialog();
+                // The worker closes the dialog before its finally block ends, so wait for it while
+                // still pumping messages for any call it makes into the dialog.
+                while (!oBookDone.WaitOne(100, false))
+                    Application.DoEvents();
+                oBookDone.Close();
                 TB4.Dispose();
                 TB4 = null;
                 // Local copies are taken after the dialog closes, once the worker has finished
@@ -266,10 +282,11 @@ namespace ZALDETIA.QuoteManagement
                 RunDelegateOnThreadedUI(tb4, termDelegate, null);
                 
                 //Added 80567 reset quote's UnitConfigurationSerialize after the upload.
-                if (m_oQuote != null)
+                clsQuotation oQuote = m_oQuote;
+                if (oQuote != null)
                 {
-                    m_oQuote.ResetUnitConfigurationSerialize();
-                    m_oQuote.ResetUnitDrawingSerialize();
+                    oQuote.ResetUnitConfigurationSerialize();
+                    oQuote.ResetUnitDrawingSerialize();
                 }
             }
         }
