@@ -83,10 +83,13 @@ namespace ZALDETIA.QuoteManagement
             m_oAppObject.RemoteDataAccess.ChunkMaxCount += new OnChunkMaxCountHandler(OnChunkMaxCount);
             m_oAppObject.RemoteDataAccess.ChunkDisableCancel += new OnChunkDisableCancelHandler(OnChunkDisableCancel);
             m_oAppObject.RemoteDataAccess.SetText += new OnTextUpdatedHandler(OnSetText);
+            //temporarily remove user payments on a new quote
+            QuotePaymentList tempUserPayments = new QuotePaymentList();
+            // DoCertifyDealer clears m_oQuote once the dialog closes, so the finally block uses
+            // this copy.
+            clsQuotation oQuote = m_oQuote;
             try
             {
-                //temporarily remove user payments on a new quote
-                QuotePaymentList tempUserPayments = new QuotePaymentList();
                 // A quote with no quote number is sent with no payments attached. The payments are
                 // moved aside one by one so their order is kept.
                 if (String.IsNullOrEmpty(m_oQuote.QuoteNumber))
@@ -106,8 +109,8 @@ namespace ZALDETIA.QuoteManagement
                     //reset user payments on a new quote
                     while (tempUserPayments.Count > 0)
                     {
-                        // Payments go back in their original order. An exception thrown by
-                        // DoCertify skips this restore.
+                        // Payments go back in their original order. If DoCertify throws, the
+                        // catch below puts them back.
                         m_oQuote.QuotePayments.Add(tempUserPayments[0]);
                         tempUserPayments.RemoveAt(0);
                     }
@@ -116,6 +119,12 @@ namespace ZALDETIA.QuoteManagement
             catch
             {
                 dah_oRDARC = ReturnCodes.rdarcFail;
+                //reset user payments on a new quote
+                while (tempUserPayments.Count > 0)
+                {
+                    m_oQuote.QuotePayments.Add(tempUserPayments[0]);
+                    tempUserPayments.RemoveAt(0);
+                }
             }
             finally
             {
@@ -130,10 +139,10 @@ namespace ZALDETIA.QuoteManagement
                 RunDelegateOnThreadedUI(tb4, termDelegate, null);
 
                 //Added 80567   reset quote's UnitConfigurationSerialize after the Upload.
-                if (m_oQuote != null)
+                if (oQuote != null)
                 {
-                    m_oQuote.ResetUnitConfigurationSerialize();
-                    m_oQuote.ResetUnitDrawingSerialize();
+                    oQuote.ResetUnitConfigurationSerialize();
+                    oQuote.ResetUnitDrawingSerialize();
                 }
             }
         }

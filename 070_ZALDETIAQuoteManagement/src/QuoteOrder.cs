@@ -53,10 +53,9 @@ namespace ZALDETIA.QuoteManagement
 			// apply the culture only to the thread
 			System.Threading.Thread.CurrentThread.CurrentCulture = m_oAppObject.AppConfig.ApplicationCulture;
 			System.Threading.Thread.CurrentThread.CurrentUICulture = m_oAppObject.AppConfig.ApplicationCulture;
+			QuotePaymentList oQuotePaymentList = new QuotePaymentList();
 			try
 			{
-				QuotePaymentList oQuotePaymentList = new QuotePaymentList();
-
 				// for a new quote, do not try and send payments
 				if (string.IsNullOrEmpty(m_oQuote.QuoteNumber))
 				{
@@ -70,8 +69,7 @@ namespace ZALDETIA.QuoteManagement
 
 				// For a quote with no QuoteNumber the payments are held aside so DoOrder sends the
 				// quote without them; the loop above empties QuotePayments and the one below
-				// restores them in the same order. If DoOrder throws, the catch skips the restore
-				// and the payments stay only in the local list.
+				// restores them in the same order. If DoOrder throws, the catch restores them.
 				dah_oRDARC = m_oAppObject.RemoteDataAccess.DoOrder(m_oQuote, ref dah_sXMLMessage, dah_alHashCodes, Guid.Empty, m_oAppObject.User.Manufacturer);
 
 				if (string.IsNullOrEmpty(m_oQuote.QuoteNumber))
@@ -84,7 +82,16 @@ namespace ZALDETIA.QuoteManagement
 					}
 				}
 			}
-			catch { dah_oRDARC = ReturnCodes.BusinessLogicFailed; }
+			catch
+			{
+				dah_oRDARC = ReturnCodes.BusinessLogicFailed;
+				// move payments back
+				while (oQuotePaymentList.Count > 0)
+				{
+					m_oQuote.QuotePayments.Add(oQuotePaymentList[0]);
+					oQuotePaymentList.RemoveAt(0);
+				}
+			}
 			finally
 			{
 				// The serialization caches are reset whether or not the order succeeded.
