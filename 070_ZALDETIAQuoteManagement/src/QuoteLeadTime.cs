@@ -57,6 +57,7 @@ namespace ZALDETIA.QuoteManagement
 		{
 			IASIProgressCallback4 asyncCallback = o as IASIProgressCallback4;
 			ZALDETIAThreadBox4 oBox = (ZALDETIAThreadBox4)asyncCallback;
+			clsQuotation oQuote = m_oQuote;
 
 			ZALDETIAThreadBox4.NoParameterDelegate asyncInitDelegate = new ZALDETIAThreadBox4.NoParameterDelegate ( oBox.InitializeByDelegateOnly );
 			ZALDETIAThreadBox4.NoParameterDelegate asyncTermDelegate = new ZALDETIAThreadBox4.NoParameterDelegate ( oBox.TerminateByDelegateOnly );
@@ -91,7 +92,7 @@ namespace ZALDETIA.QuoteManagement
 			{
 				// dah_sXMLMessage receives the server's answer; it is cleared by the caller before
 				// each request.
-				dah_oRDARC = m_oAppObject.RemoteDataAccess.DoLeadTime ( m_oQuote, ref dah_sXMLMessage, dah_alHashCodes );
+				dah_oRDARC = m_oAppObject.RemoteDataAccess.DoLeadTime ( oQuote, ref dah_sXMLMessage, dah_alHashCodes );
 			}
 			catch
 			{
@@ -112,8 +113,11 @@ namespace ZALDETIA.QuoteManagement
 				RunDelegateOnThreadedUI ( oBox, asyncTermDelegate, null );
 
 				// Runs after every attempt, successful or not.
-				m_oQuote.ResetUnitConfigurationSerialize();
-				m_oQuote.ResetUnitDrawingSerialize();
+				if ( oQuote != null )
+				{
+					oQuote.ResetUnitConfigurationSerialize();
+					oQuote.ResetUnitDrawingSerialize();
+				}
 			}
 		}
 
@@ -144,6 +148,7 @@ namespace ZALDETIA.QuoteManagement
 
 				// The first dialog covers gathering the update time and the product checksums; its
 				// result lands in dah_oRDARC and dah_alHashCodes.
+				dah_oRDARC = ReturnCodes.ERR_GENERAL;
 				ThreadPool.QueueUserWorkItem ( new WaitCallback ( this.GetServerInfoThreaded ), tb3 );
 				tb3.ShowDialog ();
 				tb3.Dispose ();
