@@ -39,6 +39,7 @@ namespace ZALDETIA.QuoteManagement
         private QuoteStatus dah_Status;
         private ZALDETIAThreadBox4 dah_TB;
         private LineItemMasterHashCodeList dah_alHashCodes;
+        private ManualResetEvent dah_SaveDone = new ManualResetEvent(true);
 
         #endregion
 
@@ -104,8 +105,8 @@ namespace ZALDETIA.QuoteManagement
                 // Create blank quote payment list. We can't save payments if there isn't a quote number set.
                 ////////////////////////////////////
                 QuotePaymentList quotePaymentList = new QuotePaymentList();
-                // Payments are held back when the quote has no number yet. They are put back only
-                // after SaveQuote returns, by which time the quote has been numbered.
+                // Payments are held back when the quote has no number yet. They are put back
+                // after SaveQuote, whether it returns or throws.
                 if (String.IsNullOrEmpty(m_oQuote.QuoteNumber) == true)
                 {
                     // Move payments out of quote and into this temp list.
@@ -120,17 +121,22 @@ namespace ZALDETIA.QuoteManagement
                 }
 
                 //Note:  bool m_UpdateQuote was removed.  m_bUpdateQuoteStatus is temporary
-                dah_oRDARC = m_oAppObject.RemoteDataAccess.SaveQuote(m_oQuote, ref dah_sXMLMessage, dah_alHashCodes, m_bUpdateQuoteStatus);
-
-                if (quotePaymentList.Count > 0)
+                try
                 {
-                    // Put the payments back into the quote now that it has been saved and has a quote number.
-                    while (quotePaymentList.Count > 0)
+                    dah_oRDARC = m_oAppObject.RemoteDataAccess.SaveQuote(m_oQuote, ref dah_sXMLMessage, dah_alHashCodes, m_bUpdateQuoteStatus);
+                }
+                finally
+                {
+                    if (quotePaymentList.Count > 0)
                     {
-                        // The payments are re-added in their original order, after any payments
-                        // the save left in the quote.
-                        m_oQuote.QuotePayments.Add(quotePaymentList[0]);
-                        quotePaymentList.RemoveAt(0);
+                        // Put the payments back into the quote once the save has finished.
+                        while (quotePaymentList.Count > 0)
+                        {
+                            // The payments are re-added in their original order, after any payments
+                            // the save left in the quote.
+                            m_oQuote.QuotePayments.Add(quotePaymentList[0]);
+                            quotePaymentList.RemoveAt(0);
+                        }
                     }
                 }
             }
@@ -161,6 +167,8 @@ namespace ZALDETIA.QuoteManagement
                     m_oQuote.ResetUnitConfigurationSerialize();
                     m_oQuote.ResetUnitDrawingSerialize();
                 }
+
+                dah_SaveDone.Set();
             }
         }
 
@@ -219,8 +227,13 @@ namespace ZALDETIA.QuoteManagement
                 // The timing covers the whole dialog, including any time the user leaves it open.
                 DateTime dtStartStamp = DateTime.Now;
 
+                dah_SaveDone.Reset();
                 ThreadPool.QueueUserWorkItem(new WaitCallback(PerformThreadedServerClientCommunicationForServerSave), tb);
                 DialogResult dialogResult = tb.ShowDialog();
+                while (!dah_SaveDone.WaitOne(100, false))
+                {
+                    System.Windows.Forms.Application.DoEvents();
+                }
                 tb.Dispose();
                 tb = null;
 
@@ -375,6 +388,7 @@ namespace ZALDETIA.QuoteManagement
         {
             bool retVal = false;
             m_oQuote = oQuote;
+            dah_sXMLMessage = "";
 
             if (NoUI == true)
             {
@@ -389,6 +403,13 @@ namespace ZALDETIA.QuoteManagement
                 threadedDialog.ShowDialog();
                 threadedDialog.Dispose();
                 threadedDialog = null;
+            }
+
+            if (dah_oRDARC != ReturnCodes.Success)
+            {
+                ErrorMessage = String.IsNullOrEmpty(dah_sXMLMessage) ? QuoteManagementResources.Strings.GeneralNetworkErrorPleaseEnsureYourNetworkIsOperatingProperly : dah_sXMLMessage;
+                ErrorMessage = ErrorMessage.Replace("quote", this.m_oAppObject.AppConfig.SystemNameRetailQuoteSingular); //this is because DaltaRix getMessageText method doesn't use config value
+                return false;
             }
 
             string qNum = oQuote.QuotationID.ToString();
@@ -619,14 +640,6 @@ namespace ZALDETIA.QuoteManagement
                                                                                                                m_oAppObject.User.MachineID, 
                                                                                                                m_oAppObject.User.UserID,
                                                                                                                m_oQuote.QuotationID);
-                                    // If we're a CFS and we locked the quote because
-                                    // the quote is from the pending queue, we need to lock
-                                    // the quote again.
-                                    if (lockQuote)
-                                    {
-                                        string lockString = "";
-                                        m_oAppObject.RemoteDataAccess.GetQuoteLock(m_oQuote.QuotationID, m_oAppObject.User.UserID, ref lockString);
-                                    }
                                 }
                                 else
                                 {
@@ -639,6 +652,15 @@ namespace ZALDETIA.QuoteManagement
                                 dah_oRDARC = oRet;
                                 ReturnCodeErrorMessage message = new ReturnCodeErrorMessage(oRet);
                                 dah_sXMLMessage = QuoteManagementResources.Strings.SaveAttemptFailed + message.DisplayMessage;
+                            }
+
+                            // If we're a CFS and we locked the quote because
+                            // the quote is from the pending queue, we need to lock
+                            // the quote again.
+                            if (lockQuote)
+                            {
+                                string lockString = "";
+                                m_oAppObject.RemoteDataAccess.GetQuoteLock(m_oQuote.QuotationID, m_oAppObject.User.UserID, ref lockString);
                             }
                         }
                     }
