@@ -73,10 +73,13 @@ namespace ZALDETIA.QuoteManagement
 
             //Get the Warranty Information
             this.m_oWarrantyInfo = new ZALDETIA.CommonLibrary.Quotation.QuoteWarrantyInfo();
-            // From here on, m_oWarrantyInfo is the quote's own WarrantyInfo object. The Validating
-            // handlers and UpdateVintageDates change the quote's data as soon as they run, before
-            // Accept.
-            this.m_oWarrantyInfo = this.m_oQuote.WarrantyInfo;
+            // From here on, m_oWarrantyInfo is the quote's own WarrantyInfo object when the quote
+            // has one. The Validating handlers and UpdateVintageDates then change the quote's data
+            // as soon as they run, before Accept.
+            if (this.m_oQuote.WarrantyInfo != null)
+            {
+                this.m_oWarrantyInfo = this.m_oQuote.WarrantyInfo;
+            }
 
             // Set the datasource for the grid to be a datatable
             m_oDataSource = new DataTable();
@@ -620,7 +623,9 @@ namespace ZALDETIA.QuoteManagement
                             // numbers to 5 characters.
                             if (sTemp != string.Empty)
                             {
-                                oWarrantyLine.LineNumber = int.Parse(sTemp);
+                                int nLineNum;
+                                int.TryParse(sTemp, out nLineNum);
+                                oWarrantyLine.LineNumber = nLineNum;
                             }
                             else
                             {
@@ -630,7 +635,9 @@ namespace ZALDETIA.QuoteManagement
                             sTemp = oRow[COL_ITEM_NUM].ToString();
                             if (sTemp != string.Empty)
                             {
-                                oWarrantyLine.ItemNumber = int.Parse(sTemp);
+                                int nItemNum;
+                                int.TryParse(sTemp, out nItemNum);
+                                oWarrantyLine.ItemNumber = nItemNum;
                             }
                             else
                             {
