@@ -94,6 +94,7 @@ namespace ZALDETIA.RemoteDataAccess
             CultureInfo stringCulture = CultureInfo.InvariantCulture;
             Int32 leanInt32;
             Boolean parsedBoolean;
+            DateTime parsedDate;
             foreach (XmlNode node in rootNode.ChildNodes)
             {
                 if (node.NodeType == XmlNodeType.Element)
@@ -135,7 +136,13 @@ namespace ZALDETIA.RemoteDataAccess
                         case "AcquiredDate":
                             if (!string.IsNullOrEmpty(node.InnerText))
                             {
-                                this.AcquiredDate = Convert.ToDateTime(node.InnerText);
+                                // A date this culture cannot read (a server with other regional
+                                // settings) leaves AcquiredDate as it was instead of throwing, so
+                                // the lock's ID still reaches the caller.
+                                if (DateTime.TryParse(node.InnerText, out parsedDate))
+                                {
+                                    this.AcquiredDate = parsedDate;
+                                }
                             }
                             break;
                     }
