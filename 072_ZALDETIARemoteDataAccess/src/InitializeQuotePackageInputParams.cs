@@ -271,7 +271,7 @@ namespace ZALDETIA.RemoteDataAccess
                         }
                         break;
                     case "LineItemXML":
-                        this.LineItemXML = childNode.InnerXml;
+                        this.LineItemXML = childNode.OuterXml;
                         // When the count has not been read yet there is no array to fill, so
                         // loading waits for the LineItemCount case.
                         if (this.LineItems == null)
@@ -295,8 +295,8 @@ namespace ZALDETIA.RemoteDataAccess
         private void LoadLineItemXML()
         {
             XmlDocument xDoc = new XmlDocument();
-            // InnerXml holds only the LineItem siblings without a wrapper, so more than one of
-            // them is not a single well-formed document and LoadXml throws.
+            // The stored XML keeps the LineItemXML wrapper, so all LineItem children load as a
+            // single well-formed document.
             xDoc.LoadXml(LineItemXML);
             int index = 0;
             foreach (XmlNode childNode in xDoc.DocumentElement)
