@@ -73,10 +73,12 @@ namespace ZALDETIA.RemoteDataAccess
                 //set the root element 
                 myXmlWriter.WriteStartElement(SerializationName);
 
-                // KeyXML is written only for a non-null Keys array; KeyCount is never written, so
-                // on a round trip of this output Keys stays null after load.
+                // KeyCount and KeyXML are written only for a non-null Keys array.
                 if (this.Keys != null)
                 {
+                    myXmlWriter.WriteStartElement("KeyCount");
+                    myXmlWriter.WriteString(this.Keys.Length.ToString(numberFormat));
+                    myXmlWriter.WriteEndElement();
                     myXmlWriter.WriteStartElement("KeyXML");
                     foreach (Guid g in this.Keys)
                     {
@@ -159,7 +161,7 @@ namespace ZALDETIA.RemoteDataAccess
                         }
                         break;
                     case "KeyXML":
-                        this.KeyXML = childNode.InnerXml;
+                        this.KeyXML = childNode.OuterXml;
                         // Without a count there is no array yet, so the XML is only stored and is
                         // loaded later by the KeyCount case.
                         if (this.Keys == null)
@@ -179,8 +181,8 @@ namespace ZALDETIA.RemoteDataAccess
         private void LoadKeyXML()
         {
             XmlDocument xDoc = new XmlDocument();
-            // The stored InnerXml has no wrapper element, so two or more Key siblings do not form
-            // one document and LoadXml throws.
+            // The stored OuterXml keeps the KeyXML wrapper element, so the Key siblings form
+            // one document.
             xDoc.LoadXml(this.KeyXML);
             int index = 0;
             foreach (XmlNode childNode in xDoc.DocumentElement)
