@@ -380,9 +380,9 @@ namespace ZALDETIA.RemoteDataAccess
 
                 int lReason = 0;
 
-                // If the lock check itself does not succeed, nothing is uploaded and rtc keeps the
-                // value GetQuoteService set.
-                if (IsQuoteLocked(oQuote.QuotationID, ref lReason) == ReturnCodes.Success)
+                // If the lock check itself does not succeed, nothing is uploaded and rtc holds the
+                // result of the lock check.
+                if ((rtc = IsQuoteLocked(oQuote.QuotationID, ref lReason)) == ReturnCodes.Success)
                 {
                     LockReason reason = (LockReason)lReason;
                     // Only these three lock states allow a save. Every other state returns
@@ -406,23 +406,28 @@ namespace ZALDETIA.RemoteDataAccess
                         DowngradeQuoteToUseDefaultEncodingIfAppropriate(version, oQuote);
 
                         long[] arrQuoteChunkGUIDs = null;
-                        // If the quote chunks fail to upload, nothing else is sent and rtc keeps
-                        // the value GetQuoteService set. The serialize flags are also not reset on
-                        // that path.
+                        // If the quote chunks fail to upload, nothing else is sent and rtc is set
+                        // to Unsuccessful. The serialize flags are also not reset on that path.
                         if (ZipQuoteChunkNSaveToServer(ref arrQuoteChunkGUIDs, oQuote, xws, version))
                         {
                             LineItemMasterChunkIDList alLineItemMasterChunkIDList = new LineItemMasterChunkIDList();
 
-                            ZipLineItemsChunkNSaveToServer(alLineItemMasterChunkIDList, oQuote, alHashCodes, xws, version);
+                            bool bLinesUploaded = ZipLineItemsChunkNSaveToServer(alLineItemMasterChunkIDList, oQuote, alHashCodes, xws, version);
 
                             if (ChunkDisableCancel != null)
                             {
                                 ChunkDisableCancel(true);
                             }
 
-                            // When no lines had to be uploaded, the line save call is skipped and
-                            // counted as success, so the quote header is still saved.
-                            if (alLineItemMasterChunkIDList.Count > 0)
+                            // A line that failed to upload fails the save, and the quote header is
+                            // not saved without it. When no lines had to be uploaded, the line save
+                            // call is skipped and counted as success, so the quote header is still
+                            // saved.
+                            if (!bLinesUploaded)
+                            {
+                                rtc = ReturnCodes.Unsuccessful;
+                            }
+                            else if (alLineItemMasterChunkIDList.Count > 0)
                             {
                                 if (SetText != null)
                                 {
@@ -510,6 +515,10 @@ namespace ZALDETIA.RemoteDataAccess
                             {
                                 oQuote.QuoteAttachments.ClearDirtyBits();
                             }
+                        }
+                        else
+                        {
+                            rtc = ReturnCodes.Unsuccessful;
                         }
                     }
                     else
