@@ -507,7 +507,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 // The caller's list is replaced before the first attempt, so a failed call leaves
                 // it empty rather than holding earlier contents.
-                alTasks = new QuoteTaskList();
+                alTasks = new WorkflowTaskList();
                 ReturnCodes code = GetCustomProcessTasksForUserP(userID, manufacturer, groupIDs, ref alTasks);
                 if (code == ReturnCodes.InvalidSessionID)
                 {
