@@ -279,9 +279,8 @@ namespace ZALDETIA.RemoteDataAccess
                         this.UserID = new Guid(childNode.InnerText);
                         break;
                     case "MarginAmount":
-                        // InnerXml is used rather than InnerText, so escaped characters stay in
-                        // entity form; the numeric fields contain none, but the Disclaimer field
-                        // can.
+                        // InnerXml is used rather than InnerText; the numeric fields hold no
+                        // escaped characters, so both give the same text.
                         this.MarginAmount = float.Parse(childNode.InnerXml, numberFormat);
                         break;
                     case "MarginPercent":
@@ -325,9 +324,9 @@ namespace ZALDETIA.RemoteDataAccess
                         this.PricingType = (Quotation.MarkupTypes)Int32.Parse(childNode.InnerXml);
                         break;
                     case "Disclaimer":
-                        // InnerXml keeps entities such as &amp; escaped, so a disclaimer
-                        // containing markup characters does not come back exactly as written.
-                        this.Disclaimer = childNode.InnerXml;
+                        // InnerText unescapes entities such as &amp;, so a disclaimer
+                        // containing markup characters comes back exactly as written.
+                        this.Disclaimer = childNode.InnerText;
                         break;
                 }
             }
