@@ -536,7 +536,7 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus
         
         public SecureServices(WeltaRia.WebCommon.SessionToken session, string sessionID) 
         {
-            this.Url = global::ZALDETIA.RemoteDataAccess.Properties.Settings.Default.RemoteDataAccess_sQuote_QuoteService;
+            this.Url = global::ZALDETIA.RemoteDataAccess.Properties.Settings.Default.RemoteDataAccess_sParadigmPlus_SecureServices;
             if ((this.IsLocalFileSystemWebService(this.Url) == true)) {
                 this.UseDefaultCredentials = true;
                 this.useDefaultCredentialsSetExplicitly = false;

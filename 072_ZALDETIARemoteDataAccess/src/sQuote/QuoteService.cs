@@ -207,7 +207,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
             
         /// <remarks/>
         public QuoteService(WeltaRia.WebCommon.SessionToken session, string sessionID) {
-			this.Url = global::ZALDETIA.RemoteDataAccess.Properties.Settings.Default.RemoteDataAccess_sParadigmPlus_SecureServices;
+			this.Url = global::ZALDETIA.RemoteDataAccess.Properties.Settings.Default.RemoteDataAccess_sQuote_QuoteService;
 			if ((this.IsLocalFileSystemWebService(this.Url) == true)) {
                 this.UseDefaultCredentials = true;
                 this.useDefaultCredentialsSetExplicitly = false;
