@@ -67,7 +67,7 @@ namespace WeltaRia
         private System.Windows.Forms.RadioButton rbConfigurableParts;
         private System.Windows.Forms.Button btSelectNone;
         private PKToolsConfig m_oToolsConfig;
-        private int m_iPreviousBrand;
+        private int m_iPreviousBrand = -1;
         private System.ComponentModel.Container components = null;
 
 		public formUnitTest( PKDataCache oPKDataCache, bool LocalOnly, int DefaultBrandID )
@@ -742,6 +742,12 @@ namespace WeltaRia
                 eDataAccessType = LocalDataAccessTypes.CodeBase;
             else
                 eDataAccessType = LocalDataAccessTypes.Access;
+            int iRandomQuestionCount;
+            if (!Int32.TryParse(textRandomQuestionCount.Text, out iRandomQuestionCount))
+            {
+                textRandomQuestionCount.Focus();
+                return;
+            }
             CompiledPKDLLTypes eCompiledDLLType;
             if (radioButtonVBNET.Checked)
                 eCompiledDLLType = CompiledPKDLLTypes.VBNET;
@@ -750,7 +756,7 @@ namespace WeltaRia
 
             oProcess = new UnitTestProcess(
                 alWSID,
-                Int32.Parse(textRandomQuestionCount.Text),
+                iRandomQuestionCount,
                 radioRemote.Checked,
                 checkGrilles.Checked,
                 checkSoftLimit.Checked,
@@ -807,8 +813,8 @@ namespace WeltaRia
 
         private void checkVisibleUnitsOnly_CheckedChanged(object sender, System.EventArgs e)
         {
-            // Only the WSID list is reloaded, even when a quick-code type is showing.
-            if( !bLoading ) LoadWSIDs();
+            // Only the WSID list depends on this option, so it is reloaded only when WSIDs are showing.
+            if( !bLoading && m_eTestType == TestType.WSID ) LoadWSIDs();
         }
 
         private void cboBrands_SelectedIndexChanged(object sender, System.EventArgs e)
