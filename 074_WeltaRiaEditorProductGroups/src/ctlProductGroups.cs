@@ -69,6 +69,7 @@ namespace WeltaRiaEditor.ProductGroups
         /// <param name="ObjectID"></param>
         public void Initialize(SqlConnection PPlusConnection, LinkedObjectsForProductGroups eObjectType, int ObjectID, ProductGroupTypes type)
         {
+            m_IDisGuid = false;
             m_iObjectID = ObjectID;
             m_eProductGroupType = type;
             Initialize(PPlusConnection, eObjectType);
@@ -82,8 +83,7 @@ namespace WeltaRiaEditor.ProductGroups
         /// <param name="ObjectID"></param>
         public void Initialize(SqlConnection PPlusConnection, LinkedObjectsForProductGroups eObjectType, Guid ObjectID, ProductGroupTypes type)
         {
-            // Only this overload sets the Guid flag. The int overload keeps whatever flag value is
-            // already set.
+            // Only this overload sets the Guid flag. The int overload clears it.
             m_IDisGuid = true;
             m_gObjectID = ObjectID;
             m_eProductGroupType = type;
