@@ -284,12 +284,11 @@ namespace ZALDETIA.View.ViewGridAdapter
         /// <returns></returns>
         public static int CompareSingle(string sObj1, string sObj2)
         {
-            // This parses as Int32 rather than float, so decimal text such as "1.5" fails to parse
-            // and is ordered as text after the whole numbers.
-            Int32 i1, i2;
-            if (int.TryParse(sObj1, out i1))
+            // This parses as float, so decimal text such as "1.5" is ordered numerically.
+            float i1, i2;
+            if (float.TryParse(sObj1, out i1))
             {
-                if (Int32.TryParse(sObj2, out i2))
+                if (float.TryParse(sObj2, out i2))
                 {
                     return i1.CompareTo(i2);
                 }
@@ -300,7 +299,7 @@ namespace ZALDETIA.View.ViewGridAdapter
             }
             else
             {
-                if (Int32.TryParse(sObj2, out i2))
+                if (float.TryParse(sObj2, out i2))
                 {
                     return 1;
                 }
@@ -325,7 +324,7 @@ namespace ZALDETIA.View.ViewGridAdapter
             string sObj1LineItem1, sObj1LineItem2, sObj2LineItem1, sObj2LineItem2;
             // Expects the form "10 1 of 3". The first token is the order number and the text
             // between the first space and "of" is the sequence. If a space is present but "of" is
-            // not, the length goes negative and Substring throws.
+            // not, the sequence runs to the end of the value.
             sObj1 = sObj1.Trim();
             sObj2 = sObj2.Trim();
 
@@ -335,9 +334,9 @@ namespace ZALDETIA.View.ViewGridAdapter
             if (iPos1 > 0)   //There is more than one line item
             {
                 sObj1LineItem1 = sObj1.Substring(0, iPos1).Trim();  //It will be the entire item if there is no space
-                // This side searches for "of" from the start, while the second value searches from
-                // after the space.
-                sObj1LineItem2 = sObj1.Substring(iPos1, sObj1.IndexOf("of") - iPos1).Trim(); ;
+                // Both values search for "of" from after the space.
+                int iOf1 = sObj1.IndexOf("of", iPos1);
+                sObj1LineItem2 = sObj1.Substring(iPos1, (iOf1 < 0 ? sObj1.Length : iOf1) - iPos1).Trim(); ;
             }
             else
             {
@@ -350,7 +349,8 @@ namespace ZALDETIA.View.ViewGridAdapter
             if (iPos2 > 0)   //There is more than one line item
             {
                 sObj2LineItem1 = sObj2.Substring(0, iPos2).Trim();  //It will be the entire item if there is no space
-                sObj2LineItem2 = sObj2.Substring(iPos2, sObj2.IndexOf("of", iPos2) - iPos2).Trim();
+                int iOf2 = sObj2.IndexOf("of", iPos2);
+                sObj2LineItem2 = sObj2.Substring(iPos2, (iOf2 < 0 ? sObj2.Length : iOf2) - iPos2).Trim();
             }
             else
             {
