@@ -440,7 +440,7 @@ namespace ZALDETIA.SchedulerNET.Data
                     // shown.
                     lockInfo = RequestLock(config.FENMEROConnectionString, userID, moduleName, tableName, rowID, lockExpiration);
                 }
-                else if (allowUnlock && lockInfo.ExistingLockID != "0")
+                else if (allowUnlock && !String.IsNullOrEmpty(lockInfo.ExistingLockID) && lockInfo.ExistingLockID != "0")
                 {
                     // When the dialog is hidden the lock is neither released nor reported; the
                     // refused LockInfo is returned.
@@ -498,7 +498,7 @@ namespace ZALDETIA.SchedulerNET.Data
                 string userName = "";
                 // The same same-host rule as in the integer overload applies: a matching host name
                 // releases the existing lock with no prompt.
-                if (autoUnlock && Dns.GetHostName() == lockInfo.HostName)
+                if (autoUnlock && !String.IsNullOrEmpty(lockInfo.ExistingLockID) && Dns.GetHostName() == lockInfo.HostName)
                 {
                     //Locked ourself ... take away the lock and move on.
                     ReleaseLock(config.SchedulerConnectionString, lockInfo.ExistingLockID, config.UseFENMEROSchema);
@@ -507,9 +507,9 @@ namespace ZALDETIA.SchedulerNET.Data
                 }
                 else
                 {
-                    // Guid.Empty as ExistingLockID means no holder was described, so unlocking is
-                    // not offered.
-                    if(allowUnlock && lockInfo.ExistingLockID != System.Guid.Empty.ToString())
+                    // A null or Guid.Empty ExistingLockID means no holder was described, so
+                    // unlocking is not offered.
+                    if(allowUnlock && !String.IsNullOrEmpty(lockInfo.ExistingLockID) && lockInfo.ExistingLockID != System.Guid.Empty.ToString())
                     {
                         if (!HideDialog)
                         {
@@ -589,7 +589,7 @@ namespace ZALDETIA.SchedulerNET.Data
                 string userName = GetUserName(lockInfo.UserID, FENMEROConnection, 90);
 
                 // we didn't get the lock, get details of the existing lock
-                if (allowUnlock && lockInfo.ExistingLockID != "0")
+                if (allowUnlock && !String.IsNullOrEmpty(lockInfo.ExistingLockID) && lockInfo.ExistingLockID != "0")
                 {
                     if (ZALDETIABox.Show(String.Format("{0} locked this record at {1}.\n", userName, lockInfo.LockTime.ToString()) +
                         "Do you want to unlock this record?",
@@ -633,7 +633,7 @@ namespace ZALDETIA.SchedulerNET.Data
                 // User names come from the centerpoint database, while the lock itself lives in
                 // the scheduler database.
                 string userName = GetUserName(lockInfo.UserID, centerPointConn, 90);
-                if (allowUnlock && lockInfo.ExistingLockID != System.Guid.Empty.ToString())
+                if (allowUnlock && !String.IsNullOrEmpty(lockInfo.ExistingLockID) && lockInfo.ExistingLockID != System.Guid.Empty.ToString())
                 {
                     if (ZALDETIABox.Show(String.Format("{0} locked this record at {1}.\n", userName, lockInfo.LockTime.ToString()) +
                     "Do you want to unlock this record?",
