@@ -146,8 +146,8 @@ namespace WeltaRia
             bool loadChildren = false;
             oQuote = null;
 
-            // Offline non-manufacturers get no template, and oTemplate.ID would fail; the same
-            // null risk applies if no template matches the source quote.
+            // Offline non-manufacturers get no template, and then no quote is made. Online, a
+            // source quote that no template matches leaves oTemplate null, and oTemplate.ID fails.
             if (oAppObject.User.Manufacturer)
             {
                 oTemplate = oAppObject.RemoteDataAccessSQL.GetTemplateByQuoteID(sourceQuote.QuotationID);
@@ -214,7 +214,7 @@ namespace WeltaRia
                 oQ = sqo.LoadQuoteThreaded(oTemplate.QuoteID, new LineLoadingOptions { CheckLocking = true });
             }
 
-            if (oQ != null &&
+            if (oQ != null && oTemplate != null &&
                 ProcessTemplateQuote(oQ, oAppObject, loadChildren, programmingPoints,
                 parentControl, oTemplateInfo, oTemplate, out oQuote))
             {
@@ -641,7 +641,7 @@ namespace WeltaRia
                 {
                     // add it
                     var sqo = new SimpleQuoteOperations(oAppObject);
-                    AddTemplateToQuote(oQuote, oNewOptionInfo, oAppObject, sqo, dicTemplatesToCopy, dicQuantityChanges, lVendorLinesToUpdate, oNewInfo);
+                    AddTemplateToQuote(oQuote, oNewOptionInfo, oAppObject, sqo, dicTemplatesToCopy, dicQuantityChanges, lVendorLinesToUpdate, oBaseNewTemplate);
                 }
             }
 
@@ -720,15 +720,19 @@ namespace WeltaRia
 
                         for (int iIndex = 0; iIndex < oLIM.LineItems.Count; iIndex++)
                         {
-                            var oLI = (clsLineItem)oLIM.LineItems[iIndex];
+                            var oLI = (clsLineItem)oNewLIM.LineItems[iIndex];
 
                             //don't forget this
                             oLI.ShipDate = oQuote.ShipDate;
 
-                            // Each copied line must have a template line info with its original
-                            // ID; Find returning null would fail on the next line.
+                            // Each copied line should have a template line info with its original
+                            // ID; lines without one are skipped.
                             TemplateLineItemInfo oTemplateLineInfo =
                                 oTemplateInfo.LineItems.Find(line => line.TemplateLineItemID.Equals(oLI.OriginalLineItemID));
+                            if (oTemplateLineInfo == null)
+                            {
+                                continue;
+                            }
                             // Record where the line landed so removal and later option changes can
                             // find it.
                             oTemplateLineInfo.QuoteLineItemIndex = iIndex;
@@ -982,9 +986,10 @@ namespace WeltaRia
                     // only non-rolled-up adjustments have their own line to zero.
                     if (!oTemplateInfo.RolledUp && oInfo.ContractAdjustment) //if rolledup were done.
                     {
-                        oThisLI = FindQuoteAdjustmentLine(oInfo, oQuote, oThisLI.LineItemID);
-                        if (oThisLI != null)
+                        clsLineItem oAdjustmentLI = FindQuoteAdjustmentLine(oInfo, oQuote, oThisLI.LineItemID);
+                        if (oAdjustmentLI != null)
                         {
+                            oThisLI = oAdjustmentLI;
                             oThisLI.Quantity = 0;
                         }
                     }
