@@ -116,6 +116,7 @@ namespace WeltaRia
 
             // If three step is active, lock two step markup fields
             // If all three step pricing are false, lock fields.
+            bool bTwoStepShown = true;
             if (m_bTwoStepUser || m_bTwoStep || (m_oQuote.QuoteType != QuoteTypes.DealerQuote && 
                 m_oQuote.TwoStepMarginAmtPreference <= 0 &&
                 m_oQuote.TwoStepMarginPctPreference <= 0)
@@ -124,6 +125,7 @@ namespace WeltaRia
                 // Each hidden panel's height is taken off the form so it shrinks to fit. A panel
                 // must be subtracted only once.
                 this.pnlTwoStep.Visible = false;
+                bTwoStepShown = false;
                 this.Height -= this.pnlTwoStep.Height;
             }
 
@@ -310,19 +312,19 @@ namespace WeltaRia
 
                 // Panels that may already be hidden are checked first, so their height is not
                 // subtracted twice.
-                if (pnlTwoStep.Visible)
+                if (bTwoStepShown)
                 {
                     pnlTwoStep.Visible = false;
                     this.Height -= this.pnlTwoStep.Height;
                 }
 
-                if (pnlDiscount.Visible)
+                if (!DisplayAsMarkup())
                 {
                     pnlDiscount.Visible = false;
                     this.Height -= this.pnlDiscount.Height;
                 }
 
-                if (pnlInstallationCharges.Visible)
+                if (m_oLI != null)
                 {
                     pnlInstallationCharges.Visible = false;
                     this.Height -= this.pnlInstallationCharges.Height;
@@ -738,6 +740,7 @@ namespace WeltaRia
 				else
 				{
 					this.Close();
+					return;
 				}
             }
 
@@ -810,6 +813,7 @@ namespace WeltaRia
                             }
                         }
 
+                        if (m_oLI.InstallationCharges != null)
                         foreach (Charge charge in m_oLI.InstallationCharges)
                         {
                             // Only non-deleted charges in the current user context are updated.
