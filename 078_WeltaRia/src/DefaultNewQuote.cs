@@ -2494,7 +2494,10 @@ namespace WeltaRia
 
 					// Reached only when at least one row came back, though Items may still be
 					// empty if every row was Temporary.
-					listClients.Items[0].Selected = true;
+					if (listClients.Items.Count > 0)
+					{
+						listClients.Items[0].Selected = true;
+					}
 				}
 				
 				listClients.EndUpdate();
