@@ -283,11 +283,10 @@ namespace WeltaRia
                                     if ( !charge.Deleted && charge.UserContext == m_oAppObject.User.UserContext && charge.ApplyMarkups )
                                     { 
                                         // Setting Checked to true raises CheckedChanged, which
-                                        // sets m_bTotalCostDirty. The dialog therefore starts
-                                        // dirty whenever a charge already applies markups, and
-                                        // Accept then applies the line values even if nothing else
-                                        // was edited.
+                                        // sets m_bTotalCostDirty. Loading is no edit, so the flag
+                                        // is cleared again.
                                         chkApplyToInstallCharges.Checked = true;
+                                        m_bTotalCostDirty = false;
                                         break;
                                     }
                                 }

@@ -815,7 +815,10 @@ namespace WeltaRia
         {
             // Toggling this box marks the total dirty, so Save goes on to apply the changes to the
             // charges.
-            this.m_bTotalCostDirty = true;
+            if (!this.m_bLoading)
+            {
+                this.m_bTotalCostDirty = true;
+            }
         }
 
         /// <summary>
