@@ -483,7 +483,7 @@ namespace WeltaRia
 			{
 				// Skipping gPreviousID stops the walk from stepping straight back to the quote it
 				// came from. Skipping gCurrentID ignores a quote linked to itself.
-				if(ParentRelationship.ParentID != gPreviousID && ParentRelationship.ParentID != gCurrentID)
+				if(ParentRelationship.ParentID != gPreviousID && ParentRelationship.ParentID != gCurrentID && !alIDs.Contains(ParentRelationship.ParentID))
 				{
 					alIDs.Add(ParentRelationship.ParentID);
 					this.FindParentQuotes(ref alIDs, ParentRelationship.ParentID, gCurrentID);
@@ -501,7 +501,7 @@ namespace WeltaRia
 		{
 			foreach(QuoteRelationShip ChildRelationship in oDataAccess.LoadChildQuotes(gCurrentID))
 			{
-				if(ChildRelationship.ChildID != gPreviousID && ChildRelationship.ChildID != gCurrentID)
+				if(ChildRelationship.ChildID != gPreviousID && ChildRelationship.ChildID != gCurrentID && !alIDs.Contains(ChildRelationship.ChildID))
 				{
 					alIDs.Add(ChildRelationship.ChildID);
 					this.FindParentQuotes(ref alIDs, ChildRelationship.ChildID, gCurrentID);
