@@ -596,10 +596,9 @@ namespace WeltaRia
             // the configurator quote.
             if (!string.IsNullOrEmpty(txtClient.Text))
             {
-                // The result replaces the flag rather than adding to it. A cancelled reconfigure
-                // clears the unsaved marker set by an earlier one, although the favorite's line
-                // item master may already have been changed by the configurator.
-                m_IsUserModifyItem = ConfigureNewOrEditLIM();
+                // The result is added to the flag. A cancelled reconfigure keeps the unsaved
+                // marker set by an earlier one.
+                m_IsUserModifyItem = ConfigureNewOrEditLIM() || m_IsUserModifyItem;
             }
             else
             {
@@ -940,12 +939,14 @@ namespace WeltaRia
                                             {
                                                 // Overwrite takes the ID of the row selected in the
                                                 // list, so the saved favorite replaces that row. If
-                                                // no row is selected, GetSelectedFavorite's result
-                                                // is dereferenced here.
-                                                m_oFavorite.FavoriteID =
-                                                    m_ListFavoriteProductView.GetSelectedFavorite().FavoriteID;
-                                                m_oFavorite.UserAction = FavoriteActions.OverWiteFavorite;
-                                                isSuccessSave = true;
+                                                // no row is selected, nothing is saved.
+                                                Favorite selectedFavorite = m_ListFavoriteProductView.GetSelectedFavorite();
+                                                if (selectedFavorite != null)
+                                                {
+                                                    m_oFavorite.FavoriteID = selectedFavorite.FavoriteID;
+                                                    m_oFavorite.UserAction = FavoriteActions.OverWiteFavorite;
+                                                    isSuccessSave = true;
+                                                }
                                             }
                                         }
                                     }
