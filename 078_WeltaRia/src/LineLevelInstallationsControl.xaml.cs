@@ -416,7 +416,7 @@ namespace WeltaRia
                     foreach (Charge clCharge in m_oSelectedCharges)
                     {
                       
-                        if (selectedCharge.ChargeID == clCharge.ChargeID)
+                        if (!clCharge.Deleted && selectedCharge.ChargeID == clCharge.ChargeID)
                         {
                             RemoveCharge(clCharge);
                         }
@@ -483,10 +483,6 @@ namespace WeltaRia
                 if (Double.TryParse(tbWidth.Text, out dValue) && dValue > 0)
                 {
                     pricingUpdateRequired = (m_dWidthOverride != dValue);
-                    // Only a real change to a positive value sets DimensionOverridesChanged;
-                    // clearing an override does not set it.
-                    DimensionOverridesChanged |= pricingUpdateRequired;
-
                     m_dWidthOverride = dValue;
                 }
                 else
@@ -495,6 +491,9 @@ namespace WeltaRia
                     m_dWidthOverride = Double.NaN;
                 }
             }
+            // A real change to a positive value and clearing an override both set
+            // DimensionOverridesChanged.
+            DimensionOverridesChanged |= pricingUpdateRequired;
 
             // The override is stored in charge units; NaN passes through the conversion unchanged
             // as NaN.
@@ -521,8 +520,6 @@ namespace WeltaRia
                 if (Double.TryParse(tbHeight.Text, out dValue) && dValue > 0)
                 {
                     pricingUpdateRequired = (m_dHeightOverride != dValue);
-                    DimensionOverridesChanged |= pricingUpdateRequired;
-
                     m_dHeightOverride = dValue;
                 }
                 else
@@ -531,6 +528,7 @@ namespace WeltaRia
                     m_dHeightOverride = Double.NaN;
                 }
             }
+            DimensionOverridesChanged |= pricingUpdateRequired;
 
             m_oSelectedCharges.HeightOverride = GetConvertedDimension(m_dHeightOverride, true);
 
@@ -740,10 +738,10 @@ namespace WeltaRia
 
         private void SelectedInstallCharge_ChargeDeleted(Charge charge)
         {
-            // Matches by ID without checking Deleted, like the uncheck handler.
+            // Matches undeleted charges by ID, like the uncheck handler.
             foreach (Charge clCharge in m_oSelectedCharges)
             {
-                if (charge.ChargeID == clCharge.ChargeID)
+                if (!clCharge.Deleted && charge.ChargeID == clCharge.ChargeID)
                 {
                     RemoveCharge(clCharge);
                 }
