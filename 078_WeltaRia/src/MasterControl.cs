@@ -482,10 +482,7 @@ namespace WeltaRia
                 {
                     this.ctlTemplateInfo1.QuoteSetDirty -= new ZALDETIA.GeneralUI.ctlTemplateInfo.OnQuoteSetDirtyHandler(OnSetQuoteDirty);
                 }
-                if (customItemsControl != null)
-                {
-                    CustomItemsControl.CustomItemsLineItemChanged -= OnCustomItemsLineItemChanged;
-                }
+                CustomItemsControl.CustomItemsLineItemChanged -= OnCustomItemsLineItemChanged;
 
                 this.m_oQuote = null;
                 this.oAppObject = null;
@@ -1568,7 +1565,8 @@ namespace WeltaRia
                     this.customItemsControl.Initialize(m_oQuote, null, null, bReadOnly, oAppObject,
                                                        m_oProgrammingPoints);
                     // The handlers of this static event are attached to the custom items control
-                    // on every display of a quote that passes the checks above.
+                    // once, replacing any earlier attachment.
+                    this.customItemsControl.EngineerOrderDelegate -= EngineerOrderDelegate;
                     this.customItemsControl.EngineerOrderDelegate += EngineerOrderDelegate;
                 }
             }
@@ -1857,7 +1855,7 @@ namespace WeltaRia
             if (oAppObject != null && oAppObject.AppConfig != null && oAppObject.AppConfig.ProjectLevelDataForOpportunities)
             {
                 int projectID = ProjectsDataControlBusinessLogic.GetProjectID(oAppObject,
-                    m_oQuote.ProjectName, m_oQuote.Opportunity.ID);
+                    m_oQuote.ProjectName, m_oQuote.Opportunity?.ID);
                 if (projectID > 0)
                 {
                     m_oQuote.ProjectInfo = new ProjectData(projectID);
@@ -2288,8 +2286,7 @@ namespace WeltaRia
                      */
                     if (this.m_oQuote != null && this.AppObject.AppConfig.InstallationLinesEnabled == true)
                     {
-                        this.masterControlQoute1.ValidateInstallableAllLines();
-                        // Margins are recomputed after the installable check so each line's margin
+                        // Margins are recomputed before the installable check so each line's margin
                         // reflects the new client's pricing.
                         for (int i = 0; i < this.m_oQuote.LineItemMasters.Count; i++)
                         {
@@ -2299,6 +2296,7 @@ namespace WeltaRia
                                                             AppObject.AppConfig.UseCustomerListPrice,
                                                             true);
                         }
+                        this.masterControlQoute1.ValidateInstallableAllLines();
                     }
                     ReSetQuote(false);
 
@@ -2966,6 +2964,7 @@ public bool PerformEditRequest(clsLineItemMaster oLIM, QuoteInputData InputData,
                 {
                     if (m_oQuote.WorkflowQueueQuoteStatus > 0 && this.workflowQueueControl1 != null)
                     {
+                        workflowQueueControl1.EngineerOrderDelegate -= EngineerOrderDelegate;
                         workflowQueueControl1.EngineerOrderDelegate += EngineerOrderDelegate;
                         this.workflowQueueControl1.Initialize(m_oQuote, masterControlQoute1.ReadOnly, oAppObject,
                                                               m_oProgrammingPoints);
