@@ -149,7 +149,7 @@ namespace WeltaRia
             // bitbucket 868: When editing customer pricing, two-step users authorized to see pricing only see dealer pricing and price option grid cells that
             // can be edited. Under this condition it only shows the customer price button on the manufacturer quote.
             if (userObject.ValidateSecurity("TwoStep") &&
-                m_oQuote.QuoteType != QuoteTypes.ContractDocument &&
+                m_oQuote?.QuoteType != QuoteTypes.ContractDocument &&
                 userObject.ValidateSecurity(AppConfig.ContractorSecuritySetting))
             {
                 // This runs after the &= above, so this rule wins over the HideCustomerPriceButton
