@@ -164,7 +164,7 @@ namespace WeltaRia
 				// prices.
 				m_oEditItemShared.OnLineItemEdit(m_oQuote, oLIM.LineItemMasterID);
 				m_oEditItemShared.UpdateQuoteAfterLineChanges(m_oQuote, this.fCustomerDiscount);
-				this.LineItemEdited(oLIM.LineItemMasterID);
+				this.LineItemEdited?.Invoke(oLIM.LineItemMasterID);
 
 				if (m_oQuote.Status == CommonLibrary.Quotation.QuoteStatus.None || m_oQuote.Status == CommonLibrary.Quotation.QuoteStatus.OrderHeld)
 				{
