@@ -529,7 +529,7 @@ namespace WeltaRia
 				{
 					oLIM = FindSelectedLIM();
 				}
-				if (oLIM.LineItems.Count > 0)
+				if (oLIM != null && oLIM.LineItems.Count > 0)
 				{
 					// The first line item's order quantity is kept so a change made in the info
 					// dialog can be detected after it closes.
