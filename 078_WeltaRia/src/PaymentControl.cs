@@ -221,7 +221,7 @@ namespace WeltaRia
                         break;
                     case ControlStateEnum.Visible_Readonly:
                         maskEditControlAuthNumber.Visible = true;
-                        maskEditControlAuthNumber.Enabled = true;
+                        maskEditControlAuthNumber.Enabled = false;
                         lblAuthorizationNumber.Visible = true;
                         lblAuthorizationNumber.Enabled = false;
                         maskEditControlAuthNumber.ShowButtonVisible = m_IsUserAbleToSeeAuthNumber;                        
