@@ -232,9 +232,9 @@ namespace WeltaRia
 
                 this.SuspendLayout();
                 quoterHeaderDealerControl1.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
-                // The panel takes this control's own Location and Size, which are in the parent's
-                // coordinates. The four-side anchor then keeps the panel sized with this control.
-                quoterHeaderDealerControl1.Location = this.Location;
+                // The panel is placed at this control's own top-left corner and takes its Size.
+                // The four-side anchor then keeps the panel sized with this control.
+                quoterHeaderDealerControl1.Location = System.Drawing.Point.Empty;
                 quoterHeaderDealerControl1.Name = "quoterHeaderDealerControl1";
                 quoterHeaderDealerControl1.Size = this.Size;
 
