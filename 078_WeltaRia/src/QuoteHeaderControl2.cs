@@ -1094,7 +1094,7 @@ namespace WeltaRia
 				contactsControl1.ReadOnly = false;
 			}
 
-			if (oAppObject.User.ValidateSecurity("CannotEditClientInfo") || this.moQuote.clientinfo.WebContext == CommonLibrary.WebConfiguratorContext.EZOrder)
+			if (oAppObject.User.ValidateSecurity("CannotEditClientInfo") || (this.moQuote.clientinfo != null && this.moQuote.clientinfo.WebContext == CommonLibrary.WebConfiguratorContext.EZOrder))
 			{
 				cboContact.Enabled = false;
 				contactsControl1.ReadOnly = true;
@@ -1240,7 +1240,7 @@ namespace WeltaRia
 
 			if (oClient != null && oClient.ClientID != Guid.Empty)
 			{
-				CommonLibrary.CustomerContact oPrevContact = this.moQuote.clientinfo.CustomerContact;
+				CommonLibrary.CustomerContact oPrevContact = this.moQuote.clientinfo != null ? this.moQuote.clientinfo.CustomerContact : null;
 				
 				// fSettingText is cleared around SetContact so the default customer is fully
 				// applied to the quote. The caller's value is then restored.
@@ -1386,8 +1386,15 @@ namespace WeltaRia
 				foreach (TextBox curTextBox in m_lExtraFields)
 				{
 					// Each extra field is appended under QuoteHeaderData/QuoteHeader, which must
-					// already exist in the header XML. Nodes from earlier saves are not removed
-					// here.
+					// already exist in the header XML. Nodes from earlier saves with the same
+					// name are replaced.
+					for (int i = oQHDataParentNode.ChildNodes.Count - 1; i >= 0; i--)
+					{
+						if (oQHDataParentNode.ChildNodes[i].Name == curTextBox.Tag.ToString())
+						{
+							oQHDataParentNode.RemoveChild(oQHDataParentNode.ChildNodes[i]);
+						}
+					}
 					XmlNode oExtra = oDoc.CreateNode(XmlNodeType.Element, curTextBox.Tag.ToString(), "");
 					oExtra.InnerText = curTextBox.Text;
 					oQHDataParentNode.InsertAfter(oExtra, oQHDataParentNode.LastChild);
@@ -2500,7 +2507,7 @@ namespace WeltaRia
 			{
 				contactID = oNewContactInfo.ClientID;
 
-				CommonLibrary.CustomerContact oPrevContact = this.moQuote.clientinfo.CustomerContact;
+				CommonLibrary.CustomerContact oPrevContact = this.moQuote.clientinfo != null ? this.moQuote.clientinfo.CustomerContact : null;
 
 				SetContact(oNewContactInfo);
 				SetOpportunity(null);
@@ -2614,7 +2621,7 @@ namespace WeltaRia
 			// A cancelled search or empty result leaves the customer unchanged.
 			if (success && oNewContactInfo != null && oNewContactInfo.ClientID != Guid.Empty)
 			{
-				CommonLibrary.CustomerContact oPrevContact = this.moQuote.clientinfo.CustomerContact;
+				CommonLibrary.CustomerContact oPrevContact = this.moQuote.clientinfo != null ? this.moQuote.clientinfo.CustomerContact : null;
 
 				SetContact(oNewContactInfo);
 				CallCustomerSet(oNewContactInfo, false);
