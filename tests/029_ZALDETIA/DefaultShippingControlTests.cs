@@ -48,5 +48,30 @@ namespace Suite.Tests
             Assert.Equal(yard, app.User.ApplicationPreferences.DefaultShippingAddress);
             Directory.Delete(dir, true);
         }
+
+        // The preferences' default start tab is saved as the tab chosen, also where a hidden tab shifts the others up the
+        // list: with Sold To hidden, Line Items stays Line Items, the tab the quote window knows.
+        [Fact]
+        public void StartTabIsSavedAsTheTabChosenWhenATabIsHidden()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "st-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            new Encryption().Encrypt("<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:1/\"/></CONFIGURATION>", Path.Combine(dir, "Paradigm.config.enc"));
+            File.WriteAllText(Path.Combine(dir, "paradigmIP.config"), "<CONFIGURATION/>");
+            var app = new clsApplicationObject(new ApplicationObjectCreationParams
+                { AppPath = dir, AppConfig = new clsApplicationConfiguration(dir), SkipLocalDataAccessInitialization = true });
+            app.User = new ZALDETIA.User.clsUser();
+            app.User.ApplicationPreferences = new ApplicationPrefs(QuoteTabs.LineItems, false, LineItemControlViews.Full, false, 0);
+
+            using (var control = new QuoteControl())
+            {
+                control.CreateControl();
+                control.Initialize(app, new System.Collections.Generic.List<ConfiguratorChoice>(), false, true, false);
+                control.Save();
+            }
+
+            Assert.Equal(QuoteTabs.LineItems, app.User.ApplicationPreferences.DefaultStartTab);
+            Directory.Delete(dir, true);
+        }
     }
 }
