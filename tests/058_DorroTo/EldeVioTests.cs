@@ -49,5 +49,29 @@ namespace Suite.Tests
                 Assert.Null(grid.ToolTipText());
             }
         }
+
+        // A grid bound through a view, its tooltip column chosen before binding, shows the tooltip when the pointer
+        // comes to that column from another cell of the same row.
+        [Fact]
+        public void ToolTipColumnChosenBeforeBindingShowsOnAViewFromTheSameRow()
+        {
+            DataTable table = new DataTable();
+            table.Columns.Add("Code");
+            table.Columns.Add("Note");
+            table.Rows.Add("A", "first");
+            using (Form form = new Form())
+            {
+                HoverGrid grid = new HoverGrid { Dock = DockStyle.Fill };
+                form.Controls.Add(grid);
+                form.Show();
+                grid.UIBasedDisplayColumn = 1;
+                grid.DataSource = table.DefaultView;
+
+                grid.HoverCell(0, 0);
+                Assert.Null(grid.ToolTipText());
+                grid.HoverCell(0, 1);
+                Assert.Equal("first", grid.ToolTipText());
+            }
+        }
     }
 }
