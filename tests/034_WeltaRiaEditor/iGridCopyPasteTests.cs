@@ -54,5 +54,22 @@ namespace Suite.Tests
             Assert.Equal("Jamb", grid.Cells[1, 1].Value);
             Assert.Equal(new[] { 1 }, iGridHelper.GetSelectedRowNumbers(grid).ToArray());
         }
+
+        [Fact]
+        public void CopiedCellsPasteAtTheCurrentCellWhenNothingIsSelected()
+        {
+            iGrid grid = MakeGrid();
+            grid.Cells[0, 0].Value = 24;
+            grid.Cells[0, 1].Value = "Jamb";
+            iGridCopyPasteManager manager = new iGridCopyPasteManager();
+            grid.Rows[0].Selected = true;
+            manager.CopyCellsToClipboard(grid);
+
+            iGridHelper.ClearGridSelections(grid, true, true);
+            grid.SetCurCell(1, 0);
+            manager.PasteCellsFromClipboard(grid);
+            Assert.Equal(24, grid.Cells[1, 0].Value);
+            Assert.Equal("Jamb", grid.Cells[1, 1].Value);
+        }
     }
 }
