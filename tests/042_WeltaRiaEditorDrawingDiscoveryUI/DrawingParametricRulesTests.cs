@@ -34,5 +34,30 @@ namespace Suite.Tests
                 Assert.Same(casement.Parameters[2], ((DrawingParametricParameterControl)panel.Controls[2]).DataContext);
             }
         }
+
+        [Fact]
+        public void AParametricShownAgainListsAnAddedParameterOnce_AndOneNoLongerShownAddsNone()
+        {
+            DrawingParametric casement = new DrawingParametric { ID = 4, Name = "Casement" };
+            casement.Parameters.Add(new DrawingParametricParameter { ID = 9, Name = "Sash Width" });
+            DrawingParametric awning = new DrawingParametric { ID = 5, Name = "Awning" };
+            awning.Parameters.Add(new DrawingParametricParameter { ID = 12, Name = "Vent Height" });
+            using (Form host = new Form())
+            {
+                DrawingParametricParameterListingControl parameters = new DrawingParametricParameterListingControl();
+                host.Controls.Add(parameters);
+                parameters.DataContext = casement.Parameters;
+                parameters.DataContext = awning.Parameters;
+                parameters.DataContext = casement.Parameters;
+                FlowLayoutPanel panel = (FlowLayoutPanel)parameters.Controls.Find("oFlowPanel", true)[0];
+
+                casement.Parameters.Add(new DrawingParametricParameter { ID = 10, Name = "Sash Height" });
+                Assert.Equal(2, panel.Controls.Count);
+
+                awning.Parameters.Add(new DrawingParametricParameter { ID = 13, Name = "Vent Width" });
+                Assert.Equal(2, panel.Controls.Count);
+                Assert.Same(casement.Parameters[1], ((DrawingParametricParameterControl)panel.Controls[1]).DataContext);
+            }
+        }
     }
 }
