@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using Xunit;
 using ZALDETIA.AdvancedSearch;
 using ZALDETIA.ApplicationConfiguration;
@@ -31,6 +32,36 @@ namespace Suite.Tests
 
                 Assert.Contains(query.WhereClauses, w => w.Contains("QuoteNumber") && w.Contains("LIKE 'Q1%'"));
                 Assert.Contains(query.WhereClauses, w => w.Contains("PONumber") && w.Contains("= 'PO-7'"));
+            }
+            finally
+            {
+                lda.Dispose();
+                Directory.Delete(folder, true);
+            }
+        }
+
+        // A tablet quote search over its site measurement, follow-up and year built ranges: each range gets parameters of
+        // its own, so the SQL search declares no name twice.
+        [Fact]
+        public void TabletSearchGivesEachDateRangeItsOwnSqlParameters()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "advsearch" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            var appConfig = new clsApplicationConfiguration(folder, true);
+            var lda = new clsDataAccess(appConfig.ClientTaxCodeLocation, folder, appConfig.BrandFilter, appConfig);
+            lda.Initialize(folder + @"\centerpoint.db3");
+            try
+            {
+                var search = new BaseAdvancedSearch(Guid.NewGuid(), lda, appConfig);
+                search.InitializeTouchQuote();
+                Assert.True(search.SearchObject.Set(BaseAdvancedSearch.FieldName.SiteMeasurementDate, "2024-01-01 - 2024-01-31"));
+                Assert.True(search.SearchObject.Set(BaseAdvancedSearch.FieldName.FollowupDate, "2024-02-01 - 2024-02-29"));
+                Assert.True(search.SearchObject.Set(BaseAdvancedSearch.FieldName.YearBuilt, "1990-01-01 - 1999-12-31"));
+
+                SqlSearchParameters query = search.BuildSqlQuery();
+
+                Assert.Equal(6, query.SqlParameters.Count);
+                Assert.Equal(6, query.SqlParameters.ConvertAll(p => p.Name).Distinct().Count());
             }
             finally
             {
