@@ -65,5 +65,42 @@ namespace Suite.Tests
                 Assert.Same(vertical, item.Tag);
             }
         }
+
+        [Fact]
+        public void TextWithCheckBoxEditorShowsEachRowsOwnTextAndWritesItBackWhole()
+        {
+            using (Form form = new Form())
+            {
+                PropControl control = new PropControl { Dock = DockStyle.Fill };
+                form.Controls.Add(control);
+                form.Show();
+                Guid category = control.AddCategory("Delivery");
+                PropAttributeItem note = new PropAttributeItem("Note", "Checked - ship with the door");
+                note.Type = PropAttributeType.TextBoxWithCheckBox;
+                control.AddCategoryAttribute(category, ref note);
+                PropAttributeItem other = new PropAttributeItem("Other", "");
+                other.Type = PropAttributeType.TextBoxWithCheckBox;
+                control.AddCategoryAttribute(category, ref other);
+                string answer = null;
+                control.PropertyChanged += (o, e) => answer = e.StringAnswer;
+
+                Assert.True(control.SelectControl(note.ID));
+                TextBox text = control.Controls.OfType<TextBox>().Single();
+                CheckBox box = control.Controls.OfType<CheckBox>().Single();
+                Assert.Equal("ship with the door", text.Text);
+                control.CurrentControlUpdate();
+                Assert.Equal("Checked - ship with the door", note.Attribute);
+
+                Assert.True(control.SelectControl(other.ID));
+                Assert.Equal("", text.Text);
+                Assert.False(box.Checked);
+
+                Assert.True(control.SelectControl(note.ID));
+                box.Checked = false;
+                control.CurrentControlUpdate();
+                Assert.Equal("", note.Attribute);
+                Assert.Equal("False - ", answer);
+            }
+        }
     }
 }
