@@ -112,5 +112,24 @@ namespace Suite.Tests
             Assert.Same(byQty, grid.Columns[1].SortComparer);
             Assert.Equal(iGSortOrder.Descending, grid.Columns[1].SortOrder);
         }
+
+        // Work orders sort by order number and then by sequence, also where the sequence has no "of"; fractions sort by
+        // their value among whole numbers.
+        [Fact]
+        public void WorkOrdersAndFractionsSortByTheirNumbers()
+        {
+            var view = new View();
+            view.Fields.Add(new ViewField { ID = "wo", Name = "Work Order", ColumnType = typeof(ZALDETIA.CommonLibrary.Scheduling.WorkOrder), DefaultSortIndex = -1 });
+            view.Fields.Add(new ViewField { ID = "width", Name = "Width", ColumnType = typeof(float), DefaultSortIndex = -1 });
+            view.Add("10 1", "2");
+            var grid = new GroupGridControl();
+            new ShippingViewGridAdapter(grid) { AutoGroup = false }.LoadData(view);
+
+            IComparer workOrder = grid.Columns[0].SortComparer, width = grid.Columns[1].SortComparer;
+            Assert.True(workOrder.Compare("10 1", "10 2 of 3") < 0);
+            Assert.True(workOrder.Compare("10 3 of 3", "10 2") > 0);
+            Assert.True(width.Compare(1.5f.ToString(), "10") < 0);
+            Assert.True(width.Compare("2", 1.5f.ToString()) > 0);
+        }
     }
 }
