@@ -25,5 +25,23 @@ namespace Suite.Tests
             QuoteHeaderStatic.SetFieldDisplay(field, label, box, null);
             Assert.Equal("PO No.", label.Text);
         }
+
+        // A drop-down without a blank entry keeps a quote's missing value as a placeholder, and the next quote's value is
+        // still found past it.
+        [Fact]
+        public void AMissingValueKeepsAPlaceholderAndTheNextValueIsStillFound()
+        {
+            var doc = new System.Xml.XmlDocument();
+            doc.LoadXml("<Options><Option Name=\"Retail\" /><Option Name=\"Builder\" /></Options>");
+            var options = new ComboBoxOptionList(doc.DocumentElement);
+            var combo = new ComboBox();
+            options.PopulateComboBox(combo, null, false);
+
+            options.SetComboBoxOption(combo, null);
+            Assert.Null(((ComboBoxOption)combo.SelectedItem).Name);
+
+            options.SetComboBoxOption(combo, "Contract");
+            Assert.Equal("Contract", ((ComboBoxOption)combo.SelectedItem).Name);
+        }
     }
 }
