@@ -6,6 +6,7 @@ using Xunit;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.Constants;
+using ZALDETIA.CommonLibrary.TerminalServer;
 
 namespace Suite.Tests
 {
@@ -68,6 +69,44 @@ namespace Suite.Tests
             Assert.Null(type);
             Assert.Null(file);
             Directory.Delete(root, true);
+        }
+
+        // Under terminal services the PK database is shared from the versioned PK folder when the setting shares it
+        // and the version reaches its minimum; otherwise each session takes its own copy under the terminal server's
+        // database folder, also versioned.
+        [Fact]
+        public void UnderTerminalServicesTheConfiguratorFindsTheSharedOrThePerSessionPKDatabase()
+        {
+            string root = Path.Combine(Path.GetTempPath(), "h059ts" + System.Guid.NewGuid().ToString("N"));
+            string site = root + "\\Site1";
+            Directory.CreateDirectory(Path.Combine(root, "Site1", "PK7"));
+            File.WriteAllText(Path.Combine(root, "Site1", "PK7", GeneralConstants.PK_SQLITE_DATABASE_NAME), "");
+            var appConfig = new ParadigmPlusAppConfig((string)null)
+            {
+                UseSharedAppFolderForTerminalServices = true,
+                SharedDatabasesForTerminalServices = SharedDatabasesForTerminalServices.PK,
+                TerminalServicesSharedPKDatabaseMinimumPKVersion = 5,
+                TerminalServerDatabaseDirectory = root + "\\TS"
+            };
+            TerminalServer.ForceTerminalSessionForTesting = true;
+            try
+            {
+                var shared = new ConfiguratorFilePaths(appConfig, 7, site, "Site1", null);
+                Assert.Equal(site + "\\PK7", shared.MainPKDatabaseFolder);
+                shared.GetMainPKDatabaseFile(out DataProviderType? type, out string file);
+                Assert.Equal(DataProviderType.SQLite, type);
+                Assert.True(File.Exists(file));
+
+                appConfig.TerminalServicesSharedPKDatabaseMinimumPKVersion = 8;
+                var perSession = new ConfiguratorFilePaths(appConfig, 7, site, "Site1", null);
+                Assert.Equal(root + "\\TS\\Site1\\PK7", perSession.MainPKDatabaseFolder);
+                Assert.Equal(site + "\\PK7", perSession.MainPKDllFolder);
+            }
+            finally
+            {
+                TerminalServer.ForceTerminalSessionForTesting = false;
+                Directory.Delete(root, true);
+            }
         }
     }
 }
