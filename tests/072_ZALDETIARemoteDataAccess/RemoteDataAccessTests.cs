@@ -71,5 +71,63 @@ namespace Suite.Tests
                 Directory.Delete(dir, true);
             }
         }
+
+        // A save whose lock check fails on the server uploads nothing and hands back the lock check's answer, so the
+        // user is not told that the quote was saved.
+        [Fact]
+        public void SaveReportsAFailedLockCheckAndUploadsNothing()
+        {
+            var tcp = new TcpListener(IPAddress.Loopback, 0);
+            tcp.Start();
+            int port = ((IPEndPoint)tcp.LocalEndpoint).Port;
+            tcp.Stop();
+            var listener = new HttpListener();
+            listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
+            listener.Start();
+            var actions = new List<string>();
+            var replies = new Dictionary<string, string>
+            {
+                { "IsAlive", "<IsAliveResult>true</IsAliveResult>" },
+                { "InitializeVersioning", "<InitializeVersioningResult>Success</InitializeVersioningResult>" },
+                { "IsQuoteLocked", "<IsQuoteLockedResult>ServerError</IsQuoteLockedResult><LockedStatus>0</LockedStatus>" },
+            };
+            Task.Run(() =>
+            {
+                while (listener.IsListening)
+                {
+                    HttpListenerContext ctx;
+                    try { ctx = listener.GetContext(); } catch { return; }
+                    string action = ctx.Request.Headers["SOAPAction"].Trim('"').Substring("http://tempuri.org/".Length);
+                    lock (actions) actions.Add(action);
+                    string result;
+                    replies.TryGetValue(action, out result);
+                    byte[] reply = Encoding.UTF8.GetBytes("<?xml version=\"1.0\" encoding=\"utf-8\"?><soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Body><" +
+                        action + "Response xmlns=\"http://tempuri.org/\">" + result + "</" + action + "Response></soap:Body></soap:Envelope>");
+                    ctx.Response.ContentType = "text/xml; charset=utf-8";
+                    ctx.Response.ContentLength64 = reply.Length;
+                    ctx.Response.OutputStream.Write(reply, 0, reply.Length);
+                    ctx.Response.Close();
+                }
+            });
+            string dir = Path.Combine(Path.GetTempPath(), "rda-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            try
+            {
+                new ZALDETIA.CommonLibrary.Security.Encryption().Encrypt("<CONFIGURATION/>", Path.Combine(dir, "Paradigm.config.enc"));
+                File.WriteAllText(Path.Combine(dir, "paradigmIP.config"), "<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:" + port +
+                    "/\" QuoteService=\"quoteservice.asmx\" SecureService=\"secureservices.asmx\"/></CONFIGURATION>");
+                var rda = new ZALDETIA.RemoteDataAccess.RemoteDataAccess(new clsApplicationConfiguration(dir), new ZALDETIA.User.clsUser());
+                string xml = "";
+
+                Assert.Equal(ReturnCodes.ServerError, rda.SaveQuote(new ZALDETIA.CommonLibrary.Quotation.clsQuotation(), ref xml, new LineItemMasterHashCodeList(), false));
+                Assert.Contains("IsQuoteLocked", actions);
+                Assert.DoesNotContain(actions, a => a.StartsWith("InsertCompressedMessagesNQuotes") || a.StartsWith("SaveCompressed"));
+            }
+            finally
+            {
+                listener.Stop();
+                Directory.Delete(dir, true);
+            }
+        }
     }
 }
