@@ -1,6 +1,8 @@
 using System;
 using System.IO;
+using System.Xml;
 using Xunit;
+using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.SchedulerNET;
 
 namespace Suite.Tests
@@ -35,6 +37,23 @@ namespace Suite.Tests
             {
                 Directory.Delete(dir, true);
             }
+        }
+
+        // A scheduled component not yet shipped reads back from the XML it writes: its status, ship date and blank
+        // shipment come back as they were.
+        [Fact]
+        public void ComponentComesBackFromItsXml()
+        {
+            var component = new Component { Description = "Casement", ManufacturingStatus = ScheduledStatus.Scheduled, ShipDate = new DateTime(2026, 3, 14) };
+            var doc = new XmlDocument();
+            doc.LoadXml(component.GenerateXML());
+            var loaded = new Component();
+
+            Assert.Equal(string.Empty, loaded.LoadSerialization(doc.DocumentElement));
+            Assert.Equal("Casement", loaded.Description);
+            Assert.Equal(ScheduledStatus.Scheduled, loaded.ManufacturingStatus);
+            Assert.Equal(new DateTime(2026, 3, 14), loaded.ShipDate);
+            Assert.Equal(-1, loaded.ShipmentNumber);
         }
     }
 }
