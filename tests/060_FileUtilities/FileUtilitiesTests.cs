@@ -91,5 +91,14 @@ namespace Suite.Tests
             Assert.False(FU.IsFileBinary("README.TXT"));
             Assert.True(FU.IsFileBinary("setup.zip"));
         }
+
+        // A download whose ftp client run failed (here no client answers at all) is not reported as done.
+        [Fact]
+        public void WindowsFtp_FailedDownloadIsNotReportedAsDone()
+        {
+            string result = new WindowsFTP("127.0.0.1", "jdoe", "s3cret").DownloadFile("orders", Path.Combine(root, "in"), "a.csv", "a.csv");
+
+            Assert.False(string.IsNullOrEmpty(result));
+        }
     }
 }
