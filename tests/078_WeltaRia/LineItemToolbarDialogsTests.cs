@@ -1,9 +1,13 @@
+using System;
+using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using Moq;
 using WeltaRia;
 using Xunit;
+using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary.NameValue;
+using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
 
 namespace Suite.Tests
@@ -38,6 +42,33 @@ namespace Suite.Tests
             }
 
             Assert.Equal(new[] { "OTHERBRAND", "PROMO" }, line.Cast<DiscountCode>().Select(c => c.Name).OrderBy(n => n).ToArray());
+        }
+
+        // The line's customer price dialog, opened on a line whose installation charge takes the line's markups and accepted
+        // with nothing edited: the line is not repriced (TotalCostDirty) and the charge keeps its own markup.
+        [Fact]
+        public void CustomerPriceDialogAcceptedUnchangedRepricesNothing()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "cp-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            clsApplicationObject app = ProjectTreeAndQuoteTests.CreateApp(dir, Guid.NewGuid());
+            var line = new clsLineItem { MarkupPct = 0.25 };
+            var charge = new Charge { ApplyMarkups = true, UserContext = app.User.UserContext, MarkupPct = 0.1 };
+            line.InstallationCharges.Add(charge);
+            var master = new clsLineItemMaster();
+            master.AddLineItem(line);
+            var quote = new clsQuotation();
+            quote.LineItemMasters.Add(master);
+
+            using (var form = new CtrCustomPricing(line, app.LocalDataAccess, quote, app.User, false, false, app, false, null))
+            {
+                form.Show();
+                ((Button)form.Controls.Find("btnAccept", true)[0]).PerformClick();
+                Assert.False(form.TotalCostDirty);
+            }
+
+            Assert.Equal(0.1, charge.MarkupPct);
+            Directory.Delete(dir, true);
         }
     }
 }
