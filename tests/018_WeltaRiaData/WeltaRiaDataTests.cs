@@ -6,6 +6,7 @@ using System.Linq;
 using WeltaRia;
 using WeltaRia.Data;
 using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
 using Xunit;
 
 namespace Suite.Tests
@@ -82,5 +83,23 @@ namespace Suite.Tests
                 Assert.Null(da.GetQuickCode("NONE"));
             });
         }
+
+        [Fact]
+        public void SeriesWithANullOrNumericActiveFlagAreListed()
+        {
+            WithLocalDatabase(73, new[] {
+                "CREATE TABLE Templates (ID int, DisplayName text, BackEndName text, Active, Type int)",
+                "CREATE TABLE Windowsets (WindowSetID int, SeriesID int, Name text, ObjectTypeID int)",
+                "INSERT INTO Templates VALUES (1, 'Classic', 'CL', NULL, 1)",
+                "INSERT INTO Templates VALUES (2, 'Premium', 'PR', 1, 1)",
+                "INSERT INTO Windowsets VALUES (11, 1, 'DH', 0)",
+                "INSERT INTO Windowsets VALUES (12, 2, 'CA', NULL)" }, da =>
+            {
+                SeriesWindowSetInfoList series = da.GetSeries();
+                Assert.Equal(new[] { "Classic:False:11", "Premium:True:12" },
+                    series.Select(s => s.sSeriesDisplayName + ":" + s.bActiveSeries + ":" + s.iWindowSetID).OrderBy(s => s));
+            });
+        }
+
     }
 }
