@@ -101,5 +101,18 @@ namespace Suite.Tests
             });
         }
 
+        [Fact]
+        public void StandardsOfADatabaseWithoutTheirVisibilityColumnAreListedVisible()
+        {
+            WithLocalDatabase(74, new[] {
+                "CREATE TABLE WindowsetStandards (StandardID guid, Width real, Height real, Name text, HashValue int, WSID int)",
+                "INSERT INTO WindowsetStandards VALUES ('" + Guid.NewGuid() + "', 24, 36, '2436', 7, 11)",
+                "INSERT INTO WindowsetStandards VALUES ('" + Guid.NewGuid() + "', 30, 48, '3048', 8, 11)" }, da =>
+            {
+                StandardList standards = (StandardList)da.GetAllWindowSetStandards(11, null);
+                Assert.Equal(new[] { "2436", "3048" }, standards.Cast<Standard>().Select(s => s.Name));
+                Assert.All(standards.Cast<Standard>(), s => Assert.True(s.Visible));
+            });
+        }
     }
 }
