@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Collections.Generic;
 using System.Data.SQLite;
 using System.IO;
 using System.Linq;
@@ -112,6 +113,28 @@ namespace Suite.Tests
                 StandardList standards = (StandardList)da.GetAllWindowSetStandards(11, null);
                 Assert.Equal(new[] { "2436", "3048" }, standards.Cast<Standard>().Select(s => s.Name));
                 Assert.All(standards.Cast<Standard>(), s => Assert.True(s.Visible));
+            });
+        }
+
+        [Fact]
+        public void AGlassDefinitionOfTwoRequestedAnswersIsFoundUnderBothWithItsAnswersAndImages()
+        {
+            Guid question = Guid.NewGuid(), clear = Guid.NewGuid(), frosted = Guid.NewGuid();
+            WithLocalDatabase(75, new[] {
+                "CREATE TABLE DBSchema (SchemaVersion int)",
+                "INSERT INTO DBSchema VALUES (39)",
+                "CREATE TABLE EntryDoorGlassDefinitions (ID int, Name text, GroupID int)",
+                "CREATE TABLE EntryDoorGlassDefinitionToAnswer (GlassDefinitionID int, QuestionID guid, AnswerID guid)",
+                "CREATE TABLE EntryDoorGlassDefinitionToImage (GlassDefinitionID int, Height real, ImageFileName text, ImageIndex int, Width real)",
+                "INSERT INTO EntryDoorGlassDefinitions VALUES (5, 'Oval', 0)",
+                "INSERT INTO EntryDoorGlassDefinitionToAnswer VALUES (5, '" + question + "', '" + clear + "')",
+                "INSERT INTO EntryDoorGlassDefinitionToAnswer VALUES (5, '" + question + "', '" + frosted + "')",
+                "INSERT INTO EntryDoorGlassDefinitionToImage VALUES (5, 20, 'oval.png', 1, 10)" }, da =>
+            {
+                EntryDoorGlassDefinitionList found = da.GetEntryDoorGlassDefinitions(question, new List<Guid> { clear, frosted }, 0);
+                Assert.Equal(new[] { "Oval", "Oval" }, found.Select(d => d.Name));
+                Assert.All(found, d => Assert.Equal(new[] { clear, frosted }.OrderBy(g => g), d.QuestionsAnswers.Select(qa => qa.AnswerID).OrderBy(g => g)));
+                Assert.All(found, d => Assert.Equal("oval.png", d.Images.Single().ImageFileName));
             });
         }
     }
