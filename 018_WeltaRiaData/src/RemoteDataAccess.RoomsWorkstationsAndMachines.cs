@@ -178,115 +178,108 @@ namespace WeltaRia.Data
 		{
 			// An exception anywhere in this load is passed on to the caller, as in the local
 			// load, so no room is built on a question with missing or partial answers.
-			try
+			SqlCommand oCom;
+			AnswerInt oAnswer;
+			//get all answers 
+			using (SqlConnection oCon = GetSQLConnection())
 			{
-				SqlCommand oCom;
-				AnswerInt oAnswer;
-				//get all answers 
-				using (SqlConnection oCon = GetSQLConnection())
+
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
+				{
+					oCom = new SqlCommand("LoadRoomQuestionAnswers", oCon);
+					oCom.CommandType = CommandType.StoredProcedure;
+
+					SqlParameter oParam = new SqlParameter("@QuestionID", SqlDbType.Int);
+					oParam.Value = oQuestion.QuestionID;
+					oCom.Parameters.Add(oParam);
+				}
+				else
+				{
+					oCom = new SqlCommand(
+						"SELECT A.*" +
+						" FROM (RoomQuestions Q INNER JOIN RoomQuestionsToRoomAnswers QTA" +
+						" ON Q.QuestionID = QTA.QuestionID)" +
+						" INNER JOIN RoomAnswers A" +
+						" ON QTA.AnswerID = A.AnswerID" +
+						" WHERE QTA.QuestionID=@QuestionID" +
+						" ORDER BY AnswerOrder", oCon);
+					oCom.CommandType = CommandType.Text;
+
+					SqlParameter oParam = new SqlParameter("@QuestionID", SqlDbType.Int);
+					oParam.Value = oQuestion.QuestionID;
+					oCom.Parameters.Add(oParam);
+				}//if schema version check
+
+				SqlDataReader oReader = oCom.ExecuteReader();
+
+				while (oReader.Read())
 				{
 
-					if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
-					{
-						oCom = new SqlCommand("LoadRoomQuestionAnswers", oCon);
-						oCom.CommandType = CommandType.StoredProcedure;
+					oAnswer = new AnswerInt();
+					oAnswer.AnswerID = Convert.ToInt32(oReader["AnswerID"]);
+					oAnswer.AnswerID = Convert.ToInt32(oReader["AnswerID"]);
+					bool visible = Convert.ToBoolean(oReader["Visible"]);
+					oAnswer.Visible = visible;
+					oAnswer.DefaultVisible = visible;
+					oAnswer.DisplayName = DataAccessStatic.Translate(Convert.ToString(oReader["DisplayName"]),
+															   TranslationTables.RoomAnswers, oAnswer.ID.ToString(), "DisplayName", m_bEnableTranslator, m_oTranslator);
 
-						SqlParameter oParam = new SqlParameter("@QuestionID", SqlDbType.Int);
-						oParam.Value = oQuestion.QuestionID;
-						oCom.Parameters.Add(oParam);
+					// A NULL order leaves the answer's default Order. The cast requires the
+					// column to be an int.
+					if (oReader["AnswerOrder"] != System.DBNull.Value)
+					{
+						oAnswer.Order = (int)oReader["AnswerOrder"];
+					}
+
+					if (oReader["HelpImage"] != System.DBNull.Value)
+					{
+						// HasHelp is set only when the trimmed image name is not empty, so a
+						// blank or all-space value gives no help flag.
+						oAnswer.HelpImage = ((string)oReader["HelpImage"]).Trim();
+						if (oAnswer.HelpImage.Length > 0)
+						{
+							oQuestion.HasHelp = true;
+						}
+					}
+
+					if (oReader["HelpDescription"] != System.DBNull.Value)
+					{
+						oAnswer.HelpDescription =
+							 DataAccessStatic.Translate(Convert.ToString(oReader["HelpDescription"]),
+							 TranslationTables.RoomAnswers, oAnswer.ID.ToString(), "HelpDescription", m_bEnableTranslator, m_oTranslator).Trim();
+					}
+
+					if (oReader["BackendName"] != System.DBNull.Value)
+					{
+						oAnswer.BackendName = (string)oReader["BackendName"];
 					}
 					else
 					{
-						oCom = new SqlCommand(
-							"SELECT A.*" +
-							" FROM (RoomQuestions Q INNER JOIN RoomQuestionsToRoomAnswers QTA" +
-							" ON Q.QuestionID = QTA.QuestionID)" +
-							" INNER JOIN RoomAnswers A" +
-							" ON QTA.AnswerID = A.AnswerID" +
-							" WHERE QTA.QuestionID=@QuestionID" +
-							" ORDER BY AnswerOrder", oCon);
-						oCom.CommandType = CommandType.Text;
-
-						SqlParameter oParam = new SqlParameter("@QuestionID", SqlDbType.Int);
-						oParam.Value = oQuestion.QuestionID;
-						oCom.Parameters.Add(oParam);
-					}//if schema version check
-
-					SqlDataReader oReader = oCom.ExecuteReader();
-
-					while (oReader.Read())
-					{
-
-						oAnswer = new AnswerInt();
-						oAnswer.AnswerID = Convert.ToInt32(oReader["AnswerID"]);
-						oAnswer.AnswerID = Convert.ToInt32(oReader["AnswerID"]);
-						bool visible = Convert.ToBoolean(oReader["Visible"]);
-						oAnswer.Visible = visible;
-						oAnswer.DefaultVisible = visible;
-						oAnswer.DisplayName = DataAccessStatic.Translate(Convert.ToString(oReader["DisplayName"]),
-																   TranslationTables.RoomAnswers, oAnswer.ID.ToString(), "DisplayName", m_bEnableTranslator, m_oTranslator);
-
-						// A NULL order leaves the answer's default Order. The cast requires the
-						// column to be an int.
-						if (oReader["AnswerOrder"] != System.DBNull.Value)
-						{
-							oAnswer.Order = (int)oReader["AnswerOrder"];
-						}
-
-						if (oReader["HelpImage"] != System.DBNull.Value)
-						{
-							// HasHelp is set only when the trimmed image name is not empty, so a
-							// blank or all-space value gives no help flag.
-							oAnswer.HelpImage = ((string)oReader["HelpImage"]).Trim();
-							if (oAnswer.HelpImage.Length > 0)
-							{
-								oQuestion.HasHelp = true;
-							}
-						}
-
-						if (oReader["HelpDescription"] != System.DBNull.Value)
-						{
-							oAnswer.HelpDescription =
-								 DataAccessStatic.Translate(Convert.ToString(oReader["HelpDescription"]),
-								 TranslationTables.RoomAnswers, oAnswer.ID.ToString(), "HelpDescription", m_bEnableTranslator, m_oTranslator).Trim();
-						}
-
-						if (oReader["BackendName"] != System.DBNull.Value)
-						{
-							oAnswer.BackendName = (string)oReader["BackendName"];
-						}
-						else
-						{
-							// With no back end name, the raw, untranslated display name is used,
-							// the same rule as for questions.
-							oAnswer.BackendName = (string)oReader["DisplayName"];
-						}
-
-						if (oReader["FloatValue"] != System.DBNull.Value)
-						{
-							// The column must come back as a SQL float (double); it is narrowed to
-							// single precision.
-							oAnswer.FloatValue = Convert.ToSingle((double)oReader["FloatValue"]);
-						}
-
-						if (oReader["StringValue"] != System.DBNull.Value)
-						{
-							oAnswer.StringValue = DataAccessStatic.Translate((string)oReader["StringValue"],
-								TranslationTables.RoomAnswers, oAnswer.AnswerID.ToString(),
-								"StringValue", m_bEnableTranslator, m_oTranslator);
-						}
-
-						oQuestion.Answers.Add(oAnswer);
+						// With no back end name, the raw, untranslated display name is used,
+						// the same rule as for questions.
+						oAnswer.BackendName = (string)oReader["DisplayName"];
 					}
 
-					oReader.Close();
+					if (oReader["FloatValue"] != System.DBNull.Value)
+					{
+						// The column must come back as a SQL float (double); it is narrowed to
+						// single precision.
+						oAnswer.FloatValue = Convert.ToSingle((double)oReader["FloatValue"]);
+					}
+
+					if (oReader["StringValue"] != System.DBNull.Value)
+					{
+						oAnswer.StringValue = DataAccessStatic.Translate((string)oReader["StringValue"],
+							TranslationTables.RoomAnswers, oAnswer.AnswerID.ToString(),
+							"StringValue", m_bEnableTranslator, m_oTranslator);
+					}
+
+					oQuestion.Answers.Add(oAnswer);
 				}
 
-			}//end try..
-			catch
-			{
-				throw;
+				oReader.Close();
 			}
+
 		}//end LoadRoomQuestionAnswers
 		[Obsolete]
 		public object GetAllWorkStations(int type)
