@@ -298,7 +298,8 @@ namespace WeltaRia.Data
         /// <summary>
         /// Loads every DLL listed for this brand whose type is not excluded and files it in
         /// pkCache. This method sets m_sBrandFolder and clears m_sBrandDllPrefix as a side effect,
-        /// and LoadVBNETAssembly reads both to build the path. lstPKCacheExclusion must be non-null whenever DLL info is present.
+        /// and LoadVBNETAssembly reads both to build the path. lstPKCacheExclusion must be non-null
+        /// whenever DLL info is present.
         /// </summary>
         private void GeneratePKCacheForBrand(List<PKDLLTypes> lstPKCacheExclusion, Brand oCurrentBrand, PKCachedData pkCache, PKDataCache dataCache)
         {
