@@ -416,11 +416,6 @@ namespace ZALDETIA.Autoloader
 
 					// Create the read lock file.
 					FileInfo fiReadLock = new FileInfo(newSourceFile);
-					if (!fiReadLock.Directory.Exists)
-					{
-						returnCode = AutoloaderCacheCode.NoCacheOrError;
-						this.PostMessage("Error: The cache directory is no longer available.", "GetReadLock");
-					}
 					if (this.ValidateVersionFile(fiReadLock.Directory, FileVersion) != AutoloaderCacheCode.Success)
 					{
 						returnCode = AutoloaderCacheCode.NoCacheOrError;
