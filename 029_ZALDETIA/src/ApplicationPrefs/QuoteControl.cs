@@ -118,7 +118,7 @@ namespace ZALDETIA.ApplicationPrefs
 				if(!bSet) 
 				{
 					// The saved tab is hidden, so the last listed tab is used. For example, with
-					// Line Items hidden and LineItem saved, Sold To is selected if it is shown.
+					// Line Items hidden and LineItems saved, Sold To is selected if it is shown.
 					cmboDefaultStartTab.SelectedIndex = cmboDefaultStartTab.Items.Count-1;  
 				}
 			}
