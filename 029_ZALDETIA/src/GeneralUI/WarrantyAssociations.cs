@@ -42,8 +42,8 @@ namespace ZALDETIA.GeneralUI
         }
 
         /// <summary>
-        /// Rebuilt from the list on every read when warranties are available. CheckedItems also holds Indeterminate
-        /// (for-all-clients) items, so their IDs are returned too.
+        /// Rebuilt from the list on every read when warranties are available. CheckedItems also
+        /// holds Indeterminate (for-all-clients) items, so their IDs are returned too.
         /// </summary>
         public List<Int32> AssociatedWarranties
         {
