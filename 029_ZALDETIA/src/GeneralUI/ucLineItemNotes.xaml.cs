@@ -83,7 +83,8 @@ namespace ZALDETIA.GeneralUI
             m_eNotesStuctureVersion = NotesHelper.GetDataStructure(Document);
             m_oAssessmentColumnsWithAssociatedNotes = NotesHelper.GetAssessmentColumnsFromXML(Document);
 
-            // Holds the child position of the first visible note that already has data, or -1 if there is none.
+            // Holds the child position of the first visible note that already has data, or -1 if
+            // there is none.
             int i = -1; // Current index to enable;
             int ButtonIndex = 0, h;
             NoteRuntimeInformation oNoteRuntimeInformation;
