@@ -68,8 +68,8 @@ namespace WeltaRia.TouchQuote
             btnSpace.IsEnabled = allowFraction;
 
             txtNumber.Style = UIHelper.GetStyle(StyleTarget.TextBoxStyle, "NumericPrompt", styles);
-            // Whole numbers are capped at two characters and decimals or fractions at twelve; HandleNewText
-            // applies the same cap to keypad input.
+            // Whole numbers are capped at two characters and decimals or fractions at twelve;
+            // HandleNewText applies the same cap to keypad input.
             txtNumber.MaxLength = (AllowFloat || allowFraction) ? 12 : 2;
             
             this.Style = UIHelper.GetStyle(StyleTarget.UserControlStyle, "NumericPrompt", styles);
