@@ -33,9 +33,9 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
 
             if (this.DataContext != null)
             {
-                // The handler is attached each time a non-null list is set and is detached
-                // from the earlier list first. ResetBindings then raises Reset, which builds the first set
-                // of child controls.
+                // The handler is attached each time a non-null list is set and is detached from
+                // the earlier list first. ResetBindings then raises Reset, which builds the first
+                // set of child controls.
                 var oList = this.DataContext;
                 oList.ListChanged += new ListChangedEventHandler(DataContext_ListChanged);
                 oDetachListChanged = () => { oList.ListChanged -= new ListChangedEventHandler(DataContext_ListChanged); };
