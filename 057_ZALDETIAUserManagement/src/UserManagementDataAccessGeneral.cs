@@ -830,7 +830,8 @@ namespace ZALDETIA.UserManagement
 			// a user without a new password keeps the old credentials.
 			if (User.Password.Trim() != string.Empty)
 			{
-                // The plain Password column, when the table has one, is cleared; only the hash is kept.
+                // The plain Password column, when the table has one, is cleared; only the hash
+                // is kept.
                 if (DataRow.Table.Columns.Contains("Password"))
                 {
                     DataRow["Password"] = DBNull.Value;
