@@ -258,7 +258,8 @@ namespace ZALDETIA.PriceMods
 				return;
 
 			// The selected row's position is mapped to the list index, skipping entries hidden from
-			// this user, so rows in this category must be added and removed in step with m_alPriceModifiers.
+			// this user, so rows in this category must be added and removed in step with
+			// m_alPriceModifiers.
 			clsNameValueVisible priceMod = ((List<clsNameValueVisible>)m_alPriceModifiers)[GetListIndex(m_alPriceModifiers, iSelectIndex)];
 
 			FormAddEditPriceMods frmPriceMods = new FormAddEditPriceMods();
