@@ -198,8 +198,8 @@ namespace DorroTo.LimitationControl
             }
             else
             {
-                // Without an icon the entry keeps a fixed height of 15 pixels at 96 DPI, whatever the text
-                // length.
+                // Without an icon the entry keeps a fixed height of 15 pixels at 96 DPI, whatever the
+                // text length.
                 this.m_nHeight = Convert.ToInt32(MyConstants.MAX_MESSAGE_HEIGHT * Graphics.DpiX / 96);
 
                 this.RC_Limitation = new Rectangle(m_ptStartLocation, new Size(this.m_nWidth, this.m_nHeight));
