@@ -1178,8 +1178,8 @@ namespace ZALDETIA.QuoteManagement
 			{
 				// store PO line item info
 				m_oLineItem.SetAllRoom(this.txtLocation.Text);
-				// ValidateData already ran ValidateQuantity under the same condition before
-				// SaveData was called.
+				// ValidateData ran ValidateQuantity under the same condition, which lets text that
+				// does not parse through as 0, so it is read as 0 here too.
 				float orderQty = 0;
 				float.TryParse(this.txtQuantity.Text, out orderQty);
 				if (this.cbTaskID.SelectedItem != null)
