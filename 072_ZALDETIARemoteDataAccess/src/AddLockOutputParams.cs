@@ -84,7 +84,7 @@ namespace ZALDETIA.RemoteDataAccess
         }
         /// <summary>
         /// Elements that are absent keep their current values, and unknown names are skipped. A
-        /// UserID that is not a Guid, or an AcquiredDate that does not parse, throws.
+        /// UserID that is not a Guid throws; an AcquiredDate that does not parse is skipped.
         /// </summary>
         public void LoadSerialization(XmlNode rootNode)
         {
