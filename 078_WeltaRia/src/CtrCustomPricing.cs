@@ -813,33 +813,35 @@ namespace WeltaRia
                         }
 
                         if (m_oLI.InstallationCharges != null)
-                        foreach (Charge charge in m_oLI.InstallationCharges)
                         {
-                            // Only non-deleted charges in the current user context are updated.
-                            // This is the same filter that sets the checkbox on load.
-                            if (charge.Deleted == false && charge.UserContext == m_oAppObject.User.UserContext)	// don't bother updating deleted charges - they are not actuall in the FPTAO
+                            foreach (Charge charge in m_oLI.InstallationCharges)
                             {
-                                int multiplier;
-                                // Charges store the markup negated on discount quotes. Example: a
-                                // 10% discount is stored as MarkupPct -0.10.
-                                if (m_oQuote.MarkupType == MarkupTypes.Discount)
-                                    multiplier = -1;
-                                else
-                                    multiplier = 1;
-
-                                charge.ApplyMarkups = chkApplyToInstallCharges.Checked ? true : false;
-                                charge.MarkupAmt = m_dMarkupAmt * multiplier;
-                                charge.MarkupPct = m_dMarkupPct * multiplier;
-
-                                // Tax rates are copied only to charges marked customer-taxable.
-                                // Other charges keep their own rates.
-                                if (charge.CustomerIsTaxable)
+                                // Only non-deleted charges in the current user context are updated.
+                                // This is the same filter that sets the checkbox on load.
+                                if (charge.Deleted == false && charge.UserContext == m_oAppObject.User.UserContext)	// don't bother updating deleted charges - they are not actuall in the FPTAO
                                 {
-                                    charge.Tax1 = m_dTax1;
-                                    charge.Tax2 = m_dTax2;
-                                }
+                                    int multiplier;
+                                    // Charges store the markup negated on discount quotes. Example: a
+                                    // 10% discount is stored as MarkupPct -0.10.
+                                    if (m_oQuote.MarkupType == MarkupTypes.Discount)
+                                        multiplier = -1;
+                                    else
+                                        multiplier = 1;
+
+                                    charge.ApplyMarkups = chkApplyToInstallCharges.Checked ? true : false;
+                                    charge.MarkupAmt = m_dMarkupAmt * multiplier;
+                                    charge.MarkupPct = m_dMarkupPct * multiplier;
+
+                                    // Tax rates are copied only to charges marked customer-taxable.
+                                    // Other charges keep their own rates.
+                                    if (charge.CustomerIsTaxable)
+                                    {
+                                        charge.Tax1 = m_dTax1;
+                                        charge.Tax2 = m_dTax2;
+                                    }
                                 
-                                charge.Dirty = true;
+                                    charge.Dirty = true;
+                                }
                             }
                         }
                     }
