@@ -78,8 +78,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             }
             else if (Type == SimpleRuleTypes.SetDrawingParameterValue)
             {
-                // All drawing-parameter rules are loaded, whatever parametric each one is assigned to,
-                // unlike the single-rule lookup.
+                // All drawing-parameter rules are loaded, whatever parametric each one is assigned
+                // to, unlike the single-rule lookup.
                 foreach (SetParameterValueDrawingRule rule in CoreRoutines.GetRulesByType(Type))
                 {
                     rules.Add(rule);
