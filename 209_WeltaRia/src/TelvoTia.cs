@@ -186,9 +186,9 @@ namespace WeltaRia
         }
 
         /// <summary>
-        /// The brand folder and brand ID are saved here and restored at the end, because
-        /// GeneratePKCacheForBrand overwrites them for each brand. Object requests made later must
-        /// see the factory's own brand again.
+        /// The brand folder, DLL prefix and brand ID are saved here and restored at the end,
+        /// because GeneratePKCacheForBrand overwrites them for each brand. Object requests made
+        /// later must see the factory's own brand again.
         /// </summary>
         public object GeneratePKCache(List<PKCommonLibrary.PKDLLTypes> lstPKCacheExclusion, ZALDETIA.CommonLibrary.Brands.BrandList brandsToCache, ApplicationConfiguration.clsApplicationConfiguration appConfig, object MRUInformation, bool allowLimitedCache)
         {
