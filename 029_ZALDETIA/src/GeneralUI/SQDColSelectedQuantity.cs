@@ -232,7 +232,7 @@ namespace ZALDETIA.GeneralUI
                     {
                         bHasDecimal = false;
                     }
-                    else if (Convert.ToInt32(sNumbers[1]) == 0)
+                    else if (sNumbers[1].Trim('0').Length == 0)
                     {
                         bHasDecimal = false;
                     }
