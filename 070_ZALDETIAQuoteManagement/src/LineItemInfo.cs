@@ -808,7 +808,7 @@ namespace ZALDETIA.QuoteManagement
 			this.m_bDollarChange = true;
 			this.txtNetPrice.Text = dDiscount.ToString("C");
 			this.m_bDollarChange = false;
-			this.txtExtNetPrice.Text = dExtNetPrice.ToString("C");
+			this.txtExtNetPrice.Text = dNetPrice.ToString("C");
 			
 			// A non-discountable line shows 0 applied, while the effective value is still shown.
 			if(this.chkDiscountable.Checked)
@@ -2095,7 +2095,7 @@ namespace ZALDETIA.QuoteManagement
 
                 ZALDETIA.CommonLibrary.Pricing.GetMarkupPctForNetTarget(this.m_oQuote.MarkupType == MarkupTypes.CostBasedMarkup,
                     m_oAppObject.AppConfig.PercentRoundingPrecision,
-                    dTmpDiscount, this.m_dNetPrice, dTmpListPrice,
+                    dTmpExtNetPrice, this.m_dNetPrice, dTmpListPrice,
                     ref this.m_dEffectiveMarkupPct, ref this.m_dAppliedMarkupPct);
 
 				this.txtNetPrice.BackColor = SystemColors.Window;
