@@ -300,18 +300,16 @@ namespace WeltaRia.Data
 				{
 					while(oDataReader.Read())
 					{
-						EntryDoorGlassDefinition edefGlass = new EntryDoorGlassDefinition();
-						edefGlass.ID	= Int32.Parse(Convert.ToString(oDataReader["ID"]));
-						edefGlass.Name	= Convert.ToString(oDataReader["Name"]);
+						int iGlassDefId = Int32.Parse(Convert.ToString(oDataReader["ID"]));
+						EntryDoorGlassDefinition edefGlass;
 						// A definition linked to several of the answers comes back once per
 						// answer. Every row with the same ID shares one object.
-						if (dictGlassDefsById.ContainsKey(edefGlass.ID))
+						if (!dictGlassDefsById.TryGetValue(iGlassDefId, out edefGlass))
 						{
-							edefGlass = dictGlassDefsById[edefGlass.ID];
-						}
-						else
-						{
-							dictGlassDefsById.Add(edefGlass.ID, edefGlass);
+							edefGlass = new EntryDoorGlassDefinition();
+							edefGlass.ID	= iGlassDefId;
+							edefGlass.Name	= Convert.ToString(oDataReader["Name"]);
+							dictGlassDefsById.Add(iGlassDefId, edefGlass);
 						}
 						Guid answerId	= new Guid(oDataReader["AnswerID"].ToString());
 						if (!dictGlassDefsPerAnswer.ContainsKey(answerId))
