@@ -217,7 +217,6 @@ namespace WeltaRia.Data
 
 					oAnswer = new AnswerInt();
 					oAnswer.AnswerID = Convert.ToInt32(oReader["AnswerID"]);
-					oAnswer.AnswerID = Convert.ToInt32(oReader["AnswerID"]);
 					bool visible = Convert.ToBoolean(oReader["Visible"]);
 					oAnswer.Visible = visible;
 					oAnswer.DefaultVisible = visible;
