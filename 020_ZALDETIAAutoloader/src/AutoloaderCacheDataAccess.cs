@@ -218,15 +218,7 @@ namespace ZALDETIA.Autoloader
 					returnCode = AutoloaderCacheCode.MaybeWriter;
 
 					// Check the total size of the cached file(s).
-					if (!fileChunkSize.HasValue)
-					{
-						returnCode = AutoloaderCacheCode.MaybeWriter;
-					}
-					else if (this.ValidateCacheFileSize(diCache, FileFormat, fileChunkSize, ref cacheValidationErrors, includeSubFolders))
-					{
-						returnCode = AutoloaderCacheCode.MaybeWriter;
-					}
-					else
+					if (fileChunkSize.HasValue && !this.ValidateCacheFileSize(diCache, FileFormat, fileChunkSize, ref cacheValidationErrors, includeSubFolders))
 					{
 						returnCode = AutoloaderCacheCode.LocalWriter;
 					}
@@ -298,15 +290,7 @@ namespace ZALDETIA.Autoloader
 					returnCode = AutoloaderCacheCode.MaybeWriter;
 
 					// Check the total file chunk size(s)
-					if (!fileChunkSize.HasValue)
-					{
-						returnCode = AutoloaderCacheCode.MaybeWriter;
-					}
-					else if (this.ValidateUnzippedCacheFileSize(diCache, BrandNamesToSkip, fileChunkSize, ref cacheValidationErrors))
-					{
-						returnCode = AutoloaderCacheCode.MaybeWriter;
-					}
-					else
+					if (fileChunkSize.HasValue && !this.ValidateUnzippedCacheFileSize(diCache, BrandNamesToSkip, fileChunkSize, ref cacheValidationErrors))
 					{
 						returnCode = AutoloaderCacheCode.LocalWriter;
 					}
