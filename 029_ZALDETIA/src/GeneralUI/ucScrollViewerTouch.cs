@@ -29,11 +29,7 @@ namespace ZALDETIA.GeneralUI
 
             // The indicator depends on extent, offset, viewport and actual height, so it is
             // recomputed whenever any of the four changes.
-            DependencyPropertyDescriptor.FromProperty(ScrollViewer.ExtentHeightProperty, typeof(ScrollViewer)).AddValueChanged(this.sv, new EventHandler(this.RefreshScrollBarUI));
-            DependencyPropertyDescriptor.FromProperty(ScrollViewer.VerticalOffsetProperty, typeof(ScrollViewer)).AddValueChanged(this.sv, new EventHandler(this.RefreshScrollBarUI));
-            DependencyPropertyDescriptor.FromProperty(ScrollViewer.ViewportHeightProperty, typeof(ScrollViewer)).AddValueChanged(this.sv, new EventHandler(this.RefreshScrollBarUI));
-            DependencyPropertyDescriptor.FromProperty(FrameworkElement.ActualHeightProperty, typeof(ScrollViewer)).AddValueChanged(this.sv, new EventHandler(this.RefreshScrollBarUI));
-            this.bScrollBarHandlersAttached = true;
+            this.SetScrollBarHandlers(true);
             this.Loaded += (s, e) => this.SetScrollBarHandlers(true);
             this.Unloaded += (s, e) => this.SetScrollBarHandlers(false);
         }
