@@ -396,11 +396,7 @@ namespace ZALDETIA.GeneralUI
                     byte[] bytData = ZALDETIA.CommonLibrary.Zip.UnZipDataByte(oAttachment.AttachmentData);
                     try
                     {
-                        using (FileStream stmData = new FileStream(sTempName, FileMode.Create, FileAccess.Write))
-                        {
-                            stmData.Write(bytData, 0, bytData.Length);
-                            stmData.Close();
-                        }
+                        File.WriteAllBytes(sTempName, bytData);
                     }
                     catch (IOException ex)
                     {
