@@ -190,6 +190,7 @@ namespace ZALDETIA.GeneralUI
                 // RelatedUsers starts with none assigned.
                 if (qph.RelatedUsers == null)
                     qph.RelatedUsers = new List<Guid>();
+                // The edits shown for the header being left are written back into it first.
                 if (Visible)
                     CollectUsers();
                 m_oShownHeader = qph;
@@ -220,18 +221,6 @@ namespace ZALDETIA.GeneralUI
                     }
                 }
             }
-        }
-
-        /// <summary>
-        /// This will hold on to any changes made before assigning to another header.
-        /// </summary>
-        /// <param name="sender">Combo Box</param>
-        /// <param name="e">Click</param>
-        private void cboQuoteHeader_Click(object sender, EventArgs e)
-        {
-            // Click comes before a new header is picked. The shown assignment is written back into
-            // the current header before SelectedIndexChanged replaces both lists.
-            CollectUsers();
         }
 
         private void FormAssignQuoteHeader_FormClosed(object sender, FormClosedEventArgs e)
@@ -384,7 +373,6 @@ namespace ZALDETIA.GeneralUI
             resources.ApplyResources(this.cboQuoteHeader, "cboQuoteHeader");
             this.cboQuoteHeader.Name = "cboQuoteHeader";
             this.cboQuoteHeader.SelectedIndexChanged += new System.EventHandler(this.cboQuoteHeader_SelectedIndexChanged);
-            this.cboQuoteHeader.Click += new System.EventHandler(this.cboQuoteHeader_Click);
             // 
             // lbAvailableUsers
             // 
