@@ -315,12 +315,10 @@ public LineItemOptionsDataAccess(string centerpointOrFENMEROConnectionString, st
             // ReSharper disable once ObjectCreationAsStatement
             new SqlCommandBuilder(sqlDataAdapter);
             sqlDataAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey;
-            var sqlDataTable = new DataTable("BOMAssemblies");
-            sqlDataAdapter.Fill(sqlDataTable);
-            bomTables.Tables.Add(sqlDataTable);
 
-            // Each extra table reuses the same adapter and command with only the table name
-            // swapped in, so all the schemas come from one connection and one timeout.
+            // Each table reuses the same adapter and command with only the table name swapped
+            // in, so all the schemas come from one connection and one timeout.
+            AddTableToDataSet("BOMAssemblies", query, sqlDataAdapter, sqlCommand, ref bomTables);
             AddTableToDataSet("BOMAssemblyInstructions", query, sqlDataAdapter, sqlCommand, ref bomTables);
             AddTableToDataSet("BOMParts", query, sqlDataAdapter, sqlCommand, ref bomTables);
             AddTableToDataSet("BOMPartInstructions", query, sqlDataAdapter, sqlCommand, ref bomTables);
