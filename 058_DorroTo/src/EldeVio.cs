@@ -215,32 +215,19 @@ namespace DorroTo
             DataTable dataTable = null;
             if (this.DataSource != null)
             {
-                String strType = this.DataSource.GetType().FullName.ToString();
-                // A plain DataSet, read through DataMember, or a plain DataTable is matched by
-                // type name; a subclass of either, or a DataView through its table, is found by
-                // type test. Any other source gives null.
-                switch (strType)
+                // A DataSet or a subclass, read through DataMember, a DataTable or a subclass, or a
+                // DataView through its table, is found by type test. Any other source gives null.
+                if (this.DataSource is DataSet)
                 {
-                    case "System.Data.DataSet":
-                        dataTable = (this.DataSource as DataSet).Tables[this.DataMember];
-                        break;
-                    case "System.Data.DataTable":
-                        dataTable = (System.Data.DataTable)this.DataSource;
-                        break;
-                    default:
-                        if (this.DataSource is DataSet)
-                        {
-                            dataTable = (this.DataSource as DataSet).Tables[this.DataMember];
-                        }
-                        else if (this.DataSource is DataTable)
-                        {
-                            dataTable = (System.Data.DataTable)this.DataSource;
-                        }
-                        else if (this.DataSource is DataView)
-                        {
-                            dataTable = (this.DataSource as DataView).Table;
-                        }
-                        break;
+                    dataTable = (this.DataSource as DataSet).Tables[this.DataMember];
+                }
+                else if (this.DataSource is DataTable)
+                {
+                    dataTable = (System.Data.DataTable)this.DataSource;
+                }
+                else if (this.DataSource is DataView)
+                {
+                    dataTable = (this.DataSource as DataView).Table;
                 }
             }
             return dataTable;
