@@ -226,19 +226,8 @@ namespace FileUtilities
           winZipArguments = " -min -a " + folderPath + recursiveOption + "\"" + ZipFileName + "\"" +
                             " " + DirectoryOrFileToZip;
           
-          try
-          {
-            using (TextWriter tw = File.AppendText(@"C:\Build\Utilities\FileUtilities.log"))
-            {
-              tw.Write(DateTime.Now.ToString());
-              tw.WriteLine(": File List - sArguments: " + winZipArguments);
-              tw.WriteLine("FinalZipLocation: " + FinalZipLocation);
-              tw.WriteLine();
-            }
-          }
-          catch (IOException)
-          {
-          }
+          AppendToZipLog(": File List - sArguments: " + winZipArguments,
+                         "FinalZipLocation: " + FinalZipLocation);
         }
         else
         {
@@ -248,19 +237,8 @@ namespace FileUtilities
            winZipArguments = " -min -a " + folderPath + recursiveOption + "\"" + ZipFileName + "\"" +
                              " \"" + DirectoryOrFileToZip + "*\" ";
 
-          try
-          {
-            using (TextWriter tw = File.AppendText(@"C:\Build\Utilities\FileUtilities.log"))
-            {
-              tw.Write(DateTime.Now.ToString());
-              tw.WriteLine(": Directory - sArguments: " + winZipArguments);
-              tw.WriteLine("\tFinalZipLocation: " + FinalZipLocation);
-              tw.WriteLine();
-            }
-          }
-          catch (IOException)
-          {
-          }
+          AppendToZipLog(": Directory - sArguments: " + winZipArguments,
+                         "\tFinalZipLocation: " + FinalZipLocation);
         }
 
         if (WinZipProgramPath == null || WinZipProgramPath.Length == 0)
@@ -277,21 +255,30 @@ namespace FileUtilities
         }
         catch (Exception up)
         {
-               try
-               {
-                 using (TextWriter tw = File.AppendText(@"C:\Build\Utilities\FileUtilities.log"))
-                 {
-                   tw.Write(DateTime.Now.ToString());
-                   tw.WriteLine(": error: " + up.Message);
-                   tw.WriteLine(up.ToString());
-                   tw.WriteLine();
-                 }
-               }
-               catch (IOException)
-               {
-               }
+               AppendToZipLog(": error: " + up.Message, up.ToString());
                
              throw new ApplicationException(up.Message, up);
+        }
+      }
+
+      /// <summary>
+      /// Appends a time-stamped entry of two lines and a blank line to the zip log. A log that
+      /// cannot be written is skipped.
+      /// </summary>
+      private static void AppendToZipLog(string FirstLine, string SecondLine)
+      {
+        try
+        {
+          using (TextWriter tw = File.AppendText(@"C:\Build\Utilities\FileUtilities.log"))
+          {
+            tw.Write(DateTime.Now.ToString());
+            tw.WriteLine(FirstLine);
+            tw.WriteLine(SecondLine);
+            tw.WriteLine();
+          }
+        }
+        catch (IOException)
+        {
         }
       }
 
