@@ -21,14 +21,14 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
             oFlowPanel.Controls.Add(oParameterControl);
         }
 
-        private System.Action oDetachListChanged;
+        private BindingList<ADrawingParametricParameter> oListenedList;
 
         protected override void OnDataContextChanged()
         {
-            if (oDetachListChanged != null)
+            if (oListenedList != null)
             {
-                oDetachListChanged();
-                oDetachListChanged = null;
+                oListenedList.ListChanged -= new ListChangedEventHandler(DataContext_ListChanged);
+                oListenedList = null;
             }
 
             if (this.DataContext != null)
@@ -36,9 +36,8 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
                 // The handler is attached each time a non-null list is set and is detached from
                 // the earlier list first. ResetBindings then raises Reset, which builds the first
                 // set of child controls.
-                var oList = this.DataContext;
-                oList.ListChanged += new ListChangedEventHandler(DataContext_ListChanged);
-                oDetachListChanged = () => { oList.ListChanged -= new ListChangedEventHandler(DataContext_ListChanged); };
+                oListenedList = this.DataContext;
+                oListenedList.ListChanged += new ListChangedEventHandler(DataContext_ListChanged);
                 this.DataContext.ResetBindings();
 
             }
