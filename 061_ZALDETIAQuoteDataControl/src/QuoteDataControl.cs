@@ -78,10 +78,7 @@ namespace ZALDETIA.QuoteDataControl
 						
 			// Seeding the field first lets the setter below see no change on any load, so
 			// the quote's saved disclaimer is kept rather than reset to -1.
-			if(m_gClientID!=oQuote.ClientID)
-			{
-				m_gClientID = oQuote.ClientID;
-			}
+			m_gClientID = oQuote.ClientID;
 
 			ClientID = oQuote.ClientID;
 
