@@ -127,16 +127,13 @@ namespace ZALDETIA.QuoteManagement
                 }
                 finally
                 {
-                    if (quotePaymentList.Count > 0)
+                    // Put the payments back into the quote once the save has finished.
+                    while (quotePaymentList.Count > 0)
                     {
-                        // Put the payments back into the quote once the save has finished.
-                        while (quotePaymentList.Count > 0)
-                        {
-                            // The payments are re-added in their original order, after any payments
-                            // the save left in the quote.
-                            m_oQuote.QuotePayments.Add(quotePaymentList[0]);
-                            quotePaymentList.RemoveAt(0);
-                        }
+                        // The payments are re-added in their original order, after any payments
+                        // the save left in the quote.
+                        m_oQuote.QuotePayments.Add(quotePaymentList[0]);
+                        quotePaymentList.RemoveAt(0);
                     }
                 }
             }
