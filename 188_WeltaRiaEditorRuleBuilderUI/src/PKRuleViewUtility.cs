@@ -76,15 +76,6 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                     rules.Add(rule);
                 }
             }
-            else if (Type == SimpleRuleTypes.SetDrawingParameterValue)
-            {
-                // All drawing-parameter rules are loaded, whatever parametric each one is assigned
-                // to, unlike the single-rule lookup.
-                foreach (SetParameterValueDrawingRule rule in CoreRoutines.GetRulesByType(Type))
-                {
-                    rules.Add(rule);
-                }
-            }
             else
             {
                 foreach (SimpleRule rule in CoreRoutines.GetRulesByType(Type))
