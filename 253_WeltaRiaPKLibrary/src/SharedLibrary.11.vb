@@ -573,9 +573,6 @@ ExitFunction:
                             Next
                         Next
 
-                        TempDxfStream.Close()
-                        TempDxfStream = Nothing
-
                         Return AllContainers
                     End If
                 End If
