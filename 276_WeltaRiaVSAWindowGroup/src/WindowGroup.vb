@@ -8,12 +8,10 @@ Public Class WindowGroup
     Public Overrides Sub CalculateBOM()
         MyBase.CalculateBOM()
         
-        ' Declared outside the loop and reset for each group, so a group without CommonDLL
-        ' passes False to its sub-groups.
-        Dim CustomProcess As Boolean = False
-        
         For Each m As AMullWindowGroup In Me.mullWindowGroups
-            CustomProcess = False
+            ' Set anew for each group, so a group without CommonDLL passes False to its
+            ' sub-groups.
+            Dim CustomProcess As Boolean = False
             If Not m.CommonDLL Is Nothing Then
                 LibraryObject.RunPKLibraryClassFunction(235, "Pricing", "Pricing", New Object() {m.CommonDLL})
                 LibraryObject.RunPKLibraryClassFunction(235, "Pricing", "SetCustomProcess", New Object() {m.CommonDLL})
