@@ -597,17 +597,12 @@ Public Class MelleRix
     End Sub
     'Méthodes privées
     Private Sub writefile(ByVal myEdiFile As String, ByVal path As String)
-        Try
-            ' StreamWriter(path) creates or replaces the file and writes it in UTF-8.
-            Dim sw As New IO.StreamWriter(path)
-            sw.Write(myEdiFile)
-            sw.Flush()
-            sw.Close()
-            sw = Nothing
-
-        Catch ex As Exception
-            Throw
-        End Try
+        ' StreamWriter(path) creates or replaces the file and writes it in UTF-8.
+        Dim sw As New IO.StreamWriter(path)
+        sw.Write(myEdiFile)
+        sw.Flush()
+        sw.Close()
+        sw = Nothing
 
     End Sub
 
