@@ -142,10 +142,19 @@ namespace WeltaRia
             // Deal with all detail control.
             foreach (TabPage page in tabControlMain.TabPages)
             {
+                for (int i = page.Controls.Count - 1; i >= 0; i--)
+                    page.Controls[i].Dispose();
                 page.Controls.Clear();
             }
 
+            TabPage[] pages = new TabPage[tabControlMain.TabPages.Count];
+            for (int i = 0; i < pages.Length; i++)
+                pages[i] = tabControlMain.TabPages[i];
+
             tabControlMain.TabPages.Clear();
+
+            foreach (TabPage page in pages)
+                page.Dispose();
         }
     }
 }
