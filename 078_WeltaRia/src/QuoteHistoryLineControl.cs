@@ -58,12 +58,13 @@ namespace WeltaRia
             listViewLines.ColumnClick += new ColumnClickEventHandler(this.listViewLines_ColumnClick);
 
             // Line Item Sort Comparer
-            m_oLineTypes = new Type[5];
+            m_oLineTypes = new Type[6];
             m_oLineTypes[0] = System.Type.GetType("System.String");
             m_oLineTypes[1] = System.Type.GetType("System.DateTime");
             m_oLineTypes[2] = System.Type.GetType("System.String");
             m_oLineTypes[3] = System.Type.GetType("System.String");
             m_oLineTypes[4] = System.Type.GetType("System.String");
+            m_oLineTypes[5] = System.Type.GetType("System.String");
 		}
 
         #region Method: DisplayQuote
