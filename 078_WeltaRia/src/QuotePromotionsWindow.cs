@@ -62,7 +62,7 @@ namespace WeltaRia
         /// </summary>
         private void btnAccept_Click(object sender, RoutedEventArgs e)
         {
-            foreach (AvailablePromotion availablePromotion in ((AvailablePromotionModel) this.DataContext).AvailablePromotions)
+            foreach (AvailablePromotion availablePromotion in (this.DataContext == null ? new ObservableCollection<AvailablePromotion>() : ((AvailablePromotionModel) this.DataContext).AvailablePromotions))
             {
                 if (availablePromotion.AutoApply == false)
                 {
