@@ -373,7 +373,7 @@ namespace WeltaRia
                     //Get relationship to delete.
                     QuoteRelationShip oQR = (QuoteRelationShip) oItem.Tag;
                     //Check if quote is open.
-                    if( IsQuoteOpen(oQR.ChildID) == true)
+                    if( OnIsQuoteOpen(oQR.ChildID) == true)
                         ZALDETIABox.Show(CenterpointQuoteControlsResources.Strings.Quote + oQR.ChildQuoteNumber + CenterpointQuoteControlsResources.Strings.IsCurrentlyOpenCloseAnyQuotesThatYouWantToEditRelationshipsToAndTryAgain, CenterpointQuoteControlsResources.Strings.ErrorDeletingRelationship);
                     else
                         moQuote.ChildQuotes.Remove(oItem.Tag);
