@@ -479,7 +479,9 @@ namespace WeltaRia
             m_oProgrammingPoints.AfterSetupChargeRestored(cmdSetupChargeCopyParams);
 
             FilterSetupChargeMenu();
+            QuoteSetDirty(false);
             LoadSetupCharges();
+            UpdateTotalPricingDisplay();
 
             if(m_oQuote != null)
             {
