@@ -1086,10 +1086,10 @@ namespace WeltaRia.SpecialOrder
 			if (AppObject.User.Manufacturer)
 			{
 				this.oLI.SpecialOrderChangesDocument = textDocument.Text;
-				// Index 0 of the master's LineItems is replaced with oLI. This assumes the line
-				// being edited is the first line of its master.
-				oLineItemMaster.LineItems.RemoveAt(0);	
-				oLineItemMaster.LineItems.Insert(0,oLI);
+				// The entry of the master's LineItems with oLI's LineItemID is replaced with oLI.
+				int iLineIndex = this.GetLineIndex();
+				oLineItemMaster.LineItems.RemoveAt(iLineIndex);	
+				oLineItemMaster.LineItems.Insert(iLineIndex,oLI);
 			}
 
             if (this.NoLinesNeedEngineering(oLI.LineItemID))
@@ -1098,6 +1098,16 @@ namespace WeltaRia.SpecialOrder
             }
 
 			this.DialogResult = DialogResult.OK;
+		}
+
+		private int GetLineIndex()
+		{
+			for (int i = 0; i < oLineItemMaster.LineItems.Count; i++)
+			{
+				if (((clsLineItem) oLineItemMaster.LineItems[i]).LineItemID == oLI.LineItemID)
+					return i;
+			}
+			return 0;
 		}
 
 		/// <summary>
@@ -1328,9 +1338,10 @@ namespace WeltaRia.SpecialOrder
 				}
 			}
 
-			// The line must stay at index 0, the same assumption as in butSave_Click.
-			oLineItemMaster.LineItems.RemoveAt(0);
-			oLineItemMaster.LineItems.Insert(0,oLI);
+			// The master's line with oLI's LineItemID is replaced with oLI, as in butSave_Click.
+			int iLineIndex = this.GetLineIndex();
+			oLineItemMaster.LineItems.RemoveAt(iLineIndex);
+			oLineItemMaster.LineItems.Insert(iLineIndex,oLI);
 		}
 
 		private double GetDiscountPrice()
@@ -1643,9 +1654,9 @@ namespace WeltaRia.SpecialOrder
 			{
 				//section units
 				this.oLineItemMaster = oForm.LineItemMaster;		
-				// The form returns a new master. oLI becomes its first line, which matches the
-				// index-0 assumption used elsewhere.
-				this.oLI = (clsLineItem) oLineItemMaster.LineItems[0];
+				// The form returns a new master. oLI becomes its line with oLI's LineItemID, else
+				// its first line.
+				this.oLI = (clsLineItem) oLineItemMaster.LineItems[this.GetLineIndex()];
 
 				if (oLI.SpecialOrderUnit == true)
 				{
