@@ -94,6 +94,13 @@ namespace WeltaRia
                 Thread.Sleep(50);
             }
 
+            // The handle now exists, so a call from another thread is re-entered on the dialog thread.
+            if (oQuoteOpenProgressDialog.InvokeRequired)
+            {
+                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => SetMin(Min)));
+                return;
+            }
+
             oQuoteOpenProgressDialog.SetMin(Min);
         }
 
@@ -113,6 +120,12 @@ namespace WeltaRia
             {
                 Application.DoEvents();
                 Thread.Sleep(50);
+            }
+
+            if (oQuoteOpenProgressDialog.InvokeRequired)
+            {
+                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => SetMax(Max)));
+                return;
             }
 
             oQuoteOpenProgressDialog.SetMax(Max);
@@ -136,6 +149,12 @@ namespace WeltaRia
                 Thread.Sleep(50);
             }
 
+            if (oQuoteOpenProgressDialog.InvokeRequired)
+            {
+                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => SetCurrentValue(Value)));
+                return;
+            }
+
             oQuoteOpenProgressDialog.SetCurrentValue(Value);
         }
 
@@ -155,6 +174,12 @@ namespace WeltaRia
             {
                 Application.DoEvents();
                 Thread.Sleep(50);
+            }
+
+            if (oQuoteOpenProgressDialog.InvokeRequired)
+            {
+                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => TerminateByDelegateOnly()));
+                return;
             }
 
             oQuoteOpenProgressDialog.TerminateByDelegateOnly();
@@ -178,6 +203,12 @@ namespace WeltaRia
                 Thread.Sleep(50);
             }
 
+            if (oQuoteOpenProgressDialog.InvokeRequired)
+            {
+                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => CancelButtonEnable(Value)));
+                return;
+            }
+
             oQuoteOpenProgressDialog.CancelButtonEnable(Value);
         }
 
@@ -197,6 +228,12 @@ namespace WeltaRia
             {
                 Application.DoEvents();
                 Thread.Sleep(50);
+            }
+
+            if (oQuoteOpenProgressDialog.InvokeRequired)
+            {
+                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => SetLabelValue(Value)));
+                return;
             }
 
             oQuoteOpenProgressDialog.SetLabelValue(Value);
@@ -221,6 +258,13 @@ namespace WeltaRia
             {
                 Application.DoEvents();
                 Thread.Sleep(50);
+            }
+
+            if (oQuoteOpenProgressDialog.InvokeRequired)
+            {
+                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => AbortWorkWithOptionalMessage(Message)));
+                Application.DoEvents();
+                return;
             }
 
             oQuoteOpenProgressDialog.AbortWorkWithOptionalMessage(Message);
@@ -248,6 +292,13 @@ namespace WeltaRia
                 Thread.Sleep(50);
             }
 
+            if (oQuoteOpenProgressDialog.InvokeRequired && oQuoteOpenProgressDialogThread.IsAlive)
+            {
+                oQuoteOpenProgressDialog.BeginInvoke(new MethodInvoker(() => TerminateWithoutDelegate()));
+                Application.DoEvents();
+                return;
+            }
+
             oQuoteOpenProgressDialog.TerminateWithoutDelegate();
         }
 
@@ -267,6 +318,12 @@ namespace WeltaRia
             {
                 Application.DoEvents();
                 Thread.Sleep(50);
+            }
+
+            if (oQuoteOpenProgressDialog.InvokeRequired)
+            {
+                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => SetProgressBarStyleToMarquee()));
+                return;
             }
 
             oQuoteOpenProgressDialog.SetProgressBarStyleToMarquee();
