@@ -1009,7 +1009,6 @@ namespace WeltaRia
             this.viewQuoteDiagramToolStripMenuItem});
             this.menuQuotes.Name = "contextMenuStrip1";
             resources.ApplyResources(this.menuQuotes, "menuQuotes");
-            this.menuQuotes.Click += new System.EventHandler(this.btnView_Click);
             // 
             // toolStripMenuItem3
             // 
@@ -1021,6 +1020,7 @@ namespace WeltaRia
             // 
             this.viewQuoteDiagramToolStripMenuItem.Name = "viewQuoteDiagramToolStripMenuItem";
             resources.ApplyResources(this.viewQuoteDiagramToolStripMenuItem, "viewQuoteDiagramToolStripMenuItem");
+            this.viewQuoteDiagramToolStripMenuItem.Click += new System.EventHandler(this.btnView_Click);
             // 
             // WorkflowQueueControl
             // 
