@@ -809,7 +809,7 @@ namespace WeltaRia
                 bool bDisplayTask = true;
                 // A task is shown only if it matches the selected combo task and is Active or
                 // RestartTask. Its group's security setting must also pass, unless the user is a
-                // WorkflowAdmin or the task has no group (GroupID 0 or less). It must have a
+                // WorkflowAdmin or the task has no group (GroupID 0 or less, or none found). It must have a
                 // client name and must not be a silent process.
                 if (oTask.TaskID != oFilter.TaskID)
                 {
@@ -819,7 +819,7 @@ namespace WeltaRia
                 {
                     bDisplayTask = false;
                 }
-                else if (m_oWFHelper.User.ValidateSecurity("WorkflowAdmin") == false && oTask.GroupID > 0 && m_oWFHelper.User.ValidateSecurity(m_alGroups[oTask.GroupID].SecuritySetting) == false)
+                else if (m_oWFHelper.User.ValidateSecurity("WorkflowAdmin") == false && oTask.GroupID > 0 && m_alGroups[oTask.GroupID] != null && m_oWFHelper.User.ValidateSecurity(m_alGroups[oTask.GroupID].SecuritySetting) == false)
                 {
                     // Make sure user has rights to this group
                     bDisplayTask = false;
@@ -1276,8 +1276,8 @@ namespace WeltaRia
 
         private void iGridCustomItems_MouseClick(object sender, System.Windows.Forms.MouseEventArgs e)
         {
-            // Only the Complete and Dismiss menu items depend on group security. Edit, View and
-            // the diagram item are always offered.
+            // Only the Complete and Dismiss menu items depend on group security and read-only. Edit,
+            // View and the diagram item are always offered.
             if (iGridCustomItems.SelectedRows.Count > 0 && iGridCustomItems.SelectedRows[0].Tag != null && e.Button ==
                 System.Windows.Forms.MouseButtons.Right)
             {
@@ -1285,7 +1285,7 @@ namespace WeltaRia
                 WorkflowGroup oGroup = m_alGroups[oTask.GroupID];
 
                 //Make sure the user has the correct security setting to enable buttons.
-                if (oGroup == null || m_oWFHelper.User.ValidateSecurity(oGroup.SecuritySetting) || m_oWFHelper.User.ValidateSecurity("WorkflowAdmin"))
+                if (m_bReadOnly == false && (oGroup == null || m_oWFHelper.User.ValidateSecurity(oGroup.SecuritySetting) || m_oWFHelper.User.ValidateSecurity("WorkflowAdmin")))
                 {
                     completeCustomTaskToolStripMenuItem.Visible = true;
                     dismissCustomTaskToolStripMenuItem.Visible = !oTask.Required && (oTask.Type == TaskTypes.Routing || oTask.Type == TaskTypes.QRAFA || oTask.Type == TaskTypes.SpecialOrder);

@@ -267,6 +267,7 @@ namespace WeltaRia
 				btnDismissTask.Enabled = false;
 				btnIgnore.Enabled = false;
 				btnUnclaimTask.Enabled = false;
+				autocompleteToolStripMenuItem.Visible = false;
 				ignoreToolStripMenuItem.Visible = false;
 				completeTaskToolStripMenuItem.Visible = false;
 				completeTaskToolStripMenuItem.Visible = false;
@@ -760,8 +761,8 @@ namespace WeltaRia
 				if (iGridNotifications.SelectedRows.Count > 0 && iGridNotifications.SelectedRows[0].Tag != null && iGridNotifications.SelectedRows[0].Tag.GetType() == typeof(Notification))
 				{
 					Notification notification = (Notification)iGridNotifications.SelectedRows[0].Tag;
-					btnAccept.Enabled = true;
-					btnIgnore.Enabled = true;
+					btnAccept.Enabled = !m_bReadOnly;
+					btnIgnore.Enabled = !m_bReadOnly;
 					btnViewNoteInfo.Enabled = true;
 					if (notification.Action == NotificationActions.Accept && notification.TargetDate.Subtract(DateTime.Today).Days < 0)
 					{
@@ -842,7 +843,7 @@ namespace WeltaRia
 					{
 						flag = false;
 					}
-					else if (!m_oWFHelper.User.ValidateSecurity("WorkflowAdmin") && num == 0 && item.GroupID > 0 && !m_oWFHelper.User.ValidateSecurity(m_alGroups[item.GroupID].SecuritySetting))
+					else if (!m_oWFHelper.User.ValidateSecurity("WorkflowAdmin") && num == 0 && item.GroupID > 0 && m_alGroups[item.GroupID] != null && !m_oWFHelper.User.ValidateSecurity(m_alGroups[item.GroupID].SecuritySetting))
 					{
 						flag = false;
 					}
@@ -1122,7 +1123,7 @@ namespace WeltaRia
 			QuoteTask quoteTask = (QuoteTask)iGridTasks.SelectedRows[0].Tag;
 			// Emailer tasks are never completed by hand. Rights come from the task's group setting
 			// or WorkflowAdmin, and a task whose group lookup is null is open to all.
-			if (quoteTask.Type != TaskTypes.Emailer && (quoteTask.Status == QuoteTaskStatuses.Active || quoteTask.Status == QuoteTaskStatuses.Completing))
+			if (!m_bReadOnly && quoteTask.Type != TaskTypes.Emailer && (quoteTask.Status == QuoteTaskStatuses.Active || quoteTask.Status == QuoteTaskStatuses.Completing))
 			{
 				WorkflowGroup workflowGroup = m_alGroups[quoteTask.GroupID];
 				if (workflowGroup == null || m_oWFHelper.User.ValidateSecurity(workflowGroup.SecuritySetting) || m_oWFHelper.User.ValidateSecurity("WorkflowAdmin"))
@@ -1150,7 +1151,7 @@ namespace WeltaRia
 				QuoteTask quoteTask = (QuoteTask)iGridTasks.SelectedRows[0].Tag;
 				WorkflowGroup workflowGroup = m_alGroups[quoteTask.GroupID];
 				// The same rights test as the selection handler, without the status check.
-				if (quoteTask.Type != TaskTypes.Emailer && (workflowGroup == null || m_oWFHelper.User.ValidateSecurity(workflowGroup.SecuritySetting) || m_oWFHelper.User.ValidateSecurity("WorkflowAdmin")))
+				if (!m_bReadOnly && quoteTask.Type != TaskTypes.Emailer && (workflowGroup == null || m_oWFHelper.User.ValidateSecurity(workflowGroup.SecuritySetting) || m_oWFHelper.User.ValidateSecurity("WorkflowAdmin")))
 				{
 					completeTaskToolStripMenuItem.Visible = true;
 					dismissTaskToolStripMenuItem.Visible = (!quoteTask.Required && (quoteTask.Type == TaskTypes.Normal || quoteTask.Type == TaskTypes.PurchaseOrder || quoteTask.Type == TaskTypes.DecisionFork));
