@@ -153,7 +153,7 @@ namespace WeltaRia
     {
       // Keeps the form's bottom edge at the bottom of the button panel when the payment control
       // changes what it shows.
-      this.Height = pnlButtons.Top + pnlButtons.Height;
+      this.ClientSize = new Size(this.ClientSize.Width, pnlButtons.Top + pnlButtons.Height);
     }
 
     #region Windows Form Designer generated code
