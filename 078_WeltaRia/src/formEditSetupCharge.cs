@@ -329,10 +329,10 @@ namespace WeltaRia
 
       bool bIsEdited = false;
 
-      if (!txtDealerPrice.Text.Equals(Math.Round(oSetupCharge.DealerPrice, 2).ToString()) ||
-        !txtListPrice.Text.Equals(Math.Round(oSetupCharge.ListPrice, 2).ToString()) ||
-        oSetupCharge.Description != txtDescription.Text ||
-        (int)oSetupCharge.DealerTaxable != Convert.ToInt32(chkDealerTaxable.Checked))
+      if (!txtDealerPrice.Text.Equals(Math.Round(oSelectedCustomSetupCharge.DealerPrice, 2).ToString()) ||
+        !txtListPrice.Text.Equals(Math.Round(oSelectedCustomSetupCharge.ListPrice, 2).ToString()) ||
+        oSelectedCustomSetupCharge.Description != txtDescription.Text ||
+        (int)oSelectedCustomSetupCharge.DealerTaxable != Convert.ToInt32(chkDealerTaxable.Checked))
       {
         bIsEdited = true;
       }
