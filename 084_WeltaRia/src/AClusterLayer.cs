@@ -36,7 +36,7 @@ namespace WeltaRia
 
         // Since we can't define an abstract function here, we'll just return
         //  null in the base class, we'll overwrite it in the child.
-        public object Clone()
+        public virtual object Clone()
         {
             // The base class always returns null, so a derived layer that does not supply its own
             // Clone yields null to every caller.
