@@ -301,10 +301,10 @@ namespace WeltaRia
                         switch (primeItem.GetType().Name)
                         {
                             case "DrawLine":
-                                dLength = ((DrawLine)primeItem).Length;
+                                dLength += ((DrawLine)primeItem).Length;
                                 break;
                             case "DrawArc":
-                                dLength = ((DrawArc)primeItem).Length;
+                                dLength += ((DrawArc)primeItem).Length;
                                 break;
                         }
                     }
@@ -436,12 +436,12 @@ namespace WeltaRia
                 writer.WriteEndElement();
             }
 
-            // The container ID is written only while a live PC is attached; the stored
-            // PrimeContainerID is not used here.
-            if (this.PC != null)
+            // The container ID is written while a live PC is attached, or from the stored
+            // PrimeContainerID when PC has been cleared but an ID was recorded.
+            if (this.PC != null || this.PrimeContainerID != Guid.Empty)
             {
                 writer.WriteStartElement("PrimeContainerID");
-                writer.WriteAttributeString("Value", this.PC.ID.ToString());
+                writer.WriteAttributeString("Value", this.GetPrimeContainerID().ToString());
                 writer.WriteEndElement();
             }
 
