@@ -500,9 +500,8 @@ public abstract class ARoom : MarshalByRefObject, IDisposable
     /// <returns></returns>
     public clsQuotation GetQuote()
     {
-        // Walls[0] is read without a count check. A room with an empty Walls list fails here
-        // instead of returning null.
-        if ((Walls != null) && (Walls[0] != null))
+        // A room with no Walls list, or an empty one, returns null.
+        if ((Walls != null) && (Walls.Count > 0) && (Walls[0] != null))
         {
             return Walls[0].Quote;
         }
