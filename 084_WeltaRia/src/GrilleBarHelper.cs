@@ -676,7 +676,10 @@ namespace WeltaRia
             if (index == 0)
             {
                 if (intersections.Count > 0)
+                {
                     segments = (SegmentList)intersections[0];
+                    intersections.RemoveAt(0);
+                }
 
                 for (int i = 0; i < count; i++)
                 {
@@ -684,9 +687,9 @@ namespace WeltaRia
 
                     if (i % 2 == 0)
                     {
-                        if (grilleBars.Count >= 1)
+                        if (grilleBars.Count > i / 2)
                         {
-                            tempSegments = grilleBars[0].GrilleBarSegments;
+                            tempSegments = grilleBars[i / 2].GrilleBarSegments;
                         }
                     }
                     else
@@ -722,9 +725,9 @@ namespace WeltaRia
                     }
                     else
                     {
-                        if (grilleBars.Count >= 1)
+                        if (grilleBars.Count > (i + 1) / 2)
                         {
-                            tempSegments = grilleBars[0].GrilleBarSegments;
+                            tempSegments = grilleBars[(i + 1) / 2].GrilleBarSegments;
                         }
                     }
                     segments = MergeSegments(tempSegments, segments);
@@ -913,9 +916,9 @@ namespace WeltaRia
                 }
             }
 
-            // The upper bound is Count - index, not Count, and the loop is inclusive; with 5 bars
-            // and index 2 it copies items 2 and 3 only.
-            int endCount = grilleBars.Count - index;
+            // The upper bound is the last bar or intersection, and the loop is inclusive, so every
+            // item from index on is copied.
+            int endCount = Math.Max(grilleBars.Count, intersections.Count) - 1;
 
             for (int i = index; i <= endCount; i++)
             {
