@@ -883,7 +883,8 @@ namespace WeltaRia
     /// </summary>
     public WindowSetList GetWindowSetsForFillWindows(bool IncludeMirrored)
     {
-      WindowSetList containingWsets = this.GetContainingWSets();
+      WindowSetList containingWsets = new WindowSetList(this.GetContainingWSets().Count);
+      containingWsets.AddRange((ICollection) this.GetContainingWSets());
       if (containingWsets.Count == 0 && this.m_oWG.CalculateStartYsVersion == CalculateStartYsVersions.None)
       {
         foreach (AWindowset windowSet in (ArrayList) this.m_oWG.WindowSets)
@@ -1394,8 +1395,8 @@ namespace WeltaRia
           mull1 = MullToDiscard;
           mull2 = this.m_oMull;
         }
-        this.m_oMull.StartY = mull1.StartY;
         this.m_oMull.Height = mull2.EndY - mull1.StartY;
+        this.m_oMull.StartY = mull1.StartY;
         // Every neighbour of the discarded mull is relinked to the survivor in both directions.
         // AddUnique avoids duplicates for neighbours both mulls already share.
         foreach (AWindow rightWindow in (List<IMulled>) MullToDiscard.RightWindows)
@@ -1432,8 +1433,8 @@ namespace WeltaRia
           mull1 = MullToDiscard;
           mull2 = this.m_oMull;
         }
-        this.m_oMull.StartX = mull1.StartX;
         this.m_oMull.Width = mull2.EndX - mull1.StartX;
+        this.m_oMull.StartX = mull1.StartX;
         foreach (AWindow topWindow in (List<IMulled>) MullToDiscard.TopWindows)
         {
           topWindow.BottomMulls.Remove(MullToDiscard);
