@@ -129,9 +129,8 @@ namespace WeltaRia
 
         /// <summary>
         /// Drops every segment with an endpoint that meets no endpoint of another segment within
-        /// 1/32, leaving only closed chains. Removal is repeated as indices shift, so a chain
-        /// losing its end can expose the next segment on a later pass only if it comes after it in
-        /// the list.
+        /// 1/32, leaving only closed chains. The scan restarts after each removal, so a chain
+        /// losing its end exposes its next segment wherever that segment lies in the list.
         /// </summary>
         private static void RemoveHangingSegment(ref Collections.ArrayList alPrimes)
         {
@@ -175,9 +174,10 @@ namespace WeltaRia
 
                 if (!bI1 || !bI2)
                 {
-                    // The decrement keeps the index on the element that slides into the removed
-                    // slot.
-                    alPrimes.RemoveAt(i--);
+                    // Scanning restarts from the first element, so neighbours left hanging by
+                    // this removal are checked again.
+                    alPrimes.RemoveAt(i);
+                    i = -1;
                 }
             }
         }
