@@ -473,7 +473,7 @@ namespace WeltaRia
                     }
                 case ZALDETIA.CommonLibrary.PKDLLTypes.GrilleApp:
                     {
-                        return this.GrillePatternCacheClass.Count;
+                        return this.GrilleAppCacheClass.Count;
                     }
                 case ZALDETIA.CommonLibrary.PKDLLTypes.Library:
                     {
