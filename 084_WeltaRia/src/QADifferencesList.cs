@@ -238,8 +238,8 @@ namespace WeltaRia
                     {
                         // Lock states are taken in time order whichever way the comparison runs:
                         // when isAdded is true, firstSnapshot is the new snapshot.
-                        bool oldLockState = (isAdded == true) ? firstSnapshot.IsLocked : secondSnapshot.IsLocked;
-                        bool newLockState = (isAdded == true) ? secondSnapshot.IsLocked : firstSnapshot.IsLocked;
+                        bool oldLockState = (isAdded == true) ? secondSnapshot.IsLocked : firstSnapshot.IsLocked;
+                        bool newLockState = (isAdded == true) ? firstSnapshot.IsLocked : secondSnapshot.IsLocked;
                         Guid? oldId = null, newId = null;
                         string oldDisplayValue = null, newDisplayValue = null, oldBackendValue = null, newBackendValue = null;
 
@@ -283,8 +283,8 @@ namespace WeltaRia
                     if (isAdded == true)
                         diffType = QADifferenceType.TooManyAvailableAnswersAdded;
 
-                    bool oldLockState = (isAdded == true) ? firstSnapshot.IsLocked : secondSnapshot.IsLocked;
-                    bool newLockState = (isAdded == true) ? secondSnapshot.IsLocked : firstSnapshot.IsLocked;
+                    bool oldLockState = (isAdded == true) ? secondSnapshot.IsLocked : firstSnapshot.IsLocked;
+                    bool newLockState = (isAdded == true) ? firstSnapshot.IsLocked : secondSnapshot.IsLocked;
                     QADifferences changes = new QADifferences(diffType,
                                                               null,
                                                               null,
