@@ -187,9 +187,8 @@ namespace WeltaRia
             ReferenceObject = null;
             VisualIndicator = string.Empty;
             QuestionID = Guid.Empty;
-            // Set to Guid.Empty, not null, so HasValue is true by default. In ValuesDiffer, two
-            // snapshots whose IDs were never set compare equal by ID even when their AnswerText
-            // differs.
+            // Set to Guid.Empty, not null, so HasValue is true by default. ValuesDiffer treats
+            // Guid.Empty as unassigned and compares AnswerText instead.
             AnswerID = Guid.Empty;
             AvailableAnswers = new List<QAAnswer>();
         }
@@ -267,7 +266,8 @@ namespace WeltaRia
                         default:
                             // The ID is preferred only when both sides have one. If either is
                             // null, the comparison falls back to display text.
-                            if (this.AnswerID.HasValue && compareItem.AnswerID.HasValue)
+                            if (this.AnswerID.HasValue && compareItem.AnswerID.HasValue
+                                && this.AnswerID.Value != Guid.Empty && compareItem.AnswerID.Value != Guid.Empty)
                                 valuesDiffer = (this.AnswerID.Value != compareItem.AnswerID.Value);
                             else
                                 valuesDiffer = (this.AnswerText != compareItem.AnswerText);
@@ -511,16 +511,16 @@ namespace WeltaRia
         }
 
         /// <summary>
-        /// Find Question in a Grille App
+        /// Find Question in a Grille App's or Grille Pattern's questions
         /// </summary>
-        /// <param name="grilleApp"></param>
+        /// <param name="questions"></param>
         /// <returns></returns>
-        private QASnapshot FindQuestionInGrilleApp(AGrilleApp grilleApp)
+        private QASnapshot FindQuestionInGrilleApp(QuestionList questions)
         {
             // Grille questions match by backend name only.
             QASnapshot returnVal = null;
 
-            foreach (Question q in grilleApp.Questions)
+            foreach (Question q in questions)
             {
                 if (q.BackendName == this.QuestionBackendName)
                 {
@@ -612,6 +612,7 @@ namespace WeltaRia
                 case QADifferenceType.GrilleTypeChanged:
                 case QADifferenceType.GrilleTypeQuestionAnswerChanged:
                 case QADifferenceType.GrillePatternChanged:
+                case QADifferenceType.GrillePatternQuestionAnswerChanged:
                     // Grille changes require the wrapping entry, the window, and that window's
                     // grille app all to still be present.
                     if (AffectedWindowgroup != null && AffectedWindowgroup.mullWindowGroups[this.AffectedWrappingID] != null)
@@ -621,7 +622,11 @@ namespace WeltaRia
                         if (foundWindow != null && foundWindow.Grilleapp != null)
                         {
                             targetStillExists = true;
-                            foundQuestion = FindQuestionInGrilleApp(foundWindow.Grilleapp);
+                            // Grille pattern questions belong to the window's grille pattern.
+                            if (this.DifferenceType != QADifferenceType.GrillePatternQuestionAnswerChanged)
+                                foundQuestion = FindQuestionInGrilleApp(foundWindow.Grilleapp.Questions);
+                            else if (foundWindow.Grillepattern != null)
+                                foundQuestion = FindQuestionInGrilleApp(foundWindow.Grillepattern.Questions);
                         }
                     }
                     break;
