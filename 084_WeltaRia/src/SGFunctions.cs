@@ -450,7 +450,7 @@ namespace WeltaRia
 							top = dl.Y2;
 							startpt = dl.X2;
 						}
-						else if (bottom >= dl.Y1)
+						if (bottom >= dl.Y1)
 						{
 							bottom = dl.Y1;
 							startpt = dl.X1;
@@ -494,7 +494,7 @@ namespace WeltaRia
 							top = da.Y2;
 							startpt = da.X2;
 						}
-						else if (bottom >= da.Y1)
+						if (bottom >= da.Y1)
 						{
 							bottom = da.Y1;
 							startpt = da.X1;
@@ -551,7 +551,7 @@ namespace WeltaRia
 								DrawLine dlPrime = (DrawLine)alPrimes[i];
 								if ((dlPrime.Y1 <= y && dlPrime.Y2 >= y) || (dlPrime.Y1 >= y && dlPrime.Y2 <= y))
 								{
-									x1 = dlPrime.X1 + Math.Abs((dlPrime.X2-dlPrime.X1) / (dlPrime.Y2-dlPrime.Y1)) * (y-dlPrime.Y1);
+									x1 = dlPrime.X1 + ((dlPrime.X2-dlPrime.X1) / (dlPrime.Y2-dlPrime.Y1)) * (y-dlPrime.Y1);
 									bIntersected = true;
 								}
 								break;
@@ -592,6 +592,7 @@ namespace WeltaRia
 											x1 = aPrime.Height/2*Math.Cos(angle)+aPrime.CenterX;
 										}
 									}
+									x1 = aPrime.Height/2*Math.Cos(angle)+aPrime.CenterX;
 									bIntersected = true;
 								}
 								break;
