@@ -732,7 +732,7 @@ namespace WeltaRia
                 SegmentList lstFound = null;
                 foreach (SegmentList lstSegments in this)
                 {
-                    if (lstSegments.Name.ToUpper() == name.ToUpper())
+                    if (lstSegments.Name != null && lstSegments.Name.ToUpper() == name.ToUpper())
                     {
                         lstFound = lstSegments;
                         break;
@@ -747,7 +747,7 @@ namespace WeltaRia
             {
                 for (int i = 0; i < this.Count; i++)
                 {
-                    if (this[i].Name.ToUpper() == name.ToUpper())
+                    if (this[i].Name != null && this[i].Name.ToUpper() == name.ToUpper())
                         this[i] = value;
                 }
             }
