@@ -490,6 +490,10 @@ namespace WeltaRia
 			oClone.Width = m_fWidth;
 			oClone.ReferencePoint = m_oReferencePoint;
 			oClone.Remove = m_eRemovePair;
+			oClone.Gap = m_dGap;
+			oClone.Tolerance = m_fTolerance;
+			oClone.Tag = m_sTag;
+			oClone.CloseBothEnds = m_bClosedEnds;
 			// The constructor built pieces from the cloned primes; they are dropped and replaced
 			// by clones of this truncation's pieces so their state is kept.
 			oClone.PieceList.Clear();
@@ -497,6 +501,7 @@ namespace WeltaRia
 			{
 				oClone.PieceList.Add(oPiece.GetClone());
 			}
+			oClone.GroupPieces();
 			return oClone;
 		}
 

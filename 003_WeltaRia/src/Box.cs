@@ -578,10 +578,15 @@ namespace WeltaRia
 			bt.Width = this.Width;
 			bt.ReferencePoint = this.ReferencePoint;
 			bt.Remove = this.Remove;
+			bt.Gap = m_dGap;
+			bt.Tolerance = m_fTolerance;
+			bt.Tag = m_sTag;
+			bt.CloseBothEnds = m_bClosedEnds;
 
 			bt.PieceList.Clear();
 			foreach(TruncationPiece cp in this.PieceList)
 				bt.PieceList.Add(cp.GetClone());
+			bt.GroupPieces();
 
 			return bt;
 		}

@@ -147,8 +147,6 @@ namespace WeltaRia
 		/// <returns></returns>
 		public override Object GetClone()
 		{
-			// ForceCloseBothEnds is passed as false, so the clone reads its closed-ends setting
-			// from the app config rather than copying it.
 			SpacerTruncation oSPTiles = new SpacerTruncation(this.m_oPC.GetClone() as DorroTo.RenderControl.Primes.PrimeContainer,
 								this.m_oRD,
 								this.m_eExtendFrom,
@@ -158,11 +156,16 @@ namespace WeltaRia
 			oSPTiles.ReferencePoint = this.m_oReferencePoint;
 			oSPTiles.Remove = this.m_eRemovePair;
 			oSPTiles.Parent = Parent;
+			oSPTiles.Gap = m_dGap;
+			oSPTiles.Tolerance = m_fTolerance;
+			oSPTiles.Tag = m_sTag;
+			oSPTiles.CloseBothEnds = m_bClosedEnds;
 			// Pieces built by the constructor are replaced by clones of this instance's pieces.
 			oSPTiles.PieceList.Clear();
 
 			foreach(TruncationPiece tp in this.m_alPieceList)
 				oSPTiles.PieceList.Add(tp.GetClone());
+			oSPTiles.GroupPieces();
 
 			return oSPTiles;
 		}

@@ -289,7 +289,7 @@ namespace WeltaRia
         {
             // The clone is built from a cloned container, so its pieces and groups are made again.
             // The pieces are then replaced by clones of this instance's pieces, and its groups are
-            // left as the constructor built them.
+            // rebuilt from those clones.
             Truncation oT = new Truncation(m_oPC.GetClone(), m_oRD, m_eExtendFrom, m_bClosedEnds);
             // Width, ReferencePoint and Remove go through their setters, which also push the
             // values to every piece, including the ones the constructor just made.
@@ -297,11 +297,16 @@ namespace WeltaRia
             oT.ReferencePoint = m_oReferencePoint;
             oT.Remove = m_eRemovePair;
             oT.Parent = m_oParent;
+            oT.Gap = m_dGap;
+            oT.Tolerance = m_fTolerance;
+            oT.Tag = m_sTag;
+            oT.CloseBothEnds = m_bClosedEnds;
             oT.PieceList.Clear();
             foreach (TruncationPiece oTP in m_alPieceList)
             {
                 oT.PieceList.Add(oTP.GetClone());
             }
+            oT.GroupPieces();
             return oT;
         }
 
@@ -913,7 +918,7 @@ namespace WeltaRia
         public LayerContainer SetWidth()
         {
             // Uses the widths derived from the chords, not a given width. Grouping is off.
-            return SetWidthAndDistance(false, false, null, 0f, false, 0f, false, true);
+            return SetWidthAndDistance(false, false, null, 0f, false, m_fWidth, false, true);
         }
 
         /// <summary>
@@ -2620,6 +2625,12 @@ namespace WeltaRia
                         Y1 = oDLA.Y2;
                         X2 = oDLA.X1;
                         Y2 = oDLA.Y1;
+                        if (bBothPoint)
+                        {
+                            PointF ptTmp = ptSplitPoint1C1;
+                            ptSplitPoint1C1 = ptSplitPoint2C1;
+                            ptSplitPoint2C1 = ptTmp;
+                        }
                     }
 
                     if (bBothPoint)
