@@ -235,6 +235,12 @@ namespace WeltaRia
         {
             get{ return LinesPrime.Count + ArcsPrime.Count; }
         }
+        private PointF FarEnd(DrawLine line)
+        {
+            PointF a = new PointF(line.X1, line.Y1);
+            PointF b = new PointF(line.X2, line.Y2);
+            return Geometry.Distance(point, a) > Geometry.Distance(point, b) ? a : b;
+        }
         public bool IsSolderPoint()
         {
             // A node is a solder point by default; only a node with exactly two ends and not on
@@ -247,16 +253,15 @@ namespace WeltaRia
                     DrawLine line1 = (DrawLine)LinesPrime[0];
                     DrawLine line2 = (DrawLine)LinesPrime[1];
 
-                    // The distance is taken between the two start points, so this law-of-cosines
-                    // angle is the angle between the lines only when they share the start point at
-                    // this node.
-                    double d = ZALDETIA.CommonLibrary.Geometry.Distance(new PointF(line1.X1, line1.Y1), new PointF(line2.X1, line2.Y1));
+                    // The distance is taken between the far ends of the two lines, so this
+                    // law-of-cosines angle is the angle between the lines at this node.
+                    double d = ZALDETIA.CommonLibrary.Geometry.Distance(FarEnd(line1), FarEnd(line2));
 
                     double num = Math.Pow(line1.Length, 2) + Math.Pow(line2.Length, 2) - Math.Pow(d, 2);
                     double denom = 2 * line1.Length * line2.Length;
-                    // When num/denom drifts just outside [-1, 1] through rounding, Acos gives NaN,
-                    // the comparison below is false and the node stays a solder point.
-                    double angle = PrimeHelper.ConvertRadiansToDegrees(Math.Acos(num/denom));
+                    // num/denom is held within [-1, 1] so rounding cannot make Acos give NaN; the
+                    // angle is measured as the turn away from a straight joint.
+                    double angle = 180 - PrimeHelper.ConvertRadiansToDegrees(Math.Acos(Math.Max(-1.0, Math.Min(1.0, num / denom))));
 
                     // Two lines meeting at an angle near zero in this measure are not a solder
                     // point.
