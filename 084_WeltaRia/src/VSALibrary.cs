@@ -2027,7 +2027,7 @@ namespace WeltaRia
 			// dimension set is Windowset and a windowset is present.
 			if (Params.DimensionSet == PricingVariableDimensions.Windowset && Params.Windowset != null)
 			{
-				result = CalculateUnitedInchGeneral(Params.Windowset.Width, Params.Windowset.Height, Params.PreRoundingDirection, Params.PreRoundingPrecision, Params.PreRoundingDirection, Params.PostRoundingPrecision);
+				result = CalculateUnitedInchGeneral(Params.Windowset.Width, Params.Windowset.Height, Params.PreRoundingDirection, Params.PreRoundingPrecision, Params.PostRoundingDirection, Params.PostRoundingPrecision);
 			}
 			return result;
 		}
@@ -2049,7 +2049,7 @@ namespace WeltaRia
 			float result = 0;
 			if (Params.DimensionSet == PricingVariableDimensions.Windowset && Params.Windowset != null)
 			{
-				result = CalculateDiagonalGeneral(Params.Windowset.Width, Params.Windowset.Height, Params.PreRoundingDirection, Params.PreRoundingPrecision, Params.PreRoundingDirection, Params.PostRoundingPrecision);
+				result = CalculateDiagonalGeneral(Params.Windowset.Width, Params.Windowset.Height, Params.PreRoundingDirection, Params.PreRoundingPrecision, Params.PostRoundingDirection, Params.PostRoundingPrecision);
 			}
 			return result;
 		}
