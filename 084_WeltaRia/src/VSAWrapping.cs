@@ -483,13 +483,13 @@ namespace WeltaRia
 			{
 				case QuestionTypes.FreeNumeric:
 					{
-						TrackQuestionChange(q, 0.0f, q.AnsweredBy);
+						TrackQuestionChange(q, q.CurrentFloatValue, q.AnsweredBy);
 					}
 					break;
 
 				case QuestionTypes.FreeText:
 					{
-						TrackQuestionChange(q, "", q.AnsweredBy);					
+						TrackQuestionChange(q, q.CurrentStringValue, q.AnsweredBy);					
 					}
 					break;
 
