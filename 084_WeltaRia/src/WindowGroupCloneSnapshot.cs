@@ -80,15 +80,15 @@ namespace WeltaRia
         /// <returns></returns>
         public XmlDocument GetUnitConfigDOM()
         {
-            // The XML is parsed on first use. If LoadXml throws, the property has already been
-            // given an empty document, so the next call returns that document without retrying the
-            // parse.
+            // The XML is parsed on first use. If LoadXml throws, the property stays null, so the
+            // next call retries the parse.
             if (UnitConfigDOM == null)
             {
-                UnitConfigDOM = new XmlDocument();
+                XmlDocument dom = new XmlDocument();
                 // LoadXml throws XmlException on malformed or empty text and ArgumentNullException
                 // on null.
-                UnitConfigDOM.LoadXml(UnitConfigXML);
+                dom.LoadXml(UnitConfigXML);
+                UnitConfigDOM = dom;
             }
             // The same instance is returned on every later call, so changes a caller makes to the
             // document are seen by all other callers of this snapshot.
