@@ -121,15 +121,14 @@ namespace WeltaRia
             }
             set
             {
-                // Every matching entry is replaced, not only the first. The indexer assignment
-                // already raises WindowReplaced when a handler exists, so this explicit call
-                // raises the event a second time for the same swap.
+                // Every matching entry is replaced, not only the first. The base assignment
+                // raises no event, so this explicit call raises WindowReplaced once per swap.
                 for (int i = 0; i < Count; i++)
                 {
                     AWindow window = this[i];
                     if (window.ID == ID && window != value)
                     {
-                        this[i] = value;
+                        base[i] = value;
                         if (WindowReplaced != null)
                         {
                             WindowReplaced(window, value);
@@ -240,10 +239,9 @@ namespace WeltaRia
             }
             else
             {
-                // GetRange returns a view over this list, so its contents change when the range is
-                // removed. The foreach then walks the shifted elements, not necessarily the ones
-                // taken out.
-                ArrayList removedWindows = GetRange(index, count);
+                // GetRange returns a view over this list, so it is copied before the range is
+                // removed. The foreach then walks exactly the elements taken out.
+                ArrayList removedWindows = new ArrayList(GetRange(index, count));
                 base.RemoveRange(index, count);
                 foreach (AWindow window in removedWindows)
                 {
@@ -260,9 +258,9 @@ namespace WeltaRia
             }
             else
             {
-                // The old entries are captured as a view as well, so after SetRange it yields the
-                // new windows, and handlers may get the new window as both arguments.
-                ArrayList oldWindows = GetRange(index, c.Count);
+                // The old entries are copied out of the view before SetRange, so handlers get the
+                // outgoing window and the incoming one.
+                ArrayList oldWindows = new ArrayList(GetRange(index, c.Count));
                 base.SetRange(index, c);
                 int i = 0;
                 foreach (AWindow newWindow in c)
