@@ -192,13 +192,15 @@ namespace WeltaRiaEditor.PKScriptGenerator
             bool oSuccessful = true;
 
             //Build the connection
+            SqlConnection oConn = null;
             try
             {
-                SqlConnection oConn = new SqlConnection(SourceConnectionString);
+                oConn = new SqlConnection(SourceConnectionString);
                 oConn.Open();
+                SqlTransaction oTrans = oConn.BeginTransaction();
 
                 //Build the delete command
-                SqlCommand oDeleteCmd = new SqlCommand("DELETE FROM DrawingParametricToDrawingParametricParameter WHERE DrawingParametricID = " + this.ID.ToString(), oConn);
+                SqlCommand oDeleteCmd = new SqlCommand("DELETE FROM DrawingParametricToDrawingParametricParameter WHERE DrawingParametricID = " + this.ID.ToString(), oConn, oTrans);
                 oDeleteCmd.ExecuteNonQuery();
 
                 //Build the insert command
@@ -218,12 +220,24 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     oStrSQL += "SELECT " + this.ID.ToString()  + ", " + this.Parameters[i].ID + " ";
                 }
 
-                SqlCommand oInsertCmd = new SqlCommand(oStrSQL, oConn);
-                // If the insert reports no affected rows, the result is false, but the delete
-                // above has already taken effect.
-                if (oInsertCmd.ExecuteNonQuery() <= 0)
+                if (this.Parameters.Count > 0)
                 {
-                    oSuccessful = false;
+                    SqlCommand oInsertCmd = new SqlCommand(oStrSQL, oConn, oTrans);
+                    // If the insert reports no affected rows, the result is false and the delete
+                    // above is rolled back.
+                    if (oInsertCmd.ExecuteNonQuery() <= 0)
+                    {
+                        oSuccessful = false;
+                    }
+                }
+
+                if (oSuccessful)
+                {
+                    oTrans.Commit();
+                }
+                else
+                {
+                    oTrans.Rollback();
                 }
 
                 oConn.Close();
@@ -231,6 +245,10 @@ namespace WeltaRiaEditor.PKScriptGenerator
             catch
             {
                 oSuccessful = false;
+                if (oConn != null)
+                {
+                    oConn.Close();
+                }
             }
 
             return oSuccessful;
