@@ -54,6 +54,11 @@ namespace WeltaRiaEditor.PKScriptGenerator
                         // Set the versions of the DBSchema
                         m_DBSchema = (WeltaRia.DBSchemaVersions)(int)oSchemaValue;
                 }
+                catch
+                {
+                    m_DBSchema = WeltaRia.DBSchemaVersions.NotSet;
+                    throw;
+                }
                 finally
                 {
                     // make sure the command is disposed
