@@ -471,8 +471,8 @@ namespace WeltaRiaEditor.PKScriptGenerator
                             order = -order;
                         }
 
-                        // Equal neighbours count as not sorted.
-                        if (order >= 0)
+                        // Equal neighbours still count as sorted.
+                        if (order > 0)
                         {
                             return false;
                         }

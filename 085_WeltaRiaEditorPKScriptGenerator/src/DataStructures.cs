@@ -44,9 +44,8 @@ namespace WeltaRiaEditor.PKScriptGenerator
             if (SortDirectionCore == ListSortDirection.Descending)
               result = -result;
 
-            // A result of zero also returns false, which is what makes equal neighbours count as
-            // unsorted.
-            if (result >= 0)
+            // A result of zero means equal neighbours, which still count as sorted.
+            if (result > 0)
               return false;
           }
         }
@@ -928,7 +927,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
               Comparer.Default.Compare(lhv, rhv);
             if (SortDirectionCore == ListSortDirection.Descending)
               result = -result;
-            if (result >= 0)
+            if (result > 0)
               return false;
           }
         }

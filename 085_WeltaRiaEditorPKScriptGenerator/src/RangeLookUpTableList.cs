@@ -62,9 +62,8 @@ namespace WeltaRiaEditor.PKScriptGenerator
                             order = -order;
                         }
 
-                        // Requires strict ordering, so two neighbours with equal values make the
-                        // list report as not sorted even right after a sort.
-                        if (order >= 0)
+                        // Equal neighbours still count as sorted.
+                        if (order > 0)
                         {
                             return false;
                         }
