@@ -278,12 +278,15 @@ namespace WeltaRiaEditor.PKScriptGenerator
         public bool SaveToDatabase(string ConnectionString)
         {
             bool RetVal = true;
+            SqlTransaction SaveTransaction = null;
+            int OriginalID = ID;
             try
             {
                 // Attempt to connect
                 SqlConnection NewConnection = new SqlConnection(ConnectionString);
                 //Open the connection to begin reading
                 NewConnection.Open();
+                SaveTransaction = NewConnection.BeginTransaction();
                 //Prepare a new command
                 SqlCommand NewCommand = null;
 
@@ -291,7 +294,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 if (ID == UNSET_ID)
                 {
                     //type pattern for insert and sync new id externally:
-                    NewCommand = new SqlCommand("INSERT INTO DrawingOffsetGroups (Name, GroupTypeID) VALUES (@Name, " + GroupType.ID + "); SELECT CAST(scope_identity() AS int)", NewConnection);
+                    NewCommand = new SqlCommand("INSERT INTO DrawingOffsetGroups (Name, GroupTypeID) VALUES (@Name, " + GroupType.ID + "); SELECT CAST(scope_identity() AS int)", NewConnection, SaveTransaction);
                     NewCommand.Parameters.AddWithValue("@Name", Name ?? String.Empty);
                     //Sync if inserted
                     ID = (int)NewCommand.ExecuteScalar();
@@ -299,7 +302,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 else
                 {
                     //type pattern for update, fall back to insert, else check for 0 rows affected for external need to sync new ID:
-                    NewCommand = new SqlCommand("UPDATE DrawingOffsetGroups SET Name = @Name WHERE ID = " + ID, NewConnection);
+                    NewCommand = new SqlCommand("UPDATE DrawingOffsetGroups SET Name = @Name, GroupTypeID = " + GroupType.ID + " WHERE ID = " + ID, NewConnection, SaveTransaction);
                     NewCommand.Parameters.AddWithValue("@Name", Name ?? String.Empty);
                     //If nothing got inserted due to a race condition, return false so the external world can try the save again.
                     if (NewCommand.ExecuteNonQuery() <= 0)
@@ -313,7 +316,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 if (CleanSave)
                 {
                     //Remove all of the old drawing offsets
-                    NewCommand = new SqlCommand("DELETE FROM DrawingOffsetGroupOffsets WHERE GroupID = " + ID, NewConnection);
+                    NewCommand = new SqlCommand("DELETE FROM DrawingOffsetGroupOffsets WHERE GroupID = " + ID, NewConnection, SaveTransaction);
                     NewCommand.ExecuteNonQuery();
                 }
                 
@@ -327,7 +330,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     if (DrawingOffset.ID == ADrawingOffset.UNSET_ID)
                     {
                         //type pattern for insert and sync new id externally:
-                        NewCommand = new SqlCommand("INSERT INTO DrawingOffsetGroupOffsets (OffsetTypeID, GroupID, Value) VALUES (" + DrawingOffset.OffsetType.ID + ", " + ID + ", @Value); SELECT CAST(scope_identity() AS int)", NewConnection);
+                        NewCommand = new SqlCommand("INSERT INTO DrawingOffsetGroupOffsets (OffsetTypeID, GroupID, Value) VALUES (" + DrawingOffset.OffsetType.ID + ", " + ID + ", @Value); SELECT CAST(scope_identity() AS int)", NewConnection, SaveTransaction);
                         // Value is bound as a float parameter while the type and group IDs are
                         // joined into the SQL text.
                         NewCommand.Parameters.AddWithValue("@Value", DrawingOffset.Value);
@@ -337,7 +340,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     else
                     {
                         //type pattern for update, fall back to insert, else check for 0 rows affected for external need to sync new ID:
-                        NewCommand = new SqlCommand("UPDATE DrawingOffsetGroupOffsets SET OffsetTypeID = " + DrawingOffset.OffsetType.ID + ", GroupID = " + ID + ", Value = @Value WHERE ID = " + DrawingOffset.ID, NewConnection);
+                        NewCommand = new SqlCommand("UPDATE DrawingOffsetGroupOffsets SET OffsetTypeID = " + DrawingOffset.OffsetType.ID + ", GroupID = " + ID + ", Value = @Value WHERE ID = " + DrawingOffset.ID, NewConnection, SaveTransaction);
                         NewCommand.Parameters.AddWithValue("@Value", DrawingOffset.Value);
                         //If nothing got inserted due to a race condition, return false so the external world can try the save again.
                         if (NewCommand.ExecuteNonQuery() <= 0)
@@ -350,7 +353,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 if (CleanSave)
                 {
                     //Remove all of the old drawing offset cases
-                    NewCommand = new SqlCommand("DELETE FROM DrawingOffsetGroupCases WHERE GroupID = " + ID, NewConnection);
+                    NewCommand = new SqlCommand("DELETE FROM DrawingOffsetGroupCases WHERE GroupID = " + ID, NewConnection, SaveTransaction);
                     NewCommand.ExecuteNonQuery();
                 }
                 
@@ -371,7 +374,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                             + Convert.ToInt32(DrawingOffsetCase.ProductType) + " ,"
                             + Convert.ToInt32(DrawingOffsetCase.Shape) + ", "
                             + Convert.ToInt32(DrawingOffsetCase.BaseProductType) + ", "
-                            + Convert.ToInt32(DrawingOffsetCase.ProductConfiguration) + "); SELECT CAST(scope_identity() AS int)", NewConnection);
+                            + Convert.ToInt32(DrawingOffsetCase.ProductConfiguration) + "); SELECT CAST(scope_identity() AS int)", NewConnection, SaveTransaction);
                         //Sync if inserted
                         DrawingOffsetCase.ID = (int)NewCommand.ExecuteScalar();
                     }
@@ -384,7 +387,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                             + Convert.ToInt32(DrawingOffsetCase.ProductType) + ", ShapeID = "
                             + Convert.ToInt32(DrawingOffsetCase.Shape) + ", BaseProductTypeID = "
                             + Convert.ToInt32(DrawingOffsetCase.BaseProductType) + ", ProductConfigurationID = "
-                            + Convert.ToInt32(DrawingOffsetCase.ProductConfiguration) + " WHERE ID = " + DrawingOffsetCase.ID, NewConnection);
+                            + Convert.ToInt32(DrawingOffsetCase.ProductConfiguration) + " WHERE ID = " + DrawingOffsetCase.ID, NewConnection, SaveTransaction);
                         //If nothing got inserted due to a race condition, return false so the external world can try the save again.
                         if (NewCommand.ExecuteNonQuery() <= 0)
                         {
@@ -393,11 +396,23 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     }
                 }
 
+                SaveTransaction.Commit();
                 //Always close the connection
                 NewConnection.Close();
             }
             catch
             {
+                if (SaveTransaction != null)
+                {
+                    try
+                    {
+                        SaveTransaction.Rollback();
+                    }
+                    catch
+                    {
+                    }
+                }
+                ID = OriginalID;
                 RetVal = false;
             }
             return RetVal;
@@ -417,15 +432,15 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
                 //Remove all of the drawing offset cases
                 NewCommand = new SqlCommand("DELETE FROM DrawingOffsetGroupCases WHERE GroupID = " + ID, NewConnection);
-                //If nothing was removed (particularly dangerous given the transactional nature) tell the user
-                if (NewCommand.ExecuteNonQuery() <= 0)
+                //A group may have no cases, so removing none is not a failure
+                if (NewCommand.ExecuteNonQuery() < 0)
                 {
                     RetVal = false;
                 }
                 //Remove all of the drawing offsets
                 NewCommand = new SqlCommand("DELETE FROM DrawingOffsetGroupOffsets WHERE GroupID = " + ID, NewConnection);
-                //If nothing was removed (particularly dangerous given the transactional nature) tell the user
-                if (NewCommand.ExecuteNonQuery() <= 0)
+                //A group may have no offsets, so removing none is not a failure
+                if (NewCommand.ExecuteNonQuery() < 0)
                 {
                     RetVal = false;
                 }
