@@ -1123,7 +1123,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                             sb.AppendLine(m_sIndent + "For Each tmpWindow As AWindow In m_Common.Windows");
                             IncreaseIndent();
                             sb.AppendLine(m_sIndent + "For Each tmpGlass As Glass In tmpWindow.glass");
-                            sb.Append(m_sIndent + "    fVal = " + strCall);
+                            sb.Append(m_sIndent + "    fVal += " + strCall);
                             sb.AppendLine("tmpWindow, tmpGlass)");
                             sb.AppendLine(m_sIndent + "Next tmpGlass");
                             DecreaseIndent();
@@ -1134,7 +1134,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                             sb.AppendLine(m_sIndent + "fVal = 0.0F");
                             sb.AppendLine(m_sIndent + "For Each tmpGlass As Glass " +
                                 "In winPMC.ContainingUnit.glass");
-                            sb.Append(m_sIndent + "    fVal = " + strCall + VAR_PMC_WIN);
+                            sb.Append(m_sIndent + "    fVal += " + strCall + VAR_PMC_WIN);
                             sb.AppendLine(".ContainingUnit, tmpGlass)");
                             sb.AppendLine(m_sIndent + "Next tmpGlass");
                         }
@@ -1143,7 +1143,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                             sb.AppendLine(m_sIndent + "fVal = 0.0F");
                             sb.AppendLine(m_sIndent + "For Each tmpGlass As Glass " +
                                 "In subPMC.ContainingUnit.glass");
-                            sb.Append(m_sIndent + "    fVal = " + strCall + VAR_PMC_SUBUNIT);
+                            sb.Append(m_sIndent + "    fVal += " + strCall + VAR_PMC_SUBUNIT);
                             sb.AppendLine(".ContainingUnit, tmpGlass)");
                             sb.AppendLine(m_sIndent + "Next tmpGlass");
                         }
