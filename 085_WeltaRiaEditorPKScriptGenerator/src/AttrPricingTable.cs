@@ -514,7 +514,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     int order;
                     if (lhsValue == null)
                     {
-                        order = -1;
+                        order = (rhsValue == null) ? 0 : -1;
                     }
                     else if (rhsValue == null)
                     {
@@ -535,6 +535,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
 
             });
+            OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
         }
 
         #endregion

@@ -84,7 +84,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
           object lhv = lhs == null ? null : m_osortProperty.GetValue(lhs);
           object rhv = rhs == null ? null : m_osortProperty.GetValue(rhs);
 
-          int result = lhv == null ? -1 :
+          int result = lhv == null ? (rhv == null ? 0 : -1) :
                        rhv == null ? 1 :
                        Comparer.Default.Compare(lhv, rhv);
 
@@ -100,6 +100,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
           return 0;
         }
       });
+      OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
     }
 
     protected override void RemoveSortCore()
@@ -963,7 +964,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
         {
           object lhv = lhs == null ? null : sortProperty.GetValue(lhs);
           object rhv = rhs == null ? null : sortProperty.GetValue(rhs);
-          int result = lhv == null ? -1 : rhv == null ? 1 : Comparer.Default.Compare(lhv, rhv);
+          int result = lhv == null ? (rhv == null ? 0 : -1) : rhv == null ? 1 : Comparer.Default.Compare(lhv, rhv);
           if (sortDirection == ListSortDirection.Descending)
             result = -result;
           return result;
@@ -971,6 +972,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
         else {
         return 0; }
       });
+      OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
     }
 
     protected override void RemoveSortCore()

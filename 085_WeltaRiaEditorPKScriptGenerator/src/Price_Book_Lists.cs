@@ -96,13 +96,11 @@ namespace WeltaRiaEditor.PKScriptGenerator
             m_esortDirection = direction;
 
             // Sorting the backing list in place depends on BindingList's default inner store being
-            // a List<PriceMod>; the cast throws if the list was built over another IList. No
-            // ListChanged reset is raised here, so bound controls may not repaint until something
-            // else notifies them.
+            // a List<PriceMod>; the cast throws if the list was built over another IList. A
+            // ListChanged reset is raised after it, so bound controls repaint.
             List<PriceMod> itemsList = (List<PriceMod>)this.Items;
             // Null property values sort first: a null left value always gives -1 before the
-            // direction is applied, so in descending order nulls go last. Two nulls compare as -1
-            // rather than 0, so the comparison is not symmetric for them.
+            // direction is applied, so in descending order nulls go last. Two nulls compare as 0.
             itemsList.Sort(delegate(PriceMod lhs, PriceMod rhs)
             {
                 if (m_osortProperty != null)
@@ -112,7 +110,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     int result;
                     if (lhsValue == null)
                     {
-                        result = -1;
+                        result = (rhsValue == null) ? 0 : -1;
                     }
                     else if (rhsValue == null)
                     {
@@ -135,6 +133,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 }
 
             });
+            OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
         }
 
         protected override void RemoveSortCore()
@@ -499,7 +498,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     int result;
                     if (lhsValue == null)
                     {
-                        result = -1;
+                        result = (rhsValue == null) ? 0 : -1;
                     }
                     else if (rhsValue == null)
                     {
@@ -522,6 +521,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 }
 
             });
+            OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
         }
 
         protected override void RemoveSortCore()

@@ -102,11 +102,10 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     object rhsValue = (rhs == null) ? null : sortProperty.GetValue(rhs);
 
                     int order;
-                    // Two nulls still give -1 rather than 0, so the comparison is not symmetric
-                    // for null pairs.
+                    // Two nulls compare as equal; a single null orders before any other value.
                     if (lhsValue == null)
                     {
-                        order = -1;
+                        order = (rhsValue == null) ? 0 : -1;
                     }
                     else if (rhsValue == null)
                     {
@@ -128,6 +127,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
 
             });
+            OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
         }
 
         #endregion
