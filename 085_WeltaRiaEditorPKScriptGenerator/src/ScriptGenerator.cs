@@ -455,6 +455,12 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 // Takes the first End keyword after the signature, so a block with a nested block
                 // of the same kind is cut short.
                 int iEnd = FullScript.IndexOf(sKeyword, iStart + sSignature.Length);
+                if (iEnd < 0)
+                {
+                    // The End keyword may close the script with no newline after it.
+                    sKeyword = sKeyword.TrimEnd();
+                    iEnd = FullScript.IndexOf(sKeyword, iStart + sSignature.Length);
+                }
 
                 string sBefore = FullScript.Substring(0, iStart); ;
                 string sAfter = FullScript.Substring(iEnd + sKeyword.Length);
