@@ -53,20 +53,22 @@ namespace WeltaRiaEditor.PKScriptGenerator
             SimpleRuleConditionDesignations Result = null;
             try
             {
-                SqlConnection PPlusConnection = new SqlConnection(ConnectionString);
-                PPlusConnection.Open();
-                // TargetID is an int, so concatenating it cannot change the shape of the
-                // statement.
-                SqlCommand cmdSelect = new SqlCommand("SELECT * FROM SimpleRuleConditions WHERE ID = " + TargetID.ToString(), PPlusConnection);
-                SqlDataReader r = cmdSelect.ExecuteReader(System.Data.CommandBehavior.SingleRow);
-                // The result of Read is not checked; when no row has this ID, the following
-                // GetInt32 calls throw and the method returns null.
-                r.Read();
-                Result = new SimpleRuleConditionDesignations();
-                Result.LoadFromReader(r);
-                // The connection is closed only on success; after an exception it is left for the
-                // garbage collector.
-                PPlusConnection.Close();
+                using (SqlConnection PPlusConnection = new SqlConnection(ConnectionString))
+                {
+                    PPlusConnection.Open();
+                    // TargetID is an int, so concatenating it cannot change the shape of the
+                    // statement.
+                    SqlCommand cmdSelect = new SqlCommand("SELECT * FROM SimpleRuleConditions WHERE ID = " + TargetID.ToString(), PPlusConnection);
+                    SqlDataReader r = cmdSelect.ExecuteReader(System.Data.CommandBehavior.SingleRow);
+                    // The result of Read is not checked; when no row has this ID, the following
+                    // GetInt32 calls throw and the method returns null.
+                    r.Read();
+                    Result = new SimpleRuleConditionDesignations();
+                    Result.LoadFromReader(r);
+                    // The connection is closed here on success; after an exception it is disposed
+                    // on leaving the using block.
+                    PPlusConnection.Close();
+                }
             }
             catch
             {
