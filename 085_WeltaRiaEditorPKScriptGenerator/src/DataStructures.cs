@@ -592,7 +592,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
       {
         foreach (PricingRule nr in this)
         {
-          if (nr.CustomConditionFunction == cf)
+          if (SimpleRuleList.UsesFunction(nr, cf, false))
           {
             m_lCustomConditions.Add(cf.ID, cf);
             break;
@@ -618,7 +618,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
       {
         foreach (PricingRule nr in this)
         {
-          if (nr.CustomActionFunction == cf)
+          if (SimpleRuleList.UsesFunction(nr, cf, true))
           {
             m_lCustomActions.Add(cf.ID, cf);
             break;

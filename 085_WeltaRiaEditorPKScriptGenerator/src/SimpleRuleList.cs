@@ -189,7 +189,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
             {
                 foreach (SimpleRule RunningRule in this)
                 {
-                    if (RunningRule.CustomConditionFunction == RunningFunction)
+                    if (UsesFunction(RunningRule, RunningFunction, false))
                     {
                         m_lCustomConditions.Add(RunningFunction.ID, RunningFunction);
                         break;
@@ -201,13 +201,28 @@ namespace WeltaRiaEditor.PKScriptGenerator
             {
                 foreach (SimpleRule RunningRule in this)
                 {
-                    if (RunningRule.CustomActionFunction == RunningFunction)
+                    if (UsesFunction(RunningRule, RunningFunction, true))
                     {
                         m_lCustomActions.Add(RunningFunction.ID, RunningFunction);
                         break;
                     }
                 }
             }
+        }
+
+        internal static bool UsesFunction(SimpleRule Rule, CustomFunction Function, bool bAction)
+        {
+            if ((bAction ? Rule.CustomActionFunction : Rule.CustomConditionFunction) == Function)
+                return true;
+            if (Rule.AndedRules != null)
+                foreach (SimpleRule SubRule in Rule.AndedRules)
+                    if (UsesFunction(SubRule, Function, bAction))
+                        return true;
+            if (Rule.OrRules != null)
+                foreach (SimpleRule SubRule in Rule.OrRules)
+                    if (UsesFunction(SubRule, Function, bAction))
+                        return true;
+            return false;
         }
 
         public event EventHandler<LookupErrorOccuredEventArgs> LookupErrorOccured;
