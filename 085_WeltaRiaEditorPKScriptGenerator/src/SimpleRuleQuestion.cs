@@ -938,11 +938,11 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     {
                         this.bCheckVisibility = (bool)oRow["VisibilityCondition"];
                     }
-                    else
+                    else if ((int)DataAccess.DBSchema(sPPlusConnection) < 38 || System.Convert.IsDBNull(oRow["QuestionConditionType"]))
                     {
-                        // This branch runs both on older schemas and when VisibilityCondition is
-                        // null. Either way it replaces any condition type read above with
-                        // MultiChoiceAnswer.
+                        // This branch runs on older schemas, where it replaces any condition type
+                        // read above with MultiChoiceAnswer, and when both VisibilityCondition and
+                        // the condition type are null.
                         this.oQuestionConditionType = QuestionConditionTypes.MultiChoiceAnswer;
                     }
                 }
