@@ -382,7 +382,7 @@ namespace WeltaRia
 				myXmlTextWriter.WriteEndElement();
 			}
 
-			if (!m_oAppConfig.AdditionalUnitPromotionalTextIsNullOrEmpty())
+			if (!m_oAppConfig.AdditionalUnitPromotionalTextIsNullOrEmpty() && AppliedCustomerPromotionsList != null)
 			{
 				// One TieredPromotionalText element is written for each qualifying promotion, so
 				// several tiered supplementary promotions produce several elements with the same
@@ -405,9 +405,8 @@ namespace WeltaRia
 			}
 
 			myXmlTextWriter.WriteStartElement("IsTieredPromotionApplied");
-			// Any() throws if AppliedCustomerPromotionsList is null, so this line requires the
-			// list to be set even when promotional pricing is not shown.
-			myXmlTextWriter.WriteString(AppliedCustomerPromotionsList.Any(appliedCustomerPromotion => appliedCustomerPromotion.IsTieredPromotion).ToString());
+			// A null AppliedCustomerPromotionsList is written as False.
+			myXmlTextWriter.WriteString((AppliedCustomerPromotionsList != null && AppliedCustomerPromotionsList.Any(appliedCustomerPromotion => appliedCustomerPromotion.IsTieredPromotion)).ToString());
 			myXmlTextWriter.WriteEndElement();
 
 			// Write out Drawing Primes.
@@ -656,9 +655,9 @@ namespace WeltaRia
 				{
 					myXmlTextWriter.WriteString("0");
 				}
+				myXmlTextWriter.WriteEndElement();
 				myXmlTextWriter.WriteElementString("Override", bool.FalseString);
 				myXmlTextWriter.WriteElementString("Custom", bool.FalseString);
-				myXmlTextWriter.WriteEndElement();
 				myXmlTextWriter.WriteEndElement();
 			}
 			if (this.m_bShowCost)
