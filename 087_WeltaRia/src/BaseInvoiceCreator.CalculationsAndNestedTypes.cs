@@ -100,6 +100,7 @@ namespace WeltaRia
                 }
                 else
                 {
+                    ItemTouchTimesTotalCost = 0f;
                     if (cttp.Count > 0)
                     {
                         // Minimum charge is the per-interval rate times MinChargeFactor. Time
