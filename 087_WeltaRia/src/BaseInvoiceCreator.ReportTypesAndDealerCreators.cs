@@ -324,7 +324,7 @@ namespace WeltaRia
             string LanrevelQuoteNumber = "";
             //Put the Lanrevel stuff
             System.Xml.XmlDocument d = new System.Xml.XmlDocument();
-            if (sXML.Length > 0)
+            if (sXML != null && sXML.Length > 0)
             {
                 d.LoadXml(sXML);
                 System.Xml.XmlNode Root = d.DocumentElement;
@@ -378,7 +378,7 @@ namespace WeltaRia
         {
             ValvoNoExtraData m_ValvoNoData = new ValvoNoExtraData();
             System.Xml.XmlDocument d = new System.Xml.XmlDocument();
-            if (sXML.Length > 0)
+            if (sXML != null && sXML.Length > 0)
             {
                 d.LoadXml(sXML);
                 System.Xml.XmlNode Root = d.DocumentElement;
@@ -448,7 +448,7 @@ namespace WeltaRia
         {
             SYVEZAExtraData m_SYVEZAData = new SYVEZAExtraData();
             System.Xml.XmlDocument d = new System.Xml.XmlDocument();
-            if (sXML.Length > 0)
+            if (sXML != null && sXML.Length > 0)
             {
                 d.LoadXml(sXML);
                 System.Xml.XmlNode Root = d.DocumentElement;

@@ -1316,7 +1316,7 @@ namespace WeltaRia
             myXmlTextWriter.WriteStartElement("QuoteHeaderField");
             // The quote header XML goes in raw inside QuoteHeaderField and is not escaped, so it
             // must be well-formed on its own.
-            myXmlTextWriter.WriteRaw(QuoteData.QuoteHeader.QuoteHeaderXML);              
+            myXmlTextWriter.WriteRaw(QuoteData.QuoteHeader.QuoteHeaderXML ?? string.Empty);              
             myXmlTextWriter.WriteEndElement();
             #endregion QuoteHeader
 

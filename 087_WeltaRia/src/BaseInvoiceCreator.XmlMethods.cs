@@ -24,8 +24,7 @@ namespace WeltaRia
         /// <returns>A structure containing quote header data</returns>
         protected QuoteHeaderData GetQuoteHeaderData(string sXML)
         {
-            // Returns a default QuoteHeaderData, with no fields set, when sXML is empty. sXML must
-            // not be null, since Length is read before any check.
+            // Returns a default QuoteHeaderData, with no fields set, when sXML is null or empty.
             QuoteHeaderData QuoteHeader = new QuoteHeaderData();
             XmlDocument xDoc = new XmlDocument();
             XmlNode xHeaderDataNode;
@@ -33,7 +32,7 @@ namespace WeltaRia
             double numValue;
             DateTime dateValue;
 
-            if (sXML.Length > 0)
+            if (sXML != null && sXML.Length > 0)
             {
                 // Numbers and dates are parsed with the invariant culture unless the QuoteHeader
                 // element carries a CultureInfo attribute. Dimension fields elsewhere in this
