@@ -814,7 +814,7 @@ namespace WeltaRia
                 {
                     System.IO.MemoryStream ms = new System.IO.MemoryStream();
                     m_iImage.Save(ms, System.Drawing.Imaging.ImageFormat.Png);
-                    Byte[] ba = ms.GetBuffer();
+                    Byte[] ba = ms.ToArray();
                     ms.Close();
                     ms = null;
                     return ba;
@@ -829,7 +829,7 @@ namespace WeltaRia
                 {
                     System.IO.MemoryStream ms = new System.IO.MemoryStream();
                     m_iImage.Save(ms, System.Drawing.Imaging.ImageFormat.Png);
-                    string ba = System.Convert.ToBase64String(ms.GetBuffer());
+                    string ba = System.Convert.ToBase64String(ms.ToArray());
                     ms.Close();
                     ms = null;
                     return ba;

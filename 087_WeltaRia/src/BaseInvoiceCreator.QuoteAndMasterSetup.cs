@@ -409,7 +409,7 @@ namespace WeltaRia
                                     {
                                         oImage.Save(ms, System.Drawing.Imaging.ImageFormat.Png);
 
-                                        LIMImageFilename = Convert.ToBase64String(ms.GetBuffer());
+                                        LIMImageFilename = Convert.ToBase64String(ms.ToArray());
                                     }
                                 }
                             }
@@ -447,7 +447,7 @@ namespace WeltaRia
                     using (System.IO.MemoryStream oMemStream = new System.IO.MemoryStream())
                     {
                         sImage.Save(oMemStream, System.Drawing.Imaging.ImageFormat.Png);
-                        LIMImageFilename = Convert.ToBase64String(oMemStream.GetBuffer());
+                        LIMImageFilename = Convert.ToBase64String(oMemStream.ToArray());
                     }
                 }
             }

@@ -631,10 +631,7 @@ namespace WeltaRia
 
                 memStream = new System.IO.MemoryStream();
                 img.Save(memStream, System.Drawing.Imaging.ImageFormat.Png);
-                // GetBuffer returns the stream's whole internal buffer, which can be longer than
-                // the bytes written, so the Base64 text may carry trailing zero bytes after the
-                // PNG data.
-                bits = Convert.ToBase64String(memStream.GetBuffer());
+                bits = Convert.ToBase64String(memStream.ToArray());
                 memStream.Close();
 
                 img = null;
@@ -646,9 +643,7 @@ namespace WeltaRia
                 System.Drawing.Bitmap img = new System.Drawing.Bitmap(oLI.GetImage(), ImageWidth, ImageHeight);
                 System.IO.MemoryStream memStream = new System.IO.MemoryStream();
                 img.Save(memStream, System.Drawing.Imaging.ImageFormat.Png);
-                // As above, GetBuffer can include unused buffer space past the end of the PNG, and
-                // that space is encoded too.
-                bits = Convert.ToBase64String(memStream.GetBuffer());
+                bits = Convert.ToBase64String(memStream.ToArray());
                 memStream.Close();
                 memStream = null;
             }
@@ -664,9 +659,7 @@ namespace WeltaRia
                     using (System.IO.MemoryStream memStream = new System.IO.MemoryStream())
                     {
                         img.Save(memStream, System.Drawing.Imaging.ImageFormat.Png);
-                        // GetBuffer may return more bytes than the PNG holds; the encoded string
-                        // includes the whole buffer.
-                        bits = Convert.ToBase64String(memStream.GetBuffer());
+                        bits = Convert.ToBase64String(memStream.ToArray());
                     }
                 }
             }

@@ -621,11 +621,7 @@ namespace WeltaRia
                                     using (MemoryStream stream = new MemoryStream())
                                     {
                                         returnImage.Save(stream, ImageFormat.Png);
-                                        // GetBuffer returns the whole internal buffer, which can
-                                        // be longer than the PNG data. The encoded string may
-                                        // therefore include trailing zero bytes. ToArray would
-                                        // copy only the written bytes.
-                                        PictureFile = System.Convert.ToBase64String(stream.GetBuffer());
+                                        PictureFile = System.Convert.ToBase64String(stream.ToArray());
                                     }
 #pragma warning restore CA1416
                                 }
@@ -662,7 +658,7 @@ namespace WeltaRia
                     using (MemoryStream stream = new MemoryStream())
                     {
                         finalSizeBitmap.Save(stream, ImageFormat.Png);
-                        PictureFile = System.Convert.ToBase64String(stream.GetBuffer());
+                        PictureFile = System.Convert.ToBase64String(stream.ToArray());
                     }
 #pragma warning restore CA1416
                 }
