@@ -902,17 +902,27 @@ namespace WeltaRia
             }
             else
             {
-                // Only some of the total fields are reset here. The tax, pre-tax and
-                // quote-discount totals keep whatever values the previous line item gave them.
+                // All of the total fields are reset here, so none keep values from the previous
+                // line item.
                 LIInstallationCharges = null;
                 InstallationChargeLineItemWidth = string.Empty;
                 InstallationChargeLineItemHeight = string.Empty;
                 InstallChargesLIDealerLaborTotal = string.Empty;
                 InstallChargesLIDealerMaterialTotal = string.Empty;
+                InstallChargesLIDealerLaborTaxTotal = string.Empty;
+                InstallChargesLIDealerMaterialTaxTotal = string.Empty;
+                InstallChargesLIDealerTaxTotal = string.Empty;
+                InstallChargesLIDealerPreTaxTotal = string.Empty;
                 InstallChargesLIDealerTotal = string.Empty;
                 InstallChargesLICustomerLaborTotal = string.Empty;
                 InstallChargesLICustomerMaterialTotal = string.Empty;
+                InstallChargesLICustomerLaborTaxTotal = string.Empty;
+                InstallChargesLICustomerMaterialTaxTotal = string.Empty;
+                InstallChargesLICustomerTaxTotal = string.Empty;
+                InstallChargesLICustomerPreTaxTotal = string.Empty;
                 InstallChargesLICustomerTotal = string.Empty;
+                InstallChargesLICustomerQuoteDiscountTotal = string.Empty;
+                InstallChargesLIDealerQuoteDiscountTotal = string.Empty;
             }
 
             LineItemCancelled = oLI.Canceled;
