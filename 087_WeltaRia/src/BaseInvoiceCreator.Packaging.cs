@@ -56,11 +56,11 @@ namespace WeltaRia
                     XmlNode q_key = q_one.SelectSingleNode("Key");
                     if (q_key != null)
                     {
-                        string q_key_str = q_key.InnerText.Replace(" ", "");	//Beginning of Element tag name.
+                        string q_key_str = XmlConvert.EncodeLocalName(q_key.InnerText.Replace(" ", ""));	//Beginning of Element tag name.
                         // Keys containing only spaces become empty here and are skipped, since an
                         // empty string cannot be an element name. Other characters that are
-                        // illegal in a name are not removed, so WriteStartElement can still throw
-                        // on such a key.
+                        // illegal in a name are escaped, so WriteStartElement accepts such a
+                        // key.
                         if (q_key_str.Length != 0)
                         {
                             //Start key element.		
