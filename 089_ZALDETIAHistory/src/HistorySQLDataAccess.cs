@@ -1126,10 +1126,9 @@ namespace ZALDETIA.History
 		{
 			_sqlRetry.ExecuteWithRetry((conn, trans) =>
 				{
-					// No transaction is passed to this command, so it runs outside the transaction
-					// supplied by the retry wrapper.
+					// The command runs inside the transaction supplied by the retry wrapper.
 					using (SqlCommand pplusCommand =
-						new SqlCommand("INSERT INTO QuoteHistory VALUES(@HistoryID, @QuoteID, @MachineID, @Date, 0, 'External', 0, @Note, null, @QuoteStatus, @LastModified, null)", conn))
+						new SqlCommand("INSERT INTO QuoteHistory VALUES(@HistoryID, @QuoteID, @MachineID, @Date, 0, 'External', 0, @Note, null, @QuoteStatus, @LastModified, null)", conn, trans))
 					{
 						pplusCommand.Parameters.AddWithValue("@HistoryID", historyEntry.ID);
 						pplusCommand.Parameters.AddWithValue("@QuoteID", quote.QuotationID);
@@ -1137,9 +1136,8 @@ namespace ZALDETIA.History
 						pplusCommand.Parameters.AddWithValue("@Date", DateTime.Now);
 						pplusCommand.Parameters.AddWithValue("@QuoteStatus", quote.Status);
 						pplusCommand.Parameters.AddWithValue("@LastModified", DateTime.Now);
-						// Unlike the other save paths, a null Note is passed straight through with
-						// no DBNull substitution.
-						pplusCommand.Parameters.AddWithValue("@Note", historyEntry.Note);
+						// A null Note is stored as NULL.
+						pplusCommand.Parameters.AddWithValue("@Note", (object)historyEntry.Note ?? DBNull.Value);
 						pplusCommand.ExecuteNonQuery();
 					}
 				}
