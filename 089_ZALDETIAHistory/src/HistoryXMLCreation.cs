@@ -844,12 +844,9 @@ namespace ZALDETIA.History
                 }
                 // This recursion runs for every node, including skipped and commission nodes, so
                 // their descendants are still recorded.
-                if (n.ChildNodes.Count > 0)
+                if (n.ChildNodes.Count > 0 && !(n.ChildNodes.Count == 1 && n.ChildNodes[0].NodeType == XmlNodeType.Text))
                 {
-                    foreach (XmlNode cn in n.ChildNodes)
-                    {
-                        ProcessNode(cn, hg, rootName + n.Name);
-                    }
+                    ProcessNode(n, hg, rootName + n.Name);
                 }
             }
         }
@@ -1331,7 +1328,7 @@ namespace ZALDETIA.History
                         // existed in the old one or has no old master snapshot at all. The branch
                         // below it covers a line added to an existing master. Anything else, such
                         // as a line missing from the new snapshot, ends as NONE.
-                        if (newLIMHistory.LineItemHistory.ContainsKey(li.LineItemID) && (oldLIMHistory == null || oldLIMHistory.LineItemHistory.ContainsKey(li.LineItemID)))
+                        if (newLIMHistory != null && newLIMHistory.LineItemHistory.ContainsKey(li.LineItemID) && (oldLIMHistory == null || oldLIMHistory.LineItemHistory.ContainsKey(li.LineItemID)))
                         {
                             newLIHistory = newLIMHistory.LineItemHistory[li.LineItemID];
 
@@ -1372,7 +1369,7 @@ namespace ZALDETIA.History
                                 CreateLineItemHistoryNote(li.OriginalLineItemID, quoteID, ref he, conn, trans);
                             }
                         }
-                        else if (newLIMHistory.LineItemHistory.ContainsKey(li.LineItemID) && oldLIMHistory!=null && !oldLIMHistory.LineItemHistory.ContainsKey(li.LineItemID))
+                        else if (newLIMHistory != null && newLIMHistory.LineItemHistory.ContainsKey(li.LineItemID) && oldLIMHistory!=null && !oldLIMHistory.LineItemHistory.ContainsKey(li.LineItemID))
                         {
                             newLIHistory = newLIMHistory.LineItemHistory[li.LineItemID];
                             he.OldMasterNumber = oldLIMHistory.LineNumberForDisplay;
