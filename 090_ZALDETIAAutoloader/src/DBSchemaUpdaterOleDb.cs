@@ -773,10 +773,11 @@ namespace ZALDETIA.Autoloader
             XmlNamedNodeMap nameMap = null;
             XmlNamedNodeMap nameMap2 = null;
 
-            // Unlike the top-level loop, comment nodes are not skipped here. A comment inside
-            // Columns has null Attributes and throws.
+            // As in the top-level loop, comment nodes are skipped.
             foreach (XmlNode node in columnsNode.ChildNodes)
             {
+                if (node.NodeType == XmlNodeType.Comment)
+                    continue;
                 // bSuccess is reset to true for each node, so the result reflects only the last
                 // column node. An empty Columns element returns false.
                 bSuccess = true;
@@ -844,6 +845,8 @@ namespace ZALDETIA.Autoloader
             // not yet in the database.
             foreach (XmlNode node in columnsNode.ChildNodes)
             {
+                if (node.NodeType == XmlNodeType.Comment)
+                    continue;
                 // Reset for each node, as in the other overload. A Columns element with no
                 // children makes AddTable report false but still create the table.
                 bSuccess = true;

@@ -182,10 +182,13 @@ namespace ZALDETIA.Autoloader
                 var columns = new List<Column>();
                 var constraints = new List<Constraint>();
                 int ordinalPosition = 0;
-                // Only add actions (code 0) contribute columns. Comment nodes are not skipped and
-                // would throw when their attributes are read.
+                // Only add actions (code 0) contribute columns. Comment nodes are skipped.
                 foreach (XmlNode node in columnsNode.ChildNodes)
                 {
+                    // ignore comment nodes
+                    if (node.NodeType == XmlNodeType.Comment)
+                        continue;
+
                     nameMap = node.Attributes;
                     switch (nameMap.Item(1).Value)
                     {
@@ -333,6 +336,10 @@ namespace ZALDETIA.Autoloader
 
             foreach (XmlNode node in columnsNode.ChildNodes)
             {
+                // ignore comment nodes
+                if (node.NodeType == XmlNodeType.Comment)
+                    continue;
+
                 // Reset for each node, so the returned value is true after any node that does not
                 // throw. Unsupported updates throw instead of returning false.
                 bSuccess = true;

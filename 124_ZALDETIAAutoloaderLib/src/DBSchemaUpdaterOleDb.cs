@@ -765,6 +765,8 @@
 				// Traverse through all column adjustments
 				foreach (XmlNode oColumn in columnsNode.ChildNodes)
 				{
+					if (oColumn.NodeType == XmlNodeType.Comment)
+						continue;
 					// With an empty Columns node the loop never runs and the method returns false.
 					// Each column entry resets the flag to true before &=, so only the results
 					// within that entry accumulate.
@@ -833,6 +835,8 @@
 				// Traverse through all column adjustments
 				foreach (XmlNode oColumn in columnsNode.ChildNodes)
 				{
+					if (oColumn.NodeType == XmlNodeType.Comment)
+						continue;
 					bSchemaUpdated = true;
 					oAttributes = oColumn.Attributes;
 

@@ -175,6 +175,8 @@ namespace ZALDETIA.AutoloaderLib
 
                 foreach (XmlNode columnNode in columnsNode.ChildNodes)
                 {
+                    if (columnNode.NodeType == XmlNodeType.Comment)
+                        continue;
                     columnNameMap = columnNode.Attributes;
                     if (columnNameMap.Item(1).Value == "0")
                     {
@@ -301,6 +303,8 @@ namespace ZALDETIA.AutoloaderLib
             // skipped.
             foreach (XmlNode columnNode in columnsNode.ChildNodes)
             {
+                if (columnNode.NodeType == XmlNodeType.Comment)
+                    continue;
                 bSuccess = true;
                 columnNameMap = columnNode.Attributes;
 
