@@ -92,7 +92,13 @@ namespace WeltaRia.XMLCustomImport
 
         public void LoadSerialization(XmlNode node)
         {
-            XmlNode myNode = node.SelectSingleNode("BackendName");
+            XmlNode myNode = node.SelectSingleNode("ID");
+            if (myNode != null)
+            {
+                this.gID = new Guid(myNode.InnerText);
+            }
+
+            myNode = node.SelectSingleNode("BackendName");
             // The BackendName and InputName elements must both be present, because InnerText is
             // read without a null check.
             this.sBackendName = myNode.InnerText;
