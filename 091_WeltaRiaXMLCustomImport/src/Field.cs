@@ -129,7 +129,7 @@ namespace WeltaRia.XMLCustomImport
             if (!(obj is Field))
                 throw new InvalidCastException("This object is not of type Field");
             Field myField = (Field)obj;
-            return 1;
+            return String.Compare(this.DisplayName, myField.DisplayName);
         }
     }
 }
