@@ -62,7 +62,17 @@ namespace WeltaRia.XMLCustomImport
 
 		public void LoadSerialization(XmlNode node)
 		{
-			XmlNode myNode = node.SelectSingleNode("BackendName");
+			XmlNode myNode = node.SelectSingleNode("ID");
+			if(myNode != null)
+			{
+				try
+				{
+					this.gID = new Guid(myNode.InnerText);
+				}
+				catch
+				{}
+			}
+			myNode = node.SelectSingleNode("BackendName");
 			// The BackendName element must be present, because InnerText is read without a null
 			// check.
 			this.sBackendName = myNode.InnerText;
