@@ -120,7 +120,7 @@ namespace WeltaRia.XMLCustomImport
                 // At this point we can attempt to use the app domain configuration for paradigm (App.config) but instead of relying
                 // on Paradigm being in the current directory, we can try combining the ApplicationPath (which will be the assembly path instead)
                 // with the values in the paradigm relative probing list.
-                foreach (string relativePath in AppDomain.CurrentDomain.RelativeSearchPath.Split(';')) {
+                foreach (string relativePath in (AppDomain.CurrentDomain.RelativeSearchPath ?? string.Empty).Split(';')) {
                     localDependencyPath = System.IO.Path.Combine(m_sApplicationPath, System.IO.Path.Combine(relativePath, assemblyPath));
                     if (System.IO.File.Exists(localDependencyPath)) {
                         assemblyToLoad = Assembly.LoadFrom(localDependencyPath);
@@ -1091,7 +1091,7 @@ namespace WeltaRia.XMLCustomImport
             bool blnSaveQuote = false;
             blnSaveQuote = oAppObject.RemoteDataAccessSQL.AddSmartQuote(oQuote, Guid.Empty);
 
-            if (oQuote.LineItemMasterCount() > 0)
+            if (blnSaveQuote && oQuote.LineItemMasterCount() > 0)
             {
                 IEnumerator oLIMs = oQuote.GetEnumerator();
                 while (oLIMs.MoveNext())
