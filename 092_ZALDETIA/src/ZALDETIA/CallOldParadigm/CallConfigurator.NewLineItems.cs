@@ -805,8 +805,8 @@ namespace ZALDETIA.CallOldParadigm
             IConfigurator oConfigurator = RetrieveConfigurator(ConfiguratorData, ref oDomain);
 
             // Type 9 reads the version without initializing, so only data access mode, ID and type
-            // are set on it. In this branch, unlike the other, Cleanup is not called for the
-            // configurator or its AppDomain.
+            // are set on it. In this branch, as in the other, Cleanup is called for the
+            // configurator and its AppDomain.
             if (configuratorType == 9)
             {
                 // Change data access mode if specified
@@ -814,6 +814,7 @@ namespace ZALDETIA.CallOldParadigm
                 oConfigurator.ConfiguratorID = ConfiguratorData.ConfiguratorID;
                 oConfigurator.ConfiguratorType = ConfiguratorData.ConfiguratorType;
                 nLatestVersion = oConfigurator.GetLatestVersionNumberWithoutInitialize();
+                Cleanup(oConfigurator, oDomain);
             }
             else
             {
