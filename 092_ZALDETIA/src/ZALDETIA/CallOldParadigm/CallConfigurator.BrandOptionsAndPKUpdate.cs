@@ -527,7 +527,7 @@ namespace ZALDETIA.CallOldParadigm
                 transformationPKInfoList,
                 conformanceRulesToRun,
                 out conformanceRuleResults,
-                false,
+                forCopy,
                 false,
                 out _,
                 m_bUseLatestPK);
@@ -564,7 +564,7 @@ namespace ZALDETIA.CallOldParadigm
                transformationPKInfoList, 
                conformanceRulesToRun, 
                out conformanceRuleResults,
-               false,
+               forCopy,
                false,
                out _,
                false);
@@ -815,6 +815,10 @@ namespace ZALDETIA.CallOldParadigm
 						}
 
                         result = configNoDomain.UpdateProductKnowledge(p);
+                        if (!result || string.IsNullOrEmpty(p.SerializedLineItemMaster))
+                        {
+                            updateAgain = false;
+                        }
 
                         UpdateStateAfterConfigurator(configNoDomain, config, false);
                         mainParams.SerializedNomenclaturePKTestData = p.SerializedNomenclaturePKTestData;
@@ -941,16 +945,23 @@ namespace ZALDETIA.CallOldParadigm
             IConfiguratorNoDomain configNoDomain;
             this.RetrieveConfigurator(oCSNew, out configNoDomain, out config, out oADomain);
 
-            if (config != null)
+            try
             {
-                SetupConfigurator(config, oCSNew, Guid.Empty, false, false, false, false, DateTime.MinValue, brandID, false, false, null, null, false, false);
+                if (config != null)
+                {
+                    SetupConfigurator(config, oCSNew, Guid.Empty, false, false, false, false, DateTime.MinValue, brandID, false, false, null, null, false, false);
 
-                config.NewWindowGroupFromWSIDAndLayout(WSID);
+                    config.NewWindowGroupFromWSIDAndLayout(WSID);
+                }
+                else
+                {
+                    SetupConfigurator(configNoDomain, oCSNew, Guid.Empty, false, false, false, false, DateTime.MinValue, brandID, false, false, null, null, false, false);
+                    configNoDomain.NewWindowGroupFromWSIDAndLayout(WSID);
+                }
             }
-            else
+            finally
             {
-                SetupConfigurator(configNoDomain, oCSNew, Guid.Empty, false, false, false, false, DateTime.MinValue, brandID, false, false, null, null, false, false);
-                configNoDomain.NewWindowGroupFromWSIDAndLayout(WSID);
+                CleanupIfNeeded(configNoDomain, config, oADomain);
             }
             
             // The return value is always true, so callers cannot use it to detect failure.
