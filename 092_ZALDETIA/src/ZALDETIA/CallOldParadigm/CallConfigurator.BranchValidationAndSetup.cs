@@ -111,6 +111,9 @@ namespace ZALDETIA.CallOldParadigm
                 clsLIM.RestoreServiceLines(removedServiceLines);
             }
 
+            if (iConfigurator != null)
+                Cleanup(iConfigurator, pConfiguratorDomain);
+
             return removedBranchLineItemMasterIDs;
         }
 
@@ -145,6 +148,8 @@ namespace ZALDETIA.CallOldParadigm
 
             removedBranchLineItemMasterIDs.AddRange(temp);
             lim.RestoreServiceLines(removedServiceLines);
+
+            Cleanup(iConfigurator, pConfiguratorDomain);
 
             return removedBranchLineItemMasterIDs;
         }
