@@ -217,7 +217,7 @@ namespace ZALDETIA.CallOldParadigm
         /// </summary>
         public int WindowSetID
         {
-            // Reset leaves this unchanged, so a reused instance keeps the previous WindowSetID.
+            // Reset sets this back to 0, the value a new instance starts with.
             get;
             set;
         }
@@ -263,6 +263,7 @@ namespace ZALDETIA.CallOldParadigm
             this.AssessmentNomenclatureID = -1;
             this.StartWithExistingConfiguration = false;
             this.ClearDimensionsAndLocation = false;
+            this.WindowSetID = 0;
         }
 
         /// <summary>
