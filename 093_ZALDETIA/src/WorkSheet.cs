@@ -208,7 +208,7 @@ namespace ZALDETIA
             }
             else if (bUnlockExist)
             {
-                this.menuAddImage.Enabled = false;
+                this.menuAddImage.Enabled = true;
                 this.menuLockCell.Enabled = true;
                 this.menuUnlockCell.Enabled = false;
             }
