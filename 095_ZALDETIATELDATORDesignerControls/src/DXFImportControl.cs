@@ -254,7 +254,20 @@ namespace ZALDETIA.TELDATORDesigner.Controls
             LoadDXFComponentsDelegate DXFLoadResult = Result.AsyncState as LoadDXFComponentsDelegate;
             // EndInvoke rethrows here, on the worker thread, any exception thrown by
             // LoadDXFComponents.
-            this.RaiseDXFImportedCompleteEvent(DXFLoadResult.EndInvoke(Result));
+            DXFImportItem[] ImportedModels;
+            try
+            {
+                ImportedModels = DXFLoadResult.EndInvoke(Result);
+            }
+            catch (Exception ex)
+            {
+                ImportedModels = new DXFImportItem[0];
+                this.Invoke(new MethodInvoker(delegate
+                {
+                    MessageBox.Show(this, "Unable to import the selected DXF files: " + ex.Message, "Import Error", MessageBoxButtons.OK);
+                }));
+            }
+            this.RaiseDXFImportedCompleteEvent(ImportedModels);
         }
         #endregion
 
