@@ -99,9 +99,10 @@ namespace ZALDETIA.TELDATORDesigner.Controls.MoleculeControls.Elements {
           if (this.oBondedAtom != null) {
             this.oBondedAtom.PropertyChanged -=
               new PropertyChangedEventHandler(oBondedAtom_PropertyChanged);
-            // Clearing the old atom's back reference makes it call back here, but the field still
-            // holds that atom, so it calls into it again; later atom steps match and stop.
-            this.oBondedAtom.BondedElectron = null;
+            // The field is cleared first, so the old atom's call back here finds nothing to release.
+            AtomMoleculeElement oldAtom = this.oBondedAtom;
+            this.oBondedAtom = null;
+            oldAtom.BondedElectron = null;
           } // if
           this.oBondedAtom = value;
           if (this.oBondedAtom != null) {
@@ -125,7 +126,9 @@ namespace ZALDETIA.TELDATORDesigner.Controls.MoleculeControls.Elements {
           if (this.oBondedLabel != null && this.oBondedLabel != value) {
             this.oBondedLabel.PropertyChanged -=
               new PropertyChangedEventHandler(oBondedLabel_PropertyChanged);
-            this.oBondedLabel.BondedElectron = null;
+            LabelElement oldLabel = this.oBondedLabel;
+            this.oBondedLabel = null;
+            oldLabel.BondedElectron = null;
           } // if
           this.oBondedLabel = value;
           if (this.oBondedLabel != null) {
