@@ -1,4 +1,7 @@
+using System.Drawing;
 using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
 using ZALDETIA.TELDATORCore.Elements.Component.LineComponent;
 using ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent;
 using ZALDETIA.TELDATORCore.Elements.Model;
@@ -6,6 +9,7 @@ using ZALDETIA.TELDATORCore.Elements.Point;
 using ZALDETIA.TELDATORCore.Elements.Property;
 using ZALDETIA.TELDATORCore.Elements.Value;
 using ZALDETIA.TELDATORDesigner.Controls;
+using ZALDETIA.TELDATORDesigner.Controls.MoleculeControls;
 using ZALDETIA.TELDATORDesigner.Controls.MoleculeControls.Elements;
 using Xunit;
 
@@ -43,6 +47,26 @@ namespace Suite.Tests
                 Assert.Same(arch, control.oMoleculeToTELDATORBinding[archAtom]);
                 Assert.Contains(archAtom.Electrons, e => e.Name == "Radius");
                 Assert.Same(width, control.oMoleculeToTELDATORBinding[atom.Electrons[2].BondedAtom]);
+            }
+        }
+
+        [Fact]
+        public void AClickOnTheEmptyMoleculeViewSelectsNothing()
+        {
+            using (Form form = new Form { Size = new Size(400, 400) })
+            {
+                MoleculeRenderControl control = new MoleculeRenderControl { Dock = DockStyle.Fill };
+                form.Controls.Add(control);
+                form.Show();
+                bool changed = false;
+                control.SelectionChanged += (sender, e) => changed = true;
+
+                // a left click, as the window passes it on
+                typeof(Control).GetMethod("OnMouseDown", BindingFlags.Instance | BindingFlags.NonPublic)
+                    .Invoke(control, new object[] { new MouseEventArgs(MouseButtons.Left, 1, 100, 100, 0) });
+
+                Assert.True(changed);
+                Assert.Empty(control.SelectedElements);
             }
         }
     }

@@ -75,6 +75,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls.MoleculeControls
             float fZoomFactor = 1.0f;
             bool bCtrlKeyDown = false;
             bool bShiftKeyDown = false;
+            bool bSettingTextReader = false;
             PointF oPanStart = new PointF();
             /// <summary>
             /// Pan offset in screen pixels; when drawn it is scaled by the zoom.
@@ -383,9 +384,9 @@ namespace ZALDETIA.TELDATORDesigner.Controls.MoleculeControls
             }
             else
             {
-                // When the molecule is at least as tall as it is wide, fit by height in a
-                // landscape area and by width otherwise.
-                if (WidthBounds >= HeightBounds)
+                // When the molecule is at least as tall as it is wide, fit by height if its height
+                // to width ratio exceeds the area's, and by width otherwise.
+                if ((Math.Abs(SourceBounds.Height) / SourceBounds.Width) > (((float)HeightBounds) / WidthBounds))
                 {
                     // largest fit is by height
                     AutoFocusScale.Scale(Math.Abs(HeightBounds / SourceBounds.Height), Math.Abs(HeightBounds / SourceBounds.Height));
@@ -540,6 +541,10 @@ namespace ZALDETIA.TELDATORDesigner.Controls.MoleculeControls
             if (SelectedLables.Count > 0)
                 RetVal.IsLabelSelected = true;
 
+            RetVal.AtomsOnlySelected = SelectedAtoms.Count > 0 && SelectedAtoms.Count == SelectedElements.Count;
+            RetVal.ElectronsOnlySelected = SelectedElectrons.Count > 0 && SelectedElectrons.Count == SelectedElements.Count;
+            RetVal.LabelsOnlySelected = SelectedLables.Count > 0 && SelectedLables.Count == SelectedElements.Count;
+
             // Comparing neighbours is enough because equal names chain through. One atom counts as
             // all the same, and no atoms leaves the flag false.
             if (RetVal.IsAtomSelected)
@@ -604,14 +609,18 @@ namespace ZALDETIA.TELDATORDesigner.Controls.MoleculeControls
             if (!bCtrlKeyDown)
             {
                 oSelectedElements.Clear();
-                oSelectedAtoms.Clear();
-                oSelectedElectrons.Clear();
-                oSelectedLabels.Clear();
             }
+            oSelectedAtoms.Clear();
+            oSelectedElectrons.Clear();
+            oSelectedLabels.Clear();
 
             foreach (AtomMoleculeElement DrawAtom in oAtoms)
             {
-                oSelectedElements.AddRange(GetSelectedElement(SourcePoint, DrawAtom, bShiftKeyDown));
+                foreach (APhysicalMoleculeElement HitElement in GetSelectedElement(SourcePoint, DrawAtom, bShiftKeyDown))
+                {
+                    if (!oSelectedElements.Contains(HitElement))
+                        oSelectedElements.Add(HitElement);
+                }
             }
 
             foreach (APhysicalMoleculeElement SelectedElement in oSelectedElements)
@@ -633,7 +642,9 @@ namespace ZALDETIA.TELDATORDesigner.Controls.MoleculeControls
             // Shows the last selected label's text, selected so that typing replaces it.
             if (oSelectedLabels.Count > 0)
             {
+                bSettingTextReader = true;
                 tbxTextReader.Text = oSelectedLabels[oSelectedLabels.Count - 1].Text;
+                bSettingTextReader = false;
                 tbxTextReader.SelectAll();
             }
 
@@ -841,7 +852,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls.MoleculeControls
         private RectangleF GetOverallBounds()
         {
             // Starts from the opposite extremes so the first atom sets all four sides. With no
-            // atoms the rectangle keeps these starting values.
+            // atoms the drawing area itself is used, so the auto-fit leaves the view unscaled.
             float OverallLeft = float.MaxValue;
             float OverallRight = float.MinValue;
             float OverallTop = float.MinValue;
@@ -871,6 +882,11 @@ namespace ZALDETIA.TELDATORDesigner.Controls.MoleculeControls
                 {
                     OverallTop = AtomBounds.Top;
                 }
+            }
+
+            if (oAtoms.Count <= 0)
+            {
+                return RectangleF.FromLTRB(-WidthBounds / 2f, HeightBounds / 2f, WidthBounds / 2f, -HeightBounds / 2f);
             }
 
             // NOTE: The vertical float-bottom and float-top values are intentionally backwards from WYSIWYG since we are turning downward rendered drawings upward
@@ -1034,7 +1050,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls.MoleculeControls
         {
             // Only typing while the box has focus edits labels. Assigning Text while the box is
             // unfocused leaves the labels alone.
-            if (tbxTextReader.Focused)
+            if (tbxTextReader.Focused && !bSettingTextReader)
             {
                 foreach (LabelElement SelectedLabel in oSelectedLabels)
                 {
