@@ -49,5 +49,31 @@ namespace Suite.Tests
                 Assert.True(Pixels(bitmap, Color.Red) > 20);
             }
         }
+
+        [Fact]
+        public void AutoFocusFitsADrawingTallerThanWideIntoATallControlByItsHeight()
+        {
+            // 10 wide and 40 tall, in a control 100 wide and 200 tall: the height limits, so the
+            // drawing fills the control's height and no more.
+            LineComponent sill = new LineComponent(new PointD(0, 0), new PointD(10, 0)) { ID = "Sill" };
+            LineComponent jamb = new LineComponent(sill.EndPoint, new PointD(10, 40)) { ID = "Jamb" };
+
+            using (PaintedRenderControl control = new PaintedRenderControl { Size = new Size(100, 200), BackColor = Color.Black, ShowGuide = false, AutoFocus = true })
+            using (Bitmap bitmap = new Bitmap(100, 400))
+            {
+                control.DefaultPen = new Pen(Color.Lime, 1f);
+                control.SourceComponents.Add(sill);
+                control.SourceComponents.Add(jamb);
+
+                control.PaintTo(bitmap);
+
+                int lowest = 0;
+                for (int x = 0; x < bitmap.Width; x++)
+                    for (int y = 0; y < bitmap.Height; y++)
+                        if (bitmap.GetPixel(x, y).ToArgb() == Color.Lime.ToArgb())
+                            lowest = System.Math.Max(lowest, y);
+                Assert.InRange(lowest, 190, 202);
+            }
+        }
     }
 }

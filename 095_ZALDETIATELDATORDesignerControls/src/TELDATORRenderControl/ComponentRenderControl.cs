@@ -867,9 +867,9 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TELDATORRenderControl
             }
             else // Height is more dominant
             {
-                // For bounds taller than wide, only the control's shape is compared: a wide or
-                // square control fits by height, a tall one by width.
-                if (this.Width >= this.Height)
+                // For bounds taller than wide, the bounds' height to width ratio is compared with
+                // the control's: if it is larger, the height limits, otherwise the width does.
+                if (Math.Abs(SourceBounds.Height) / SourceBounds.Width > (float)Height / (float)Width)
                     ReturnMatrix.Scale(Math.Abs(this.Height / SourceBounds.Height), Math.Abs(this.Height / SourceBounds.Height));
                 else
                     ReturnMatrix.Scale(Math.Abs(this.Width / SourceBounds.Width), Math.Abs(this.Width / SourceBounds.Width));
