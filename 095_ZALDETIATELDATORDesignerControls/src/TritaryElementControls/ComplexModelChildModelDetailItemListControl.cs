@@ -227,8 +227,8 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
         {
             switch (e.ListChangedType)
             {
-                // Only additions and resets change the rows. Other list notifications leave the
-                // existing rows as they are.
+                // Additions, deletions, replacements and resets change the rows. Other list
+                // notifications leave the existing rows as they are.
                 case ListChangedType.ItemAdded:
                     ComplexModelChildModelDetailItemControl oChild = new ComplexModelChildModelDetailItemControl();
 
@@ -250,6 +250,29 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
                     // it last and places it below the earlier Top rows. As a result, foreach over
                     // pnlControls visits the newest row first.
                     pnlControls.Controls.SetChildIndex(pnlControls.Controls[pnlControls.Controls.Count - 1],0);
+                    break;
+                case ListChangedType.ItemDeleted:
+                    // Rows are newest-first, so list index i maps to row Count - 1 - i.
+                    int iDeletedRow = pnlControls.Controls.Count - 1 - e.NewIndex;
+                    if (iDeletedRow >= 0 && iDeletedRow < pnlControls.Controls.Count)
+                    {
+                        ComplexModelChildModelDetailItemControl oRemoved = (ComplexModelChildModelDetailItemControl)pnlControls.Controls[iDeletedRow];
+                        bool bWasSelected = oRemoved.Selected;
+
+                        oRemoved.SelectedStateChanged -= new EventHandler(oNewControl_SelectedStateChanged);
+                        oRemoved.DetailVisibleStateChanged -= new EventHandler(oNewControl_DetailVisibleStateChanged);
+                        pnlControls.Controls.Remove(oRemoved);
+                        oRemoved.Dispose();
+
+                        if (bWasSelected)
+                            OnSelectionChanged();
+                    }
+                    break;
+                case ListChangedType.ItemChanged:
+                    // A null PropertyDescriptor means the entry itself was replaced.
+                    int iChangedRow = pnlControls.Controls.Count - 1 - e.NewIndex;
+                    if (e.PropertyDescriptor == null && iChangedRow >= 0 && iChangedRow < pnlControls.Controls.Count)
+                        ((ComplexModelChildModelDetailItemControl)pnlControls.Controls[iChangedRow]).SourceModelDetail = oSourceItems[e.NewIndex];
                     break;
                 case ListChangedType.Reset:
                     // Every row is dropped here, and rows only return through later ItemAdded
