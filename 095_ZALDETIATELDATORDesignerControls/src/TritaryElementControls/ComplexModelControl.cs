@@ -330,10 +330,13 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
                 }
 
                 RenderGroup oNewRenderGroup = new RenderGroup();
-                foreach (AComponent oComponent in oDetail.Model.Components)
-                    oNewRenderGroup.ComponentIDs.Add(oDetail.ChildID + " " + oComponent.ID.ToString());
-                foreach (AConnectionPoint oPoint in oDetail.Model.ConnectionPoints)
-                    oNewRenderGroup.PointKeys.Add(oDetail.ChildID + " " + oPoint.ID);
+                if (oDetail.Model != null)
+                {
+                    foreach (AComponent oComponent in oDetail.Model.Components)
+                        oNewRenderGroup.ComponentIDs.Add(oDetail.ChildID + " " + oComponent.ID.ToString());
+                    foreach (AConnectionPoint oPoint in oDetail.Model.ConnectionPoints)
+                        oNewRenderGroup.PointKeys.Add(oDetail.ChildID + " " + oPoint.ID);
+                }
                 oComponentRenderer.RenderGroups.Add(oNewRenderGroup);
             }
 
@@ -602,7 +605,8 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
 
         private void oComplexModelDetailList_DetailVisibleStateChanged(object sender, EventArgs e)
         {
-            OnCompiledModelRecalculated();
+            if (CompiledModel != null)
+                OnCompiledModelRecalculated();
         }
 
         private void oComponentRenderer_SelectionChanged(object sender, EventArgs e)
@@ -640,6 +644,8 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
 
                 foreach (ComplexModelChildModelDetail oDetail in SourceModel.Models)
                 {
+                    if (oDetail.Model == null)
+                        continue;
                     foreach (AConnectionPoint oPoint in oDetail.Model.ConnectionPoints)
                     {
                         // Render keys are the child ID and point ID joined by one space. Child
@@ -665,6 +671,8 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
                     {
                         foreach (ComplexModelChildModelDetail oDetail in SourceModel.Models)
                         {
+                            if (oDetail.Model == null)
+                                continue;
                             foreach (AConnectionPoint oPoint in oDetail.Model.ConnectionPoints)
                             {
                                 if (oDetail.ChildID + " " + oPoint.ID == Pair.Key)
