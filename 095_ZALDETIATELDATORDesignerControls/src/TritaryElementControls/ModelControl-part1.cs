@@ -574,13 +574,13 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
             if (!this.ComponentSelectionChanging)
             {
                 this.ComponentSelectionChanging = true;
+                // Cleared once before the loop, so every entry of SelectedComponents stays
+                // highlighted. The same holds for the renderer.
+                this.lbComponents.SelectedItems.Clear();
+                this.oComponentRenderer.SelectedComponentIDs.Clear();
 
                 foreach (AComponent oSelComp in this.SelectedComponents)
                 {
-                    // Cleared once per selected entry, so after the loop only the last entry of
-                    // SelectedComponents stays highlighted. The same holds for the renderer below.
-                    this.lbComponents.SelectedItems.Clear();
-
                     foreach (AComponent oComp in this.lbComponents.Items)
                     {
                         var oSrcGUID = oSelComp.UniqueID;
@@ -592,8 +592,6 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
                             break;
                         }
                     }
-
-                    this.oComponentRenderer.SelectedComponentIDs.Clear();
 
                     foreach (IComponent oComp in this.oComponentRenderer.SourceComponents)
                     {
@@ -624,11 +622,11 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
                 this.ConnectionPointSelectionChanging = true;
                 this.btnEditConnectionPoint.Enabled = this.SelectedConnectionPoints.Count > 0;
                 this.btnRemoveConnectionPoint.Enabled = this.SelectedConnectionPoints.Count > 0;
+                this.oConnectionPointList.ClearSelection();
+                this.oComponentRenderer.SelectedPointKeys.Clear();
 
                 foreach (AConnectionPoint oSelPoint in this.SelectedConnectionPoints)
                 {
-                    this.oConnectionPointList.ClearSelection();
-
                     foreach (AConnectionPoint oPoint in this.oConnectionPointList.SourcePoints)
                     {
                         if (oSelPoint.ID == oPoint.ID)
@@ -636,8 +634,6 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
                             this.oConnectionPointList.SetSelection(oPoint, true);
                         }
                     }
-
-                    this.oComponentRenderer.SelectedPointKeys.Clear();
 
                     foreach (KeyValuePair<String, PointF> oPoint in this.oComponentRenderer.SourcePoints)
                     {
@@ -875,9 +871,12 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
             var oACF = new AddComponentForm();
             oACF.NewComponentType = AddComponentControl.NewComponentTypes.StartPointEndPointLine;
 
-            foreach (IComponent oComp in ((AAdvacnedDrawingParametric) this.CompiledModel).Components)
+            if (this.CompiledModel != null)
             {
-                oACF.RenderComponents.Add(oComp);
+                foreach (IComponent oComp in ((AAdvacnedDrawingParametric) this.CompiledModel).Components)
+                {
+                    oACF.RenderComponents.Add(oComp);
+                }
             }
 
             if (oACF.ShowDialog(this) == DialogResult.OK && oACF.NewComponent != null)
@@ -893,9 +892,12 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
             var oACF = new AddComponentForm();
             oACF.NewComponentType = AddComponentControl.NewComponentTypes.StartPointLengthAngleLine;
 
-            foreach (IComponent oComp in ((AAdvacnedDrawingParametric) this.CompiledModel).Components)
+            if (this.CompiledModel != null)
             {
-                oACF.RenderComponents.Add(oComp);
+                foreach (IComponent oComp in ((AAdvacnedDrawingParametric) this.CompiledModel).Components)
+                {
+                    oACF.RenderComponents.Add(oComp);
+                }
             }
 
             if (oACF.ShowDialog(this) == DialogResult.OK && oACF.NewComponent != null)
@@ -918,9 +920,12 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
                 var oACF = new AddComponentForm();
                 oACF.NewComponentType = AddComponentControl.NewComponentTypes.LastPointLengthAngleLine;
 
-                foreach (IComponent oComp in ((AAdvacnedDrawingParametric) this.CompiledModel).Components)
+                if (this.CompiledModel != null)
                 {
-                    oACF.RenderComponents.Add(oComp);
+                    foreach (IComponent oComp in ((AAdvacnedDrawingParametric) this.CompiledModel).Components)
+                    {
+                        oACF.RenderComponents.Add(oComp);
+                    }
                 }
 
                 if (oACF.ShowDialog(this) == DialogResult.OK && oACF.NewComponent != null)
@@ -988,9 +993,12 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
             var oACPF = new AddConnectionPointForm();
             oACPF.NewConnectionPointType = AddConnectionPointControl.NewConnectionPointTypes.AnchorConnectionPoint;
 
-            foreach (IComponent oComp in ((AAdvacnedDrawingParametric) this.CompiledModel).Components)
+            if (this.CompiledModel != null)
             {
-                oACPF.RenderComponents.Add(oComp);
+                foreach (IComponent oComp in ((AAdvacnedDrawingParametric) this.CompiledModel).Components)
+                {
+                    oACPF.RenderComponents.Add(oComp);
+                }
             }
 
             if (oACPF.ShowDialog(this) == DialogResult.OK && oACPF.NewConnectionPoint != null)
