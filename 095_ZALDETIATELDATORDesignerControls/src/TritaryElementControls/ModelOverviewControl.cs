@@ -462,7 +462,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
             ModelOverview oCurrentElement = this.GetSelectedSimpleModelOverview();
             Boolean bEnableControls = (oCurrentElement != null);
 
-            this.btnEditSimpleModel.Enabled = bEnableControls;
+            this.btnEditSimpleModel.Enabled = bEnableControls && this.AllowSimpleModelEditing;
             this.btnRemoveSimpleModel.Enabled = bEnableControls;
             this.btnCopySimpleModel.Enabled = bEnableControls;
 
@@ -545,7 +545,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
             ModelOverview oCurrentElement = this.GetSelectedComplexModelOverview();
             Boolean bEnableControls = (oCurrentElement != null);
 
-            this.btnEditComplexModel.Enabled = bEnableControls;
+            this.btnEditComplexModel.Enabled = bEnableControls && this.AllowComplexModelEditing;
             this.btnRemoveComplexModel.Enabled = bEnableControls;
             this.btnCopyComplexModel.Enabled = bEnableControls;
 
@@ -868,7 +868,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
         private void dgvSimpleModels_CellMouseDoubleClick(object sender, DataGridViewCellMouseEventArgs e)
         {
             // RowIndex is -1 for a header double-click, which must not start editing.
-            if (e.RowIndex >= 0)
+            if (e.RowIndex >= 0 && this.AllowSimpleModelEditing)
                 this.EditSimpleModel();
         }
 
@@ -920,7 +920,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
         private void dgvComplexModels_CellMouseDoubleClick(object sender, DataGridViewCellMouseEventArgs e)
         {
             // Ignores double-clicks on the column header.
-            if (e.RowIndex >= 0)
+            if (e.RowIndex >= 0 && this.AllowComplexModelEditing)
                 this.EditComplexModel();
         }
 
