@@ -172,7 +172,12 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
 
                     break;
 
-                // BindingList.Clear raises Reset. Only ItemAdded and Reset change the rows.
+                // Rows are held newest first, so the removed item's row sits at the mirrored index.
+                case ListChangedType.ItemDeleted:
+                    pnlPropertyControls.Controls.RemoveAt(pnlPropertyControls.Controls.Count - 1 - e.NewIndex);
+                    break;
+
+                // BindingList.Clear raises Reset. Only ItemAdded, ItemDeleted and Reset change the rows.
                 case ListChangedType.Reset:
                     pnlPropertyControls.Controls.Clear();
                     break;
