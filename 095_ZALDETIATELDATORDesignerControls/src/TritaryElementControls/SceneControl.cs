@@ -148,6 +148,11 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
                 // while the new scene is already bound to both grids.
                 RefreshScene();
             }
+            else
+            {
+                this.dgvSimpleModels.DataSource = null;
+                this.dgvComplexModels.DataSource = null;
+            }
 
             this.SourceSceneChanged?.Invoke(this, new EventArgs());
         }
