@@ -2153,9 +2153,8 @@ namespace WeltaRia.LineItemOptions
 
 						//Determine if this sub unit will have glasses - if their display numbers will increment.  This is needed since we need
 						//to know if subunits have them so when we are defaulting to the original glass numbers it is known which one to default to
-						WindowUnitList tempWindowUnitList = new WindowUnitList();
 						glassesAdded = AddWindowNodeData(subUnitNode, optionsConfig, windowLI, lineItemOptions, windowSetNumber, windowNumber, windowSetID, ref subUnitNumber, ref mullsList, 
-							ref tempWindowUnitList, ref glassNumber, brandParadigmPlusVersionDatabaseInfo, windowsetDisplayName, windowsetBackendName, quoteStatus, hasNewUnitXML);
+							ref windowUnits, ref glassNumber, brandParadigmPlusVersionDatabaseInfo, windowsetDisplayName, windowsetBackendName, quoteStatus, hasNewUnitXML);
 					}
 				}
 			}
