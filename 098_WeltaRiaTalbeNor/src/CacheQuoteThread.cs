@@ -307,6 +307,8 @@ namespace WeltaRia.TalbeNor
 
 		private bool QuoteOpen(Guid QuoteID)
 		{
+			lock (this)
+			{
 			if ((m_lOpenQuotes != null) && (m_lOpenQuotes.Count > 0))
 			{
 				foreach (clsQuotation q in m_lOpenQuotes)
@@ -319,6 +321,7 @@ namespace WeltaRia.TalbeNor
 						}
 					}
 				}
+			}
 			}
 
 			return false;
