@@ -110,7 +110,7 @@ namespace WeltaRia.TalbeNor
 		{
 			WriteMessage("Stopping thread.");
 			m_bKill = true;
-			m_oMRE.Set();
+			if (m_oMRE != null) { m_oMRE.Set(); }
 			if (m_oThread != null)
 			{
 				WriteMessage("Performing join on thread.");
@@ -493,7 +493,12 @@ namespace WeltaRia.TalbeNor
 		{
 			if ((this.m_lOpenQuotes != null) && (this.m_lOpenQuotes.Count > 0))
 			{
-				foreach (clsQuotation q in m_lOpenQuotes)
+				clsQuotation[] laOpenQuotes;
+				lock (this)
+				{
+					laOpenQuotes = m_lOpenQuotes.ToArray();
+				}
+				foreach (clsQuotation q in laOpenQuotes)
 				{
 					lock (q)
 					{
