@@ -69,7 +69,10 @@ namespace WeltaRia.TalbeNor
 		{
 			WriteMessage("Stopping Thread");
 			fKill = true;
-			eMRE.Set();
+			if (eMRE != null)
+			{
+				eMRE.Set();
+			}
 			if (t != null)
 			{
 				WriteMessage("Performing join on thread");

@@ -71,9 +71,12 @@ namespace WeltaRia.TalbeNor
 		{
 			WriteMessage("Stopping Thread");
 			fKill = true;
-			// eMRE is created inside Cycle, so calling Stop before the thread has reached that
-			// point throws a NullReferenceException. Abort checks for null for this reason.
-			eMRE.Set();
+			// eMRE is created inside Cycle, so it may still be null here. Cycle then sees fKill
+			// before it first waits and ends by itself.
+			if (eMRE != null)
+			{
+				eMRE.Set();
+			}
 			if (t != null)
 			{
 				WriteMessage("Performing join on thread");
