@@ -203,9 +203,23 @@ namespace WeltaRia.TalbeNor
             }
             catch (Exception ex)
             {
-                // A failure during setup is only logged and the loop still runs. The timer may
-                // then never have started, so the loop wakes only through ForceRun or Stop.
+                // A failure during setup is only logged and the loop still runs. The timer is
+                // started here if setup failed before it was created.
                 WriteMessage(ex.Message + "|" + ex.Source + "|" + ex.StackTrace);                
+                if (m_oTimer == null)
+                {
+                    try
+                    {
+                        m_oTimer = new System.Timers.Timer();
+                        m_oTimer.Elapsed += new ElapsedEventHandler(OnTimedEvent);
+                        m_oTimer.Interval = TimerMS;
+                        m_oTimer.Enabled = true;
+                    }
+                    catch (Exception tex)
+                    {
+                        WriteMessage(tex.Message + "|" + tex.Source + "|" + tex.StackTrace);
+                    }
+                }
             }
 
             // The first pass runs at once, without waiting for the timer, so data collected before
@@ -263,7 +277,11 @@ namespace WeltaRia.TalbeNor
                             if (m_oAppObject.AppConfig.EnableConfiguratorDiscreteOperationPerformanceExport)
                             {
                                 // The export file gets every raw timed entry appended without
-                                // merging. It also stays in memory across days and is never reset.
+                                // merging. It starts empty again when the date changes.
+                                if (dToday != oExportData.LastWrite.Date)
+                                {
+                                    oExportData = new ZALDETIA.CommonLibrary.PerformanceData.ConfiguratorPerformanceData();
+                                }
                                 oExportData.TimedInfo.AddRange(oCPData.TimedInfo);
                                 oExportData.LastWrite = DateTime.Now;
                                 oExportData.WriteFile(BaseCampFolder + "\\ConfiguratorPerformanceDataForExport_" + DateTime.Now.ToString("MMddyyyy",
