@@ -123,7 +123,10 @@ namespace WeltaRia.TalbeNor
         {
             WriteMessage("Stopping Thread");
             fKill = true;
-            eMRE.Set();
+            if (eMRE != null)
+            {
+                eMRE.Set();
+            }
             if (t != null)
             {
                 WriteMessage("Performing join on thread");
@@ -214,10 +217,13 @@ namespace WeltaRia.TalbeNor
         /// </summary>
         private void Cycle()
         {
-            // Cycle replaces the list built in the constructor, so open quotes added between Start
-            // and this line are dropped; the new list is shared with every Messages instance made
+            // Cycle keeps the list built in the constructor, so open quotes added between Start
+            // and this line are kept; the list is shared with every Messages instance made
             // below.
-            m_lOpenQuotes = new List<clsQuotation>();
+            if (m_lOpenQuotes == null)
+            {
+                m_lOpenQuotes = new List<clsQuotation>();
+            }
             Guid UserID = oAppObject.User.UserID;
             string MachineID = oAppObject.User.MachineID.ToString();
             oLU = new LogUtility(AppPath, "MessagesPMT.log");
@@ -227,8 +233,8 @@ namespace WeltaRia.TalbeNor
             oTimer.Elapsed += new ElapsedEventHandler(OnTimedEvent);
             oTimer.Interval = CheckForMessagesMilliseconds;
             oTimer.Enabled = true;
-            // eMRE is created only here, on the worker thread, while Stop calls eMRE.Set() without
-            // a null check, so calling Stop before Cycle reaches this line throws.
+            // eMRE is created only here, on the worker thread; Stop and Abort skip eMRE.Set() while
+            // it is still null.
             eMRE = new ManualResetEvent(false);
             while (!fKill)
             {
