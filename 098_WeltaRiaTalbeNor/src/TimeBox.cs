@@ -8,6 +8,7 @@ namespace WeltaRia.TalbeNor
         private Thread m_oThread;
         private ThreadStart m_oAction;
         private System.Threading.Timer m_oTimer;
+        private readonly object m_oLock = new object();
             
         public TimeBox(ThreadStart action)
         {
@@ -25,54 +26,72 @@ namespace WeltaRia.TalbeNor
         {
             // Only one action runs at a time; a call made while it is running returns false and
             // does not queue.
-            if (m_oThread != null && m_oThread.IsAlive)
+            lock (m_oLock)
             {
-                return false;
-            }
-            else
-            {
-                m_oThread = new Thread(m_oAction);
-                m_oThread.Start();
-                return true;
+                if (m_oThread != null && m_oThread.IsAlive)
+                {
+                    return false;
+                }
+                else
+                {
+                    m_oTimer.Change(Timeout.Infinite, Timeout.Infinite);
+                    m_oThread = new Thread(m_oAction);
+                    m_oThread.Start();
+                    return true;
+                }
             }
         }
 
         public bool Start(TimeSpan timespan)
         {
-            if (m_oThread != null && m_oThread.IsAlive)
+            lock (m_oLock)
             {
-                return false;
-            }
-            else
-            {
-                m_oThread = new Thread(m_oAction);
-                m_oThread.Start();
-                // A period of -1 ms makes the timer fire once. An abort after the timeout leaves
-                // m_oThread null, so a later Start runs the action again.
-                m_oTimer.Change(timespan, TimeSpan.FromMilliseconds(-1));
-                return true;
+                if (m_oThread != null && m_oThread.IsAlive)
+                {
+                    return false;
+                }
+                else
+                {
+                    m_oTimer.Change(Timeout.Infinite, Timeout.Infinite);
+                    m_oThread = new Thread(m_oAction);
+                    m_oThread.Start();
+                    // A period of -1 ms makes the timer fire once. An abort after the timeout leaves
+                    // m_oThread null, so a later Start runs the action again.
+                    m_oTimer.Change(timespan, TimeSpan.FromMilliseconds(-1));
+                    return true;
+                }
             }
         }
 
         public bool WaitOne(TimeSpan timeout)
         {
-            if (m_oThread == null)
+            Thread oThread;
+            lock (m_oLock)
+            {
+                oThread = m_oThread;
+            }
+            if (oThread == null)
             {
                 return false;
             }
             else
             {
-                return m_oThread.Join(timeout);
+                return oThread.Join(timeout);
             }
         }
 
         public bool IsRunning()
         {
-            if (m_oThread == null)
+            Thread oThread;
+            lock (m_oLock)
+            {
+                oThread = m_oThread;
+            }
+            if (oThread == null)
             {
                 return false;
             }
-            return m_oThread.IsAlive;
+            return oThread.IsAlive;
         }
 
         /// <summary>
@@ -81,10 +100,13 @@ namespace WeltaRia.TalbeNor
         /// </summary>
         public void Abort()
         {
-            if (m_oThread != null)
+            lock (m_oLock)
             {
-                m_oThread.Abort();
-                m_oThread = null;
+                if (m_oThread != null)
+                {
+                    m_oThread.Abort();
+                    m_oThread = null;
+                }
             }
         }
     }
