@@ -94,12 +94,7 @@ namespace WeltaRia.TalbeNor
                 m_alErrorMessages = new List<string>();
                 this.oLU = new LogUtility(this.AppPath, "MessagesUQT.log");
                 // DA for the uploading of the quotes.
-                if (!m_oAppObject.User.Manufacturer)
-                {
-                    // For a manufacturer user oCDA stays null in single-upload mode, and
-                    // DoProcessQuote would throw on LockQuoteOrContinueLock.
-                    this.oCDA = m_oAppObject.LocalDataAccess;
-                }
+                this.oCDA = m_oAppObject.LocalDataAccess;
                 this.oMRDA = new DaltaRix.RemoteDataAccess(m_oAppObject.AppConfig, m_oAppObject.User);
 
             }
@@ -134,6 +129,10 @@ namespace WeltaRia.TalbeNor
             // resumer, that one-shot pass runs until it finishes.
             if (this.IsPaused)
             {
+                if (oTimer != null)
+                {
+                    oTimer.Enabled = false;
+                }
                 TimeBox resumer = new TimeBox(new ThreadStart(() =>
                 {
                     this.Cycle(true);
@@ -204,7 +203,10 @@ namespace WeltaRia.TalbeNor
         {
             WriteMessage("Stopping Thread");
             fKill = true;
-            eMRE.Set();
+            if (eMRE != null)
+            {
+                eMRE.Set();
+            }
             if (t != null)
             {
                 WriteMessage("Performing join on thread");
@@ -372,7 +374,13 @@ namespace WeltaRia.TalbeNor
                     oTimer.Enabled = true;
                     eMRE = new ManualResetEvent(false);
                     m_oUser = m_oAppObject.User;
-                    m_lOpenQuotes = new List<Guid>();
+                    lock (m_oLockObject)
+                    {
+                        if (m_lOpenQuotes == null)
+                        {
+                            m_lOpenQuotes = new List<Guid>();
+                        }
+                    }
                 }
             }
             catch (Exception e)
@@ -397,6 +405,8 @@ namespace WeltaRia.TalbeNor
                             if (!m_oAppObject.NetworkIsAvailable)
                             {
                                 WriteMessage("The network is unavailable");
+                                if (singleRunOnClosing)
+                                    break;
                                 //wait before going back try the connection to the network again
                                 System.Threading.Thread.Sleep(TimeSpan.FromMinutes(1));
                                 continue;

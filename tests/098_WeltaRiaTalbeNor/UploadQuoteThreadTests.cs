@@ -35,6 +35,24 @@ namespace Suite.Tests
             }
         }
 
+        // A manufacturer's quote goes to the server through the same single upload as a dealer's.
+        [Fact]
+        public void AManufacturersQuote_IsSentByTheSingleUploadThread()
+        {
+            using (var server = new DealerServer())
+            {
+                clsApplicationObject app = server.Installation("office");
+                clsQuotation quote = DealerServer.SaveNewQuote(app, "Porch doors");
+                app.User.Manufacturer = true;
+                server.Start();
+                var upload = new UploadQuoteThread(app, new WeltaRia.ProgrammingPoints.ProgrammingPoints(), true);
+
+                Assert.True(upload.DoProcessQuote(quote.QuotationID, true), string.Join(" ", upload.ErrorMessages));
+                Assert.False(string.IsNullOrEmpty(app.LocalDataAccess.LoadQuote(quote.QuotationID, true, false).UserQuoteNumber));
+                upload.Dispose();
+            }
+        }
+
         private static QueueBackgroundProcess BackgroundProcess(clsApplicationObject app, Guid quoteID)
         {
             Guid process;
