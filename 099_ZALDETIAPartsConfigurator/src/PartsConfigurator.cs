@@ -1814,10 +1814,10 @@ namespace ZALDETIA.PartsConfigurator
                     }
                     // Now update the final price with the stock unit's price modifier actions.
                     clsNameValueVisibleList PriceMods = ((clsLineItem)oLIM.LineItems[0]).PricingModifiers;
-                    StockUnitDescriptionList SKUDescriptions = m_oStockUnitDA.GetAssociatedLIStockUnitDescriptionsForLIMStockUnit(iSKUID, oLIM.BrandID);
+                    StockUnitDescriptionList SKUDescriptions = m_oStockUnitDA == null ? null : m_oStockUnitDA.GetAssociatedLIStockUnitDescriptionsForLIMStockUnit(iSKUID, oLIM.BrandID);
                     // With no stock unit descriptions, the modifiers are returned as they are,
                     // with no price actions applied.
-                    if (SKUDescriptions.Count > 0)
+                    if (SKUDescriptions != null && SKUDescriptions.Count > 0)
                     {
                         ClientInfo client = m_oDA.GetClient(ichecksum);
                         // Only the first description's stock unit is priced. Among its prices, the
