@@ -107,6 +107,7 @@ namespace MultiSite
                 string clone = this.Serialize();
                 AddToSyncQueueArgs ret = new AddToSyncQueueArgs();
                 ret.LoadSerialization(clone);
+                ret.SyncDirection = this.m_SyncDirection;
                 return ret;
             }
             catch { return null; }
@@ -213,13 +214,13 @@ namespace MultiSite
             {
                 this.m_LockOption = (LockOptions)Convert.ToInt32(lockOption.InnerText);
             }
-            XmlNodeList PKValues = dom.SelectNodes("SyncData/PKValues");
+            XmlNodeList PKValues = dom.SelectNodes("SyncData/PKValues/Field");
             XmlNode key;
             XmlNode value;
             foreach (XmlNode node in PKValues)
             {
-                key = node.SelectSingleNode("Field");
-                value = node.SelectSingleNode("Value");
+                key = node;
+                value = node.SelectSingleNode("following-sibling::Value[1]");
                 if (key != null && value != null)
                 {
                     this.m_PrimaryKeyValues.Add(key.InnerText, value.InnerText);
