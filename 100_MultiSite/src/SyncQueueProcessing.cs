@@ -87,7 +87,10 @@ namespace MultiSite
                 oConn.Open();
                 SyncQueueProcessing.AddToQueue(args, oConn);
             }
-            catch { }
+            catch (Exception ex)
+            {
+                this.m_oRemotingObject.Config.LogError(ex.Message + Environment.NewLine + ex.StackTrace);
+            }
             finally
             {
                 if (oConn != null)
@@ -293,8 +296,13 @@ namespace MultiSite
                         AddToSyncQueueArgs syncArgs = new AddToSyncQueueArgs();
                         syncArgs.LoadSerialization(syncData);
 
-                        SyncTable syncTable = this.m_oRemotingObject.Config.SyncTables[syncArgs.Table];
-                        string primaryKeyValue = syncArgs.PrimaryKeyValues[syncTable.PrimaryKey];
+                        SyncTable syncTable = null;
+                        string primaryKeyValue = null;
+                        if (syncArgs.SyncType != SyncType.ExecuteSql)
+                        {
+                            syncTable = this.m_oRemotingObject.Config.SyncTables[syncArgs.Table];
+                            primaryKeyValue = syncArgs.PrimaryKeyValues[syncTable.PrimaryKey];
+                        }
                         
                         
                         DataTransferHelper dth = new DataTransferHelper(
