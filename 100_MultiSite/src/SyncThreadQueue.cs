@@ -72,10 +72,10 @@ namespace MultiSite
                                 case "multisiteservers":
                                     foreach (System.Xml.XmlNode serverNode in n)
                                     {
-                                        if (serverNode.Attributes.Count > 0)
+                                        if (serverNode.Attributes != null && serverNode.Attributes.Count > 0)
                                         {
-                                            string typeValue = serverNode.Attributes["type"].Value;
-                                            string ipaddress = serverNode.Attributes["installpath"].Value;
+                                            string typeValue = serverNode.Attributes["type"] != null ? serverNode.Attributes["type"].Value : "";
+                                            string ipaddress = serverNode.Attributes["installpath"] != null ? serverNode.Attributes["installpath"].Value : null;
                                             RemotingServerType type = RemotingServerType.NotSet;
                                             if (typeValue.ToLower().Trim() == "server")
                                             {
@@ -94,7 +94,11 @@ namespace MultiSite
                                     }
                                     break;
                                 case "throttleinterval":
-                                    int.TryParse(theValue, out m_iThrottleInterval);
+                                    int parsedInterval;
+                                    if (int.TryParse(theValue, out parsedInterval))
+                                    {
+                                        m_iThrottleInterval = parsedInterval;
+                                    }
                                     break;
                             }
                         }
