@@ -139,6 +139,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 		private Shipment m_oShipment = null;
 
 		private bool m_bIsEdit;
+		private bool m_bTrailerNeeded = true;
 		#endregion
 
 		#region Shipping Event Handler
@@ -189,6 +190,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 			m_oConfig = config;
 			m_oShipment = shipment;
 			m_bIsEdit = isEdit;
+			m_bTrailerNeeded = true;
 
 			// Get Shipping Zones
 			m_alShippingZones = m_oDataAccess.GetShippingZones();
@@ -237,9 +239,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 			shipmentTrailer1.Dirty += new ShippingEventHandler(OnDirty);
 			shipmentTrailer1.RefreshData += new ShippingEventHandler(OnRefreshData);
 			shipmentTrailer1.Initialize(shipment, isEdit, m_oDataAccess);
-			// The trailer starts as needed. After that the details control's TrailerNeeded event
-			// decides.
-			shipmentTrailer1.SetIsTrailerNeeded(true);
+			// The trailer starts as needed unless the details control's TrailerNeeded event has
+			// decided otherwise.
+			shipmentTrailer1.SetIsTrailerNeeded(m_bTrailerNeeded);
 			if (ShipmentStatusShipped)
 			{
 				shipmentTrailer1.Enabled = false;
@@ -508,7 +510,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         lvItem.SubItems.Add(Convert.ToString(oWOGroup.Quantity * oWOGroup.PackagingWeight));
 						lvItem.SubItems.Add(oWOGroup.PackagingName.ToString());
                     }
-					if (!m_oConfig.ShippingETAModule && !m_oConfig.UseFENMEROSchema)
+					if (m_oConfig.ShippingETAModule || m_oConfig.UseFENMEROSchema)
 						lvItem.SubItems.Add(Convert.ToString(oWOGroup.ShippingETA));
 
 					// Ordering is reset to the list position on every rebuild, so it always
@@ -1147,7 +1149,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 		#region ListView Events
 		private void lvWorkOrderGroups_ColumnClick(object sender, System.Windows.Forms.ColumnClickEventArgs e)
 		{
-			Type oType = m_oTypes[e.Column];
+			Type oType = m_oTypes[(m_oConfig.DealerSystem && e.Column >= WINDOW_COUNT_COL) ? e.Column + 1 : e.Column];
 
 			// A click on a new column always starts ascending. A repeat click on the same column
 			// flips the direction.
@@ -1591,6 +1593,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 		}
 		private void OnShippingMethodChanged(object sender,bool isTrailerNeeded, EventArgs e)
 		{
+			m_bTrailerNeeded = isTrailerNeeded;
 			shipmentTrailer1.SetIsTrailerNeeded(isTrailerNeeded);
 		}
 		/// <summary>
@@ -1705,7 +1708,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 						{
 							if(alShipMethods.IndexOf(oWorkOrder.ShippingMethod2) == -1)
 							{
-								alShipMethods.Add(oWorkOrderGroup.ShippingMethod);
+								alShipMethods.Add(oWorkOrder.ShippingMethod2);
 							}
 						}
 
@@ -1729,7 +1732,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 						String sShipMethods = "";
 						for (int k = 0; k < alShipMethods.Count; k++)
 						{
-							sShipMethods += alShipMethods[k].ToString();
+							sShipMethods += Convert.ToString(alShipMethods[k]);
 							if (k<alShipMethods.Count-1)
 								sShipMethods += ", ";
 						}
@@ -2126,10 +2129,10 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 					//Get first select item -- only care about first item
 					ListViewItem lvItem = this.lvWorkOrderGroups.SelectedItems[0];
 					WorkOrderGroup oWorkOrderGroup = (WorkOrderGroup)lvItem.Tag;
-					// The reset items are enabled only when the flag is currently set. This
-					// overrides the Enabled state set from the user's rights.
-					this.contextMenu2.Items[5].Enabled = oWorkOrderGroup.ManifestPrinted;
-					this.contextMenu2.Items[6].Enabled = oWorkOrderGroup.PackingSlipPrinted;
+					// The reset items are enabled only when the flag is currently set and the
+					// user has the set-printed right.
+					this.contextMenu2.Items[5].Enabled = m_bSetPrinted && oWorkOrderGroup.ManifestPrinted;
+					this.contextMenu2.Items[6].Enabled = m_bSetPrinted && oWorkOrderGroup.PackingSlipPrinted;
 					if (oWorkOrderGroup.WorkOrders.Count > 0)
 					{
 						WorkOrder oWorkOrder = (WorkOrder)oWorkOrderGroup.WorkOrders[0];
