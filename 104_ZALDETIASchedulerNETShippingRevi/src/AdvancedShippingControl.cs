@@ -293,9 +293,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         private ShippingEventHandler5 m_RefreshRemovedWorkOrderGroup;
         /// <summary>
         /// Adds the removed groups' work orders to the grid shipment with the given ID, then
-        /// rebuilds the grid. AddWorkOrders is called once per work order with the whole list of
-        /// its group, so a group of 3 orders is passed 3 times. Nothing happens when the ID is not
-        /// in the grid.
+        /// rebuilds the grid. AddWorkOrders is called once per group that holds work orders, with
+        /// that group's whole list. Nothing happens when the ID is not in the grid.
         /// </summary>
         private void OnRefreshListShip(ZALDETIA.CommonLibrary.Scheduling.WorkOrderGroupList oWorkOrderGroupList, int ShipmentID)
         {
@@ -316,7 +315,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 {
                     for (int i = 0; i < oWorkOrderGroupList.Count; i++)
                     {
-                        for (int j = 0; j < oWorkOrderGroupList[i].WorkOrders.Count; j++)
+                        if (oWorkOrderGroupList[i].WorkOrders.Count > 0)
                         {
                             AddWorkOrders(tempShipIndataGrid, oWorkOrderGroupList[i].WorkOrders);
                         }
@@ -2629,13 +2628,16 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
         /// <summary>
         /// The thread entry point. SearchBy(byte) reaches the UI through PopulateShipments' Invoke.
-        /// The RefreshControls call below then runs on this worker thread with the row remembered
-        /// before the search.
+        /// The RefreshControls call below is then marshalled onto the UI thread with the row
+        /// remembered at that point.
         /// </summary>
         private void SearchBy()
         {
             SearchBy(m_CurrentShipmentSearchCriteria);
-            addEditShipmentControl1.RefreshControls(m_oSelectedRow == null ? null :  (Shipment)m_oSelectedRow.Tag, true, false, false, true);
+            this.Invoke((MethodInvoker)delegate
+            {
+                addEditShipmentControl1.RefreshControls(m_oSelectedRow == null ? null :  (Shipment)m_oSelectedRow.Tag, true, false, false, true);
+            });
         }
         #endregion
 
@@ -2831,23 +2833,23 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
         #region Encode/Decode Helper replacing - used to handle special characters like &,<,> in the XmlDocument
         /// <summary>
-        /// Turns a view field name into text usable as an element name. Markup characters become
-        /// entities, spaces and the listed punctuation are removed, and a backslash is doubled. For
-        /// example, "Unit Price (USD)" becomes "UnitPriceUSD".
+        /// Turns a view field name into text usable as an element name. Markup characters, spaces,
+        /// backslashes and the listed punctuation are removed. For example, "Unit Price (USD)"
+        /// becomes "UnitPriceUSD".
         /// </summary>
         private string EscapeXMLStartElement(string strValue)
         {
-            strValue = strValue.Replace("&", "&amp;");
-            strValue = strValue.Replace("<", "&lt;");
-            strValue = strValue.Replace(">", "&gt;");
-            strValue = strValue.Replace("\"", "&quot;");
-            strValue = strValue.Replace("'", "&apos;");
+            strValue = strValue.Replace("&", "");
+            strValue = strValue.Replace("<", "");
+            strValue = strValue.Replace(">", "");
+            strValue = strValue.Replace("\"", "");
+            strValue = strValue.Replace("'", "");
 
             strValue = strValue.Replace(" ", "");
             strValue = strValue.Replace("(", "");
             strValue = strValue.Replace(")", "");
             strValue = strValue.Replace("/", "");
-            strValue = strValue.Replace("\\", @"\\");
+            strValue = strValue.Replace("\\", "");
             strValue = strValue.Replace(",", "");
             strValue = strValue.Replace("#", "");
 
@@ -2942,7 +2944,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 Point p = ((DataGridView)sender).PointToClient(new Point(e.X, e.Y));
                 DataGridView.HitTestInfo info = dgvShipments.HitTest(p.X, p.Y);
 
-                DataGridViewRow row = dgvShipments.Rows[info.RowIndex];
+                DataGridViewRow row = info.RowIndex < 0 ? null : dgvShipments.Rows[info.RowIndex];
 
                 if (row == null)
                 {
@@ -3361,11 +3363,12 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 Point p = ((DataGridView)sender).PointToClient(new Point(e.X, e.Y));
                 DataGridView.HitTestInfo info = dgvShipments.HitTest(p.X, p.Y);
 
-                // info.RowIndex is -1 when the cursor is over the header or empty space. That
-                // index is used directly here.
-                DataGridViewRow row = dgvShipments.Rows[info.RowIndex];
+                // info.RowIndex is -1 when the cursor is over the header or empty space. No row
+                // is taken then.
+                DataGridViewRow row = info.RowIndex < 0 ? null : dgvShipments.Rows[info.RowIndex];
                 //to scroll when mousepointer is in the top of dgrid view
-                if (e.Y <= this.PointToScreen(new Point(dgvShipments.Location.X, dgvShipments.Location.Y)).Y + 50)
+                if (e.Y <= this.PointToScreen(new Point(dgvShipments.Location.X, dgvShipments.Location.Y)).Y + 50
+                    && dgvShipments.FirstDisplayedScrollingRowIndex > 0)
                 {
                     // The index is stepped by one row per DragOver event, so scrolling speed
                     // follows how often the system raises the event while the cursor stays in the
@@ -3373,12 +3376,13 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     dgvShipments.FirstDisplayedScrollingRowIndex--;
                 }
                 //to scroll when mousepointer is in the bottom of dgrid view
-                if (e.Y >= this.PointToScreen(new Point(dgvShipments.Location.X + dgvShipments.Width, dgvShipments.Location.Y + dgvShipments.Height)).Y - 10)
+                if (e.Y >= this.PointToScreen(new Point(dgvShipments.Location.X + dgvShipments.Width, dgvShipments.Location.Y + dgvShipments.Height)).Y - 10
+                    && dgvShipments.FirstDisplayedScrollingRowIndex < dgvShipments.Rows.Count - 1)
                 {
                     dgvShipments.FirstDisplayedScrollingRowIndex++;
                 }
 
-                if (e.Data.GetDataPresent(typeof(WorkOrderList)))
+                if (row != null && e.Data.GetDataPresent(typeof(WorkOrderList)))
                 {
                     // The flag is raised around the selection change so SelectionChanged does not
                     // reload the summary from the database for every row the cursor crosses.
