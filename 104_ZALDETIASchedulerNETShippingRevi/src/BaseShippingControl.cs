@@ -97,6 +97,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         private IView m_oView;
         private bool m_bAscending = true;
         private string m_sFilters = "";
+        private string m_sPackingSlipWhere = string.Empty;
         private string m_sPreferenceFile;
 
         WorkOrderList m_oSelectedWorkOrderList;
@@ -627,6 +628,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             string sIDsNotIn = string.Empty;
             string sConfigTypes = string.Empty;
             string sMarkAsPrinted = string.Empty;
+            m_sPackingSlipWhere = string.Empty;
 
             ShipmentList oShipmentList = new ShipmentList();
             WorkOrderList oSelectedWorkOrder = m_oViewAdapter.GetSelectedWorkOrders();
@@ -803,9 +805,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         }
                     }
 
-                    // After the shipment list is built, the matched work orders are flagged
-                    // PackingSlipPrinted=1.
-                    m_oDataAccess.UpdatePackingSlipPrintedforWorkOrders(sWhere, "PackingSlipPrinted=1");
+                    // After the shipment list is built, the filter for the matched work orders
+                    // is kept so they are flagged PackingSlipPrinted=1 once the slip is printed.
+                    m_sPackingSlipWhere = sWhere;
                 }
 
                 if (oNewWOG.WorkOrders.Count > 0)
@@ -873,6 +875,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         }
                     }
                     sWoGroups = sWoGroups.Substring(0, sWoGroups.Length - 1) + ")"; //to remove the extra ,
+                    if (m_sPackingSlipWhere != string.Empty)
+                        m_oDataAccess.UpdatePackingSlipPrintedforWorkOrders(m_sPackingSlipWhere, "PackingSlipPrinted=1");
                     m_oDataAccess.UpdatePackingSlipPrintedforWorkOrders(sWoGroups, "PackingSlipPrinted=1");
                 }
                 rptChooser.Close();
@@ -2168,7 +2172,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         // holds it as 0 or 1.
                         if (field.Name == "Rush" && value != null)
                         {
-                            itemTag.RushOrder = Convert.ToInt32(value.Value) == 1 ? true : false;
+                            if (!"Not Found".Equals(value.Value))
+                                itemTag.RushOrder = Convert.ToInt32(value.Value) == 1 ? true : false;
                             value.Value = itemTag.RushOrder.ToString();
                         }
                         else if (field.Name == "Rework" && value != null)
