@@ -27,6 +27,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
         private Boolean m_IsDirty = false;
         private Boolean m_UserEntered = false;
+        private Boolean m_SaveFailed = false;
 
 
         public DropETAControl()
@@ -161,7 +162,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
         private void PopulateDGV()
         {
-            // Only the grid's DataSource changes here. The two tables are not synchronized.
+            // Only the grid's DataSource changes here. The two tables are not synchronized here.
             if (btnAlternateView.Checked == true)
             {
                 dgvETA.DataSource = m_oDataPerDrop;
@@ -210,6 +211,11 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         oFENMEROConn = null;
                     }
                 }
+            }
+
+            if (dsCalendar.Tables["GetDropETA"] == null)
+            {
+                return m_oDataPerWOG.Columns.Count > 0 ? m_oDataPerWOG : GetETADataPerDrop();
             }
 
             // The status text column is added on the client after the fill. It holds the
@@ -342,7 +348,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         /// Copies drop numbers and ETAs from the table on screen to the matching rows of the other
         /// table. The view currently checked decides which table is the source. A null ETA in the
         /// source leaves the target's ETA as it was, but the drop number is always copied.
-        /// Switching views does not run this; only Save does.
+        /// Switching views and Save both run this.
         /// </summary>
         public void SyncDataTables()
         {
@@ -515,6 +521,16 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 }
             }
 
+            if (dsEmailFax.Tables["ShipEmailFax"] == null)
+            {
+                DataTable dtEmailFax = dsEmailFax.Tables.Add("ShipEmailFax");
+                dtEmailFax.Columns.Add("ClientName");
+                dtEmailFax.Columns.Add("ShipEmail");
+                dtEmailFax.Columns.Add("BillEmail");
+                dtEmailFax.Columns.Add("ShipFax");
+                dtEmailFax.Columns.Add("BillFax");
+            }
+
             // If the lookup returns no rows, a blank, detached row with the same columns is
             // returned instead. Every field then reads as DBNull, which Convert.ToString turns
             // into an empty string.
@@ -540,6 +556,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             oFENMEROConn = GetFENMEROConn();
 
             Guid BatchID = Guid.NewGuid();
+            m_SaveFailed = false;
 
             foreach (DataRow dr in m_oDataPerWOG.Rows)
             {
@@ -590,6 +607,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
                 catch (Exception ex)
                 {
+                    m_SaveFailed = true;
                     ErrorHandler err = new ErrorHandler(ex);
                     err.ShowDialog();
                     err.Dispose();
@@ -640,6 +658,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         {
             Cursor.Current = Cursors.WaitCursor;
             
+            // Edits in the view on screen are copied to the other table before switching.
+            SyncDataTables();
+
             // A ToolStripButton does not toggle itself, so the checked state is flipped here
             // before the grid is rebound.
             if (btnAlternateView.Checked == true)
@@ -674,9 +695,12 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             // Without it, edits made in the grouped view would never reach the database.
             SyncDataTables();
             SaveETADataPerWOG();
-            // SaveETADataPerWOG shows its own error dialog and does not rethrow, so this line runs
-            // whether or not the save succeeded.
-            IsDirty = false; 
+            // SaveETADataPerWOG shows its own error dialog and does not rethrow, so the flag is
+            // cleared only when the save succeeded.
+            if (!m_SaveFailed)
+            {
+                IsDirty = false; 
+            }
             
             Cursor.Current = Cursors.Default;
         }
