@@ -133,8 +133,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
 
                     // Without a report view the orders are matched to this shipment and written
-                    // one per work order group. With a report view the whole view is grouped by
-                    // customer and written item by item, along with the report columns.
+                    // one per work order group. With a report view the shipment's items are grouped
+                    // by customer and written item by item, along with the report columns.
                     if(ViewID==Guid.Empty.ToString())
                     {
                         for (int i = 0; i < oView.ViewItems.Count; i++)
@@ -188,11 +188,19 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     }
                     else
                     {
-                        // This removes split copies of a line item from the view before grouping,
-                        // so each line item appears once per customer with its split count as the
-                        // ship quantity. The same view is regrouped for every shipment.
-                        GroupSplittedWorkOrders(oView);
-                        alOCL = GroupWorkOrdersByCustomer(oView);
+                        // This removes split copies of a line item from the shipment's items before
+                        // grouping, so each line item appears once per customer with its split count
+                        // as the ship quantity.
+                        IView oShipmentView = oView.CloneMe();
+                        oShipmentView.ViewItems.Clear();
+                        for (int i = 0; i < oView.ViewItems.Count; i++)
+                        {
+                            ViewItem viewItem = (ViewItem)oView.ViewItems[i];
+                            if (IsOrderInShipment(((WorkOrderViewTag)viewItem.Tag).WorkOrder, oShipment))
+                                oShipmentView.ViewItems.Add(viewItem);
+                        }
+                        GroupSplittedWorkOrders(oShipmentView);
+                        alOCL = GroupWorkOrdersByCustomer(oShipmentView);
                     }
 
                     myXmlTextWriter.WriteStartElement("PackingSlip");
@@ -212,14 +220,15 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         // changes.
                         WorkOrderGroup oWOG = new WorkOrderGroup();
                         ArrayList alLI = new ArrayList();
-                        // oWOGList is created once per shipment, not per customer, so groups
-                        // collected for earlier customers in this shipment are written again under
-                        // each later customer.
+                        // oWOGList is renewed for every customer, so each customer lists only its
+                        // own groups.
                         WorkOrderGroupList oWOGList = new WorkOrderGroupList();
 
                         for (int i = 0; i < alOCL.Count; i++)
                         {
                             CustomerWorkOrders oCWOs = (CustomerWorkOrders)alOCL[i];
+                            oWOGList = new WorkOrderGroupList();
+                            WorkOrderList oWOLFirst = new WorkOrderList();
 
                             myXmlTextWriter.WriteStartElement("Customer",null);
                             GenerateCustomerInfo(myXmlTextWriter, oCWOs.CustInfo);
@@ -293,22 +302,32 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                     order.WorkOrderQty = oWOG.Quantity;
                                     order.WorkOrderNumber = oWOG.WorkOrderGroupNumber;
 
-                                    oWOG.WorkOrders.Add(order);
+                                    // Each group is listed once per customer, with its first
+                                    // adjusted order kept alongside it for writing.
+                                    bool bListed = false;
+                                    for (int i2 = 0; i2 < oWOGList.Count; i2++)
+                                    {
+                                        if (object.ReferenceEquals(oWOGList[i2], oWOG))
+                                        {
+                                            bListed = true;
+                                            break;
+                                        }
+                                    }
 
-                                    // The group is added once for every distinct line item, so a
-                                    // group with two line items appears twice in oWOGList and is
-                                    // written twice. Each entry writes the group's first work
-                                    // order.
-                                    oWOGList.Add(oWOG);
+                                    if (!bListed)
+                                    {
+                                        oWOGList.Add(oWOG);
+                                        oWOLFirst.Add(order);
+                                    }
                                 }
                             }
 
                             for (int i1 = 0; i1 < oWOGList.Count; i1++)
                             {
                                 WorkOrderGroup oWOG1 = oWOGList[i1];
-                                // Only the first work order of each group is written, carrying the
-                                // comment joined from all of the group's orders.
-                                WorkOrder wo = oWOG1.WorkOrders[0];
+                                // Only the first adjusted work order of each group is written,
+                                // carrying the comment joined from all of the group's orders.
+                                WorkOrder wo = oWOLFirst[i1];
 
                                 wo.Comment = oWOG1.Comment;
 
@@ -799,9 +818,10 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 IViewValue viewfield = oViewItem.Fields[i];
                 ViewField viewField = (ViewField)oView.Fields[i + addLogoCount];
 
-                // Report field names become element names. Spaces, brackets, slashes, commas and
-                // '#' are removed. Names that still contain characters not allowed in an XML name
-                // make WriteStartElement throw, which aborts the whole file.
+                // Report field names become element names. Spaces, brackets, slashes, backslashes,
+                // commas, '#', quotes and markup characters are removed. Names that still contain
+                // characters not allowed in an XML name make WriteStartElement throw, which aborts
+                // the whole file.
                 myXmlTextWriter.WriteStartElement(EscapeXMLStartElement(viewField.Name.Trim()),null);
                 myXmlTextWriter.WriteString(Convert.ToString(viewfield.Value));
                 myXmlTextWriter.WriteEndElement();
@@ -1229,26 +1249,53 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         }
 
         /// <summary>
-        /// Entity replacement runs first, so '&amp;' in a name becomes "&amp;amp;" and keeps the
-        /// '&amp;' and ';' in the element name. Characters like these are not valid in XML names.
+        /// Characters that are not valid in XML names, such as '&amp;', quotes and backslashes,
+        /// are removed from the element name.
         /// </summary>
         private string EscapeXMLStartElement(string strValue)
         {
-            strValue = strValue.Replace("&", "&amp;");
-            strValue = strValue.Replace("<", "&lt;");
-            strValue = strValue.Replace(">", "&gt;");
-            strValue = strValue.Replace("\"", "&quot;");
-            strValue = strValue.Replace("'", "&apos;");
+            strValue = strValue.Replace("&", "");
+            strValue = strValue.Replace("<", "");
+            strValue = strValue.Replace(">", "");
+            strValue = strValue.Replace("\"", "");
+            strValue = strValue.Replace("'", "");
 
             strValue = strValue.Replace(" ", "");
             strValue = strValue.Replace("(", "");
             strValue = strValue.Replace(")", "");
             strValue = strValue.Replace("/", "");
-            strValue = strValue.Replace("\\", "\\\\");
+            strValue = strValue.Replace("\\", "");
             strValue = strValue.Replace(",", "");
             strValue = strValue.Replace("#", "");
 
             return strValue;
+        }
+
+        /// <summary>
+        /// Tells whether an order belongs to the shipment, using the same matching as the
+        /// packing slip without a report view.
+        /// </summary>
+        private bool IsOrderInShipment(WorkOrder order, Shipment oShipment)
+        {
+            for (int k = 0; k < oShipment.WorkOrderGroups.Count; k++)
+            {
+                WorkOrderGroup workOrderGroup = oShipment.WorkOrderGroups[k];
+
+                if (oShipment.ShipmentNumber == 0)
+                {
+                    for (int l = 0; l < workOrderGroup.WorkOrders.Count; l++)
+                    {
+                        if (order.LineItemID == workOrderGroup.WorkOrders[l].LineItemID)
+                            return true;
+                    }
+                }
+                else if (order.WorkOrderGroupID == workOrderGroup.ID)
+                {
+                    return true;
+                }
+            }
+
+            return false;
         }
 
         /// <summary>
