@@ -582,15 +582,16 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         #region Events
 
         /// <summary>
-        /// This handler is wired to both single and double content clicks. It clears cell 2 when
-        /// column 4 is clicked, and cell 4 when column 2 is clicked, in the current row.
+        /// This handler is wired to both single and double content clicks. It clears the e-mail
+        /// box when the fax box is clicked, and the fax box when the e-mail box is clicked, in the
+        /// current row. The columns are found by name, as binding may change their indexes.
         /// </summary>
         private void dgvClients_CellContentClick(object sender, DataGridViewCellEventArgs e)
         {
-            if (dgvClients.CurrentCell.ColumnIndex == 4)
-                dgvClients[2, dgvClients.CurrentCell.RowIndex].Value = false;
-            else if (dgvClients.CurrentCell.ColumnIndex == 2)
-                dgvClients[4, dgvClients.CurrentCell.RowIndex].Value = false;
+            if (dgvClients.CurrentCell.OwningColumn.Name == "chkFax")
+                dgvClients["chkEmail", dgvClients.CurrentCell.RowIndex].Value = false;
+            else if (dgvClients.CurrentCell.OwningColumn.Name == "chkEmail")
+                dgvClients["chkFax", dgvClients.CurrentCell.RowIndex].Value = false;
         }
 
         private void btnSend_Click(object sender, EventArgs e)
