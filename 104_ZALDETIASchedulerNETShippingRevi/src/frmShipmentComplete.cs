@@ -325,6 +325,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         private void SetSecuritySetting(clsApplicationObject AppObject)
         {
             m_bEnableMarkAllWOComplete = BaseDataAccess.GetUserSecurity(AppObject.User, "ShpCompleteMayMarkAllWO");
+            rbtnRemove.Enabled = m_bEnableMarkAllWOComplete;
         }
 
         #endregion
@@ -502,7 +503,10 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             }
             else // default always to "Keep..." radio button
             {
-                rbtnRemove.Checked = true;
+                if (m_bEnableMarkAllWOComplete)
+                    rbtnRemove.Checked = true;
+                else
+                    rbtnMove.Checked = true;
             }
         }
 
@@ -668,6 +672,13 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             {
                 this.rbtnMoveWO.Enabled = false;
                 this.cbxMove.Enabled = false;
+                if (this.rbtnMoveWO.Checked)
+                {
+                    if (m_bEnableMarkAllWOComplete)
+                        this.rbtnRemove.Checked = true;
+                    else
+                        this.rbtnMove.Checked = true;
+                }
             }
         }
 
