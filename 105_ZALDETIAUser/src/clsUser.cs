@@ -1118,6 +1118,16 @@ namespace ZALDETIA.User
                                 this.Password = elementNode.InnerText;
                                 break;
                             }
+                        case "HashedPassword":
+                            {
+                                this.HashedPassword = Convert.FromBase64String(elementNode.InnerText);
+                                break;
+                            }
+                        case "Salt":
+                            {
+                                this.Salt = Convert.FromBase64String(elementNode.InnerText);
+                                break;
+                            }
                         case "email":
                             {
                                 this.Email = elementNode.InnerText;
@@ -1193,6 +1203,11 @@ namespace ZALDETIA.User
                         case "minmarkuppct":
                             {
                                 this.MinMarkupPct = float.Parse(elementNode.InnerText, ifp);
+                                break;
+                            }
+                        case "maxmarkuppct":
+                            {
+                                this.MaxMarkupPct = float.Parse(elementNode.InnerText, ifp);
                                 break;
                             }
                         case "minmarkupamt":
