@@ -151,6 +151,7 @@ namespace ZALDETIA.LocalDataAccess
         public void Update(DataCacheOptions oOptions)
         {
             m_sCacheDirectory = string.Empty;
+            m_bEnabled = false;
             // The mapped path is tried first. Only if it cannot be used is the UNC path tried, and
             // the outcome of that second try is written back to the options. If the cache is
             // disabled, neither path is checked and the directory stays empty.
