@@ -16,12 +16,12 @@ namespace ZALDETIA.LocalDataAccess
         #region Public Methods
 
         /// <summary>
-        /// Returns the newest LastUpdated in ABTests, or null when the table is empty. MAX over no
+        /// Returns the newest LastUpdated in ABTestDefinitions, or null when the table is empty. MAX over no
         /// rows yields DBNull, not zero rows.
         /// </summary>
         public DateTime? GetLastABTestSync()
         {
-            const string query = "SELECT MAX(LastUpdated) FROM ABTests";
+            const string query = "SELECT MAX(LastUpdated) FROM ABTestDefinitions";
 
             using (var conn = GetDBConnection())
             using (var cmd = DBFactory.GetCommand(this.m_eCenterpointDBType, query, conn))
@@ -71,9 +71,11 @@ namespace ZALDETIA.LocalDataAccess
                 const string selectQuery = "SELECT TestCode, Status, ActionCode, StartDate, EndDate, TestDefinition, LastUpdated FROM ABTestDefinitions";
                 const string updateQuery = "UPDATE ABTestDefinitions SET Status = @Status, ActionCode = @ActionCode, StartDate = @StartDate, EndDate = @EndDate, TestDefinition = @TestDefinition, LastUpdated = @LastUpdated WHERE TestCode = @TestCode";
                 const string insertQuery = "INSERT INTO ABTestDefinitions (TestCode,Status,ActionCode,StartDate,EndDate,TestDefinition,LastUpdated) VALUES (@TestCode, @Status, @ActionCode, @StartDate, @EndDate, @TestDefinition, @LastUpdated)";
-                // When every test is Deleted or the list is empty, the IN list is blank, giving
-                // "NOT IN ()".
-                var deleteQuery = string.Format("DELETE FROM ABTestDefinitions WHERE TestCode NOT IN ({0})", activeTestCodes);
+                // When every test is Deleted or the list is empty, the IN list is blank, so every
+                // local test is removed.
+                var deleteQuery = activeTestCodes.Length == 0
+                    ? "DELETE FROM ABTestDefinitions"
+                    : string.Format("DELETE FROM ABTestDefinitions WHERE TestCode NOT IN ({0})", activeTestCodes);
 
                 using (var selectCmd = DBFactory.GetCommand(this.m_eCenterpointDBType, selectQuery, conn))
                 using (var updateCmd = DBFactory.GetCommand(this.m_eCenterpointDBType, updateQuery, conn))
