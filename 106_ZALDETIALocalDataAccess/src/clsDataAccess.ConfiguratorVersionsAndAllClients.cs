@@ -496,10 +496,12 @@ namespace ZALDETIA.LocalDataAccess
 						break;
 				}
 
-				// Unless ExcludeParent is set, the rows are further limited to the client whose ID
-				// equals ParentClientID. The predicate starts with AND, so every branch of the
-				// switch must leave a WHERE clause open.
-				if (!ExcludeParent) strsql += " AND (Clients.ClientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ParentClientID) + " )";
+				// The rows are further limited to the sub-accounts of ParentClientID, plus the
+				// parent itself unless ExcludeParent is set. The predicate starts with AND, so every
+				// branch of the switch must leave a WHERE clause open.
+				strsql += " AND (ClientsToClients.ClientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ParentClientID);
+				if (!ExcludeParent) strsql += " OR Clients.ClientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ParentClientID);
+				strsql += " )";
 
 
 				strsql += " ORDER BY Clients.IntegrationID";
