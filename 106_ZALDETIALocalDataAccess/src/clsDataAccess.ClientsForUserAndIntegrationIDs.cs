@@ -128,8 +128,8 @@ namespace ZALDETIA.LocalDataAccess
                     objValue.ID = (System.Guid)objReader["ClientID"];
 
                     // The Name field holds the trimmed IntegrationID, not the client name. A null
-                    // IntegrationID fails the string cast.
-                    objValue.Name = ((string)objReader["IntegrationID"]).Trim();
+                    // IntegrationID gives an empty name.
+                    objValue.Name = objReader["IntegrationID"] != DBNull.Value ? ((string)objReader["IntegrationID"]).Trim() : string.Empty;
 
                     objNameValueList.Add(objValue);
                 }
@@ -448,10 +448,11 @@ namespace ZALDETIA.LocalDataAccess
 
                 NameGUIDList objNameValueList = new NameGUIDList();
 
-                // No query is set when bManufacturer is true, so the command is built with an
-                // empty string.
+                // When bManufacturer is true, every client is returned.
                 if (!bManufacturer)
                     strSQL = "SELECT Clients.ClientID, Clients.IntegrationID FROM Users INNER JOIN (Clients INNER JOIN UsersToClients ON Clients.ClientID = UsersToClients.ClientID) ON Users.UserID = UsersToClients.UserID WHERE (((Users.UserID)=" + SQLHelper.GetGuidSyntax(this.m_eCenterpointDBType, UserID) + ")) order by ClientName";
+                else
+                    strSQL = "SELECT Clients.ClientID, Clients.IntegrationID from clients";
 
                 DbCommand objCommand = DBFactory.GetCommand(this.m_eCenterpointDBType, strSQL, objConn);
 
@@ -467,8 +468,8 @@ namespace ZALDETIA.LocalDataAccess
                     NameGUID objValue = new NameGUID();
 
                     objValue.ID = (System.Guid)objReader["ClientID"];
-                    // This is not trimmed and not checked for null, unlike GetAllClientsForUser2.
-                    objValue.Name = (string)objReader["IntegrationID"];
+                    // This is not trimmed, unlike GetAllClientsForUser2. A null gives an empty name.
+                    objValue.Name = objReader["IntegrationID"] != DBNull.Value ? (string)objReader["IntegrationID"] : string.Empty;
 
                     objNameValueList.Add(objValue);
                 }
@@ -628,22 +629,16 @@ namespace ZALDETIA.LocalDataAccess
                 // Close the DataReader
                 objReader.Close();
 
-                // For a manufacturer strSQL is not replaced, so the Groups security-level query is
-                // executed again and its rows are read as user rows.
-                if (isManufacturer == false)
+                // A manufacturer gets the same users, those whose group security level is not
+                // above the caller's. The encrypted-name query has no ORDER BY, so the order of
+                // rows is not fixed. The plain-name query sorts by UserName.
+                if (m_bHaveNewUserNameFormat)
                 {
-
-                    // The encrypted-name query has no ORDER BY, so the order of rows is not fixed.
-                    // The plain-name query sorts by UserName.
-                    if (m_bHaveNewUserNameFormat)
-                    {
-                        strSQL = "SELECT Users.userid, Users.UserNameEnc, Users.FullName, Users.TwoStep, Groups.groupSecurityLevel FROM Users INNER JOIN Groups ON Users.GroupId = Groups.groupId WHERE Groups.groupSecurityLevel <= " + pSecurityLevel.ToString();
-                    }
-                    else
-                    {
-                        strSQL = "SELECT Users.userid, Users.UserName, Users.FullName, Users.TwoStep, Groups.groupSecurityLevel FROM Users INNER JOIN Groups ON Users.GroupId = Groups.groupId WHERE Groups.groupSecurityLevel <= " + pSecurityLevel.ToString() + " ORDER BY Users.UserName";
-                    }
-
+                    strSQL = "SELECT Users.userid, Users.UserNameEnc, Users.FullName, Users.TwoStep, Groups.groupSecurityLevel FROM Users INNER JOIN Groups ON Users.GroupId = Groups.groupId WHERE Groups.groupSecurityLevel <= " + pSecurityLevel.ToString();
+                }
+                else
+                {
+                    strSQL = "SELECT Users.userid, Users.UserName, Users.FullName, Users.TwoStep, Groups.groupSecurityLevel FROM Users INNER JOIN Groups ON Users.GroupId = Groups.groupId WHERE Groups.groupSecurityLevel <= " + pSecurityLevel.ToString() + " ORDER BY Users.UserName";
                 }
 
                 objCommand.CommandText = strSQL;
