@@ -713,9 +713,8 @@ namespace ZALDETIA.LocalDataAccess
         
 
         /// <summary>
-        /// Counts the current user's displayable messages. Because AND binds tighter than OR,
-        /// MessageRead = 0 applies only to the finished-background branch, so foreground display
-        /// messages are counted whether read or not.
+        /// Counts the current user's unread displayable messages. MessageRead = 0 applies to both
+        /// the foreground branch and the finished-background branch.
         /// </summary>
         public int GetUnreadMessageCount()
         {
@@ -724,7 +723,7 @@ namespace ZALDETIA.LocalDataAccess
             {
 
                 string sSQL = "select count(MessageRead) from MessageQueue where UserID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, gUserID)
-                        + " AND (((DisplayMessageToUser = 1) AND (BackGroundProcessing = 0)) OR ((ProcessingFinished = 1) AND (DisplayMessageToUser = 1)) AND (MessageRead = 0))";
+                        + " AND (((DisplayMessageToUser = 1) AND (BackGroundProcessing = 0)) OR ((ProcessingFinished = 1) AND (DisplayMessageToUser = 1))) AND (MessageRead = 0)";
 
                 int iReturn = 0;
 
