@@ -335,10 +335,10 @@ namespace ZALDETIA.LocalDataAccess
 
 					dbReader.Close();
 				}
-				// brandIDs is created above and never set to null, so the first branch does not
-				// run. A result is cached even when it is empty or when Connection was null, and
-				// that empty list is then returned for this user until the entry is removed.
-				if (brandIDs == null)
+				// Nothing is cached when Connection was null. A result that was queried is cached
+				// even when it is empty, and that empty list is then returned for this user until
+				// the entry is removed.
+				if (Connection == null)
 					brandIDs = new List<int>();
 				else if (ActiveBrandsOnly)
 					m_oDataAccessCache.UserActiveBrands[UserID] = brandIDs;
@@ -381,6 +381,7 @@ namespace ZALDETIA.LocalDataAccess
 
 			//Clear cached results
 			m_oDataAccessCache.UserBrands.Remove(gUserID);
+			m_oDataAccessCache.UserActiveBrands.Remove(gUserID);
 		}
 
 		private void AddClientsToBrands(Guid ClientID, List<int> lBrands, DbConnection Connection)
@@ -828,11 +829,11 @@ namespace ZALDETIA.LocalDataAccess
 				}
 
 				// Update the memory cache.
-				if (m_oDataAccessCache != null)
+				if (m_oDataAccessCache != null && Connection != null)
 				{
-					// The list is cached even when it is empty or when Connection was null. Later
-					// calls for the same configurator type and version then get the empty list
-					// without querying.
+					// The list is cached even when it is empty, but not when Connection was null.
+					// Later calls for the same configurator type and version then get a cached
+					// empty list without querying.
 					m_oDataAccessCache.AddToCachedBrands(ConfiguratorType, PKVersion, _BrandInfo);
 				}
 			}
@@ -850,9 +851,11 @@ namespace ZALDETIA.LocalDataAccess
 
 		public CommonLibrary.Brands.CPBrandList GetBrandLimitedInfo(int ConfiguratorType, int PKVersion)
 		{
-			// This connection is not closed either here or in the overload.
-			DbConnection oDbConnection = GetDBConnection();
-			return GetBrandLimitedInfo(ConfiguratorType, PKVersion, oDbConnection);
+			// This connection is disposed here after the overload returns.
+			using (DbConnection oDbConnection = GetDBConnection())
+			{
+				return GetBrandLimitedInfo(ConfiguratorType, PKVersion, oDbConnection);
+			}
 		}
 		#endregion
 		#endregion
