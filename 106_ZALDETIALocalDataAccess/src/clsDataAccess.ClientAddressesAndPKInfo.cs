@@ -167,7 +167,7 @@ namespace ZALDETIA.LocalDataAccess
                 Guid ClientID = Guid.Empty;
                 DbConnection oDBConn = this.GetDBConnection();
 
-                sQuery = "select ID from ClientsShipAddresses where IntergrationID = @IntegrationID";
+                sQuery = "select ClientID from ClientsShipAddresses where IntergrationID = @IntegrationID";
                 oCmd = DBFactory.GetCommand(this.m_eCenterpointDBType, sQuery, oDBConn);
                 oCmd.CommandType = CommandType.Text;
                 oCmd.Parameters.Add(DBFactory.GetParameter(this.m_eCenterpointDBType, "@IntegrationID", IntegrationID ?? string.Empty));

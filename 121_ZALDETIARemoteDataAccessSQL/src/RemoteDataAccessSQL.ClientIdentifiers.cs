@@ -641,7 +641,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         }
 
         /// <summary>
-        /// Looks up ClientsShipAddresses by IntegrationID and returns the ID column of the first
+        /// Looks up ClientsShipAddresses by IntegrationID and returns the ClientID column of the first
         /// matching row, or Guid.Empty when none matches.
         /// </summary>
         public override Guid GetClientID(string IntegrationID)
@@ -651,7 +651,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 DataSet myResult;
                 Guid gClientID = Guid.Empty;
 
-                SqlCommand myCommand = new SqlCommand("select ID from ClientsShipAddresses where IntegrationID = @IntegrationID", conn);
+                SqlCommand myCommand = new SqlCommand("select ClientID from ClientsShipAddresses where IntegrationID = @IntegrationID", conn);
                 using (myCommand)
                 {
                     myCommand.CommandTimeout = CommandTimeOut;
