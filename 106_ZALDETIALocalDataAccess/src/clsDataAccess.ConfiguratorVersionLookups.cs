@@ -162,7 +162,7 @@ namespace ZALDETIA.LocalDataAccess
                         {
                             Int32 DependencyPKVersion = oPKDLLInfoByVersion.DLLPKVersion;
                             Int32 BrandID = oPKDLLInfoByVersion.BrandID;
-                            if (BrandID == 0 || BrandsToCheck == null || !BrandsToCheck.Contains(BrandID))
+                            if (BrandID == 0 || BrandsToCheck == null || BrandsToCheck.Contains(BrandID))
                             {
                                 if (RespectUserBrandAccess && !this.HasAccessToBrand(BrandID, Connection)) continue;
                                 ZALDETIA.AutoloaderLib.PKBrandDependencies oPKBrandDependency = oResults.GetPKBrandDependencies(DependencyPKVersion);
@@ -696,6 +696,16 @@ namespace ZALDETIA.LocalDataAccess
             }
             // Removal runs backwards for index safety. PKType 1 entries are removed without the
             // test right, and PKType 2 entries without the internal right.
+            // Work on a new list object, so the removals below do not change the cached list.
+            if (!bHasAccessToInternalTestPK || !bHasAccessToInternalPK)
+            {
+                ZALDETIA.CommonLibrary.ConfiguratorStructList oSource = oReturn;
+                oReturn = new ZALDETIA.CommonLibrary.ConfiguratorStructList();
+                for (int i = 0; i < oSource.Count; i++)
+                {
+                    oReturn.Add(oSource[i]);
+                }
+            }
             if (!bHasAccessToInternalTestPK)
             {
                 for (int i = oReturn.Count - 1; i >= 0; i--)
