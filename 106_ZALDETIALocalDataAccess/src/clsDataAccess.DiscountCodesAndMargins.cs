@@ -646,7 +646,7 @@ namespace ZALDETIA.LocalDataAccess
 
 					if (objTwoStepCompany != null)
 					{
-						if (objTwoStepCompany.MarkupType != TwoStepCompanyMarkupTypes.Amount)  // if company is not amount based
+						if (objTwoStepCompany.MarkupType == TwoStepCompanyMarkupTypes.Amount)  // if company is amount based
 						{
 							double dTwoStepCmpMinAmt = Convert.ToDouble(objTwoStepCompany.MinMarkupAmount);
 							double dTwoStepCmpMaxAmt = Convert.ToDouble(objTwoStepCompany.MaxMarkupAmount);
@@ -767,7 +767,7 @@ namespace ZALDETIA.LocalDataAccess
 					if (objTwoStepCompany != null)
 					{
 						// The percentage limits are read only when the company is not amount
-						// based. GetMarginAmtRange uses the same condition.
+						// based. GetMarginAmtRange uses the opposite condition.
 						if (objTwoStepCompany.MarkupType != TwoStepCompanyMarkupTypes.Amount)  // if company is not amount based, i.e., percentage-based
 						{
 							double dTwoStepCmpMinPct = Convert.ToDouble(objTwoStepCompany.MinMarkupPercentage);
