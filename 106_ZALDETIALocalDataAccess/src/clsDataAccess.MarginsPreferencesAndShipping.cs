@@ -137,7 +137,7 @@ namespace ZALDETIA.LocalDataAccess
         /// <summary>
         /// The existing list is replaced wholesale: every Brands row is deleted first and then each
         /// brand in Brands is inserted. An empty list leaves the table empty. A BrandID that
-        /// appears twice in the list fails at Update after the delete has already run.
+        /// appears twice in the list fails at Update, and the delete is then rolled back.
         /// </summary>
         public bool SaveBrands(CPBrandList Brands, DbConnection Connection)
         {
@@ -146,40 +146,52 @@ namespace ZALDETIA.LocalDataAccess
             DataRow oRow;
             string sSQL = "Delete from Brands";
 
-            oCommand = DBFactory.GetCommand(m_eCenterpointDBType, sSQL, Connection);
-            oCommand.ExecuteNonQuery();
-
-            // "where 1=0" returns no rows and only loads the table schema. Together with
-            // AddWithKey, this gives the DataSet the key information the adapter needs for its
-            // generated commands.
-            sSQL = "Select * from Brands where 1=0";
-            oCommand = DBFactory.GetCommand(m_eCenterpointDBType, sSQL, Connection);
-            oCommand.CommandType = CommandType.Text;
-
-            using (DbDataAdapter oDA = DBFactory.GetDataAdapter(m_eCenterpointDBType, oCommand))
+            DbTransaction oTransaction = Connection.BeginTransaction();
+            try
             {
-                oDS = new DataSet();
-                // The insert command is built from the select schema. It must exist before Update
-                // is called, because every row added below is in the Added state.
-                DBFactory.BuildCommand(m_eCenterpointDBType, oDA);
-                oDA.MissingSchemaAction = MissingSchemaAction.AddWithKey;
-                oDA.Fill(oDS, "Brands");
+                oCommand = DBFactory.GetCommand(m_eCenterpointDBType, sSQL, Connection);
+                oCommand.Transaction = oTransaction;
+                oCommand.ExecuteNonQuery();
 
-                foreach (CPBrand oBrand in Brands)
+                // "where 1=0" returns no rows and only loads the table schema. Together with
+                // AddWithKey, this gives the DataSet the key information the adapter needs for its
+                // generated commands.
+                sSQL = "Select * from Brands where 1=0";
+                oCommand = DBFactory.GetCommand(m_eCenterpointDBType, sSQL, Connection);
+                oCommand.CommandType = CommandType.Text;
+                oCommand.Transaction = oTransaction;
+
+                using (DbDataAdapter oDA = DBFactory.GetDataAdapter(m_eCenterpointDBType, oCommand))
                 {
-                    oRow = oDS.Tables[0].NewRow();
-                    oRow["BrandID"] = oBrand.BrandID;
-                    oRow["DisplayName"] = oBrand.DisplayName;
-                    // An Unknown status leaves BrandStatus unset, so the new row keeps the
-                    // column's default value or NULL.
-                    if (oBrand.Status != BrandStatus.Unknown)
-                        oRow["BrandStatus"] = (int)oBrand.Status;
-                    oRow["PKVendorBackendName"] = oBrand.PKVendorBackendName;
-                    oRow["ProductTreeImageLocation"] = oBrand.ProductTreeImageLocation;
+                    oDS = new DataSet();
+                    // The insert command is built from the select schema. It must exist before Update
+                    // is called, because every row added below is in the Added state.
+                    DBFactory.BuildCommand(m_eCenterpointDBType, oDA);
+                    oDA.MissingSchemaAction = MissingSchemaAction.AddWithKey;
+                    oDA.Fill(oDS, "Brands");
 
-                    oDS.Tables[0].Rows.Add(oRow);
+                    foreach (CPBrand oBrand in Brands)
+                    {
+                        oRow = oDS.Tables[0].NewRow();
+                        oRow["BrandID"] = oBrand.BrandID;
+                        oRow["DisplayName"] = oBrand.DisplayName;
+                        // An Unknown status leaves BrandStatus unset, so the new row keeps the
+                        // column's default value or NULL.
+                        if (oBrand.Status != BrandStatus.Unknown)
+                            oRow["BrandStatus"] = (int)oBrand.Status;
+                        oRow["PKVendorBackendName"] = oBrand.PKVendorBackendName;
+                        oRow["ProductTreeImageLocation"] = oBrand.ProductTreeImageLocation;
+
+                        oDS.Tables[0].Rows.Add(oRow);
+                    }
+                    oDA.Update(oDS, "Brands");
                 }
-                oDA.Update(oDS, "Brands");
+                oTransaction.Commit();
+            }
+            catch
+            {
+                oTransaction.Rollback();
+                throw;
             }
 
             return true;
