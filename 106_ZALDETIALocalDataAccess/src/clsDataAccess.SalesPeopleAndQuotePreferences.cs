@@ -133,13 +133,14 @@ public partial class clsDataAccess : ZALDETIA.IDataAccess.IDataAccess
 	{
 		SalesRepList salesRepList = null;
 		// A null client is cached under Guid.Empty, but the query below still receives the
-		// original null, so the cache key and the query input can differ.
+		// original null, so an explicit Guid.Empty is neither read from nor added to the cache.
 		Guid? guid = gClientID;
 		if (!guid.HasValue)
 		{
 			guid = Guid.Empty;
 		}
-		if (m_oDataAccessCache != null && m_oDataAccessCache.SalesPeople.ContainsKey(guid))
+		bool flag = gClientID != Guid.Empty;
+		if (flag && m_oDataAccessCache != null && m_oDataAccessCache.SalesPeople.ContainsKey(guid))
 		{
 			return m_oDataAccessCache.SalesPeople[guid];
 		}
@@ -154,7 +155,7 @@ public partial class clsDataAccess : ZALDETIA.IDataAccess.IDataAccess
 		{
 			// Checked again after taking the lock so a second caller waiting in vendor mode reuses
 			// the list the first caller loaded instead of querying again.
-			if (m_oDataAccessCache != null && m_oDataAccessCache.SalesPeople.ContainsKey(guid))
+			if (flag && m_oDataAccessCache != null && m_oDataAccessCache.SalesPeople.ContainsKey(guid))
 			{
 				return m_oDataAccessCache.SalesPeople[guid];
 			}
@@ -166,7 +167,7 @@ public partial class clsDataAccess : ZALDETIA.IDataAccess.IDataAccess
 			{
 				// Another thread may have added this key since the first check, and Dictionary.Add
 				// would throw on a duplicate.
-				if (m_oDataAccessCache != null && !m_oDataAccessCache.SalesPeople.ContainsKey(guid))
+				if (flag && m_oDataAccessCache != null && !m_oDataAccessCache.SalesPeople.ContainsKey(guid))
 				{
 					m_oDataAccessCache.SalesPeople.Add(guid, salesRepList);
 				}
