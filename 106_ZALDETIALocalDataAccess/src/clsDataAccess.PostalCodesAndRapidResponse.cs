@@ -265,7 +265,7 @@ public partial class clsDataAccess : IDataAccess.IDataAccess
                     }
                     else
                     {
-                        sSQL = "select MessageQueue.*, users.usernameenc as username,MessageQueueProcessingErrors.ErrorMessage from ((MessageQueue LEFT OUTER JOIN MessageQueueProcessingErrors on MessageQueue.MessageID=MessageQueueProcessingErrors.MessageID) INNER JOIN users ON Users.UserID = MessageQueue.UserID) ORDER BY MessageDate desc";
+                        sSQL = "select MessageQueue.*, users.username,MessageQueueProcessingErrors.ErrorMessage from ((MessageQueue LEFT OUTER JOIN MessageQueueProcessingErrors on MessageQueue.MessageID=MessageQueueProcessingErrors.MessageID) INNER JOIN users ON Users.UserID = MessageQueue.UserID) WHERE MessageQueue.UserID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, gUserID) + " order by MessageDate desc";
                     }
                 }
                 else
@@ -893,7 +893,7 @@ public partial class clsDataAccess : IDataAccess.IDataAccess
 
 							#region JET/MSSql SQL-Queries
 							// The SQL Server form nests the reason join inside parentheses; the
-							// other form chains plain joins.
+							// other form wraps the first join in parentheses.
 							if (dataProviderType == DataProviderType.SqlServer)
 							{
 								sSQL = "SELECT DISTINCT RRCat.ID, RRCat.Name FROM " +
@@ -906,8 +906,8 @@ public partial class clsDataAccess : IDataAccess.IDataAccess
 							else
 							{
 								sSQL = "SELECT DISTINCT RRCat.ID, RRCat.Name FROM " +
-									"RapidResponseCategories AS RRCat INNER JOIN " +
-									"RapidResponseHierarchy AS RRHierarchy ON RRHierarchy.RapidResponseCategoryID = RRCat.ID " +
+									"(RapidResponseCategories AS RRCat INNER JOIN " +
+									"RapidResponseHierarchy AS RRHierarchy ON RRHierarchy.RapidResponseCategoryID = RRCat.ID) " +
 									"INNER JOIN RapidResponseReasons AS RRReasons ON RRReasons.ID = RRHierarchy.RapidResponseReasonID " +
 									"WHERE RRReasons.ID = " + RRReason.ID.ToString() +
 									" ORDER BY RRCat.Name";
