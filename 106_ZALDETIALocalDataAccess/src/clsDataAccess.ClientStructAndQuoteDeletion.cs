@@ -578,6 +578,7 @@ namespace ZALDETIA.LocalDataAccess
                 }
             }
 
+            CloseDBConnection(conn);
             return retVal;
         }
 
