@@ -78,11 +78,11 @@ namespace ZALDETIA.LocalDataAccess
 
 				// The shared copy is touched only when SyncMe is set and a path is given; a null
 				// SharedDatabase with SyncMe set throws here.
-				if (SyncMe && SharedDatabase.Length > 0)
+				if (SyncMe && SharedDatabase.Length > 0 && System.IO.File.Exists(SharedDatabase))
 				{
 					System.Data.Common.DbConnection DBConn = null;
-					// When the file is missing, DBConn stays null and the commands below are built
-					// against a null connection.
+					// The shared file is known to exist here, so DBConn is opened before the
+					// commands below are built.
 					if (System.IO.File.Exists(SharedDatabase))
 					{
 						ZALDETIA.CommonLibrary.DataProviderType eTmpCenterpointDBType = DBFactory.GetDataProviderType(SharedDatabase);
