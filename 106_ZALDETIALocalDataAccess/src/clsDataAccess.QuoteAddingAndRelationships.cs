@@ -381,6 +381,7 @@ namespace ZALDETIA.LocalDataAccess {
 
                 DbConnection pplusConn = GetDBConnection();
                 DbTransaction myTrans = pplusConn.BeginTransaction();
+                try {
 
                 if (oQD != null) {
                     string strSQL = "Select * FROM Quotes WHERE QuoteID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, oQD.QuotationID);
@@ -470,6 +471,13 @@ namespace ZALDETIA.LocalDataAccess {
                         }
                         myTrans.Rollback();
                     }
+                }
+                }
+                catch
+                {
+                    try { myTrans.Rollback(); }
+                    finally { pplusConn.Close(); }
+                    throw;
                 }
 
                 pplusConn.Close();
