@@ -182,10 +182,9 @@ namespace ZALDETIA.LocalDataAccess
                         {
                             // write translations and language/key identifiers
                             translatedDiscountName.Value = combo.TranslatedNames[keyCode];
-                            // Every language key in TranslatedNames must also be present in
-                            // TranslatedDescriptions. If it is missing, the dictionary indexer
-                            // throws and the remaining discounts are not written.
-                            translatedDescription.Value = combo.TranslatedDescriptions[keyCode];
+                            // A language key in TranslatedNames that is missing from
+                            // TranslatedDescriptions is written with an empty description.
+                            translatedDescription.Value = combo.TranslatedDescriptions.ContainsKey(keyCode) ? combo.TranslatedDescriptions[keyCode] : string.Empty;
                             translatedKeyID.Value = discountID;
                             translatedLanguageID.Value = keyCode;
                             // if the id of this combination exists in the dictionary, update them,
