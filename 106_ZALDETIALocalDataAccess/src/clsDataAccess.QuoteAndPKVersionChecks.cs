@@ -690,9 +690,9 @@ namespace ZALDETIA.LocalDataAccess
             {
                 bool isPkVersionFound = false;
 
-                // Unlike the other cache uses in this method, m_oDataAccessCache has no null check
-                // here, so this step needs a cache to be present.
-                if (m_oDataAccessCache.CheckConfiguratorForVersion(ConfiguratorID, PKVersions[i], out isPkVersionFound))
+                // Like the other cache uses in this method, this step is skipped when no cache is
+                // present.
+                if (m_oDataAccessCache != null && m_oDataAccessCache.CheckConfiguratorForVersion(ConfiguratorID, PKVersions[i], out isPkVersionFound))
                 {
                     if (isPkVersionFound == true)
                     {
@@ -724,9 +724,14 @@ namespace ZALDETIA.LocalDataAccess
                     sql = "Select PKVersion from versions where ConfiguratorID = " + SQLHelper.GetGuidSyntax(this.m_eCenterpointDBType, ConfiguratorID) + " and PKVersion = " + PKVersion.ToString();
                     DbCommand myDbCommand = DBFactory.GetCommand(m_eCenterpointDBType, sql, Connection);
                     myDbCommand.CommandType = CommandType.Text;
-                    // Each loop pass replaces reader, and only the last one is disposed in
-                    // finally. Earlier readers must be finished before the next ExecuteReader on
-                    // the same connection.
+                    // Each loop pass disposes the previous reader before replacing it, and the
+                    // last one is disposed in finally. Earlier readers must be finished before the
+                    // next ExecuteReader on the same connection.
+                    if (reader != null)
+                    {
+                        reader.Dispose();
+                        reader = null;
+                    }
                     reader = myDbCommand.ExecuteReader();
 
                     if (!reader.Read())
