@@ -220,7 +220,7 @@ namespace ZALDETIA.LocalDataAccess
 								// Each row returned by the query is checked again in code. The
 								// first row that matches wins and its ProjectID is returned. If
 								// none match, -1 is kept.
-								match = ( reader["ProjectName"] != System.DBNull.Value && reader.GetString( 1 ) == projectName );
+								match = ( reader["ProjectName"] != System.DBNull.Value && reader.GetString( 1 ) == ( projectName.Length > 50 ? projectName.Substring( 0 , 50 ) : projectName ) );
 							}
 
 							if( match )
