@@ -62,6 +62,8 @@ namespace ZALDETIA.LocalDataAccess
 
                 }
 
+                rdr.Close();
+
                 // Then see if the client ship to address has contact records...
                 if (!gClientShipAddressID.Equals(Guid.Empty))
                 {
@@ -86,6 +88,7 @@ namespace ZALDETIA.LocalDataAccess
                             faxByRoleList.Add(faxByRole);
                         }
                     }
+                    rdr.Close();
                 }
 
                 // Then see if the client and Shipping have numbers...
@@ -115,6 +118,7 @@ namespace ZALDETIA.LocalDataAccess
                             faxByRoleList.Add(faxByRole);
                         }
                     }
+                    rdr.Close();
                 }
 
                 // The connection is closed while m_oLockObject is still held.
