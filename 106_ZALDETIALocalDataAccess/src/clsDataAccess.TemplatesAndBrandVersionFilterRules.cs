@@ -500,12 +500,13 @@ namespace ZALDETIA.LocalDataAccess
             }
             else
             {
+                DbConnection conn = GetDBConnection();
+
                 // In vendor mode the shared lock is held for the whole query, including the folder
                 // checks, and is released in the finally block.
                 if (VendorMode)
                     System.Threading.Monitor.Enter(m_oLockObject);
 
-                DbConnection conn = GetDBConnection();
                 try
                 {
                     using (DbCommand cmd = DBFactory.GetCommand(m_eCenterpointDBType))
