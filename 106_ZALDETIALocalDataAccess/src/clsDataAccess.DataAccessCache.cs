@@ -667,14 +667,17 @@ namespace ZALDETIA.LocalDataAccess
             /// </summary>
             public void SetPKFolderWorkingPath(Guid configuratorID, int version, string value)
             {
-                lock (m_oWriteLockObject)
+                lock (m_oReadLockObject)
                 {
-                    //If not, add it.
-                    if (!m_alPKWorkingPaths.ContainsKey(configuratorID + version.ToString()))
+                    lock (m_oWriteLockObject)
                     {
-                        m_alPKWorkingPaths.Add(configuratorID + version.ToString(), value);
-                    }
+                        //If not, add it.
+                        if (!m_alPKWorkingPaths.ContainsKey(configuratorID + version.ToString()))
+                        {
+                            m_alPKWorkingPaths.Add(configuratorID + version.ToString(), value);
+                        }
 
+                    }
                 }
             }
 
