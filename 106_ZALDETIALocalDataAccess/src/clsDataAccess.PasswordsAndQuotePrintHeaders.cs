@@ -67,7 +67,11 @@ namespace ZALDETIA.LocalDataAccess
                         // A non-empty salt stores a salted hash and clears the reversible
                         // encrypted copy. Without a salt, both hash columns are nulled, so the
                         // same row never holds both forms.
-                        if ((salt != null) && (salt.Length != 0))
+                        if ((m_eCenterpointDBType == DataProviderType.OleDb) && !m_bHaveNewUserNameFormat)
+                        {
+                            row["UserPassword"] = password;
+                        }
+                        else if ((salt != null) && (salt.Length != 0))
                         {
                             row["Salt"] = salt;
                             Data oHashedPassword = Hash.HashCenterPointUserPassword(salt, password);
@@ -78,8 +82,8 @@ namespace ZALDETIA.LocalDataAccess
                         {
                             row["Salt"] = DBNull.Value;
                             row["HashedPassword"] = DBNull.Value;
-                            // Without the new format the select lacks UserPasswordEnc, so nothing
-                            // is written and the update only nulls Salt and HashedPassword.
+                            // Without the new format nothing is written to UserPasswordEnc, and
+                            // the update only nulls Salt and HashedPassword.
                             if (m_bHaveNewUserNameFormat)
                             {
                                 Encryption oEncryption = new Encryption();
@@ -361,6 +365,10 @@ namespace ZALDETIA.LocalDataAccess
                             if (bCreateRow)
                             {
                                 //We need to pass on the ID as well, or the Print Header won't be connected to the other information.
+                                if (!printHeader.QuotePrintHeaderID.HasValue)
+                                {
+                                    printHeader.QuotePrintHeaderID = Guid.NewGuid();
+                                }
                                 dataRow["QuotePrintHeaderID"] = printHeader.QuotePrintHeaderID;
                                 dataTable.Rows.Add(dataRow);
                             }
@@ -710,9 +718,8 @@ namespace ZALDETIA.LocalDataAccess
                         // database is NewUserNameFormat.
                         Data oHashedPassword = new Data(HashedPassword);
                         // Compares the caller's precomputed hash with the stored one by their
-                        // Base64 text. A NULL HashedPassword column makes the cast throw rather
-                        // than return false.
-                        validPassword = oHashedPassword.Base64.Equals(Convert.ToBase64String((byte[])oDR["HashedPassword"]));
+                        // Base64 text. A NULL HashedPassword column does not match.
+                        validPassword = !(oDR["HashedPassword"] is DBNull) && oHashedPassword.Base64.Equals(Convert.ToBase64String((byte[])oDR["HashedPassword"]));
                     }
                     if (validPassword)
                     {
