@@ -67,6 +67,7 @@ namespace ZALDETIA.LocalDataAccess
                     // This is logged once the write lock was obtained, even if the quote folder
                     // did not exist and nothing was deleted.
                     m_oCacheOptions.Log.PostMessage("The cache data for LIM " + gLIMid.ToString() + " has been deleted.");
+                    bSuccess = true;
                 }
             }
             catch (System.Exception ex)
@@ -211,13 +212,13 @@ namespace ZALDETIA.LocalDataAccess
                             // ID. The "-D\" suffix must match the folder name SaveQuoteToCache and
                             // DeleteLineItemMasterFromCache build, or the quote will not be found.
                             string sQuotePath = Path.Combine(m_oCacheOptions.CacheDirectory, sUserQuoteID) + @"-D\";
-                            // oQuote is reassigned here, so the caller's reference becomes null
-                            // when the loader returns null. The finally block then unlocks using
-                            // whatever oQuote holds at that moment.
-                            oQuote = LoadQuoteFile(sQuotePath, sUserQuoteID, !LoadQuoteInfoOnly, true, true);
+                            // oQuote is reassigned only when the loader returns a quote, so the
+                            // caller's reference and the finally block's unlock never receive null.
+                            clsQuotation oLoadedQuote = LoadQuoteFile(sQuotePath, sUserQuoteID, !LoadQuoteInfoOnly, true, true);
 
-                            if (oQuote != null)
+                            if (oLoadedQuote != null)
                             {
+                                oQuote = oLoadedQuote;
                                 if (LoadQuoteInfoOnly)
                                 {
                                     oQuote.PartialDataOnly = true;
@@ -275,9 +276,8 @@ namespace ZALDETIA.LocalDataAccess
         }
 
         /// <summary>
-        /// Reads configurator type 0 rows flagged as transformation releases. Because the reader is
-        /// opened with CommandBehavior.SingleRow, at most one row is returned. The connection is
-        /// left open.
+        /// Reads configurator type 0 rows flagged as transformation releases. Every matching row is
+        /// returned. The connection is left open.
         /// </summary>
         public TransformationPKInfoList GetTransformationPKInfo()
         {
@@ -288,7 +288,7 @@ namespace ZALDETIA.LocalDataAccess
             string sSQL = "SELECT * FROM SynchronizedPKBrandVersionInfo WHERE ConfiguratorType = 0 AND IsTransformationRelease = 1";
             DbCommand oCmd = DBFactory.GetCommand(m_eCenterpointDBType, sSQL, m_Connection);
             oCmd.CommandType = CommandType.Text;
-            IDataReader dr = oCmd.ExecuteReader(CommandBehavior.SingleRow);
+            IDataReader dr = oCmd.ExecuteReader();
             while (dr.Read())
             {
                 TransformationPKInfo oInfo = new TransformationPKInfo();
