@@ -549,6 +549,10 @@ namespace ZALDETIA.LocalDataAccess
 						{
 							DBFactory.GetCommand(m_eCenterpointDBType, "UPDATE Contacts SET EShipName='" + crypto.Encrypt(ShipName) + "' WHERE ClientID = '{" + clientID.ToString() + "}'", pplusConn).ExecuteReader();
 						}
+						else
+						{
+							DBFactory.GetCommand(m_eCenterpointDBType, "UPDATE Contacts SET EShipName='" + crypto.Encrypt(string.Empty) + "' WHERE ClientID = '{" + clientID.ToString() + "}'", pplusConn).ExecuteReader();
+						}
 						if (rdrContacts["ShipAddr1"] != DBNull.Value)
 						{
 							DBFactory.GetCommand(m_eCenterpointDBType, "UPDATE Contacts SET EShipAddr1='" + crypto.Encrypt(ShipAddr1) + "' WHERE ClientID = '{" + clientID.ToString() + "}'", pplusConn).ExecuteReader();
