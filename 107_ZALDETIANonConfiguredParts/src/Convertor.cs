@@ -273,7 +273,7 @@ namespace ZALDETIA.NonConfiguredParts
 				oLI.LineItemQuantity = oNCI.Length;
 			}//end if
 
-			oNCI.ReasonCodeID = oLI.ReasonCode;
+			oLI.ReasonCode = oNCI.ReasonCodeID;
 
 			return oLI;
 		}//end ConvertNCIToLI
@@ -498,7 +498,7 @@ namespace ZALDETIA.NonConfiguredParts
 								{
 									oLI.Discounts.Add(oNameValue);
 								}//end if
-								SetLineItemPrice(oLI, listPrice, newListPrice, newWholesalePrice, bAddPriceAsModifier, listPrice, discountedPrice, newListPrice);
+								SetLineItemPrice(oLI, listPrice, newListPrice, newWholesalePrice, bAddPriceAsModifier, listPrice, newListPrice, discountedPrice);
 							}//end if
 						}//end if
 						break;
