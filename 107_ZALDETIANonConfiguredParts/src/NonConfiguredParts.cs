@@ -1026,9 +1026,8 @@ namespace ZALDETIA.NonConfiguredParts
 
             oNewLI.DealerIsTaxable = oLineItem.DealerIsTaxable;
             oNewLI.DealerTaxableLocked = oLineItem.DealerTaxableLocked;
-            // This line assigns the old line's customer-taxable lock to itself, so the flag is
-            // never carried to the new line.
-            oLineItem.CustomerTaxableLocked = oLineItem.CustomerTaxableLocked;
+            // This line carries the old line's customer-taxable lock over to the new line.
+            oNewLI.CustomerTaxableLocked = oLineItem.CustomerTaxableLocked;
 
             oNewLI.ReasonCode = oLineItem.ReasonCode;
             olim = oNewLI.GetSerialization();
@@ -1068,9 +1067,8 @@ namespace ZALDETIA.NonConfiguredParts
                 || (oNCI == null || oNCI.ItemNumber == null || !(this.alOverRidePricePart.Contains(oNCI.ItemNumber.Trim()) | this.bAllowOverrideForAllParts)))
             {
                 // An empty or null item number skips the price lookup, so the converted price
-                // stands. The condition above reads oNCI after testing it for null, so a null item
-                // from the convertor throws here.
-                if (oNCI.ItemNumber != null && oNCI.ItemNumber.Length > 0)
+                // stands. A null item from the convertor also skips the lookup.
+                if (oNCI != null && oNCI.ItemNumber != null && oNCI.ItemNumber.Length > 0)
                 {
                     oNCI.Price = oDA.GetItemPrice(oNCI.ItemNumber);
                 }
