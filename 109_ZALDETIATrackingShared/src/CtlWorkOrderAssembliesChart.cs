@@ -428,8 +428,9 @@ namespace ZALDETIA.TrackingShared
                                 // Colours at most LeadTime non-excluded days. Cells on or after
                                 // the completion date are left uncoloured.
                                 if (dgvMain.Rows.Count > iRowIndex && oRow.Cells.Count > x && emergencyLeadTime <= woaRow.LeadTime &&
-                                    dgvMain.Columns[x].HeaderText != woaRow.CompleteDate.ToString("MM/dd")
-                                    && dtDay < woaRow.CompleteDate)
+                                    (woaRow.CompleteDate == DateTime.MinValue ||
+                                    (dgvMain.Columns[x].HeaderText != woaRow.CompleteDate.ToString("MM/dd")
+                                    && dtDay < woaRow.CompleteDate)))
                                 {
                                     //Color the color the assembly should be colored
                                     oRow.Cells[x].Style.BackColor = colorCell;
