@@ -68,6 +68,7 @@ namespace ZALDETIA.TrackingShared
                     m_oScheduleAssemblyControls[i].MarkWorkOrderRushOrRemoveRush -= ScheduleListControl_MarkWorkOrderRushOrRemoveRush;
                     m_oScheduleAssemblyControls[i].ReworkAssm -= ScheduleListControl_ReworkAssm;
                     m_oScheduleAssemblyControls[i].PrintPaperworkForAssm -= ScheduleListControl_PrintPaperworkForAssm;
+                    m_oScheduleAssemblyControls[i].Dispose();
                 }
             }
 
