@@ -497,6 +497,14 @@ namespace ZALDETIA.TrackingShared
                 EH.Dispose();
 
             }
+            finally
+            {
+                if (conn != null)
+                {
+                    conn.Close();
+                    conn.Dispose();
+                }
+            }
             return retData;
         }
 
