@@ -436,7 +436,7 @@ namespace ZALDETIA.TrackingShared
             if (lstColumns.Contains("RushOrder") && oReader["RushOrder"] != DBNull.Value)
                 oWorkOrder.RushOrder = Convert.ToBoolean(oReader["RushOrder"]);
 
-            else if (lstColumns.Contains("Description") && oReader["Description"] != DBNull.Value)
+            if (lstColumns.Contains("Description") && oReader["Description"] != DBNull.Value)
                 oWorkOrder.Description = Convert.ToString(oReader["Description"]);
 
             // A compressed description takes precedence and overwrites any plain Description read
