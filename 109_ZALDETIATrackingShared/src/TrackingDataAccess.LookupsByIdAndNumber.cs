@@ -446,6 +446,8 @@ namespace ZALDETIA.TrackingShared
             //Save into a string for base64
             MemoryStream ms = new MemoryStream();
             bm.Save(ms, System.Drawing.Imaging.ImageFormat.Png);
+            g.Dispose();
+            bmp.Dispose();
 
             // GetBuffer returns the whole internal buffer, not just the bytes written, so the
             // base64 text can carry trailing zero bytes past the end of the PNG data.
