@@ -428,9 +428,9 @@ namespace ZALDETIA.TrackingShared
 
                     using (SqlDataReader Reader = command.ExecuteReader())
                     {
-                        // Only the first matching row is considered. A null Reject makes
-                        // Convert.ToBoolean return false.
-                        if (Reader.Read() && Convert.ToBoolean(Reader["Reject"]))
+                        // Only the first matching row is considered. A null Reject is
+                        // treated as false.
+                        if (Reader.Read() && Reader["Reject"] != DBNull.Value && Convert.ToBoolean(Reader["Reject"]))
                         {
                             reworkCause = (Reader["ReworkCause"] == DBNull.Value) ? null : Reader["ReworkCause"].ToString();
                             return true;
