@@ -744,7 +744,7 @@ namespace ZALDETIA.TrackingShared
 							// Calculate the percentage
 							if (dTotalLabor > 0)
 							{
-								if (dsThisLaborReport.Tables[0].Rows[i]["LaborUsed"] != null)
+								if (dsThisLaborReport.Tables[0].Rows[i]["LaborUsed"] != System.DBNull.Value)
 								{
 									dLaborUsed = double.Parse(dsThisLaborReport.Tables[0].Rows[i]["LaborUsed"].ToString());
 									// The value passes through float, so it can pick up small
@@ -758,7 +758,7 @@ namespace ZALDETIA.TrackingShared
 									dsThisLaborReport.Tables[0].Rows[i]["LaborUsed"] = Math.Round(Convert.ToDouble(dLaborUsed), 2);
 								}
 							}
-							else if (dTotalLabor == 0 && dLaborUsed > 0)
+							else if (dTotalLabor == 0 && dr["LaborUsed"] != System.DBNull.Value && double.Parse(dr["LaborUsed"].ToString()) > 0)
 							{
 								dPercentage = 100;
 							}
@@ -841,7 +841,7 @@ namespace ZALDETIA.TrackingShared
 							// Calculate the percentage
 							if (dTotalUnitCapacity > 0)
 							{
-								if (dsThisLaborReport.Tables[0].Rows[i]["UnitsMade"] != null)
+								if (dsThisLaborReport.Tables[0].Rows[i]["UnitsMade"] != System.DBNull.Value)
 								{
 									unitsMade = double.Parse(dsThisLaborReport.Tables[0].Rows[i]["UnitsMade"].ToString());
 									unitsMade = Math.Round(unitsMade, 2);
@@ -852,7 +852,7 @@ namespace ZALDETIA.TrackingShared
 									percentage = unitsMade / dTotalUnitCapacity * 100;
 								}
 							}
-							else if (dTotalUnitCapacity == 0 && unitsMade > 0)
+							else if (dTotalUnitCapacity == 0 && dr["UnitsMade"] != System.DBNull.Value && double.Parse(dr["UnitsMade"].ToString()) > 0)
 							{
 								percentage = 100;
 							}
