@@ -250,8 +250,8 @@ namespace ZALDETIA.TrackingShared
             List<LaborPool> pools = new List<LaborPool>();
 
             // Tables[0] is the "LaborPools" table filled by GetAllLaborPools. If that query
-            // failed, the DataSet has no tables and this indexer throws here.
-            if (dataSet.Tables[0].Rows.Count > 0)
+            // failed, the DataSet has no tables and an empty list is returned.
+            if (dataSet.Tables.Count > 0 && dataSet.Tables[0].Rows.Count > 0)
             {
                 pools.Clear();
 
@@ -265,12 +265,11 @@ namespace ZALDETIA.TrackingShared
                     if (htLaborPools == null || htLaborPools.ContainsKey(LaborPool.LaborPoolID))
                     {
 
-                        // Schedules are always requested here, because the
-                        // "MasterScheduleWorkstations" table is read below without a check that it
-                        // exists.
+                        // Schedules are always requested here, because work centers are read
+                        // below only when the "MasterScheduleWorkstations" table exists.
                         DataSet wsToLP = GetAllWorkCentersForLaborPool(LaborPool.LaborPoolID, true, Connection);
 
-                        if (wsToLP.Tables["WorkstationToLaborPool"].Rows.Count > 0)
+                        if (wsToLP.Tables["WorkstationToLaborPool"] != null && wsToLP.Tables["MasterScheduleWorkstations"] != null && wsToLP.Tables["WorkstationToLaborPool"].Rows.Count > 0)
                         {
                             foreach (DataRow wcRow in wsToLP.Tables["WorkstationToLaborPool"].Rows)
                             {
