@@ -85,6 +85,11 @@ namespace ZALDETIA.TrackingShared
 			// to run after every page is added.
 			LoadImages();
 
+			// The status flags gather over every tab, so they are cleared once before the trees are built.
+			m_SomeInvoiced = false;
+			m_SomeCompleted = false;
+			m_SomeShipped = false;
+
 			foreach (TabPage pageX in this.tabControl1.TabPages)
 			{
 				// Each page holds exactly one control, the tree added above.
@@ -108,10 +113,6 @@ namespace ZALDETIA.TrackingShared
 		/// </summary>
 		private void RefreshTreeDisplayV2(TreeView tvwMain, DataSet dsAssemblyData)
 		{
-			m_SomeInvoiced = false;
-			m_SomeInvoiced = false;
-			m_SomeShipped = false;
-
 			tvwMain.BeginUpdate();
 			tvwMain.Nodes.Clear();
 
