@@ -216,10 +216,8 @@ namespace ZALDETIA.CommonLibrary
             textWriter.WriteEndElement();
 
             textWriter.WriteStartElement("ExtraDataDouble");
-            // This value and TieredDiscountValue use the current culture, unlike savings, so
-            // reading them back under a culture with a different decimal separator can fail or
-            // give a different number.
-            textWriter.WriteString(this.ExtraDataDouble.ToString());
+            // This value and TieredDiscountValue use the invariant culture, like savings.
+            textWriter.WriteString(this.ExtraDataDouble.ToString(System.Globalization.CultureInfo.InvariantCulture));
             textWriter.WriteEndElement();
 
             textWriter.WriteStartElement("TieredDiscountType");
@@ -229,7 +227,7 @@ namespace ZALDETIA.CommonLibrary
             textWriter.WriteEndElement();
 
             textWriter.WriteStartElement("TieredDiscountValue");
-            textWriter.WriteString(this.TieredDiscountValue.ToString());
+            textWriter.WriteString(this.TieredDiscountValue.ToString(System.Globalization.CultureInfo.InvariantCulture));
             textWriter.WriteEndElement();
 
             textWriter.WriteEndElement();
@@ -320,9 +318,9 @@ namespace ZALDETIA.CommonLibrary
             XmlNode ExtraDataDoubleNode = rootNode.SelectSingleNode("ExtraDataDouble");
             if (ExtraDataDoubleNode != null)
             {
-                // Parsed with the current culture to match how it was written; this throws if the
-                // text was written under another culture.
-                this.ExtraDataDouble = Double.Parse(ExtraDataDoubleNode.InnerText);
+                // Parsed with the invariant culture to match how it was written. Text written
+                // before under a comma-decimal culture has its comma read as the decimal point.
+                this.ExtraDataDouble = Double.Parse(ExtraDataDoubleNode.InnerText.Replace(',', '.'), myProvider);
             }
 
             XmlNode discountTypeNode = rootNode.SelectSingleNode("TieredDiscountType");
@@ -334,7 +332,7 @@ namespace ZALDETIA.CommonLibrary
             XmlNode discountValueNode = rootNode.SelectSingleNode("TieredDiscountValue");
             if (discountValueNode != null)
             {
-                this.TieredDiscountValue = Double.Parse(discountValueNode.InnerText);
+                this.TieredDiscountValue = Double.Parse(discountValueNode.InnerText.Replace(',', '.'), myProvider);
             }
         }
     }
