@@ -11,27 +11,35 @@ namespace ZALDETIA.CommonLibrary
     public class AppliedCustomerPromotionList : List<AppliedCustomerPromotion>
     {
         /// <summary>
-        /// The copy holds the same element objects as this list, so changing an element of the
-        /// result also changes this list.
+        /// The copy holds new element objects, so changing an element of the result does not
+        /// change this list.
         /// </summary>
         public AppliedCustomerPromotionList Clone()
         {
             AppliedCustomerPromotionList returnList = new AppliedCustomerPromotionList();
             foreach (AppliedCustomerPromotion appliedCustomerPromotion in this)
             {
-                // Only description, dates, savings and translations are copied onto this new
-                // object; PromotionID and the tiered fields are not.
+                // Every field is copied onto this new object, with its own translations.
                 AppliedCustomerPromotion rtnAppliedCustomerPromotion = new AppliedCustomerPromotion();
+                rtnAppliedCustomerPromotion.PromotionID = appliedCustomerPromotion.PromotionID;
                 rtnAppliedCustomerPromotion.DefaultDescription = appliedCustomerPromotion.DefaultDescription;
                 rtnAppliedCustomerPromotion.StartDate = appliedCustomerPromotion.StartDate;
                 rtnAppliedCustomerPromotion.EndDate = appliedCustomerPromotion.EndDate;
                 rtnAppliedCustomerPromotion.Savings = appliedCustomerPromotion.Savings;
+                rtnAppliedCustomerPromotion.IsTieredPromotion = appliedCustomerPromotion.IsTieredPromotion;
+                rtnAppliedCustomerPromotion.ExtraDataString = appliedCustomerPromotion.ExtraDataString;
+                rtnAppliedCustomerPromotion.ExtraDataDouble = appliedCustomerPromotion.ExtraDataDouble;
+                rtnAppliedCustomerPromotion.TieredDiscountType = appliedCustomerPromotion.TieredDiscountType;
+                rtnAppliedCustomerPromotion.TieredDiscountValue = appliedCustomerPromotion.TieredDiscountValue;
                 rtnAppliedCustomerPromotion.TranslatedDescriptions = new Dictionary<int, string>();
-                foreach (int lcid in appliedCustomerPromotion.TranslatedDescriptions.Keys)
+                if (appliedCustomerPromotion.TranslatedDescriptions != null)
                 {
-                    rtnAppliedCustomerPromotion.TranslatedDescriptions.Add(lcid, appliedCustomerPromotion.TranslatedDescriptions[lcid]);
+                    foreach (int lcid in appliedCustomerPromotion.TranslatedDescriptions.Keys)
+                    {
+                        rtnAppliedCustomerPromotion.TranslatedDescriptions.Add(lcid, appliedCustomerPromotion.TranslatedDescriptions[lcid]);
+                    }
                 }
-                returnList.Add(appliedCustomerPromotion);
+                returnList.Add(rtnAppliedCustomerPromotion);
             }
             return returnList;
         }
