@@ -338,6 +338,8 @@ namespace ZALDETIA.CommonLibrary
                     //This is necesssary because the load order is reversed from the display order
                     nodeBase.InsertBefore(nodeUser, nodeBase.FirstChild);
                 }
+
+                m_nodeUserSettings = nodeUser;
             }
 
             //Terminate memorystream CDataSection with space problem
