@@ -99,6 +99,8 @@ namespace ZALDETIA.CommonLibrary
         public AttributeDisplayData(clsLineItemMaster oLIM, Guid WindowAndDoorID, bool GetAll, bool ShowNonVisible)
         {
             m_alAttributeDisplayRows = new AttributeDisplayRowList();
+            m_alConsistencyColumns = new List<string>();
+            m_alLockedConsistencyColumns = new List<string>();
             ProcessAttributeDisplayData(oLIM, WindowAndDoorID, GetAll, false, ShowNonVisible, null, null, false, false, false);
         }
 
@@ -1282,6 +1284,7 @@ namespace ZALDETIA.CommonLibrary
                                 Row.Level = LastRow.Level;
                                 Row.RoomLocation = LastRow.RoomLocation;
                                 Row.Quantity = LastRow.Quantity;
+                                Row.ID = LastRow.ID;
                                 Row.LineNumber = LastRow.LineNumber;
                                 Row.UnitType = LastRow.UnitType;
 
