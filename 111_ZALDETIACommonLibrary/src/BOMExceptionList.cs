@@ -46,7 +46,11 @@ namespace ZALDETIA.CommonLibrary
                 // If this exception is a custom exception type, then use this value for the exception type instead of the enum value.
                 if (exceptionResult.ExceptionType.ToString() == BOMExceptionType.Other.ToString())
                 {
-                    if (BomExceptionNamesAndTypesAllowed.ContainsKey(exceptionResult.CustomExceptionType.ToString()))
+                    if (exceptionResult.CustomExceptionType == null)
+                    {
+                        sb.Append("-");
+                    }
+                    else if (BomExceptionNamesAndTypesAllowed.ContainsKey(exceptionResult.CustomExceptionType.ToString()))
                     {
                         sb.Append(BomExceptionNamesAndTypesAllowed[exceptionResult.CustomExceptionType.ToString()]);
                     }
