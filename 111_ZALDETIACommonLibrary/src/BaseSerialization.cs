@@ -171,7 +171,7 @@ namespace ZALDETIA.CommonLibrary
 									for(int i = a.GetLowerBound(0); i <= a.GetUpperBound(0) ; i++)
 									{
 										if(a.GetValue(i) is DateTime)
-											sWriteData += Convert.ToString(((DateTime)a.GetValue(i)).ToShortDateString());
+											sWriteData += Convert.ToString(((DateTime)a.GetValue(i)).ToString("o", CultureInfo.InvariantCulture));
 										else
 											sWriteData += Convert.ToString(a.GetValue(i));
 
@@ -187,15 +187,14 @@ namespace ZALDETIA.CommonLibrary
 							case "System.Int16":		{	sWriteData = Convert.ToInt16(oData).ToString();					break;	}
 							case "System.Int32":		{	sWriteData = Convert.ToInt32(oData).ToString();					break;	}
 							case "System.Int64":		{	sWriteData = Convert.ToInt64(oData).ToString();					break;	}
-							// Single and Double use the current culture here but are parsed with
-							// CInfo on load, so a writer whose culture uses a comma decimal
-							// separator can produce text the invariant culture reads differently.
-							case "System.Single":		{	sWriteData = Convert.ToSingle(oData).ToString();				break;	}
-							case "System.Double":		{	sWriteData = Convert.ToDouble(oData).ToString();				break;  }
+							// Single and Double are written with the invariant culture, which is
+							// what CInfo falls back to on load.
+							case "System.Single":		{	sWriteData = Convert.ToSingle(oData).ToString(CultureInfo.InvariantCulture);				break;	}
+							case "System.Double":		{	sWriteData = Convert.ToDouble(oData).ToString(CultureInfo.InvariantCulture);				break;  }
 							// DateTime.MinValue is treated as "no date" and writes an empty
 							// element; loading that empty text into a DateTime throws and is
 							// swallowed, so the property keeps its prior value.
-							case "System.DateTime":		{	if(Convert.ToDateTime(oData) != DateTime.MinValue)	sWriteData = Convert.ToDateTime(oData).ToShortDateString();	break;	}
+							case "System.DateTime":		{	if(Convert.ToDateTime(oData) != DateTime.MinValue)	sWriteData = Convert.ToDateTime(oData).ToString("o", CultureInfo.InvariantCulture);	break;	}
 							case "System.Boolean":		{	sWriteData = Convert.ToBoolean(oData).ToString();				break;	}
 
 							default:
