@@ -258,8 +258,8 @@ namespace ZALDETIA.CommonLibrary
                 // B's children is "A|B".
                 parentAssemblyName += @"|";
             }
-            // parentAssemblyName is passed by ref and only ever appended to, so a sibling visited
-            // after a deeper subtree sees the path of that subtree, not just of its own parent.
+            // parentAssemblyName is passed by ref, but each child gets its own copy, so a sibling
+            // visited after a deeper subtree sees only the path of its own parent.
             parentAssemblyName += firstBOM.Name;
 
             Dictionary<string, int> assemblyNameRefCount = new Dictionary<string, int>();
@@ -294,7 +294,8 @@ namespace ZALDETIA.CommonLibrary
                         }
                         if (secondBOMsub != null)
                         {
-                            CompareMultiLevelBOM(firstBOMsub, secondBOMsub, isCommon, ref parentAssemblyName, bomDifferences);
+                            string childParentAssemblyName = parentAssemblyName;
+                            CompareMultiLevelBOM(firstBOMsub, secondBOMsub, isCommon, ref childParentAssemblyName, bomDifferences);
                             isProcessed = true;
                         }
                     }
