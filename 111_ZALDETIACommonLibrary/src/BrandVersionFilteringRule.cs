@@ -299,8 +299,8 @@ namespace ZALDETIA.CommonLibrary
             writer.WriteOptimized(m_iBinarySerializeVersion);
 
             writer.WriteOptimized(m_iRuleID);
-            // BrandID, BrandVersion and RuleType are written with plain Write but read with
-            // ReadOptimizedInt32, so their encoded form must be one the reader accepts.
+            // BrandID, BrandVersion and RuleType are written with plain Write and read with
+            // ReadInt32, so their encoded form must be one the reader accepts.
             writer.Write(m_iBrandID);
             writer.Write(m_iBrandVersion);
             writer.Write((int)RuleType);
@@ -322,9 +322,9 @@ namespace ZALDETIA.CommonLibrary
             }
 
             m_iRuleID = reader.ReadOptimizedInt32();
-            m_iBrandID = reader.ReadOptimizedInt32();
-            m_iBrandVersion = reader.ReadOptimizedInt32();
-            m_eRuleType = (VersionType)reader.ReadOptimizedInt32();
+            m_iBrandID = reader.ReadInt32();
+            m_iBrandVersion = reader.ReadInt32();
+            m_eRuleType = (VersionType)reader.ReadInt32();
             m_dtStartDate = reader.ReadDateTime();
             m_dtEndDate = reader.ReadDateTime();
             m_bAllClients = reader.ReadBoolean();
