@@ -92,8 +92,8 @@ namespace ZALDETIA.CommonLibrary.Brands
         }
 
         /// <summary>
-        /// Any failure in the query or in reading a row is swallowed, and the rows read so far are
-        /// returned, so a broken catalog can look like a short or empty list.
+        /// Any failure in the query or in reading a row is passed on to the caller rather than
+        /// returning a partial list.
         /// </summary>
         public static BrandList GetBrands(IDbConnection brandsConn, BrandStatus brandStatus, bool topLevelOnly)
         {
@@ -129,7 +129,7 @@ namespace ZALDETIA.CommonLibrary.Brands
                         {
                             Brand oBrand = new Brand();
                             // These five columns are required; if one is missing the indexer
-                            // throws and the whole read stops in the catch below.
+                            // throws and the whole read stops with that error.
                             oBrand.BrandID = Convert.ToInt32(drBrands["BrandID"]);
                             oBrand.Status = (BrandStatus)Convert.ToInt32(drBrands["BrandStatus"]);
                             oBrand.BackendName = drBrands["BackendName"].ToString();
@@ -197,6 +197,7 @@ namespace ZALDETIA.CommonLibrary.Brands
 
             catch
             {
+                throw;
             }
             return (Brands);
         }
@@ -494,8 +495,8 @@ namespace ZALDETIA.CommonLibrary.Brands
         }
 
         /// <summary>
-        /// As with the brand query, a failure is swallowed and the hotfix rows read so far are
-        /// kept; the IDs are assigned either way.
+        /// A failure, such as a global database without a HotFixDatabases table, gives an empty
+        /// list rather than the hotfix rows read so far.
         /// </summary>
         public static BrandList GetHotFixBrands(SqlConnection oCPConn, BrandList lBrands)
         {
@@ -566,6 +567,7 @@ namespace ZALDETIA.CommonLibrary.Brands
             }
             catch
             {
+                lHFBrands.Clear();
             }
 
             //now set the correct BrandIDs so we know which database is a hotfix
