@@ -41,7 +41,7 @@ namespace ZALDETIA.CommonLibrary
             {
                 writer.WriteStartElement("ClientGroupingStoreDetailsList");
                 foreach (ClientGroupingChangeStoreDetails cgcsd in this)
-                    cgcsd.GetSerialization();
+                    XElement.Parse(cgcsd.GetSerialization()).WriteTo(writer);
                 writer.WriteEndElement();
             }
         }
@@ -106,7 +106,7 @@ namespace ZALDETIA.CommonLibrary
             {
                 writer.WriteStartElement("ClientGroupingChangeHierarchyDetailsList");
                 foreach (ClientGroupingChangeHierarchyDetails cgcsd in this)
-                    cgcsd.GetSerialization();
+                    XElement.Parse(cgcsd.GetSerialization()).WriteTo(writer);
                 writer.WriteEndElement();
             }
         }
