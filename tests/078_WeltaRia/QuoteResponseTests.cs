@@ -1,5 +1,6 @@
 using System;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using WeltaRia;
 using ZALDETIA.CommonLibrary;
@@ -29,6 +30,26 @@ namespace Suite.Tests
                 var rows = Rows(tabs.TabPages[0]);
                 Assert.Equal(new[] { "Order Number=SO-1042", "Status=In production", "Order Acknowledgement Date=" + acknowledged.ToString("g") }, rows);
                 Assert.Equal(new[] { "Carrier=Freightway" }, Rows(tabs.TabPages[1]));
+            }
+        }
+
+        // The quote's history tab: a click on the header of the note column (the sixth) sorts the history entries by note.
+        [Fact]
+        public void ClickingTheNoteColumnSortsTheHistoryByNote()
+        {
+            using (var form = new Form())
+            {
+                var control = new QuoteHistoryLineControl();
+                form.Controls.Add(control);
+                form.Show();
+                var list = (ListView)control.Controls.Find("listViewLines", true)[0];
+                foreach (string note in new[] { "Repriced", "Added" })
+                    list.Items.Add(new ListViewItem(new[] { "", "02/03/2026 09:30:00", "anna", "PC1", "Edit", note }));
+
+                typeof(ListView).GetMethod("OnColumnClick", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(list, new object[] { new ColumnClickEventArgs(5) });
+
+                Assert.Equal(new[] { "Added", "Repriced" }, list.Items.Cast<ListViewItem>().Select(i => i.SubItems[5].Text).ToArray());
             }
         }
 
