@@ -1,4 +1,5 @@
 using System;
+using System.IO;
 using System.Linq;
 using System.Runtime.Serialization;
 using System.Windows.Forms;
@@ -10,6 +11,7 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.User;
+using ZALDETIA.WorkflowProject;
 
 namespace Suite.Tests
 {
@@ -37,6 +39,33 @@ namespace Suite.Tests
                 Assert.Equal(DialogResult.OK, form.DialogResult);
                 Assert.Same(state, form.TaxCodeObject);
             }
+        }
+
+        // The workflow tab of a quote opened read-only: selecting its active task leaves Complete and Dismiss off.
+        [Fact]
+        public void AReadOnlyQuotesActiveTaskCannotBeCompletedOrDismissed()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "wf-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            clsApplicationObject app = ProjectTreeAndQuoteTests.CreateApp(dir, Guid.NewGuid());
+            var quote = new clsQuotation();
+            quote.QuoteWFInfo.Tasks.Add(new QuoteTask { Name = "Check measurements", Type = TaskTypes.Normal, Status = QuoteTaskStatuses.Active, StartDate = DateTime.Today });
+
+            using (var form = new Form())
+            {
+                var control = new WorkflowQueueControl { WorkflowHelper = new WorkflowHelper(app, quote) };
+                form.Controls.Add(control);
+                form.Show();
+                control.Initialize(quote, true, app, null);
+                ((TabControl)control.Controls.Find("tabControl1", true)[0]).SelectedTab = (TabPage)control.Controls.Find("tabTasks", true)[0];
+                var tasks = (TenTec.Windows.iGridLib.iGrid)control.Controls.Find("iGridTasks", true)[0];
+                tasks.Rows.Cast<TenTec.Windows.iGridLib.iGRow>().First(r => r.Tag != null).Selected = true;
+
+                var buttons = ((ToolStrip)control.Controls.Find("toolStripTasks", true)[0]).Items;
+                Assert.False(buttons["btnCompleteTask"].Enabled);
+                Assert.False(buttons["btnDismissTask"].Enabled);
+            }
+            Directory.Delete(dir, true);
         }
 
         // The fax tab of a manufacturer's quote lists the quote's entries in the fax queue.
