@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using DorroTo.RenderControl.Primes;
 using WeltaRia;
 using Xunit;
 
@@ -37,6 +38,19 @@ namespace Suite.Tests
             // two crossing circles: neither crossing point lies on both half arcs
             Meet(new RadiusSegment(5, 0, 0, (float)Math.PI, (float)Math.PI), new RadiusSegment(5, 8, 0, 0, (float)Math.PI), out found);
             Assert.False(found);
+        }
+
+        [Fact]
+        public void TwoLinesOfOneGroupJoinedStraightMakeNoSolderPoint()
+        {
+            Node straight = new Node(new PointF(5, 0)), bent = new Node(new PointF(5, 0));
+            straight.LinesPrime.AddRange(new[] { new DrawLine(0, 0, 5, 0), new DrawLine(5, 0, 10, 0) });
+            bent.LinesPrime.AddRange(new[] { new DrawLine(0, 0, 5, 0), new DrawLine(5, 0, 5, 5) });
+            straight.GroupNums.AddRange(new[] { 1, 1 });
+            bent.GroupNums.AddRange(new[] { 1, 1 });
+
+            Assert.False(straight.IsSolderPoint());
+            Assert.True(bent.IsSolderPoint());
         }
     }
 }

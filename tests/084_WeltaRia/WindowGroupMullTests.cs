@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using Moq;
 using WeltaRia;
 using WeltaRia.Data;
@@ -56,6 +57,52 @@ namespace Suite.Tests
             group.WindowSets.Add(ws);
 
             Assert.Empty(MullCreationHelper.GenerateVMullSegments(group.WindowSets));
+        }
+
+        [Fact]
+        public void AVerticalMullMergedIntoTheOneBelowItSpansBoth()
+        {
+            IDataAccess da = new Mock<IDataAccess>().Object;
+            WindowGroup group = new WindowGroup(da, null) { ParadigmPlusAppConfig = new ParadigmPlusAppConfig(string.Empty) };
+            Mull lower = new Mull(MullOrientations.Vertical) { StartX = 36, StartY = 50, Width = 1, Height = 50 };
+            Mull upper = new Mull(MullOrientations.Vertical) { StartX = 36, StartY = 0, Width = 1, Height = 50 };
+            group.mulls.Add(lower);
+            group.mulls.Add(upper);
+
+            new MullHelper(lower, group).MergeSegmentPair(upper);
+
+            Assert.Equal(new[] { 0f, 100f }, new[] { lower.StartY, lower.Height });
+        }
+
+        [Fact]
+        public void RemovingOrReplacingARangeReportsTheWindowsTakenOut()
+        {
+            Window a = new Window(), b = new Window(), c = new Window(), d = new Window();
+            WindowList list = new WindowList();
+            list.AddRange(new[] { a, b, c });
+            List<AWindow> removed = new List<AWindow>(), replaced = new List<AWindow>();
+            list.WindowRemoved += w => removed.Add(w);
+            list.WindowReplaced += (wOld, wNew) => replaced.Add(wOld);
+
+            list.SetRange(2, new[] { d });
+            list.RemoveRange(0, 2);
+
+            Assert.Equal(new AWindow[] { c }, replaced);
+            Assert.Equal(new AWindow[] { a, b }, removed);
+            Assert.Same(d, Assert.Single(list));
+        }
+
+        [Fact]
+        public void AWindowsetsUnitedInchesArePostRoundedInThePostRoundingDirection()
+        {
+            Mock<AWindowset> ws = new Mock<AWindowset>();
+            ws.SetupGet(w => w.Width).Returns(36f);
+            ws.SetupGet(w => w.Height).Returns(50f);
+            // 36 + 50 = 86 united inches, rounded up to the next 10
+            WindowsetPricingCalculationParams p = new WindowsetPricingCalculationParams(ws.Object, PricingVariableDimensions.Windowset,
+                RoundingDirectionsApplication.None, 0f, RoundingDirectionsApplication.Up, 10f);
+
+            Assert.Equal(90f, VSALibrary.CalculateUnitedInch(p));
         }
     }
 }
