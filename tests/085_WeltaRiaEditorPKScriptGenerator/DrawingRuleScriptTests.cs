@@ -1,6 +1,8 @@
 using System.CodeDom;
 using System.CodeDom.Compiler;
+using System.ComponentModel;
 using System.IO;
+using System.Linq;
 using WeltaRiaEditor.PKScriptGenerator;
 using Xunit;
 
@@ -41,6 +43,24 @@ namespace Suite.Tests
             rule.Parameter = new DrawingParametricParameter { BackendName = "Label", ValueType = ParametricParameterValueTypes.StringValue };
             rule.StringValue = "Egress";
             Assert.Contains("DrawingInfo.Parameters.SetValue(\"Label\", \"Egress\")", AsVB(rule.GenerateSetParameterValueStatements()));
+        }
+
+        // The range tables of a price book, bound to a grid and sorted by a column: tables with no name come first,
+        // tables of the same name count as sorted, and the grid is told to redraw.
+        [Fact]
+        public void SortingRangeTablesByNameTellsTheGridAndCountsEqualNamesAsSorted()
+        {
+            RangeLookUpTableList tables = new RangeLookUpTableList();
+            foreach (string name in new[] { "Sill", null, "Head", "Sill", null, "Jamb", null, null })
+                tables.Add(new RangeLookUpTable(0, name, "Width"));
+            bool reset = false;
+            tables.ListChanged += (sender, e) => reset |= e.ListChangedType == ListChangedType.Reset;
+
+            ((IBindingList)tables).ApplySort(TypeDescriptor.GetProperties(typeof(RangeLookUpTable))["Name"], ListSortDirection.Ascending);
+
+            Assert.Equal(new[] { null, null, null, null, "Head", "Jamb", "Sill", "Sill" }, tables.Select(t => t.Name));
+            Assert.True(((IBindingList)tables).IsSorted);
+            Assert.True(reset);
         }
     }
 }
