@@ -61,6 +61,25 @@ namespace Suite.Tests
             Assert.Contains("PO-77", xml);
         }
 
+        // A quote copied for another client has no header XML (CopyQuoteHelper sets it to null); a dealer's creator, which
+        // reads its own fields from that XML, writes it all the same.
+        [Fact]
+        public void ADealersCreatorWritesAQuoteWithoutHeaderXml()
+        {
+            clsApplicationConfiguration config = Config("WeltaRia.LanrevelInvoiceCreator");
+            IInvoiceCreator creator = Create(config);
+            clsDataAccess data = new clsDataAccess(config.ClientTaxCodeLocation, m_sDir, config.BrandFilter, config);
+            data.Initialize(m_sDir + @"\centerpoint.db3");
+            clsQuotation quote = new clsQuotation { QuotationID = Guid.NewGuid(), UserQuoteNumber = "Q-2051" };
+            quote.QuoteHeader.QuoteHeaderXML = null;
+            string path = Path.Combine(m_sDir, "invoice.xml");
+
+            creator.PackageQuote(path, quote, new clsUser { UserID = Guid.NewGuid(), UserName = "ann" }, data, config);
+            data.Dispose();
+
+            Assert.Contains("Q-2051", File.ReadAllText(path));
+        }
+
         // A class the assembly does not hold is the caller's error, as 009 and 174 report it.
         [Fact]
         public void AClassTheAssemblyDoesNotHoldIsReported()
