@@ -108,5 +108,26 @@ namespace Suite.Tests
                 Directory.Delete(dir, true);
             }
         }
+
+        // An import file saved and loaded again keeps the IDs of its questions and their answers.
+        [Fact]
+        public void ASavedImportFileKeepsItsQuestionAndAnswerIDs()
+        {
+            var answer = new WeltaRia.XMLCustomImport.Answer { BackendName = "WHITE", InputName = "White" };
+            var question = new WeltaRia.XMLCustomImport.Question { BackendName = "COLOR" };
+            question.AnswerList.Add(answer);
+            var field = new WeltaRia.XMLCustomImport.Field();
+            field.Questions.Add(question);
+            var file = new WeltaRia.XMLCustomImport.ImportFile("Orders");
+            file.FieldList.Add(field);
+
+            System.Xml.XmlDocument doc = new System.Xml.XmlDocument();
+            doc.LoadXml(file.GetSerialization());
+            var read = new WeltaRia.XMLCustomImport.ImportFile();
+            read.LoadSerialization(doc.DocumentElement);
+
+            WeltaRia.XMLCustomImport.Question readQuestion = read.FieldList[0].Questions[0];
+            Assert.Equal(new[] { question.ID, answer.ID }, new[] { readQuestion.ID, readQuestion.AnswerList[0].ID });
+        }
     }
 }

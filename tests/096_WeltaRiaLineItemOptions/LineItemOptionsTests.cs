@@ -79,5 +79,22 @@ namespace Suite.Tests
             Assert.Same(options.Rows[0], Assert.Single(asked.AffectedDataRows));
             Assert.Equal(2, names.DatabaseInfos.Count);
         }
+
+        // The other window data of a window with a sub unit: the sub unit's type and name are written for it.
+        [Fact]
+        public void ASubUnitsTypeAndNameAreWrittenWithTheWindowData()
+        {
+            Guid window = Guid.NewGuid();
+            XmlDocument unit = new XmlDocument();
+            unit.LoadXml("<unitconfiguration Version=\"2\"><windowgroupings><windowgrouping><id Value=\"" + Line + "\"/><windows><window><id Value=\"" + window +
+                "\"/></window></windows></windowgrouping></windowgroupings><windowsets><windowset><id Value=\"" + Guid.NewGuid() + "\"/><wsname Value=\"TWIN\"/>" +
+                "<wsdisplayname Value=\"Twin\"/><wsid Value=\"5\"/><windows><window><id Value=\"" + window + "\"/><subunits><subunit>" +
+                "<subunittype Value=\"Sidelite\"/><subunitname Value=\"Left\"/></subunit></subunits></window></windows></windowset></windowsets></unitconfiguration>");
+            var names = new BrandParadigmPlusVersionDatabaseInfo(null, BrandParadigmPlusVersionDatabaseInfoContext.DealerIntegration);
+
+            DataTable options = Extract(Config(""), unit, names);
+
+            Assert.Equal(new object[] { "Sidelite", "Left" }, options.Rows.Cast<DataRow>().Where(r => new[] { "Subunit Type", "Subunit Name" }.Contains(r["Question"] as string)).Select(r => r["Answer"]).ToArray());
+        }
     }
 }

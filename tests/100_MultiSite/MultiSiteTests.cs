@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using System.Runtime.Remoting.Channels;
@@ -124,6 +125,21 @@ namespace Suite.Tests
             Assert.Equal("Loaded", read.SingleFieldValue);
             Assert.Equal(LockOptions.Lock, read.LockOption);
             Assert.Equal(args.SerializedRecords, read.SerializedRecords);
+        }
+
+        // A row with a key of two fields is read back with both of its key values.
+        [Fact]
+        public void AQueuedSyncKeepsEveryKeyOfItsRow()
+        {
+            var args = new AddToSyncQueueArgs(SyncType.Normal, "east", "main", SyncDirection.Outgoing);
+            args.Table = "ShipmentItems";
+            args.AddPrimaryKeyValue("ShipmentID", "42");
+            args.AddPrimaryKeyValue("ItemID", "7");
+
+            var read = new AddToSyncQueueArgs();
+            read.LoadSerialization(args.Serialize());
+
+            Assert.Equal(new[] { "ShipmentID=42", "ItemID=7" }, read.PrimaryKeyValues.Select(p => p.Key + "=" + p.Value).ToArray());
         }
     }
 }
