@@ -116,6 +116,27 @@ namespace Suite.Tests
             }
         }
 
+        // Completing a shipment as a user without the right to mark all work orders loaded: that choice is not offered,
+        // and the unloaded orders are removed from the shipment instead.
+        [Fact]
+        public void CompletingAShipmentWithoutTheRightDoesNotMarkAllLoaded()
+        {
+            var shipment = new ZALDETIA.SchedulerNET.Shipment { ID = 5, ShipmentNumber = 1005, Name = "North" };
+            var group = new WorkOrderGroup { Quantity = 10, QuantityLoaded = 7 };
+            group.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "12345 A", QuoteNumber = "Q-9", BillName = "Ann", PONumber = "PO-1" });
+            shipment.WorkOrderGroups.Add(group);
+            using (Timer closer = CloseDialogs())
+            using (var form = new frmShipmentComplete(shipment, new ShippingData(), new clsApplicationObject(true) { User = new ZALDETIA.User.clsUser() }, new SchedulerConfiguration()))
+            {
+                form.Show();
+                Assert.False(((RadioButton)form.Controls.Find("rbtnRemove", true)[0]).Enabled);
+
+                ((Button)form.Controls.Find("btnOK", true)[0]).PerformClick();
+                Assert.Equal(DialogResult.Yes, form.DialogResult);
+                Assert.Equal((byte)WorkOrderCompleteShipment.MoveUnLoadedToShipmentInList, form.StatusWorkOrders);
+            }
+        }
+
         // Packing work orders: the packaging types are offered and the one chosen gives its ID, name and weight; an empty
         // weight is not taken.
         [Fact]
@@ -206,6 +227,66 @@ namespace Suite.Tests
             Assert.Equal("1", annsOrder.SelectSingleNode("QuantityBackOrdered").InnerText);
         }
 
+        // A packing slip with no report view: each customer lists its own groups once, a group of two line items too,
+        // with the group's number; the shipment's groups are left as they were.
+        [Fact]
+        public void APackingSlipListsEachGroupOnceUnderItsOwnCustomer()
+        {
+            var frames = new WorkOrderGroup { ID = Guid.NewGuid(), ContainerCode = "C-1", Quantity = 2, WorkOrderGroupNumber = "1001" };
+            frames.WorkOrders.Add(new WorkOrder { WorkOrderNumber = "900 1of1", Comment = "" });
+            var doors = new WorkOrderGroup { ID = Guid.NewGuid(), ContainerCode = "C-2", Quantity = 1, WorkOrderGroupNumber = "1002" };
+            var shipment = new ZALDETIA.SchedulerNET.Shipment { ID = 5, ShipmentNumber = 1005, Name = "North" };
+            shipment.WorkOrderGroups.Add(frames);
+            shipment.WorkOrderGroups.Add(doors);
+            var data = new ShippingData();
+            data.Initialize(new SchedulerConfiguration(), null);
+            data.Orders.Add(Order(frames, Guid.NewGuid(), "Ann", ""));
+            data.Orders.Add(Order(frames, Guid.NewGuid(), "Ann", ""));
+            data.Orders.Add(Order(doors, Guid.NewGuid(), "Bob", ""));
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xml");
+            using (Timer closer = CloseDialogs())
+            {
+                new Paperwork(data).GeneratePackingSlip(new ShipmentList { shipment }, file, Guid.Empty.ToString(), Paperwork.PaperWorkLocation.Top);
+            }
+            var slip = new XmlDocument();
+            slip.Load(file);
+            File.Delete(file);
+
+            XmlNodeList customers = slip.SelectNodes("/PackingSlips/PackingSlip/Customers/Customer");
+            Assert.Equal(new[] { "1001" }, customers[0].SelectNodes("WorkOrders/WorkOrder/WorkOrderNumber").Cast<XmlNode>().Select(n => n.InnerText));
+            Assert.Equal(new[] { "1002" }, customers[1].SelectNodes("WorkOrders/WorkOrder/WorkOrderNumber").Cast<XmlNode>().Select(n => n.InnerText));
+            Assert.Equal(1, frames.WorkOrders.Count);
+        }
+
+        // A packing slip with a report view for two shipments: each shipment's slip lists only its own orders.
+        [Fact]
+        public void APackingSlipWithAReportViewListsOnlyTheShipmentsOwnOrders()
+        {
+            var frames = new WorkOrderGroup { ID = Guid.NewGuid(), WorkOrderGroupNumber = "1001" };
+            var doors = new WorkOrderGroup { ID = Guid.NewGuid(), WorkOrderGroupNumber = "1002" };
+            var north = new ZALDETIA.SchedulerNET.Shipment { ID = 5, ShipmentNumber = 1005, Name = "North" };
+            var south = new ZALDETIA.SchedulerNET.Shipment { ID = 6, ShipmentNumber = 1006, Name = "South" };
+            north.WorkOrderGroups.Add(frames);
+            south.WorkOrderGroups.Add(doors);
+            var data = new ShippingData();
+            data.Initialize(new SchedulerConfiguration(), null);
+            data.Orders.Add(Order(frames, Guid.NewGuid(), "Ann", ""));
+            data.Orders.Add(Order(doors, Guid.NewGuid(), "Bob", ""));
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".xml");
+            using (Timer closer = CloseDialogs())
+            {
+                new Paperwork(data).GeneratePackingSlip(new ShipmentList { north, south }, file, Guid.NewGuid().ToString(), Paperwork.PaperWorkLocation.Top);
+            }
+            var slip = new XmlDocument();
+            slip.Load(file);
+            File.Delete(file);
+
+            XmlNodeList slips = slip.SelectNodes("/PackingSlips/PackingSlip");
+            Assert.Equal(2, slips.Count);
+            Assert.Equal(new[] { "Ann" }, slips[0].SelectNodes("Customers/Customer/Name").Cast<XmlNode>().Select(n => n.InnerText));
+            Assert.Equal(new[] { "Bob" }, slips[1].SelectNodes("Customers/Customer/Name").Cast<XmlNode>().Select(n => n.InnerText));
+        }
+
         private static WorkOrder Order(WorkOrderGroup group, Guid lineItemID, string customer, string comment)
         {
             return new WorkOrder { WorkOrderGroupID = group.ID, ShippingName = customer, ShippingAddress1 = customer + " Street", ShippingCity = "Oslo",
@@ -241,6 +322,16 @@ namespace Suite.Tests
             {
                 return shipmentID == 5 && lineItemID == Orders[0].LineItemID ? 1 : 0;
             }
+
+            public override ZALDETIA.View.IView GetView(string viewID)
+            {
+                return new ZALDETIA.View.ShippingView();
+            }
+
+            public override string GetContainerCodeForLineItem(Guid workOrderGroupID) { return ""; }
+            public override string GetWorkOrderNumberForLineItem(string lineItemID) { return ""; }
+            public override double GetTotalQuantityShipped(Guid lineItemID) { return 0; }
+            public override bool IsWorkOrderSplit(string lineItemID) { return false; }
 
             public override DataSet LoadAllBackOrderReasons()
             {
