@@ -207,5 +207,35 @@ namespace Suite.Tests
             lda.Dispose();
             Directory.Delete(folder, true);
         }
+
+        // The message count on the main screen counts only the messages still unread: a shown message the user has read
+        // is left out.
+        [Fact]
+        public void UnreadMessageCount_LeavesOutAShownMessageThatWasRead()
+        {
+            clsDataAccess lda = CreateLocalDataAccess(out string folder);
+            Message read = new Message { UserID = lda.UserID, MessageID = Guid.NewGuid(), MessageName = "read", MessageText = "<a />", MessageDate = DateTime.Now, DisplayMessageToUser = true, MessageRead = true };
+            Message unread = new Message { UserID = lda.UserID, MessageID = Guid.NewGuid(), MessageName = "new", MessageText = "<b />", MessageDate = DateTime.Now, DisplayMessageToUser = true };
+
+            Assert.True(lda.SaveMessages(new System.Collections.Generic.List<Message> { read, unread }));
+            Assert.Equal(1, lda.GetUnreadMessageCount());
+            lda.Dispose();
+            Directory.Delete(folder, true);
+        }
+
+        // The login's synchronisation replaces the brand list; when the new list cannot be written, the brands saved
+        // before stay.
+        [Fact]
+        public void SaveBrands_ThatFails_KeepsTheBrandsSavedBefore()
+        {
+            clsDataAccess lda = CreateLocalDataAccess(out string folder);
+            Assert.True(lda.SaveBrands(new ZALDETIA.CommonLibrary.Brands.CPBrandList { new ZALDETIA.CommonLibrary.Brands.CPBrand { BrandID = 1, DisplayName = "Oak" } }));
+
+            Assert.ThrowsAny<Exception>(() => lda.SaveBrands(new ZALDETIA.CommonLibrary.Brands.CPBrandList {
+                new ZALDETIA.CommonLibrary.Brands.CPBrand { BrandID = 2, DisplayName = "Pine" }, new ZALDETIA.CommonLibrary.Brands.CPBrand { BrandID = 2, DisplayName = "Pine" } }));
+            Assert.Equal(new[] { 1 }, lda.GetAllBrands(false).Select(b => b.BrandID));
+            lda.Dispose();
+            Directory.Delete(folder, true);
+        }
     }
 }

@@ -43,5 +43,23 @@ namespace Suite.Tests
             lda.Dispose();
             Directory.Delete(folder, true);
         }
+
+        // The server's transformation releases of two PK versions are both read back, as PK management's Delete checks
+        // each version against them.
+        [Fact]
+        public void TransformationReleasesOfTwoVersions_AreBothReadBack()
+        {
+            clsDataAccess lda = LocalDataAccessTests.CreateLocalDataAccess(out string folder);
+            var library = new ZALDETIA.AutoloaderLib.AutoloaderLib(folder) { ConfiguratorID = lda.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor) };
+            library.UpdateDataProviderType(false);
+            Assert.True(library.UpdateLocalSynchronizedPKBrandVersionInfo(new ZALDETIA.AutoloaderLib.SynchronizedPKBrandVersionInfoList {
+                new ZALDETIA.AutoloaderLib.SynchronizedPKBrandVersionInfoEntry { PKVersion = 1, IsTransformationRelease = true, DateReleased = new DateTime(2026, 1, 15) },
+                new ZALDETIA.AutoloaderLib.SynchronizedPKBrandVersionInfoEntry { PKVersion = 2, IsTransformationRelease = true, DateReleased = new DateTime(2026, 3, 2) } }));
+
+            ZALDETIA.CommonLibrary.Brands.TransformationPKInfoList releases = lda.GetTransformationPKInfo();
+            Assert.True(releases.ContainsPKVersion(1) && releases.ContainsPKVersion(2));
+            lda.Dispose();
+            Directory.Delete(folder, true);
+        }
     }
 }
