@@ -237,5 +237,42 @@ namespace Suite.Tests
             lda.Dispose();
             Directory.Delete(folder, true);
         }
+
+        // A manufacturer's user list (advanced search, print headers) holds the users whose group is at most at the
+        // manufacturer's own security level.
+        [Fact]
+        public void UsersCorrespondingToAManufacturer_AreTheUsersUpToItsSecurityLevel()
+        {
+            clsDataAccess lda = CreateLocalDataAccess(out string folder);
+            Guid admins = Guid.NewGuid(), sales = Guid.NewGuid(), owners = Guid.NewGuid(), ann = Guid.NewGuid(), bob = Guid.NewGuid();
+            var encryption = new ZALDETIA.CommonLibrary.Security.Encryption();
+            using (DbConnection conn = lda.GetDBConnection())
+            {
+                foreach (var row in new[] { Tuple.Create(admins, 5), Tuple.Create(sales, 3), Tuple.Create(owners, 9) })
+                    Execute(conn, "INSERT INTO Groups (GroupID, GroupSecurityLevel) VALUES (@p0, @p1)", row.Item1, row.Item2);
+                foreach (var row in new[] { Tuple.Create(lda.UserID, admins, "admin"), Tuple.Create(ann, sales, "ann"), Tuple.Create(bob, owners, "bob") })
+                    Execute(conn, "INSERT INTO Users (UserID, GroupID, UserNameEnc, FullName) VALUES (@p0, @p1, @p2, @p3)", row.Item1, row.Item2, encryption.Encrypt(row.Item3), row.Item3);
+            }
+
+            Assert.Equal(new[] { "admin", "ann" }, lda.GetUsersCorrespondingTo(lda.UserID, true).Cast<WeltaRia.WebCommon.UserDataMgt>().Select(u => u.UserName).OrderBy(n => n));
+            lda.Dispose();
+            Directory.Delete(folder, true);
+        }
+
+        private static void Execute(DbConnection conn, string sql, params object[] values)
+        {
+            using (DbCommand cmd = conn.CreateCommand())
+            {
+                cmd.CommandText = sql;
+                for (int i = 0; i < values.Length; i++)
+                {
+                    DbParameter p = cmd.CreateParameter();
+                    p.ParameterName = "@p" + i;
+                    p.Value = values[i];
+                    cmd.Parameters.Add(p);
+                }
+                cmd.ExecuteNonQuery();
+            }
+        }
     }
 }
