@@ -1,5 +1,8 @@
+using System.Collections.Generic;
+using System.Data;
 using System.Windows.Forms;
 using Xunit;
+using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.TrackingShared;
 
 namespace Suite.Tests
@@ -29,6 +32,34 @@ namespace Suite.Tests
                 Assert.Equal(3, option);
                 Assert.Equal("SH1042", searched);
             }
+        }
+
+        // The unlock dialog for two lines, the first with an invoiced work order and the last with a scheduled one:
+        // the invoiced order on the earlier tab still forbids the unlock.
+        [Fact]
+        public void UnlockIsRefusedWhenAnEarlierLineHasAnInvoicedWorkOrder()
+        {
+            var lines = new List<LineItem> { new LineItem { LineItemMasterNumber = 1, LineNumber = 1 }, new LineItem { LineItemMasterNumber = 1, LineNumber = 2 } };
+            var data = new List<DataSet> { WorkOrders(1, ScheduledStatus.Invoiced), WorkOrders(2, ScheduledStatus.Scheduled) };
+
+            using (var dialog = new TrackingLineItemAssemblyStatusTree(lines, data, null))
+            {
+                Assert.False(dialog.CanUnlockLineItem);
+            }
+        }
+
+        private static DataSet WorkOrders(int workOrderID, ScheduledStatus status)
+        {
+            var ds = new DataSet();
+            DataTable orders = ds.Tables.Add();
+            orders.Columns.Add("WorkOrderID", typeof(int));
+            orders.Columns.Add("WorkOrderNumber");
+            orders.Columns.Add("Description");
+            orders.Columns.Add("Status", typeof(byte));
+            orders.Rows.Add(workOrderID, "WO" + workOrderID, "Casement", (byte)status);
+            ds.Tables.Add().Columns.Add("WorkOrderID", typeof(int));
+            ds.Tables.Add().Columns.Add("WorkOrderID", typeof(int));
+            return ds;
         }
 
         private static T Find<T>(Control parent) where T : Control
