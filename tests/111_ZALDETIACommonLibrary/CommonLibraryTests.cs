@@ -130,6 +130,37 @@ namespace Suite.Tests
             Assert.Equal(30, ((MaxDaysFromTodayShipDateExclusionMessage)Assert.Single(loaded)).MaxDaysFromToday);
         }
 
+        // A brand version filtering rule, as the filter rules screen keeps it, loads back from its binary form with its
+        // brand, version and type, and the fields after them.
+        [Fact]
+        public void BrandVersionFilteringRuleLoadsBackFromItsBinaryForm()
+        {
+            var rule = new BrandVersionFilteringRule { RuleID = 5, BrandID = 7, BrandVersion = 300, RuleType = VersionType.PK,
+                StartDate = new DateTime(2026, 1, 1), EndDate = new DateTime(2026, 12, 31), AllClients = true };
+            var loaded = new BrandVersionFilteringRule();
+
+            loaded.LoadBinarySerialization(rule.GetBinarySerialization());
+
+            Assert.Equal(new object[] { 7, 300, VersionType.PK, new DateTime(2026, 12, 31), true },
+                new object[] { loaded.BrandID, loaded.BrandVersion, loaded.RuleType, loaded.EndDate, loaded.AllClients });
+        }
+
+        // A line's promotions, as a copied line takes them: the copy keeps the promotion's ID and tiered discount, and a
+        // change to the copy leaves the original's savings alone.
+        [Fact]
+        public void ClonedPromotionsAreCopiesWithTheirIdAndTieredDiscount()
+        {
+            var promotions = new AppliedCustomerPromotionList { new AppliedCustomerPromotion { PromotionID = 12, DefaultDescription = "Spring",
+                Savings = 40, IsTieredPromotion = true, TieredDiscountType = CustomerPriceItem.TieredDiscountTypes.Amount, TieredDiscountValue = 40 } };
+
+            AppliedCustomerPromotionList copy = promotions.Clone();
+            copy[0].Savings = 10;
+
+            Assert.Equal(40, promotions[0].Savings);
+            Assert.Equal(new object[] { 12, true, CustomerPriceItem.TieredDiscountTypes.Amount, 40.0 },
+                new object[] { copy[0].PromotionID, copy[0].IsTieredPromotion, copy[0].TieredDiscountType, copy[0].TieredDiscountValue });
+        }
+
         // The product lines with product group dates: a WSID whose only group closed for quoting years ago is filtered
         // out, and the WSID after it, which has no groups, stays.
         [Fact]
