@@ -77,24 +77,17 @@ namespace WeltaRia
             if (oQuoteOpenProgressDialog == null || oQuoteOpenProgressDialog.IsDisposed)
                 return;
 
-            // A call from another thread is re-entered on the dialog thread through a synchronous
-            // Invoke, so the caller waits until it finishes.
-            if (oQuoteOpenProgressDialog.InvokeRequired)
-            {
-                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => SetMin(Min)));
-                return;
-            }
-
-            // InvokeRequired reports false while the dialog's handle does not exist yet, so a call
-            // can arrive here before the dialog thread has created it. This polls every 50 ms,
-            // pumping the current thread's messages, until the handle appears.
+            // InvokeRequired reports false while the dialog's handle does not exist yet, so it is
+            // asked only once the dialog thread has created it. This polls every 50 ms, pumping the
+            // current thread's messages, until the handle appears.
             while (!oQuoteOpenProgressDialog.IsHandleCreated)
             {
                 Application.DoEvents();
                 Thread.Sleep(50);
             }
 
-            // The handle now exists, so a call from another thread is re-entered on the dialog thread.
+            // A call from another thread is re-entered on the dialog thread through a synchronous
+            // Invoke, so the caller waits until it finishes.
             if (oQuoteOpenProgressDialog.InvokeRequired)
             {
                 oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => SetMin(Min)));
@@ -109,12 +102,6 @@ namespace WeltaRia
             // If the dialog is not available, bail out
             if (oQuoteOpenProgressDialog == null || oQuoteOpenProgressDialog.IsDisposed)
                 return;
-
-            if (oQuoteOpenProgressDialog.InvokeRequired)
-            {
-                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => SetMax(Max)));
-                return;
-            }
 
             while (!oQuoteOpenProgressDialog.IsHandleCreated)
             {
@@ -137,12 +124,6 @@ namespace WeltaRia
             if (oQuoteOpenProgressDialog == null || oQuoteOpenProgressDialog.IsDisposed)
                 return;
 
-            if (oQuoteOpenProgressDialog.InvokeRequired)
-            {
-                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => SetCurrentValue(Value)));
-                return;
-            }
-
             while (!oQuoteOpenProgressDialog.IsHandleCreated)
             {
                 Application.DoEvents();
@@ -163,12 +144,6 @@ namespace WeltaRia
             // If the dialog is not available, bail out
             if (oQuoteOpenProgressDialog == null || oQuoteOpenProgressDialog.IsDisposed)
                 return;
-
-            if (oQuoteOpenProgressDialog.InvokeRequired)
-            {
-                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => TerminateByDelegateOnly()));
-                return;
-            }
 
             while (!oQuoteOpenProgressDialog.IsHandleCreated)
             {
@@ -191,12 +166,6 @@ namespace WeltaRia
             if (oQuoteOpenProgressDialog == null || oQuoteOpenProgressDialog.IsDisposed)
                 return;
 
-            if (oQuoteOpenProgressDialog.InvokeRequired)
-            {
-                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => CancelButtonEnable(Value)));
-                return;
-            }
-
             while (!oQuoteOpenProgressDialog.IsHandleCreated)
             {
                 Application.DoEvents();
@@ -217,12 +186,6 @@ namespace WeltaRia
             // If the dialog is not available, bail out
             if (oQuoteOpenProgressDialog == null || oQuoteOpenProgressDialog.IsDisposed)
                 return;
-
-            if (oQuoteOpenProgressDialog.InvokeRequired)
-            {
-                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => SetLabelValue(Value)));
-                return;
-            }
 
             while (!oQuoteOpenProgressDialog.IsHandleCreated)
             {
@@ -245,15 +208,6 @@ namespace WeltaRia
             if (oQuoteOpenProgressDialog == null || oQuoteOpenProgressDialog.IsDisposed)
                 return;
 
-            if (oQuoteOpenProgressDialog.InvokeRequired)
-            {
-                // Abort waits for the dialog thread to handle it, then pumps the caller's own
-                // queued messages once before returning.
-                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => AbortWorkWithOptionalMessage(Message)));
-                Application.DoEvents();
-                return;
-            }
-
             while (!oQuoteOpenProgressDialog.IsHandleCreated)
             {
                 Application.DoEvents();
@@ -262,6 +216,8 @@ namespace WeltaRia
 
             if (oQuoteOpenProgressDialog.InvokeRequired)
             {
+                // Abort waits for the dialog thread to handle it, then pumps the caller's own
+                // queued messages once before returning.
                 oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => AbortWorkWithOptionalMessage(Message)));
                 Application.DoEvents();
                 return;
@@ -276,22 +232,15 @@ namespace WeltaRia
             if (oQuoteOpenProgressDialog == null || oQuoteOpenProgressDialog.IsDisposed)
                 return;
 
-            // Terminate posts with BeginInvoke and does not wait, and it posts only while the
-            // dialog thread is alive, since a finished thread could never process the message.
-            // Once the thread has ended, the call falls through to the direct path.
-            if (oQuoteOpenProgressDialog.InvokeRequired && oQuoteOpenProgressDialogThread.IsAlive)
-            {
-                oQuoteOpenProgressDialog.BeginInvoke(new MethodInvoker(() => TerminateWithoutDelegate()));
-                Application.DoEvents();
-                return;
-            }
-
             while (!oQuoteOpenProgressDialog.IsHandleCreated)
             {
                 Application.DoEvents();
                 Thread.Sleep(50);
             }
 
+            // Terminate posts with BeginInvoke and does not wait, and it posts only while the
+            // dialog thread is alive, since a finished thread could never process the message.
+            // Once the thread has ended, the call falls through to the direct path.
             if (oQuoteOpenProgressDialog.InvokeRequired && oQuoteOpenProgressDialogThread.IsAlive)
             {
                 oQuoteOpenProgressDialog.BeginInvoke(new MethodInvoker(() => TerminateWithoutDelegate()));
@@ -307,12 +256,6 @@ namespace WeltaRia
             // If the dialog is not available, bail out
             if (oQuoteOpenProgressDialog == null || oQuoteOpenProgressDialog.IsDisposed)
                 return;
-
-            if (oQuoteOpenProgressDialog.InvokeRequired)
-            {
-                oQuoteOpenProgressDialog.Invoke(new MethodInvoker(() => SetProgressBarStyleToMarquee()));
-                return;
-            }
 
             while (!oQuoteOpenProgressDialog.IsHandleCreated)
             {
