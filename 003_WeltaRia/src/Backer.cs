@@ -487,21 +487,9 @@ namespace WeltaRia
 		public override object GetClone()
 		{
 			BackerTruncation oClone = new BackerTruncation((PrimeContainer) m_oPC.GetClone(), this.m_oRD, this.m_eExtendFrom, false, TruncationPiece.ParentTypes.Default);
-			oClone.Width = m_fWidth;
-			oClone.ReferencePoint = m_oReferencePoint;
-			oClone.Remove = m_eRemovePair;
-			oClone.Gap = m_dGap;
-			oClone.Tolerance = m_fTolerance;
-			oClone.Tag = m_sTag;
-			oClone.CloseBothEnds = m_bClosedEnds;
 			// The constructor built pieces from the cloned primes; they are dropped and replaced
 			// by clones of this truncation's pieces so their state is kept.
-			oClone.PieceList.Clear();
-			foreach(TruncationPiece oPiece in m_alPieceList)
-			{
-				oClone.PieceList.Add(oPiece.GetClone());
-			}
-			oClone.GroupPieces();
+			CopyStateToClone(oClone);
 			return oClone;
 		}
 

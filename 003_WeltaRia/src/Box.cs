@@ -575,18 +575,7 @@ namespace WeltaRia
 			// and replaced by clones of this instance's pieces.
 			BoxTruncation bt = new BoxTruncation(m_oPC.GetClone(), m_oRD, m_eExtendFrom, false, TruncationPiece.ParentTypes.Butt);
 
-			bt.Width = this.Width;
-			bt.ReferencePoint = this.ReferencePoint;
-			bt.Remove = this.Remove;
-			bt.Gap = m_dGap;
-			bt.Tolerance = m_fTolerance;
-			bt.Tag = m_sTag;
-			bt.CloseBothEnds = m_bClosedEnds;
-
-			bt.PieceList.Clear();
-			foreach(TruncationPiece cp in this.PieceList)
-				bt.PieceList.Add(cp.GetClone());
-			bt.GroupPieces();
+			CopyStateToClone(bt);
 
 			return bt;
 		}

@@ -152,20 +152,9 @@ namespace WeltaRia
 								this.m_eExtendFrom,
 								false,
 								TruncationPiece.ParentTypes.Default);
-			oSPTiles.Width = this.m_fWidth;
-			oSPTiles.ReferencePoint = this.m_oReferencePoint;
-			oSPTiles.Remove = this.m_eRemovePair;
 			oSPTiles.Parent = Parent;
-			oSPTiles.Gap = m_dGap;
-			oSPTiles.Tolerance = m_fTolerance;
-			oSPTiles.Tag = m_sTag;
-			oSPTiles.CloseBothEnds = m_bClosedEnds;
 			// Pieces built by the constructor are replaced by clones of this instance's pieces.
-			oSPTiles.PieceList.Clear();
-
-			foreach(TruncationPiece tp in this.m_alPieceList)
-				oSPTiles.PieceList.Add(tp.GetClone());
-			oSPTiles.GroupPieces();
+			CopyStateToClone(oSPTiles);
 
 			return oSPTiles;
 		}

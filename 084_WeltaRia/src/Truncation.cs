@@ -291,23 +291,32 @@ namespace WeltaRia
             // The pieces are then replaced by clones of this instance's pieces, and its groups are
             // rebuilt from those clones.
             Truncation oT = new Truncation(m_oPC.GetClone(), m_oRD, m_eExtendFrom, m_bClosedEnds);
+            oT.Parent = m_oParent;
+            CopyStateToClone(oT);
+            return oT;
+        }
+
+        /// <summary>
+        /// Gives a clone built from a cloned container this instance's settings, then replaces the
+        /// pieces its constructor made with clones of this instance's pieces and regroups them.
+        /// </summary>
+        protected void CopyStateToClone(Truncation oClone)
+        {
             // Width, ReferencePoint and Remove go through their setters, which also push the
             // values to every piece, including the ones the constructor just made.
-            oT.Width = m_fWidth;
-            oT.ReferencePoint = m_oReferencePoint;
-            oT.Remove = m_eRemovePair;
-            oT.Parent = m_oParent;
-            oT.Gap = m_dGap;
-            oT.Tolerance = m_fTolerance;
-            oT.Tag = m_sTag;
-            oT.CloseBothEnds = m_bClosedEnds;
-            oT.PieceList.Clear();
+            oClone.Width = m_fWidth;
+            oClone.ReferencePoint = m_oReferencePoint;
+            oClone.Remove = m_eRemovePair;
+            oClone.Gap = m_dGap;
+            oClone.Tolerance = m_fTolerance;
+            oClone.Tag = m_sTag;
+            oClone.CloseBothEnds = m_bClosedEnds;
+            oClone.PieceList.Clear();
             foreach (TruncationPiece oTP in m_alPieceList)
             {
-                oT.PieceList.Add(oTP.GetClone());
+                oClone.PieceList.Add(oTP.GetClone());
             }
-            oT.GroupPieces();
-            return oT;
+            oClone.GroupPieces();
         }
 
         /// <summary>
