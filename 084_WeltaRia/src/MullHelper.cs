@@ -883,8 +883,8 @@ namespace WeltaRia
     /// </summary>
     public WindowSetList GetWindowSetsForFillWindows(bool IncludeMirrored)
     {
-      WindowSetList containingWsets = new WindowSetList(this.GetContainingWSets().Count);
-      containingWsets.AddRange((ICollection) this.GetContainingWSets());
+      // A copy, so the windowsets added below do not go into the cached containing list.
+      WindowSetList containingWsets = new WindowSetList((ICollection) this.GetContainingWSets());
       if (containingWsets.Count == 0 && this.m_oWG.CalculateStartYsVersion == CalculateStartYsVersions.None)
       {
         foreach (AWindowset windowSet in (ArrayList) this.m_oWG.WindowSets)
