@@ -265,7 +265,7 @@ namespace WeltaRia
                             break;
                         default:
                             // The ID is preferred only when both sides have one. If either is
-                            // null, the comparison falls back to display text.
+                            // null or Guid.Empty, the comparison falls back to display text.
                             if (this.AnswerID.HasValue && compareItem.AnswerID.HasValue
                                 && this.AnswerID.Value != Guid.Empty && compareItem.AnswerID.Value != Guid.Empty)
                                 valuesDiffer = (this.AnswerID.Value != compareItem.AnswerID.Value);
