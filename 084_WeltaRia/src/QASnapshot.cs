@@ -515,7 +515,7 @@ namespace WeltaRia
         /// </summary>
         /// <param name="questions"></param>
         /// <returns></returns>
-        private QASnapshot FindQuestionInGrilleApp(QuestionList questions)
+        private QASnapshot FindQuestionInGrilleQuestions(QuestionList questions)
         {
             // Grille questions match by backend name only.
             QASnapshot returnVal = null;
@@ -624,9 +624,9 @@ namespace WeltaRia
                             targetStillExists = true;
                             // Grille pattern questions belong to the window's grille pattern.
                             if (this.DifferenceType != QADifferenceType.GrillePatternQuestionAnswerChanged)
-                                foundQuestion = FindQuestionInGrilleApp(foundWindow.Grilleapp.Questions);
+                                foundQuestion = FindQuestionInGrilleQuestions(foundWindow.Grilleapp.Questions);
                             else if (foundWindow.Grillepattern != null)
-                                foundQuestion = FindQuestionInGrilleApp(foundWindow.Grillepattern.Questions);
+                                foundQuestion = FindQuestionInGrilleQuestions(foundWindow.Grillepattern.Questions);
                         }
                     }
                     break;
