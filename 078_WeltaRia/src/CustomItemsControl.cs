@@ -809,8 +809,8 @@ namespace WeltaRia
                 bool bDisplayTask = true;
                 // A task is shown only if it matches the selected combo task and is Active or
                 // RestartTask. Its group's security setting must also pass, unless the user is a
-                // WorkflowAdmin or the task has no group (GroupID 0 or less, or none found). It must have a
-                // client name and must not be a silent process.
+                // WorkflowAdmin or the task has no group (GroupID 0 or less, or none found). It must
+                // have a client name and must not be a silent process.
                 if (oTask.TaskID != oFilter.TaskID)
                 {
                     bDisplayTask = false;
