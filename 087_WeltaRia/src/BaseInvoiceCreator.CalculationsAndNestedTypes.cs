@@ -94,27 +94,20 @@ namespace WeltaRia
                 {
                     i_RemainingTime += TotalTimeBeforeMultiplyByLineQty;
                 }
-                if (lTTime.NoCharge == true)
+                ItemTouchTimesTotalCost = 0f;
+                if (!lTTime.NoCharge && cttp.Count > 0)
                 {
-                    ItemTouchTimesTotalCost = 0f;
-                }
-                else
-                {
-                    ItemTouchTimesTotalCost = 0f;
-                    if (cttp.Count > 0)
+                    // Minimum charge is the per-interval rate times MinChargeFactor. Time
+                    // beyond MinChargeCutoff is then charged per unit. For example, with Rate
+                    // 60, Interval 60, factor 15, cutoff 15 and time 40, the cost is 15 + 25 =
+                    // 40.
+                    ItemTouchTimesTotalCost = cttp[0].Rate / cttp[0].Interval * cttp[0].MinChargeFactor;
+                    // At or below the cutoff, only the minimum charge applies, because i_All
+                    // is zero or negative.
+                    int i_All = iTime - cttp[0].MinChargeCutoff;
+                    if (i_All > 0)
                     {
-                        // Minimum charge is the per-interval rate times MinChargeFactor. Time
-                        // beyond MinChargeCutoff is then charged per unit. For example, with Rate
-                        // 60, Interval 60, factor 15, cutoff 15 and time 40, the cost is 15 + 25 =
-                        // 40.
-                        ItemTouchTimesTotalCost = cttp[0].Rate / cttp[0].Interval * cttp[0].MinChargeFactor;
-                        // At or below the cutoff, only the minimum charge applies, because i_All
-                        // is zero or negative.
-                        int i_All = iTime - cttp[0].MinChargeCutoff;
-                        if (i_All > 0)
-                        {
-                            ItemTouchTimesTotalCost += (cttp[0].Rate / cttp[0].Interval) * i_All;
-                        }
+                        ItemTouchTimesTotalCost += (cttp[0].Rate / cttp[0].Interval) * i_All;
                     }
                 }
                 // The displayed row time comes from the touch time's own TotalTime, not from the
