@@ -731,6 +731,18 @@ namespace WeltaRia
             return false;
         }
 
+        /// <summary>
+        /// Encodes the image as PNG and returns the written bytes as base64 text.
+        /// </summary>
+        protected static string ToPngBase64(Image image)
+        {
+            using (System.IO.MemoryStream ms = new System.IO.MemoryStream())
+            {
+                image.Save(ms, System.Drawing.Imaging.ImageFormat.Png);
+                return System.Convert.ToBase64String(ms.ToArray());
+            }
+        }
+
         #endregion
 
         #region Classes
@@ -820,12 +832,7 @@ namespace WeltaRia
             {
                 get
                 {
-                    System.IO.MemoryStream ms = new System.IO.MemoryStream();
-                    m_iImage.Save(ms, System.Drawing.Imaging.ImageFormat.Png);
-                    string ba = System.Convert.ToBase64String(ms.ToArray());
-                    ms.Close();
-                    ms = null;
-                    return ba;
+                    return ToPngBase64(m_iImage);
                 }
             }
             #endregion

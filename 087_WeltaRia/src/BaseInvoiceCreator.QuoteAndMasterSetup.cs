@@ -405,12 +405,7 @@ namespace WeltaRia
                                 {
                                     oDrawing.DrawOnMe(gfx, oImage.Width, oImage.Height, true, oDrawing.WireOnly);
 
-                                    using (System.IO.MemoryStream ms = new System.IO.MemoryStream())
-                                    {
-                                        oImage.Save(ms, System.Drawing.Imaging.ImageFormat.Png);
-
-                                        LIMImageFilename = Convert.ToBase64String(ms.ToArray());
-                                    }
+                                    LIMImageFilename = ToPngBase64(oImage);
                                 }
                             }
                         }
@@ -444,11 +439,7 @@ namespace WeltaRia
                 // drawings, so every thumbnail in the report has a uniform size.
                 using (Image sImage = new Bitmap(oLIM.GetImage(), this.m_iResWidth, this.m_iResHeight))
                 {
-                    using (System.IO.MemoryStream oMemStream = new System.IO.MemoryStream())
-                    {
-                        sImage.Save(oMemStream, System.Drawing.Imaging.ImageFormat.Png);
-                        LIMImageFilename = Convert.ToBase64String(oMemStream.ToArray());
-                    }
+                    LIMImageFilename = ToPngBase64(sImage);
                 }
             }
             if (oLIM.AdditionalDrawings.Count > 0 && this.m_oReportOptions.RenderLIMAdditionalDrawings)

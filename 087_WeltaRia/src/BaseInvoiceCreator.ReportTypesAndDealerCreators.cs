@@ -622,30 +622,21 @@ namespace WeltaRia
 
                 // Write the bits
                 System.Drawing.Image img;
-                System.IO.MemoryStream memStream;
 
                 // create a thumbnail out of it
                 img = new System.Drawing.Bitmap(ImageWidth, ImageHeight);
                 // Use the rendering to render the image to the image instead of the graphics control.
                 oRD.DrawOnMe(System.Drawing.Graphics.FromImage(img), img.Width, img.Height, oRD.BlackOnWhite, oRD.WireOnly);
 
-                memStream = new System.IO.MemoryStream();
-                img.Save(memStream, System.Drawing.Imaging.ImageFormat.Png);
-                bits = Convert.ToBase64String(memStream.ToArray());
-                memStream.Close();
+                bits = ToPngBase64(img);
 
                 img = null;
-                memStream = null;
             }
             else if (oLI.Image != null)
             {
                 // scale the line item image to the thumbnail size
                 System.Drawing.Bitmap img = new System.Drawing.Bitmap(oLI.GetImage(), ImageWidth, ImageHeight);
-                System.IO.MemoryStream memStream = new System.IO.MemoryStream();
-                img.Save(memStream, System.Drawing.Imaging.ImageFormat.Png);
-                bits = Convert.ToBase64String(memStream.ToArray());
-                memStream.Close();
-                memStream = null;
+                bits = ToPngBase64(img);
             }
             else
             {
@@ -656,11 +647,7 @@ namespace WeltaRia
                     // A new Bitmap starts transparent; clearing to white gives an opaque blank
                     // placeholder.
                     memGrfx.Clear(System.Drawing.Color.White);
-                    using (System.IO.MemoryStream memStream = new System.IO.MemoryStream())
-                    {
-                        img.Save(memStream, System.Drawing.Imaging.ImageFormat.Png);
-                        bits = Convert.ToBase64String(memStream.ToArray());
-                    }
+                    bits = ToPngBase64(img);
                 }
             }
 

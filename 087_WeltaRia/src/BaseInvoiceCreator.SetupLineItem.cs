@@ -617,13 +617,7 @@ namespace WeltaRia
                                     // The renderer draws into a bitmap the size of the resolution.
                                     // The result is encoded as PNG and then as base64.
                                     renderer.DrawOnMe(g, returnImage.Width, returnImage.Height, true, renderer.WireOnly);
-#pragma warning disable CA1416 // This call site is reachable on all platforms. 'Image.Save(Stream, ImageFormat)' is unsupported on: 'ios', 'maccatalyst', 'tvos'
-                                    using (MemoryStream stream = new MemoryStream())
-                                    {
-                                        returnImage.Save(stream, ImageFormat.Png);
-                                        PictureFile = System.Convert.ToBase64String(stream.ToArray());
-                                    }
-#pragma warning restore CA1416
+                                    PictureFile = ToPngBase64(returnImage);
                                 }
                             }
                         }
@@ -654,13 +648,7 @@ namespace WeltaRia
                 // The stored image is fitted to the same resolution that rendered pictures use.
                 using (var finalSizeBitmap = CommonLibrary.ImageHelpers.CreateFixedSizeImage(oLI.GetImage(), m_iResWidth, m_iResHeight))
                 {
-#pragma warning disable CA1416 // This call site is reachable on all platforms. 'Image.Save(Stream, ImageFormat)' is unsupported on: 'ios', 'maccatalyst', 'tvos'
-                    using (MemoryStream stream = new MemoryStream())
-                    {
-                        finalSizeBitmap.Save(stream, ImageFormat.Png);
-                        PictureFile = System.Convert.ToBase64String(stream.ToArray());
-                    }
-#pragma warning restore CA1416
+                    PictureFile = ToPngBase64(finalSizeBitmap);
                 }
             }
 
