@@ -535,7 +535,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
 
             });
-            OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
+            ResetBindings();
         }
 
         #endregion

@@ -100,7 +100,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
           return 0;
         }
       });
-      OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
+      ResetBindings();
     }
 
     protected override void RemoveSortCore()
@@ -972,7 +972,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
         else {
         return 0; }
       });
-      OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
+      ResetBindings();
     }
 
     protected override void RemoveSortCore()

@@ -133,7 +133,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 }
 
             });
-            OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
+            ResetBindings();
         }
 
         protected override void RemoveSortCore()
@@ -521,7 +521,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 }
 
             });
-            OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
+            ResetBindings();
         }
 
         protected override void RemoveSortCore()

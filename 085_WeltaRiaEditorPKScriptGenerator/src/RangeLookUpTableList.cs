@@ -127,7 +127,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
 
             });
-            OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
+            ResetBindings();
         }
 
         #endregion
