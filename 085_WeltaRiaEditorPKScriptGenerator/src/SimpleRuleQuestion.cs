@@ -934,11 +934,12 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     }
 
                     //needed to check DB schema versions here, or this fails on any projects less than 3.8.7.
-                    if ((int)DataAccess.DBSchema(sPPlusConnection) >= 38 && !System.Convert.IsDBNull(oRow["VisibilityCondition"]))
+                    bool bSchema38 = (int)DataAccess.DBSchema(sPPlusConnection) >= 38;
+                    if (bSchema38 && !System.Convert.IsDBNull(oRow["VisibilityCondition"]))
                     {
                         this.bCheckVisibility = (bool)oRow["VisibilityCondition"];
                     }
-                    else if ((int)DataAccess.DBSchema(sPPlusConnection) < 38 || System.Convert.IsDBNull(oRow["QuestionConditionType"]))
+                    else if (!bSchema38 || System.Convert.IsDBNull(oRow["QuestionConditionType"]))
                     {
                         // This branch runs on older schemas, where it replaces any condition type
                         // read above with MultiChoiceAnswer, and when both VisibilityCondition and
