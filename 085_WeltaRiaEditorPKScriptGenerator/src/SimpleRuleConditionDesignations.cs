@@ -65,9 +65,6 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     r.Read();
                     Result = new SimpleRuleConditionDesignations();
                     Result.LoadFromReader(r);
-                    // The connection is closed here on success; after an exception it is disposed
-                    // on leaving the using block.
-                    PPlusConnection.Close();
                 }
             }
             catch
