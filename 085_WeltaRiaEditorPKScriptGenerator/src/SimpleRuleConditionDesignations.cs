@@ -61,7 +61,8 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     SqlCommand cmdSelect = new SqlCommand("SELECT * FROM SimpleRuleConditions WHERE ID = " + TargetID.ToString(), PPlusConnection);
                     SqlDataReader r = cmdSelect.ExecuteReader(System.Data.CommandBehavior.SingleRow);
                     // The result of Read is not checked; when no row has this ID, the following
-                    // GetInt32 calls throw and the method returns null.
+                    // GetInt32 calls throw and the method returns the new object, still at its
+                    // defaults, since Result is set before the load.
                     r.Read();
                     Result = new SimpleRuleConditionDesignations();
                     Result.LoadFromReader(r);
