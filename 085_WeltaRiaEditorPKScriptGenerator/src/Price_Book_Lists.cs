@@ -99,8 +99,9 @@ namespace WeltaRiaEditor.PKScriptGenerator
             // a List<PriceMod>; the cast throws if the list was built over another IList. A
             // ListChanged reset is raised after it, so bound controls repaint.
             List<PriceMod> itemsList = (List<PriceMod>)this.Items;
-            // Null property values sort first: a null left value always gives -1 before the
-            // direction is applied, so in descending order nulls go last. Two nulls compare as 0.
+            // Null property values sort first: a null left value gives -1 against a non-null one
+            // before the direction is applied, so in descending order nulls go last. Two nulls
+            // compare as 0.
             itemsList.Sort(delegate(PriceMod lhs, PriceMod rhs)
             {
                 if (m_osortProperty != null)
