@@ -862,6 +862,21 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
         private void oComponentRenderer_DrawRegionClicked(object sender, DrawRegionLocationEventArgs e) {}
 
         /// <summary>
+        /// Hands the compiled model's components to an add dialog for display. With nothing
+        /// compiled the dialog gets none.
+        /// </summary>
+        private void AddCompiledComponents(BindingList<IComponent> oRenderComponents)
+        {
+            if (this.CompiledModel != null)
+            {
+                foreach (IComponent oComp in ((AAdvacnedDrawingParametric) this.CompiledModel).Components)
+                {
+                    oRenderComponents.Add(oComp);
+                }
+            }
+        }
+
+        /// <summary>
         /// Needs a compiled model, because its components are handed to the dialog for display. The
         /// component is added only on OK with a non-null result.
         /// </summary>
@@ -871,13 +886,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
             var oACF = new AddComponentForm();
             oACF.NewComponentType = AddComponentControl.NewComponentTypes.StartPointEndPointLine;
 
-            if (this.CompiledModel != null)
-            {
-                foreach (IComponent oComp in ((AAdvacnedDrawingParametric) this.CompiledModel).Components)
-                {
-                    oACF.RenderComponents.Add(oComp);
-                }
-            }
+            this.AddCompiledComponents(oACF.RenderComponents);
 
             if (oACF.ShowDialog(this) == DialogResult.OK && oACF.NewComponent != null)
             {
@@ -892,13 +901,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
             var oACF = new AddComponentForm();
             oACF.NewComponentType = AddComponentControl.NewComponentTypes.StartPointLengthAngleLine;
 
-            if (this.CompiledModel != null)
-            {
-                foreach (IComponent oComp in ((AAdvacnedDrawingParametric) this.CompiledModel).Components)
-                {
-                    oACF.RenderComponents.Add(oComp);
-                }
-            }
+            this.AddCompiledComponents(oACF.RenderComponents);
 
             if (oACF.ShowDialog(this) == DialogResult.OK && oACF.NewComponent != null)
             {
@@ -920,13 +923,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
                 var oACF = new AddComponentForm();
                 oACF.NewComponentType = AddComponentControl.NewComponentTypes.LastPointLengthAngleLine;
 
-                if (this.CompiledModel != null)
-                {
-                    foreach (IComponent oComp in ((AAdvacnedDrawingParametric) this.CompiledModel).Components)
-                    {
-                        oACF.RenderComponents.Add(oComp);
-                    }
-                }
+                this.AddCompiledComponents(oACF.RenderComponents);
 
                 if (oACF.ShowDialog(this) == DialogResult.OK && oACF.NewComponent != null)
                 {
@@ -993,13 +990,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
             var oACPF = new AddConnectionPointForm();
             oACPF.NewConnectionPointType = AddConnectionPointControl.NewConnectionPointTypes.AnchorConnectionPoint;
 
-            if (this.CompiledModel != null)
-            {
-                foreach (IComponent oComp in ((AAdvacnedDrawingParametric) this.CompiledModel).Components)
-                {
-                    oACPF.RenderComponents.Add(oComp);
-                }
-            }
+            this.AddCompiledComponents(oACPF.RenderComponents);
 
             if (oACPF.ShowDialog(this) == DialogResult.OK && oACPF.NewConnectionPoint != null)
             {
