@@ -877,8 +877,8 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
         }
 
         /// <summary>
-        /// Needs a compiled model, because its components are handed to the dialog for display. The
-        /// component is added only on OK with a non-null result.
+        /// The compiled model's components, if there is one, are handed to the dialog for display.
+        /// The component is added only on OK with a non-null result.
         /// </summary>
         private void btnAddSPEPLine_Click(object sender, EventArgs e)
         {
@@ -981,8 +981,8 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
         }
 
         /// <summary>
-        /// Needs a compiled model for the dialog preview. The dialog's result must be an
-        /// AnchorConnectionPoint.
+        /// The compiled model's components, if there is one, are shown in the dialog preview. The
+        /// dialog's result must be an AnchorConnectionPoint.
         /// </summary>
         private void btnAddAnchorPoint_Click(object sender, EventArgs e)
         {
