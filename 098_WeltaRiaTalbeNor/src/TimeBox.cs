@@ -44,22 +44,17 @@ namespace WeltaRia.TalbeNor
 
         public bool Start(TimeSpan timespan)
         {
+            // The lock is held across Start() so the timer is armed for the thread it started.
             lock (m_oLock)
             {
-                if (m_oThread != null && m_oThread.IsAlive)
+                if (!Start())
                 {
                     return false;
                 }
-                else
-                {
-                    m_oTimer.Change(Timeout.Infinite, Timeout.Infinite);
-                    m_oThread = new Thread(m_oAction);
-                    m_oThread.Start();
-                    // A period of -1 ms makes the timer fire once. An abort after the timeout leaves
-                    // m_oThread null, so a later Start runs the action again.
-                    m_oTimer.Change(timespan, TimeSpan.FromMilliseconds(-1));
-                    return true;
-                }
+                // A period of -1 ms makes the timer fire once. An abort after the timeout leaves
+                // m_oThread null, so a later Start runs the action again.
+                m_oTimer.Change(timespan, TimeSpan.FromMilliseconds(-1));
+                return true;
             }
         }
 
