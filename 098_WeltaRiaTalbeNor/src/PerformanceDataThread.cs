@@ -126,6 +126,14 @@ namespace WeltaRia.TalbeNor
             m_oMRE.Set();
         }
 
+        private void StartTimer()
+        {
+            m_oTimer = new System.Timers.Timer();
+            m_oTimer.Elapsed += new ElapsedEventHandler(OnTimedEvent);
+            m_oTimer.Interval = TimerMS;
+            m_oTimer.Enabled = true;
+        }
+
 
         private void Cycle()
         {
@@ -195,10 +203,7 @@ namespace WeltaRia.TalbeNor
                     }
                 }
                 #endregion Configurator Discrete Operation export file
-                m_oTimer = new System.Timers.Timer();
-                m_oTimer.Elapsed += new ElapsedEventHandler(OnTimedEvent);
-                m_oTimer.Interval = TimerMS;
-                m_oTimer.Enabled = true;
+                StartTimer();
                 #endregion Start Timer
             }
             catch (Exception ex)
@@ -210,10 +215,7 @@ namespace WeltaRia.TalbeNor
                 {
                     try
                     {
-                        m_oTimer = new System.Timers.Timer();
-                        m_oTimer.Elapsed += new ElapsedEventHandler(OnTimedEvent);
-                        m_oTimer.Interval = TimerMS;
-                        m_oTimer.Enabled = true;
+                        StartTimer();
                     }
                     catch (Exception tex)
                     {
