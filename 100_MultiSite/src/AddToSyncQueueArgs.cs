@@ -215,13 +215,11 @@ namespace MultiSite
                 this.m_LockOption = (LockOptions)Convert.ToInt32(lockOption.InnerText);
             }
             XmlNodeList PKValues = dom.SelectNodes("SyncData/PKValues/Field");
-            XmlNode key;
             XmlNode value;
-            foreach (XmlNode node in PKValues)
+            foreach (XmlNode key in PKValues)
             {
-                key = node;
-                value = node.SelectSingleNode("following-sibling::Value[1]");
-                if (key != null && value != null)
+                value = key.SelectSingleNode("following-sibling::Value[1]");
+                if (value != null)
                 {
                     this.m_PrimaryKeyValues.Add(key.InnerText, value.InnerText);
                 }
