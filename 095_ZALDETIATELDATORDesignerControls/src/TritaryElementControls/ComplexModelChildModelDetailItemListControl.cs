@@ -256,7 +256,8 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
                     int iDeletedRow = pnlControls.Controls.Count - 1 - e.NewIndex;
                     if (iDeletedRow >= 0 && iDeletedRow < pnlControls.Controls.Count)
                     {
-                        ComplexModelChildModelDetailItemControl oRemoved = (ComplexModelChildModelDetailItemControl)pnlControls.Controls[iDeletedRow];
+                        ComplexModelChildModelDetailItemControl oRemoved =
+                            (ComplexModelChildModelDetailItemControl)pnlControls.Controls[iDeletedRow];
                         bool bWasSelected = oRemoved.Selected;
 
                         oRemoved.SelectedStateChanged -= new EventHandler(oNewControl_SelectedStateChanged);
@@ -272,7 +273,8 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
                     // A null PropertyDescriptor means the entry itself was replaced.
                     int iChangedRow = pnlControls.Controls.Count - 1 - e.NewIndex;
                     if (e.PropertyDescriptor == null && iChangedRow >= 0 && iChangedRow < pnlControls.Controls.Count)
-                        ((ComplexModelChildModelDetailItemControl)pnlControls.Controls[iChangedRow]).SourceModelDetail = oSourceItems[e.NewIndex];
+                        ((ComplexModelChildModelDetailItemControl)pnlControls.Controls[iChangedRow]).SourceModelDetail =
+                            oSourceItems[e.NewIndex];
                     break;
                 case ListChangedType.Reset:
                     // Every row is dropped here, and rows only return through later ItemAdded
