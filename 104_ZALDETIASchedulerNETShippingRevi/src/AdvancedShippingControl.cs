@@ -1951,7 +1951,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
                 // Field names become element names, so spaces and punctuation are stripped first.
                 // XmlTextWriter would reject them in a name.
-                myXmlTextWriter.WriteStartElement(EscapeXMLStartElement(oField.Name.Trim()));
+                myXmlTextWriter.WriteStartElement(Paperwork.EscapeXMLStartElement(oField.Name.Trim()));
                 myXmlTextWriter.WriteString(Convert.ToString(oValue.Value));
                 myXmlTextWriter.WriteEndElement();
             }
@@ -2831,32 +2831,6 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             return out_DropNumber;
         }
 
-        #region Encode/Decode Helper replacing - used to handle special characters like &,<,> in the XmlDocument
-        /// <summary>
-        /// Turns a view field name into text usable as an element name. Markup characters, spaces,
-        /// backslashes and the listed punctuation are removed. For example, "Unit Price (USD)"
-        /// becomes "UnitPriceUSD".
-        /// </summary>
-        private string EscapeXMLStartElement(string strValue)
-        {
-            strValue = strValue.Replace("&", "");
-            strValue = strValue.Replace("<", "");
-            strValue = strValue.Replace(">", "");
-            strValue = strValue.Replace("\"", "");
-            strValue = strValue.Replace("'", "");
-
-            strValue = strValue.Replace(" ", "");
-            strValue = strValue.Replace("(", "");
-            strValue = strValue.Replace(")", "");
-            strValue = strValue.Replace("/", "");
-            strValue = strValue.Replace("\\", "");
-            strValue = strValue.Replace(",", "");
-            strValue = strValue.Replace("#", "");
-
-            return strValue;
-        }
-
-        #endregion
         #region Menu Events
         
         private void btnEditShipment_Click(object sender, EventArgs e)

@@ -1249,10 +1249,12 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         }
 
         /// <summary>
-        /// Characters that are not valid in XML names, such as '&amp;', quotes and backslashes,
-        /// are removed from the element name.
+        /// Turns a view field name into text usable as an element name, here and in the
+        /// advanced shipping control's export. Characters that are not valid in XML names, such as
+        /// '&amp;', quotes and backslashes, are removed along with spaces and the listed
+        /// punctuation. For example, "Unit Price (USD)" becomes "UnitPriceUSD".
         /// </summary>
-        private string EscapeXMLStartElement(string strValue)
+        internal static string EscapeXMLStartElement(string strValue)
         {
             strValue = strValue.Replace("&", "");
             strValue = strValue.Replace("<", "");
