@@ -220,14 +220,13 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         // changes.
                         WorkOrderGroup oWOG = new WorkOrderGroup();
                         ArrayList alLI = new ArrayList();
-                        // oWOGList is renewed for every customer, so each customer lists only its
-                        // own groups.
-                        WorkOrderGroupList oWOGList = new WorkOrderGroupList();
 
                         for (int i = 0; i < alOCL.Count; i++)
                         {
                             CustomerWorkOrders oCWOs = (CustomerWorkOrders)alOCL[i];
-                            oWOGList = new WorkOrderGroupList();
+                            // oWOGList is renewed for every customer, so each customer lists only
+                            // its own groups.
+                            WorkOrderGroupList oWOGList = new WorkOrderGroupList();
                             WorkOrderList oWOLFirst = new WorkOrderList();
 
                             myXmlTextWriter.WriteStartElement("Customer",null);
