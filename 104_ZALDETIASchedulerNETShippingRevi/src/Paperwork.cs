@@ -302,18 +302,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                     order.WorkOrderNumber = oWOG.WorkOrderGroupNumber;
 
                                     // Each group is listed once per customer, with its first
-                                    // adjusted order kept alongside it for writing.
-                                    bool bListed = false;
-                                    for (int i2 = 0; i2 < oWOGList.Count; i2++)
-                                    {
-                                        if (object.ReferenceEquals(oWOGList[i2], oWOG))
-                                        {
-                                            bListed = true;
-                                            break;
-                                        }
-                                    }
-
-                                    if (!bListed)
+                                    // adjusted order kept alongside it for writing. WorkOrderGroup
+                                    // does not override Equals, so Contains compares references.
+                                    if (!oWOGList.Contains(oWOG))
                                     {
                                         oWOGList.Add(oWOG);
                                         oWOLFirst.Add(order);
