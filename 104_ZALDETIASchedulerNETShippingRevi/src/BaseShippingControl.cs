@@ -97,7 +97,6 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         private IView m_oView;
         private bool m_bAscending = true;
         private string m_sFilters = "";
-        private string m_sPackingSlipWhere = string.Empty;
         private string m_sPreferenceFile;
 
         WorkOrderList m_oSelectedWorkOrderList;
@@ -617,9 +616,10 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         /// Builds the shipments whose packing slips are to be printed for the selected work orders.
         /// Work orders with no group (an empty-Guid group ID) are collected into a new, unsaved
         /// shipment added at the end. Work orders that have a group are looked up through their
-        /// shipment, restricted to rows whose slip has not been printed yet.
+        /// shipment, restricted to rows whose slip has not been printed yet. sPackingSlipWhere
+        /// gets the filter for the matched work orders, or an empty string when none has a group.
         /// </summary>
-        private ShipmentList GetShipmentListforWorkOrders()
+        private ShipmentList GetShipmentListforWorkOrders(out string sPackingSlipWhere)
         {
             string sWOGroupsID = string.Empty;
             string sWhere = string.Empty;
@@ -628,7 +628,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             string sIDsNotIn = string.Empty;
             string sConfigTypes = string.Empty;
             string sMarkAsPrinted = string.Empty;
-            m_sPackingSlipWhere = string.Empty;
+            sPackingSlipWhere = string.Empty;
 
             ShipmentList oShipmentList = new ShipmentList();
             WorkOrderList oSelectedWorkOrder = m_oViewAdapter.GetSelectedWorkOrders();
@@ -806,8 +806,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     }
 
                     // After the shipment list is built, the filter for the matched work orders
-                    // is kept so they are flagged PackingSlipPrinted=1 once the slip is printed.
-                    m_sPackingSlipWhere = sWhere;
+                    // is handed back so they are flagged PackingSlipPrinted=1 once the slip is
+                    // printed.
+                    sPackingSlipWhere = sWhere;
                 }
 
                 if (oNewWOG.WorkOrders.Count > 0)
@@ -831,7 +832,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 return;
             }
 
-            m_oShipmentList = GetShipmentListforWorkOrders();
+            string sPackingSlipWhere;
+            m_oShipmentList = GetShipmentListforWorkOrders(out sPackingSlipWhere);
 
             if (m_oShipmentList.Count == 0)
             {
@@ -875,8 +877,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         }
                     }
                     sWoGroups = sWoGroups.Substring(0, sWoGroups.Length - 1) + ")"; //to remove the extra ,
-                    if (m_sPackingSlipWhere != string.Empty)
-                        m_oDataAccess.UpdatePackingSlipPrintedforWorkOrders(m_sPackingSlipWhere, "PackingSlipPrinted=1");
+                    if (sPackingSlipWhere != string.Empty)
+                        m_oDataAccess.UpdatePackingSlipPrintedforWorkOrders(sPackingSlipWhere, "PackingSlipPrinted=1");
                     m_oDataAccess.UpdatePackingSlipPrintedforWorkOrders(sWoGroups, "PackingSlipPrinted=1");
                 }
                 rptChooser.Close();
