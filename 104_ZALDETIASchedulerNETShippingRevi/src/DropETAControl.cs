@@ -27,7 +27,6 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
         private Boolean m_IsDirty = false;
         private Boolean m_UserEntered = false;
-        private Boolean m_SaveFailed = false;
 
 
         public DropETAControl()
@@ -544,7 +543,10 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             return drEmailFax;
         }
 
-        public void SaveETADataPerWOG()
+        /// <summary>
+        /// Returns false when the save failed; the error has then been shown in the error dialog.
+        /// </summary>
+        public bool SaveETADataPerWOG()
         {
             SqlConnection oFENMEROConn = null;
             SqlCommand oSQLCmd = null;
@@ -556,7 +558,6 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             oFENMEROConn = GetFENMEROConn();
 
             Guid BatchID = Guid.NewGuid();
-            m_SaveFailed = false;
 
             foreach (DataRow dr in m_oDataPerWOG.Rows)
             {
@@ -607,10 +608,10 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
                 catch (Exception ex)
                 {
-                    m_SaveFailed = true;
                     ErrorHandler err = new ErrorHandler(ex);
                     err.ShowDialog();
                     err.Dispose();
+                    return false;
                 }
 
                 finally
@@ -623,6 +624,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     }
                 }
             }
+
+            return true;
         }
 
         /// <summary>
@@ -694,10 +697,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             // Must run before the save, because SaveETADataPerWOG reads only m_oDataPerWOG.
             // Without it, edits made in the grouped view would never reach the database.
             SyncDataTables();
-            SaveETADataPerWOG();
             // SaveETADataPerWOG shows its own error dialog and does not rethrow, so the flag is
             // cleared only when the save succeeded.
-            if (!m_SaveFailed)
+            if (SaveETADataPerWOG())
             {
                 IsDirty = false; 
             }
