@@ -503,11 +503,20 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             }
             else // default always to "Keep..." radio button
             {
-                if (m_bEnableMarkAllWOComplete)
-                    rbtnRemove.Checked = true;
-                else
-                    rbtnMove.Checked = true;
+                CheckDefaultChoice();
             }
+        }
+
+        /// <summary>
+        /// Checks the "Keep..." choice when the user may mark all work orders complete, and the
+        /// move into the list otherwise.
+        /// </summary>
+        private void CheckDefaultChoice()
+        {
+            if (m_bEnableMarkAllWOComplete)
+                rbtnRemove.Checked = true;
+            else
+                rbtnMove.Checked = true;
         }
 
         #endregion
@@ -674,10 +683,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 this.cbxMove.Enabled = false;
                 if (this.rbtnMoveWO.Checked)
                 {
-                    if (m_bEnableMarkAllWOComplete)
-                        this.rbtnRemove.Checked = true;
-                    else
-                        this.rbtnMove.Checked = true;
+                    CheckDefaultChoice();
                 }
             }
         }
