@@ -76,19 +76,15 @@ namespace ZALDETIA.LocalDataAccess
 					}
                 }
 
-				// The shared copy is touched only when SyncMe is set and a path is given; a null
-				// SharedDatabase with SyncMe set throws here.
+				// The shared copy is touched only when SyncMe is set and a path to an existing file
+				// is given; a null SharedDatabase with SyncMe set throws here.
 				if (SyncMe && SharedDatabase.Length > 0 && System.IO.File.Exists(SharedDatabase))
 				{
-					System.Data.Common.DbConnection DBConn = null;
 					// The shared file is known to exist here, so DBConn is opened before the
 					// commands below are built.
-					if (System.IO.File.Exists(SharedDatabase))
-					{
-						ZALDETIA.CommonLibrary.DataProviderType eTmpCenterpointDBType = DBFactory.GetDataProviderType(SharedDatabase);
-						DBConn = DBFactory.GetConnection(eTmpCenterpointDBType, DBFactory.GetConnectionString(eTmpCenterpointDBType, SharedDatabase, DBFactory.GetPassword(eTmpCenterpointDBType, SharedDatabase)));
-						DBConn.Open();
-					}
+					ZALDETIA.CommonLibrary.DataProviderType eTmpCenterpointDBType = DBFactory.GetDataProviderType(SharedDatabase);
+					System.Data.Common.DbConnection DBConn = DBFactory.GetConnection(eTmpCenterpointDBType, DBFactory.GetConnectionString(eTmpCenterpointDBType, SharedDatabase, DBFactory.GetPassword(eTmpCenterpointDBType, SharedDatabase)));
+					DBConn.Open();
 					
 					foreach (string sCmdString in CmdStrings)
                     {
