@@ -701,10 +701,7 @@ namespace ZALDETIA.LocalDataAccess
             {
                 ZALDETIA.CommonLibrary.ConfiguratorStructList oSource = oReturn;
                 oReturn = new ZALDETIA.CommonLibrary.ConfiguratorStructList();
-                for (int i = 0; i < oSource.Count; i++)
-                {
-                    oReturn.Add(oSource[i]);
-                }
+                oReturn.AddRange(oSource);
             }
             if (!bHasAccessToInternalTestPK)
             {
