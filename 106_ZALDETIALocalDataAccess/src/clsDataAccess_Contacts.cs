@@ -545,14 +545,9 @@ namespace ZALDETIA.LocalDataAccess
 
 						// Encrypt and Update the record
 						#region shipValues
-						if (rdrContacts["ShipName"] != DBNull.Value)
-						{
-							DBFactory.GetCommand(m_eCenterpointDBType, "UPDATE Contacts SET EShipName='" + crypto.Encrypt(ShipName) + "' WHERE ClientID = '{" + clientID.ToString() + "}'", pplusConn).ExecuteReader();
-						}
-						else
-						{
-							DBFactory.GetCommand(m_eCenterpointDBType, "UPDATE Contacts SET EShipName='" + crypto.Encrypt(string.Empty) + "' WHERE ClientID = '{" + clientID.ToString() + "}'", pplusConn).ExecuteReader();
-						}
+						// EShipName is always set, to an encrypted empty text when ShipName is null,
+						// so the row no longer matches the EShipName IS NULL query above.
+						DBFactory.GetCommand(m_eCenterpointDBType, "UPDATE Contacts SET EShipName='" + crypto.Encrypt(ShipName ?? string.Empty) + "' WHERE ClientID = '{" + clientID.ToString() + "}'", pplusConn).ExecuteReader();
 						if (rdrContacts["ShipAddr1"] != DBNull.Value)
 						{
 							DBFactory.GetCommand(m_eCenterpointDBType, "UPDATE Contacts SET EShipAddr1='" + crypto.Encrypt(ShipAddr1) + "' WHERE ClientID = '{" + clientID.ToString() + "}'", pplusConn).ExecuteReader();
