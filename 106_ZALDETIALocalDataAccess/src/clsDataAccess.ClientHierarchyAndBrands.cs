@@ -334,16 +334,15 @@ namespace ZALDETIA.LocalDataAccess
 					}
 
 					dbReader.Close();
+
+					// Nothing is cached when Connection was null. A result that was queried is
+					// cached even when it is empty, and that empty list is then returned for this
+					// user until the entry is removed.
+					if (ActiveBrandsOnly)
+						m_oDataAccessCache.UserActiveBrands[UserID] = brandIDs;
+					else
+						m_oDataAccessCache.UserBrands[UserID] = brandIDs;
 				}
-				// Nothing is cached when Connection was null. A result that was queried is cached
-				// even when it is empty, and that empty list is then returned for this user until
-				// the entry is removed.
-				if (Connection == null)
-					brandIDs = new List<int>();
-				else if (ActiveBrandsOnly)
-					m_oDataAccessCache.UserActiveBrands[UserID] = brandIDs;
-				else
-					m_oDataAccessCache.UserBrands[UserID] = brandIDs;
 
 				return brandIDs;
 			}
