@@ -178,6 +178,10 @@ namespace ZALDETIA.LocalDataAccess
 			// A null or empty name never matches a project and returns -1.
 			if( String.IsNullOrEmpty( projectName ) ) return -1;
 
+			// The name is cut to 50 characters for the query and the check below. For example, a
+			// 60-character name is looked up by its first 50 characters.
+			string storedProjectName = projectName.Length > 50 ? projectName.Substring( 0 , 50 ) : projectName;
+
 			int projectID = -1;
 
 			string sql = "SELECT ProjectID, ProjectName, OpportunityID FROM Projects ";
@@ -199,9 +203,7 @@ namespace ZALDETIA.LocalDataAccess
 				}
 				else
 				{
-					// The query parameter is cut to 50 characters. For example, a 60-character
-					// name is looked up by its first 50 characters.
-					cmd.Parameters.Add( DBFactory.GetParameter( m_eCenterpointDBType , "@ProjectName" , projectName.Length > 50 ? projectName.Substring( 0 , 50 ) : projectName ) );
+					cmd.Parameters.Add( DBFactory.GetParameter( m_eCenterpointDBType , "@ProjectName" , storedProjectName ) );
 				}
 
 				using( DbDataReader reader = cmd.ExecuteReader() )
@@ -220,7 +222,7 @@ namespace ZALDETIA.LocalDataAccess
 								// Each row returned by the query is checked again in code. The
 								// first row that matches wins and its ProjectID is returned. If
 								// none match, -1 is kept.
-								match = ( reader["ProjectName"] != System.DBNull.Value && reader.GetString( 1 ) == ( projectName.Length > 50 ? projectName.Substring( 0 , 50 ) : projectName ) );
+								match = ( reader["ProjectName"] != System.DBNull.Value && reader.GetString( 1 ) == storedProjectName );
 							}
 
 							if( match )
