@@ -198,7 +198,7 @@ namespace ZALDETIA.CommonLibrary
                     string parentAssemblyName = string.Empty;
                     // Each top-level assembly starts its own path, so the path grows only within
                     // that assembly's subtree.
-                    CompareMultiLevelBOM(firstBOM, secondBOM, isCommon, ref parentAssemblyName, bomDifferences);
+                    CompareMultiLevelBOM(firstBOM, secondBOM, isCommon, parentAssemblyName, bomDifferences);
                 }
                 else
                 {                    
@@ -241,7 +241,7 @@ namespace ZALDETIA.CommonLibrary
         /// Compares one matched assembly pair and then its sub-assemblies recursively, building a
         /// "|"-separated path of ancestor names for the differences below.
         /// </summary>
-        private static void CompareMultiLevelBOM(MultilevelBom firstBOM, MultilevelBom secondBOM, bool isCommon, ref string parentAssemblyName,
+        private static void CompareMultiLevelBOM(MultilevelBom firstBOM, MultilevelBom secondBOM, bool isCommon, string parentAssemblyName,
                                                     HashSet<PKTestingBOMCompareDifference> bomDifferences)
         {
             //Compare the MultilevelBOM properties (not the BOMs itself)
@@ -258,7 +258,7 @@ namespace ZALDETIA.CommonLibrary
                 // B's children is "A|B".
                 parentAssemblyName += @"|";
             }
-            // parentAssemblyName is passed by ref, but each child gets its own copy, so a sibling
+            // parentAssemblyName is passed by value, so each child gets its own copy and a sibling
             // visited after a deeper subtree sees only the path of its own parent.
             parentAssemblyName += firstBOM.Name;
 
@@ -294,8 +294,7 @@ namespace ZALDETIA.CommonLibrary
                         }
                         if (secondBOMsub != null)
                         {
-                            string childParentAssemblyName = parentAssemblyName;
-                            CompareMultiLevelBOM(firstBOMsub, secondBOMsub, isCommon, ref childParentAssemblyName, bomDifferences);
+                            CompareMultiLevelBOM(firstBOMsub, secondBOMsub, isCommon, parentAssemblyName, bomDifferences);
                             isProcessed = true;
                         }
                     }
