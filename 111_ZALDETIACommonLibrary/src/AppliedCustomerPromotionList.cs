@@ -19,18 +19,10 @@ namespace ZALDETIA.CommonLibrary
             AppliedCustomerPromotionList returnList = new AppliedCustomerPromotionList();
             foreach (AppliedCustomerPromotion appliedCustomerPromotion in this)
             {
-                // Every field is copied onto this new object, with its own translations.
-                AppliedCustomerPromotion rtnAppliedCustomerPromotion = new AppliedCustomerPromotion();
-                rtnAppliedCustomerPromotion.PromotionID = appliedCustomerPromotion.PromotionID;
-                rtnAppliedCustomerPromotion.DefaultDescription = appliedCustomerPromotion.DefaultDescription;
-                rtnAppliedCustomerPromotion.StartDate = appliedCustomerPromotion.StartDate;
-                rtnAppliedCustomerPromotion.EndDate = appliedCustomerPromotion.EndDate;
+                // Copy takes every field. Savings goes through its setter again, as it did when the
+                // fields were copied one by one, and the translations get their own dictionary.
+                AppliedCustomerPromotion rtnAppliedCustomerPromotion = appliedCustomerPromotion.Copy();
                 rtnAppliedCustomerPromotion.Savings = appliedCustomerPromotion.Savings;
-                rtnAppliedCustomerPromotion.IsTieredPromotion = appliedCustomerPromotion.IsTieredPromotion;
-                rtnAppliedCustomerPromotion.ExtraDataString = appliedCustomerPromotion.ExtraDataString;
-                rtnAppliedCustomerPromotion.ExtraDataDouble = appliedCustomerPromotion.ExtraDataDouble;
-                rtnAppliedCustomerPromotion.TieredDiscountType = appliedCustomerPromotion.TieredDiscountType;
-                rtnAppliedCustomerPromotion.TieredDiscountValue = appliedCustomerPromotion.TieredDiscountValue;
                 rtnAppliedCustomerPromotion.TranslatedDescriptions = new Dictionary<int, string>();
                 if (appliedCustomerPromotion.TranslatedDescriptions != null)
                 {
