@@ -748,19 +748,27 @@ namespace ZALDETIA.CommonLibrary
             ID = reader.ReadOptimizedInt32();
             GroupAddedBack = reader.ReadString();
             GroupDeleted = reader.ReadString();
+            ChangeDateTime = reader.ReadOptimizedDateTime();
+            GroupID = reader.ReadOptimizedGuid();
+            GroupName = reader.ReadString();
             PreviousGroupName = reader.ReadString();
             OldType = reader.ReadString();
             NewType = reader.ReadString();
             OldVersion = reader.ReadString();
             NewVersion = reader.ReadString();
             ChangedAction = (ChangeActionBy)reader.ReadOptimizedInt32();
-            // Each list is read from a byte array into the object already held by the property, so
-            // these properties must be non-null before this method runs.
-            AddedStores.LoadBinarySerialization(reader.ReadByteArray());
-            DeletedStores.LoadBinarySerialization(reader.ReadByteArray());
-            AddedHierarchyDetails.LoadBinarySerialization(reader.ReadByteArray());
-            DeletedHierarchyDetails.LoadBinarySerialization(reader.ReadByteArray());
-            User.LoadBinarySerialization(reader.ReadByteArray());
+            // Each list is read from this reader, where the writer put it inline, into the object
+            // already held by the property, so these properties must be non-null before this
+            // method runs.
+            AddedStores.LoadBinarySerialization(reader);
+            DeletedStores.LoadBinarySerialization(reader);
+            AddedHierarchyDetails.LoadBinarySerialization(reader);
+            DeletedHierarchyDetails.LoadBinarySerialization(reader);
+            User.LoadBinarySerialization(reader);
+            ClientGroupChangeActionType = (ClientGroupingChangeActionType)reader.ReadOptimizedInt32();
+            ExcludeFromVendorExportChangedType = (ExcludeFromVendorExportChangedType)reader.ReadOptimizedInt32();
+            m_Details = reader.ReadString();
+            Summary = reader.ReadString();
 
             // When called as part of a parent's load the parent owns the reader and closes it;
             // closing it here would break the parent's later reads.
