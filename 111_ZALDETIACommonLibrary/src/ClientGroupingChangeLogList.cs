@@ -36,9 +36,8 @@ namespace ZALDETIA.CommonLibrary
                 writer.WriteStartElement("ClientGroupingChangeLogList");
                 foreach (ClientGroupingChangeLog child in this)
                 {
-                    // The string returned for each item is discarded, so nothing from the items
-                    // reaches the writer.
-                    child.GetSerialization();
+                    // The string returned for each item is written to the writer as raw XML.
+                    writer.WriteRaw(child.GetSerialization());
                 }
                 writer.WriteEndElement();
             }
@@ -55,9 +54,8 @@ namespace ZALDETIA.CommonLibrary
                 foreach (XmlNode childnode in hierarchiesNode.ChildNodes)
                 {
                     ClientGroupingChangeLog item = new ClientGroupingChangeLog();
-                    // Each item is loaded from the whole parent's InnerXml, not from its own
-                    // childnode, so every item gets the same input.
-                    item.LoadSerialization(hierarchiesNode.InnerXml);
+                    // Each item is loaded from its own childnode's XML.
+                    item.LoadSerialization(childnode.OuterXml);
                     this.Add(item);
                 }                
             }
