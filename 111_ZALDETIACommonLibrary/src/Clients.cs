@@ -233,10 +233,6 @@ namespace ZALDETIA.CommonLibrary
 			writer.WriteEndElement();
 			writer.WriteStartElement( "CreditCardExpirationDate" ); writer.WriteString( CreditCardExpirationDate ); writer.WriteEndElement();
 			writer.WriteStartElement( "CreditCardVerificationNumber" );
-			if( CreditCardVerificationNumber != null && CreditCardVerificationNumber.Length > 0 ) {
-				encryptedData = EncryptionTripleDES.EnCrypt( CreditCardVerificationNumber, m_EncryptionKey, m_EncryptionIV );
-				writer.WriteBase64( encryptedData, 0, encryptedData.GetLength( 0 ) );
-			}
 			writer.WriteEndElement();
 			writer.WriteStartElement( "ChildClientIDs" );
 			foreach( Guid clientID in ChildClientIDs ) {
@@ -558,11 +554,7 @@ namespace ZALDETIA.CommonLibrary
 				writer.Write( new byte[0] );
 			}
 			writer.Write( CreditCardExpirationDate );
-			if( CreditCardVerificationNumber != null && CreditCardVerificationNumber.Length > 0 ) {
-				writer.Write( EncryptionTripleDES.EnCrypt( CreditCardVerificationNumber, m_EncryptionKey, m_EncryptionIV ) );
-			} else {
-				writer.Write( new byte[0] );
-			}
+			writer.Write( new byte[0] );
 			writer.Write( CurrencyID );
 			writer.Write( UseCustomerListPriceCodes );
 			writer.Write( LastPricingUpdate );
