@@ -691,7 +691,7 @@ namespace ZALDETIA.CommonLibrary
                 xmlWriter.WriteAttributeString("Value", this.ShipMobilePhone);
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteStartElement("ShipDiscount");
-                xmlWriter.WriteAttributeString("Value", this.ShipDiscount.ToString());
+                xmlWriter.WriteAttributeString("Value", this.ShipDiscount.ToString(CultureInfo.InvariantCulture));
                 xmlWriter.WriteEndElement();
                 xmlWriter.WriteStartElement("ShipPaymentTerm");
                 xmlWriter.WriteAttributeString("Value", this.ShipPaymentTerm);
