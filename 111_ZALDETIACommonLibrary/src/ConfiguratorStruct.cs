@@ -238,12 +238,12 @@ namespace ZALDETIA.CommonLibrary
             myXmlTextWriter.WriteEndElement();
 
             myXmlTextWriter.WriteStartElement("SecondaryConfiguratorName");
-            myXmlTextWriter.WriteRaw(this.SecondaryConfiguratorName);
+            myXmlTextWriter.WriteString(this.SecondaryConfiguratorName);
             myXmlTextWriter.WriteEndElement();
 
 
             myXmlTextWriter.WriteStartElement("SecondaryClassName");
-            myXmlTextWriter.WriteRaw(this.SecondaryClassName);
+            myXmlTextWriter.WriteString(this.SecondaryClassName);
             myXmlTextWriter.WriteEndElement();
 
 
