@@ -164,7 +164,7 @@ namespace ZALDETIA.CommonLibrary
 
         public override int GetHashCode()
         {
-            return base.GetHashCode();
+            return m_gID.GetHashCode();
         }
 
         #region Binary serialization

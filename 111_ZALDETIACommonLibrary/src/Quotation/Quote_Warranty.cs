@@ -617,9 +617,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         /// <returns>Base method result.</returns>
         public override int GetHashCode()
         {
-            // Equality compares ID alone, but the hash is per reference, so equal items may hash
-            // differently and hash-based collections will not treat them as the same.
-            return base.GetHashCode();
+            // Equality compares ID alone, so the hash is taken from ID too.
+            return ID.GetHashCode();
         }
 
         /// <summary>
