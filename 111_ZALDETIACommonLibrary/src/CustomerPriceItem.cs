@@ -108,6 +108,7 @@ namespace ZALDETIA.CommonLibrary
             priceItem.ProfileSeriesCode = this.ProfileSeriesCode;
 
             priceItem.DiscountCodes = new DiscountCodeList(this.DiscountCodes);
+            priceItem.Clients = new ClientsList(this.Clients);
 
             priceItem.TieredThresholdType = this.TieredThresholdType;
             priceItem.TieredThresholdValue = this.TieredThresholdValue;
@@ -544,10 +545,9 @@ namespace ZALDETIA.CommonLibrary
 
             // <thresholdvalue>
             myXmlTextWriter.WriteStartElement("thresholdvalue", null);
-            // This number and the discount values are written with the current culture but parsed
-            // as invariant. Under a culture that uses a comma decimal separator, the round trip
-            // fails or reads a wrong value.
-            myXmlTextWriter.WriteString(TieredThresholdValue.ToString());
+            // This number and the discount values are written in invariant form to match the
+            // invariant parse in LoadSerialization.
+            myXmlTextWriter.WriteString(TieredThresholdValue.ToString(CultureInfo.InvariantCulture));
             myXmlTextWriter.WriteEndElement();
             // </thresholdvalue>
 
@@ -559,7 +559,7 @@ namespace ZALDETIA.CommonLibrary
 
             // <discountvalue>
             myXmlTextWriter.WriteStartElement("discountvalue", null);
-            myXmlTextWriter.WriteString(TieredDiscountValue.ToString());
+            myXmlTextWriter.WriteString(TieredDiscountValue.ToString(CultureInfo.InvariantCulture));
             myXmlTextWriter.WriteEndElement();
             // </discountvalue>
 
@@ -595,7 +595,7 @@ namespace ZALDETIA.CommonLibrary
                 myXmlTextWriter.WriteEndElement();
 
                 myXmlTextWriter.WriteStartElement("value");
-                myXmlTextWriter.WriteString(discountCode.Percent.ToString());
+                myXmlTextWriter.WriteString(discountCode.Percent.ToString(CultureInfo.InvariantCulture));
                 myXmlTextWriter.WriteEndElement();
 
                 myXmlTextWriter.WriteEndElement();
@@ -1021,7 +1021,7 @@ namespace ZALDETIA.CommonLibrary
 				}
 
 				List<ItemPrice> sortedList = itemPriceList.OrderBy(o => o.CustomerListPrice).ToList();
-				for (int i = 0; i < additionalUnits; i++)
+				for (int i = 0; i < additionalUnits && i < sortedList.Count; i++)
 				{
 					totalExtendedPrice += sortedList[i].CustomerListPrice;
 				}
@@ -1177,10 +1177,10 @@ namespace ZALDETIA.CommonLibrary
 				}
 
 				// Units are expanded one per quantity, sorted by price, and the cheapest are taken
-				// first. If additionalUnits is more than the number of units of the brand, the
-				// index runs past the end of the list.
+				// first. If additionalUnits is more than the number of units of the brand, every
+				// unit of the brand is taken.
 				List<ItemPrice> sortedList = allBrandItemsByPriceList.OrderBy(o => o.CustomerListPrice).ToList();
-				for (int i = 0; i < additionalUnits; i++)
+				for (int i = 0; i < additionalUnits && i < sortedList.Count; i++)
 				{
 					itemsWithAdditionalUnitsList.Add(sortedList[i]);
 				}
