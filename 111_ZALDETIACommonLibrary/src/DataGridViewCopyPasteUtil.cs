@@ -158,7 +158,11 @@ namespace ZALDETIA.CommonLibrary
           iRow++;
           // iRow was just incremented, so rows go after the current one. On an empty grid with no
           // current cell, iRow is -1 and the rows are inserted at index 0.
-          oGrid.Rows.Insert(iRow, lines.Length);
+          int iNewRows = lines.Count(l => l.Length > 0);
+          if (iNewRows > 0)
+          {
+            oGrid.Rows.Insert(iRow, iNewRows);
+          }
           // start at the first column
           iCol = 0;
         }
