@@ -165,8 +165,8 @@ namespace ZALDETIA.CommonLibrary.DealerVendor
 
                 return m_oIcon;
             }
-            // Setting null clears the image but keeps the previous IconComp bytes.
-            // GetSerialization writes IconComp, so the old icon is still saved.
+            // Setting null clears the image and the previous IconComp bytes.
+            // GetSerialization writes IconComp only when it holds data.
             set
             {
                 m_oIcon = value;
@@ -179,6 +179,10 @@ namespace ZALDETIA.CommonLibrary.DealerVendor
                     // raw format is re-encoded as PNG.
                     m_oIcon.Save(stream, this.GetSaveImageFormat(m_oIcon.RawFormat));
                     m_btIconComp = Zip.ZipData(stream.ToArray());
+                }
+                else
+                {
+                    m_btIconComp = null;
                 }
             }
         }
