@@ -29,8 +29,8 @@ namespace ZALDETIA.CommonLibrary
             writer.WriteString(this.ID.ToString());
             writer.WriteEndElement();
             writer.WriteStartElement("Name");
-            // Name and Completed are written raw, not escaped, while ID goes through WriteString.
-            writer.WriteRaw(this.Name);
+            // Completed is written raw, not escaped, while ID and Name go through WriteString.
+            writer.WriteString(this.Name);
             writer.WriteEndElement();
             writer.WriteStartElement("Completed");
             // bool.ToString gives "True" or "False", which Convert.ToBoolean in LoadSerialization
