@@ -79,7 +79,7 @@ namespace ZALDETIA.CommonLibrary
         {
             XmlDocument XMLDoc = new XmlDocument();
             XMLDoc.LoadXml(serialization);
-            this.LoadSerialization(XMLDoc.DocumentElement);
+            this.LoadSerialization(XMLDoc.DocumentElement.Name == "FENMEROBaseUnits" ? (XmlNode)XMLDoc : XMLDoc.DocumentElement);
         }
 
         /// <summary>
@@ -192,7 +192,7 @@ namespace ZALDETIA.CommonLibrary
         {
             XmlDocument XMLDoc = new XmlDocument();
             XMLDoc.LoadXml(serialization);
-            this.LoadSerialization(XMLDoc.DocumentElement);
+            this.LoadSerialization(XMLDoc.DocumentElement.Name == "FENMEROUnits" ? (XmlNode)XMLDoc : XMLDoc.DocumentElement);
         }
 
         /// <summary>
@@ -550,7 +550,7 @@ namespace ZALDETIA.CommonLibrary
         {
             XmlDocument XMLDoc = new XmlDocument();
             XMLDoc.LoadXml(serialization);
-            this.LoadSerialization(XMLDoc.DocumentElement);
+            this.LoadSerialization(XMLDoc.DocumentElement.Name == "FENMEROMullLocations" ? (XmlNode)XMLDoc : XMLDoc.DocumentElement);
         }
 
         /// <summary>
