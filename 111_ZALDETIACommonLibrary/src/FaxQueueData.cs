@@ -65,6 +65,7 @@ namespace ZALDETIA.CommonLibrary
 					ParentID = ParentID,
 					FaxDataParentIDType = FaxDataParentIDType,
 					FaxDataType = FaxDataType,
+					FaxEmailMethod = FaxEmailMethod,
 					FaxDataSource = FaxDataSource,
 					FaxStatus = FaxStatus,
 					QueueDate = QueueDate,
