@@ -494,9 +494,9 @@ namespace ZALDETIA.CommonLibrary
                             {
                                 case RoundDirection.Nearest:
 
-                                    // This compares the scaled value against 0.5, not its
-                                    // fractional part, so most values round up to the next step.
-                                    if (fDecNumerator >= .5)
+                                    // This compares the fractional part of the scaled value
+                                    // against 0.5.
+                                    if (fDecNumerator - iDecNumerator >= .5)
                                     {
                                         if (iDecNumerator > fDecNumerator)
                                         {
@@ -641,9 +641,9 @@ namespace ZALDETIA.CommonLibrary
                     break;
                 case RoundDirection.Nearest:
                     if (fraction < .5)
-                        ReturnVal = Math.Floor(ReturnVal);
+                        ReturnVal = Math.Truncate(ReturnVal);
                     else
-                        ReturnVal = Math.Ceiling(ReturnVal);
+                        ReturnVal = Math.Truncate(ReturnVal) + Math.Sign(ReturnVal);
                     break;
             } 
             ReturnVal *= Tolerance;
@@ -676,9 +676,9 @@ namespace ZALDETIA.CommonLibrary
                     break;
                 case RoundDirection.Nearest:
                     if (fraction < .5)
-                        ReturnVal = Math.Floor(ReturnVal);
+                        ReturnVal = Math.Truncate(ReturnVal);
                     else
-                        ReturnVal = Math.Ceiling(ReturnVal);
+                        ReturnVal = Math.Truncate(ReturnVal) + Math.Sign(ReturnVal);
                     break;
             }
             ReturnVal *= Tolerance;
@@ -787,9 +787,9 @@ namespace ZALDETIA.CommonLibrary
                     // At exactly half a step, Nearest rounds up in magnitude, so -2.5 steps gives
                     // -3.
                     if (fraction < .5)
-                        ReturnVal = (float)Math.Floor(ReturnVal);
+                        ReturnVal = (float)Math.Truncate(ReturnVal);
                     else
-                        ReturnVal = (float)Math.Ceiling(ReturnVal);
+                        ReturnVal = (float)(Math.Truncate(ReturnVal) + Math.Sign(ReturnVal));
                     break;
             }
             ReturnVal *= Tolerance;
@@ -1112,6 +1112,7 @@ namespace ZALDETIA.CommonLibrary
             {
                 string s = n[tokenIndex];
                 nToken = s.Trim(' ');
+                sResult = nToken;
                 if (!(String.IsNullOrEmpty(SourceMeasurementType)))
                 {
                     try
