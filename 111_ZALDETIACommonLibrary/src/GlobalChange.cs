@@ -24,6 +24,7 @@ namespace ZALDETIA.CommonLibrary
             //default values
 
             this.BrandID               = 0;
+            this.MatchUnanswered       = true;
             // A GlobalChange starts as a plain change rather than a preference, so
             // TreatAsPreference is false until PreferenceType is set.
             this.PreferenceType        = ConfiguratorPreferenceType.None;
