@@ -206,10 +206,10 @@ namespace ZALDETIA.CommonLibrary
         {
             if (rootNode != null)
             {
-                // Both Name and Value must hold text. An empty element has no FirstChild and
-                // throws NullReferenceException.
+                // Name must hold text. An empty Name element has no FirstChild and
+                // throws NullReferenceException; an empty Value element loads as an empty string.
                 Name = rootNode.SelectSingleNode("Name").FirstChild.Value.ToString();
-                Value = rootNode.SelectSingleNode("Value").FirstChild.Value.ToString();
+                Value = rootNode.SelectSingleNode("Value").InnerText;
             }
         }
 
