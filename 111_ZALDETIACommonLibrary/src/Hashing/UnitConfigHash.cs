@@ -922,8 +922,10 @@ namespace ZALDETIA.CommonLibrary.Hashing
 			public Window(int Wid, string Height, string Width, string StartX, string StartY, int Facing, 
 				QuestionList Questions, DimensionList Dimensions)
 			{
-				Questions = new QuestionList();
-				Dimensions = new DimensionList();
+				this.Questions = new QuestionList();
+				this.Dimensions = new DimensionList();
+
+				m_alGlassList = new GlassList();
 
 				m_iWid = Wid;
 				m_strHeight = Height;
@@ -1129,7 +1131,7 @@ namespace ZALDETIA.CommonLibrary.Hashing
 			public GrilleApp(){ Questions = new QuestionList();	}
 			public GrilleApp(int ID, QuestionList Questions)
 			{
-				Questions = new QuestionList();
+				this.Questions = new QuestionList();
 				m_iID = ID;
 				m_alQuestions = Questions;
 			}
@@ -1178,7 +1180,7 @@ namespace ZALDETIA.CommonLibrary.Hashing
 			}
 			public GrillePattern(int ID, QuestionList Questions)
 			{
-				Questions = new QuestionList();
+				this.Questions = new QuestionList();
 				m_alGrilleBars = new GrilleBarList();
 
 				m_iID = ID;
