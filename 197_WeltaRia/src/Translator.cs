@@ -53,7 +53,7 @@ namespace WeltaRia
 			this.FENMEROConnection = FENMEROConnection;
 			// A local (non-remote) translator owns and opens its connections here, and Dispose
 			// closes them only in that case.
-			KeepConnection = !IsRemote;
+			KeepConnection = IsRemote;
 
 			if (KeepConnection == false)
 			{
@@ -85,7 +85,7 @@ namespace WeltaRia
 			m_dictTranslations = new Dictionary<string, string>();
 			this.Connection = Connection;
 			this.FENMEROConnection = FENMEROConnection;
-			KeepConnection = !IsRemote;
+			KeepConnection = IsRemote;
 
 			if (KeepConnection == false)
 			{

@@ -60,15 +60,15 @@ namespace ZALDETIA.CommonLibrary.HelperClasses
             this.FENMEROConnection = FENMEROConnection;
 
             // Add this in to ensure that the connection will ALWAYS have its dispose called on it.
-            KeepConnection = !IsRemote;
+            KeepConnection = IsRemote;
 
             // Connections are opened here only when KeepConnection is false, which is when
-            // IsRemote is true. Dispose checks the same flag, so the open and the dispose calls
+            // IsRemote is false. Dispose checks the same flag, so the open and the dispose calls
             // stay paired.
             if (!KeepConnection)
             {
                 // Connection is used without a null check on this path, so it must not be null
-                // when IsRemote is true.
+                // when IsRemote is false.
                 if (Connection.State != ConnectionState.Open)
                 {
                     Connection.Open();
