@@ -1432,7 +1432,7 @@ namespace ZALDETIA.CommonLibrary.Invoicing
 
             // QuoteName
             writer.WriteStartElement("QuoteName");
-            writer.WriteString(this.QuoteName.ToString());
+            writer.WriteString(this.QuoteName);
             writer.WriteEndElement();
 
             // InvoiceNumber
