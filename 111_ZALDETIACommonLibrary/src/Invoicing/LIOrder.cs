@@ -961,9 +961,9 @@ namespace ZALDETIA.CommonLibrary.Invoicing
             xmlOut.WriteStartElement("LineItemSKUNumber"); xmlOut.WriteString(SKUNumber.ToString()); xmlOut.WriteEndElement();
             xmlOut.WriteStartElement("LineItemSKUDescription"); xmlOut.WriteString(SKUDescription.ToString()); xmlOut.WriteEndElement();
             xmlOut.WriteStartElement("LineItemMasterSKUNumber"); xmlOut.WriteString(LIMSKUNumber.ToString()); xmlOut.WriteEndElement();
-            // The master SKU description is written under the same element name as the master SKU
-            // number, so readers see two LineItemMasterSKUNumber elements.
-            xmlOut.WriteStartElement("LineItemMasterSKUNumber"); xmlOut.WriteString(LIMSKUDescription.ToString()); xmlOut.WriteEndElement();
+            // The master SKU description is written under its own element name, matching the
+            // line item SKU description.
+            xmlOut.WriteStartElement("LineItemMasterSKUDescription"); xmlOut.WriteString(LIMSKUDescription.ToString()); xmlOut.WriteEndElement();
 
             xmlOut.WriteStartElement("ManufacturingNotRequired"); xmlOut.WriteString(ManufacturingNotRequired.ToString()); xmlOut.WriteEndElement();
             xmlOut.WriteStartElement("Service"); xmlOut.WriteString(Service.ToString()); xmlOut.WriteEndElement();
