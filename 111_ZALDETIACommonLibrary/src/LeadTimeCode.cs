@@ -276,7 +276,7 @@ namespace ZALDETIA.CommonLibrary
 
         protected override Type ChildObjectType
         {
-            get { return typeof(WarrantyLength); }
+            get { return typeof(LeadTimeCode); }
         }
 
         public const string SerializationName = "LeadTimeCodeList";
