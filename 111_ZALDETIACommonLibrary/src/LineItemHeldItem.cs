@@ -195,7 +195,7 @@ namespace ZALDETIA.CommonLibrary
             writer.WriteOptimized(LineItemHeldItem.m_iBinarySerializeVersion);
             // The base call's return value is ignored here; the result comes from ReturnData below
             // once every field is written.
-            base.GetBinarySerialization(writer, CalledFromParent);
+            base.GetBinarySerialization(writer, true);
             writer.WriteOptimized(this.LineItemHeldItemID);
             writer.Write(this.Selected);
             writer.WriteOptimized((Int32)this.DeliveryMethod);
@@ -212,9 +212,9 @@ namespace ZALDETIA.CommonLibrary
             {
                 throw new Exception(SerializationReader.GetVersionMismatchMessage());
             }
-            // CalledFromParent is passed through as given, so on a standalone load the base closes
-            // the reader before the remaining fields are read.
-            base.LoadBinarySerialization(reader, CalledFromParent);
+            // The base is told it is called from a parent, so it leaves the reader open for the
+            // remaining fields; closing happens below.
+            base.LoadBinarySerialization(reader, true);
             this.LineItemHeldItemID = reader.ReadOptimizedInt32();
             this.Selected = reader.ReadBoolean();
             this.DeliveryMethod = (HeldItemDeliveryMethods)reader.ReadOptimizedInt32();
