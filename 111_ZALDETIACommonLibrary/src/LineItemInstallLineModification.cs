@@ -160,7 +160,11 @@ namespace ZALDETIA.CommonLibrary
             writer.WriteEndElement();
             //</Comment>
 
-            this.Installer.GetSerialization();
+            //<Installer>
+            writer.WriteStartElement("Installer");
+            writer.WriteString(this.Installer.GetSerialization());
+            writer.WriteEndElement();
+            //</Installer>
 
             //<Quantity>
             writer.WriteStartElement("Quantity");
@@ -221,7 +225,8 @@ namespace ZALDETIA.CommonLibrary
         {
             //<LineItemInstallLineModification>
             // <Charge>
-            this.Charge = Convert.ToDecimal(rootNode.SelectSingleNode("Charge").InnerText);
+            string sCharge = rootNode.SelectSingleNode("Charge").InnerText;
+            this.Charge = string.IsNullOrEmpty(sCharge) ? (decimal?)null : Convert.ToDecimal(sCharge);
             // </Charge>
 
             // <Comment>
@@ -229,11 +234,14 @@ namespace ZALDETIA.CommonLibrary
             // </Comment>
 
             // <Installer>
+            if (this.Installer == null)
+                this.Installer = new Installer();
             this.Installer.LoadSerialization(rootNode.SelectSingleNode("Installer").InnerText);
             // </Installer>
 
             // <Quantity>
-            this.Quantity = Convert.ToDecimal(rootNode.SelectSingleNode("Quantity").InnerText);
+            string sQuantity = rootNode.SelectSingleNode("Quantity").InnerText;
+            this.Quantity = string.IsNullOrEmpty(sQuantity) ? (decimal?)null : Convert.ToDecimal(sQuantity);
             // </Quantity>
 
             // <AppointmentID>
