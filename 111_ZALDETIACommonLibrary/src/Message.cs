@@ -237,6 +237,7 @@ namespace ZALDETIA.CommonLibrary
             bitFlags["MessageRead"] = MessageRead ;
             bitFlags["ProcessingFinished"] = ProcessingFinished;
             bitFlags["LocallyIssued"] =  LocallyIssued;
+            bitFlags["OverWriteLocalQuote"] = OverWriteLocalQuote;
             return bitFlags;
         }
 
@@ -254,6 +255,7 @@ namespace ZALDETIA.CommonLibrary
             MessageRead = flags["MessageRead"];
             ProcessingFinished = flags["ProcessingFinished"];
             LocallyIssued = flags["LocallyIssued"];
+            OverWriteLocalQuote = flags["OverWriteLocalQuote"];
         }
 
         #endregion
