@@ -171,6 +171,7 @@ namespace ZALDETIA.CommonLibrary
 		public override void Sort()
 		{
 			Sort(new MultiLevelBomComparer());
+			RebuildIndexByIDAndDescription();
 
 			foreach (MultilevelBom bom in this)
 			{
@@ -538,7 +539,7 @@ namespace ZALDETIA.CommonLibrary
 			string referenceID)
 		{
 			// Only suffix 0 is looked up, so when several children share name, description and
-			// reference ID, the first one added is returned.
+			// reference ID, the first one in the list is returned.
 			string key = MultilevelBomList.GetKeyForNameAndDescription(
 					assemblyName, assemblyDescription, referenceID, 0);
 
@@ -558,6 +559,26 @@ namespace ZALDETIA.CommonLibrary
 			}
 
 			return bom;
+		}
+
+		private void RebuildIndexByIDAndDescription()
+		{
+			_indexByIDAndDescription.Clear();
+			for (int i = 0; i < Count; i++)
+			{
+				MultilevelBom oBom = this[i];
+				if (oBom == null)
+					continue;
+
+				int index = 0;
+				string key = MultilevelBomList.GetKeyForNameAndDescription(oBom.Name, oBom.Description, oBom.ReferenceID, index);
+				while (_indexByIDAndDescription.ContainsKey(key))
+				{
+					index++;
+					key = MultilevelBomList.GetKeyForNameAndDescription(oBom.Name, oBom.Description, oBom.ReferenceID, index);
+				}
+				_indexByIDAndDescription.Add(key, i);
+			}
 		}
 
 		#endregion Multi Assembly Accessors
@@ -836,6 +857,7 @@ namespace ZALDETIA.CommonLibrary
 				// removed, so with two such children at indexes 1 and 3, only index 3 goes and
 				// index 1 stays in the list although it was left out of the XML.
 				RemoveAt(iIndex);
+				RebuildIndexByIDAndDescription();
 				iIndex = -1;
 			}
 
@@ -1441,7 +1463,7 @@ namespace ZALDETIA.CommonLibrary
 
                 for (int i = 0; i < this.Instructions.Count; i++)
                 {
-                    this.Parts[i].ClearAllBomExceptions();
+                    this.Instructions[i].ClearAllBomExceptions();
                 }
 
             }
