@@ -424,7 +424,7 @@ namespace ZALDETIA.CommonLibrary
 		public MultilevelBom this[int indexin]
 		{
 			get { return (MultilevelBom)base[indexin]; }
-			set { base[indexin] = value; }
+			set { base[indexin] = value; RebuildIndexByIDAndDescription(); }
 		}
 
 		/// <summary>

@@ -16,6 +16,7 @@ public class MultilevelBomList : ZALDETIAArrayList, IPkScriptHistory
     {
         // Sorts the assemblies by name, then each assembly, its parts and its instructions.
         base.Sort(new MultiLevelBomComparer());
+        RebuildIndexByIDAndDescription();
         foreach (MultilevelBom bomEntry in this)
         {
             bomEntry.Sort();
@@ -137,6 +138,7 @@ public class MultilevelBomList : ZALDETIAArrayList, IPkScriptHistory
         set
         {
             base[indexin] = value;
+            RebuildIndexByIDAndDescription();
         }
     }
     /// <summary>
@@ -172,7 +174,7 @@ public class MultilevelBomList : ZALDETIAArrayList, IPkScriptHistory
 
     public MultilevelBom GetAssemblyByNameAndDescription(string assemblyName, string assemblyDescription, string referenceID)
     {
-        // Counter 0 finds the first assembly added with these values.
+        // Counter 0 finds the first assembly in the list with these values.
         string key = GetKeyForNameAndDescription(assemblyName, assemblyDescription, referenceID, 0);
         return GetAssemblyByKey(key);
     }
@@ -189,6 +191,26 @@ public class MultilevelBomList : ZALDETIAArrayList, IPkScriptHistory
         }
 
         return assembly;
+    }
+
+    private void RebuildIndexByIDAndDescription()
+    {
+        _indexByIDAndDescription.Clear();
+        for (int i = 0; i < this.Count; i++)
+        {
+            MultilevelBom o = this[i];
+            if (o == null)
+                continue;
+
+            int countOfMatch = 0;
+            string key = GetKeyForNameAndDescription(o.Name, o.Description, o.ReferenceID, countOfMatch);
+            while (_indexByIDAndDescription.ContainsKey(key))
+            {
+                countOfMatch++;
+                key = GetKeyForNameAndDescription(o.Name, o.Description, o.ReferenceID, countOfMatch);
+            }
+            _indexByIDAndDescription.Add(key, i);
+        }
     }
 
     #endregion

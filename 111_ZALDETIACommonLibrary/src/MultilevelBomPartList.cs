@@ -65,6 +65,7 @@ public class MultilevelBomPartList : ZALDETIAArrayList, IPkScriptHistory
         set
         {
             base[indexin] = value;
+            RebuildIndexByIDAndDescription();
         }
     }
     /// <summary>
