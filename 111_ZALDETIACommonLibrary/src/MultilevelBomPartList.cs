@@ -6,7 +6,7 @@ namespace ZALDETIA.CommonLibrary;
 public class MultilevelBomPartList : ZALDETIAArrayList, IPkScriptHistory
 {
     /// <summary>
-    /// Maps an ID-and-description key to the position the part had when Add ran; only Add fills it.
+    /// Maps an ID-and-description key to the part's position in the list; Add fills it and Sort updates it.
     /// </summary>
     private Dictionary<string, int> _indexByIDAndDescription = new Dictionary<string, int>();
     private PkScriptHistoryList m_oScriptHistory = new PkScriptHistoryList("PartHistory");
@@ -18,6 +18,27 @@ public class MultilevelBomPartList : ZALDETIAArrayList, IPkScriptHistory
     public override void Sort()
     {
         base.Sort(new MultiLevelBomPartComparer());
+        RebuildIndexByIDAndDescription();
+    }
+
+    private void RebuildIndexByIDAndDescription()
+    {
+        _indexByIDAndDescription.Clear();
+        for (int i = 0; i < this.Count; i++)
+        {
+            MultilevelBomPart o = this[i];
+            if (o == null)
+                continue;
+
+            int countOfMatch = 0;
+            string key = GetKeyForIDAndDescription(o.ID, o.Description, countOfMatch);
+            while (_indexByIDAndDescription.ContainsKey(key))
+            {
+                countOfMatch++;
+                key = GetKeyForIDAndDescription(o.ID, o.Description, countOfMatch);
+            }
+            _indexByIDAndDescription.Add(key, i);
+        }
     }
 
     /// <summary>
@@ -102,7 +123,7 @@ public class MultilevelBomPartList : ZALDETIAArrayList, IPkScriptHistory
 
     public MultilevelBomPart GetPartByIDAndDescription(string partID, string partDescription)
     {
-        // Counter 0 finds the first part added with this ID and description.
+        // Counter 0 finds the first part in the list with this ID and description.
         string key = GetKeyForIDAndDescription(partID, partDescription, 0);
         return GetPartByKey(key);
     }
