@@ -40,30 +40,30 @@ public class clsNameValueVisible : WELLERIABinarySerialization, ICloneable
     }
 
     /// <summary>
-    /// The OverRide argument is not passed on, so this and every shorter overload build an item
-    /// with Override false.
+    /// The OverRide argument is passed on; every shorter overload builds an item with Override
+    /// false.
     /// </summary>
     public clsNameValueVisible(string n, string v, bool b, bool custom, bool OverRide)
-        : this(n, v, b, custom, false, v)
+        : this(n, v, b, custom, OverRide, v)
     {
     }
 
     /// <summary>
-    /// OverRide and the original-value argument are both dropped here; the value v is also used as
-    /// the original value.
+    /// OverRide and the original-value argument are both passed on; shorter overloads use the
+    /// value v as the original value.
     /// </summary>
     public clsNameValueVisible(string n, string v, bool b, bool custom, bool OverRide, string on)
-        : this(n, v, b, custom, false, v, string.Empty, 0F)
+        : this(n, v, b, custom, OverRide, on, string.Empty, 0F)
     {
     }
 
     public clsNameValueVisible(string n, string v, bool b, bool custom, bool OverRide, string on, string ItemNumber)
-        : this(n, v, b, custom, false, v, ItemNumber, 0F)
+        : this(n, v, b, custom, OverRide, on, ItemNumber, 0F)
     {
     }
 
     public clsNameValueVisible(string n, string v, bool b, bool custom, bool OverRide, string on, string ItemNumber, float modQuantity)
-        : this(n, v, b, custom, false, v, ItemNumber, modQuantity, PriceModOverrideType.Unknown)
+        : this(n, v, b, custom, OverRide, on, ItemNumber, modQuantity, PriceModOverrideType.Unknown)
     {
     }
 
@@ -73,19 +73,18 @@ public class clsNameValueVisible : WELLERIABinarySerialization, ICloneable
     }
 
     /// <summary>
-    /// SequenceID is not passed on, so items built through this overload or any shorter one get -1.
+    /// SequenceID is passed on; items built through any shorter overload get -1.
     /// </summary>
     public clsNameValueVisible(string n, string v, bool b, bool custom, bool OverRide, string on, string ItemNumber, float modQuantity, PriceModOverrideType ModOverrideType, int SequenceID)
-        : this(n, v, b, custom, OverRide, on, ItemNumber, modQuantity, ModOverrideType, -1, null, double.NaN)
+        : this(n, v, b, custom, OverRide, on, ItemNumber, modQuantity, ModOverrideType, SequenceID, null, double.NaN)
     {
     }
 
     /// <summary>
-    /// SequenceID, Grouper and ValueD are not passed on, so the item gets -1, an empty grouper, and
-    /// a value parsed from v.
+    /// SequenceID, Grouper and ValueD are passed on; a NaN ValueD means the value is parsed from v.
     /// </summary>
     public clsNameValueVisible(string n, string v, bool b, bool custom, bool OverRide, string on, string ItemNumber, float modQuantity, PriceModOverrideType ModOverrideType, int SequenceID, string Grouper, double ValueD)
-        : this(n, v, b, custom, OverRide, on, ItemNumber, modQuantity, ModOverrideType, -1, null, double.NaN, double.NaN)
+        : this(n, v, b, custom, OverRide, on, ItemNumber, modQuantity, ModOverrideType, SequenceID, Grouper, ValueD, double.NaN)
     {
     }
 
