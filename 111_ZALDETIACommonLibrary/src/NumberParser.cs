@@ -86,8 +86,8 @@ namespace ZALDETIA.CommonLibrary
                     return false;
                 return TryParseNumber(components[0], out parsed);
             }
-            // More than one inch mark throws rather than returning false.
-            throw new FormatException();
+            // More than one inch mark returns false.
+            return false;
         }
 
         /// <summary>
