@@ -397,10 +397,10 @@ namespace ZALDETIA.CommonLibrary
             /* Write current version */
             writer.WriteOptimized(m_iBinarySerializeVersion);
 
-            // ConformanceRules must be non-null here; the default constructor leaves it null, so
-            // such a session throws on save.
+            // ConformanceRules may be null (the default constructor leaves it null); an empty
+            // list is written in that case.
             this.TempTestCaseResults.GetBinarySerialization(writer);
-            this.ConformanceRules.GetBinarySerialization(writer);
+            (this.ConformanceRules ?? new PKConformanceRules.PKConformanceRuleList()).GetBinarySerialization(writer);
             writer.Write(this.ID);
             writer.Write(this.RunDate);
             writer.Write(this.Username);
