@@ -1393,12 +1393,12 @@ namespace ZALDETIA.CommonLibrary
 		TotalGuestPrice,
 		CustomerQuoteDiscount,
 		/// <summary>
-		/// The members before this one take implicit values 0 to 28, so DealerQuoteDiscount is 28
-		/// and TotalDealerSH = 29 repeats the implicit numbering. The members that follow continue
-		/// from 30. Adding a member above this point shifts the earlier values and can make two
-		/// members share a number.
+		/// The members before this one take implicit values 0 to 28. DealerQuoteDiscount is set to 43,
+		/// past the last member (CustomerPurchaseExtendedPrice, 42), so that TotalDealerSH keeps 29.
+		/// The members that follow continue from 30. Adding a member above this point shifts the
+		/// earlier values and can make two members share a number.
 		/// </summary>
-		DealerQuoteDiscount,
+		DealerQuoteDiscount = 43,
 		/// <summary>
 		/// Line Freight
 		/// </summary>

@@ -223,7 +223,7 @@ namespace DorroTo.LineItemControl
                 textBoxCustomerQuoteDiscounts.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = TotalDealerQuoteDiscount.ToString("C");
-                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.TotalDealerSH;
+                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.DealerQuoteDiscount;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 textBoxDealerQuoteDiscounts.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
