@@ -14,7 +14,7 @@ namespace ZALDETIA.AutoloaderLib
 		/// This function takes a string and returns a Triple DES encrypted
 		/// byte array.  Tripple DES is a symetric encryption scheme.
 		/// </summary>
-		/// <param name="Data">Data to encrypt (MUST BE ASCII CHARACTERS -- more or less)</param>
+		/// <param name="Data">Data to encrypt</param>
 		/// <returns>A byte array of Encrypted data.</returns>
 		public byte[] Encrypt(string Data)
 		{
@@ -30,11 +30,9 @@ namespace ZALDETIA.AutoloaderLib
 			//Create a cryptomemory stream of the encrypted data
 			CryptoStream cMS = new CryptoStream(oMS, tdes.CreateEncryptor(m_EncryptionKey, m_EncryptionIV), CryptoStreamMode.Write);
 
-			//Write in the data to encrypt.
-			for (int i = 0; i < Data.Length; i++)
-			{
-				cMS.WriteByte(Convert.ToByte(iData[i]));
-			}
+			//Write in the data to encrypt, as UTF-8 (the form Decrypt's callers read).
+			byte[] result = Encoding.UTF8.GetBytes(Data);
+			cMS.Write(result, 0, result.Length);
 			
 			cMS.FlushFinalBlock();
 			oMS.Flush();

@@ -22,8 +22,8 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
          MemoryStream FIL = new MemoryStream();
          CryptoStream EN = new CryptoStream(FIL, SEC.CreateEncryptor(m_EncryptionKey, m_EncryptionIV), CryptoStreamMode.Write);
 
-         for (int i = 0; i < Data.Length; i++)
-             EN.WriteByte(Convert.ToByte(B[i]));
+         byte[] DataUtf8 = System.Text.Encoding.UTF8.GetBytes(Data);
+         EN.Write(DataUtf8, 0, DataUtf8.Length);
 
          EN.FlushFinalBlock();
          FIL.Flush();
