@@ -6,11 +6,12 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 {
     public class BaseCampSharedFunctions
     {
-        public static void SetFileSecurity(string FilePath)
+        public static void SetFileSecurity(string FilePath, FileSystemRights UsersRights = FileSystemRights.FullControl)
         {
             try
             {
-                // This sets the directory so that the Users group can write 
+                // This sets the file so that the Users group gets UsersRights: by default it can write,
+                // as every user rewrites the shared data files; a config only they read gets Read.
                 // It can be called before the access/deny rule since it overrides the rule
                 SecurityIdentifier userSID = new SecurityIdentifier(WellKnownSidType.BuiltinUsersSid, null);
 
@@ -18,7 +19,7 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
                 FileSecurity fileSecurity = _fileinfo.GetAccessControl();
 
                 fileSecurity.AddAccessRule(new FileSystemAccessRule(userSID,
-                                                                  FileSystemRights.FullControl,
+                                                                  UsersRights,
                                                                   AccessControlType.Allow
                                                                   ));
                 _fileinfo.SetAccessControl(fileSecurity);

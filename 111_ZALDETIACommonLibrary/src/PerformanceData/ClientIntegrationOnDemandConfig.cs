@@ -110,7 +110,8 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
             BinaryWriter oWriter = new BinaryWriter(File.Open(Path, FileMode.Create));
             oWriter.Write(bytes);
             oWriter.Close();
-            BaseCampSharedFunctions.SetFileSecurity(Path);
+            // Users may read the config the integration job trusts, not replace it.
+            BaseCampSharedFunctions.SetFileSecurity(Path, System.Security.AccessControl.FileSystemRights.Read);
         }
 
         /// <summary>
