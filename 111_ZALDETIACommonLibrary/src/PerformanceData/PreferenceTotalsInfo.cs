@@ -105,7 +105,7 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
             if(AvgPerLine > 0)
             {
                 oWriter.WriteStartElement("AvgPerLine");
-                oWriter.WriteString(AvgPerLine.ToString());
+                oWriter.WriteString(AvgPerLine.ToString(CultureInfo.InvariantCulture));
                 oWriter.WriteEndElement();
             }
 
@@ -133,7 +133,7 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
             if (n != null) Preference = (PreferenceTypes)Convert.ToInt32(n.InnerText, CultureInfo.InvariantCulture);
 
             n = node.SelectSingleNode("AvgPerLine");
-            if (n != null) AvgPerLine = Convert.ToDouble(n.InnerText);
+            if (n != null) AvgPerLine = Convert.ToDouble(n.InnerText, CultureInfo.InvariantCulture);
         }
 
         #endregion
