@@ -505,7 +505,12 @@ namespace ZALDETIA.CommonLibrary.Preferences
                     oMatch = PrefListMatchXML(oUserPref, oXmlNode.FirstChild, translatingXml);
                     break;
                 case "Groups":
-                    oMatch = PrefListMatchXML(oUserPref, oXmlNode.FirstChild, translatingXml);
+                    foreach (XmlNode oChildNode in oXmlNode.ChildNodes)
+                    {
+                        oMatch = PrefListMatchXML(oUserPref, oChildNode, translatingXml);
+                        if (oMatch != null)
+                            break;
+                    }
                     break;
                 case "Group":
                     // Look for the Group name and Brand ID
