@@ -102,6 +102,7 @@ namespace ZALDETIA.CommonLibrary
             //      data to look for anyway. We don't want to wipe out an existing pricing modifier list because we are not supposed to use customer list price codes.
             // Further: We only want to use customer list price codes if we are talking about non-configurator lines or configurator child lines. Top level configurator
             //      lines aren't supposed to have individual prices component mods applied to them; they are supposed to use the total of the child pricing.
+            bool childUseCustomerListPriceCodes = useCustomerListPriceCodes;
             useCustomerListPriceCodes = useCustomerListPriceCodes && lineItem is clsLineItem && (lineItem.ConfiguratorType == ConfiguratorTypes.NoConfigurator
                                                                                                || lineItem.ConfiguratorType == ConfiguratorTypes.Part);
 
@@ -139,15 +140,14 @@ namespace ZALDETIA.CommonLibrary
             lineItem.ManufacturerExtendedPrice = ComputeExtendedPrice(lineItem.Quantity, lineItem.ManufacturerPrice);
             lineItem.ManufacturerExtendedCost = ComputeExtendedPrice(lineItem.Quantity, lineItem.ManufacturerCost);
 
-            // Children get the same settings, but useCustomerListPriceCodes has already been
-            // narrowed for this line, so a top-level configurator that turned it off also turns it
-            // off for all its children.
+            // Children get the same settings, with useCustomerListPriceCodes as it was passed in,
+            // before it was narrowed for this line, so each child narrows it for itself.
             if (recurseThroughChildren && lineItem.GetType() == typeof(clsLineItem))
             {
                 foreach (clsLineItem childLine in ((clsLineItem)lineItem).LineItems)
                 {
                     UpdateMargin(childLine, customerPriceItemList, twoStepUser, twoStepManager, markupType, quoteType,
-                                 useCustomerListPrice, respectPriceLock, recurseThroughChildren, useCustomerListPriceCodes,
+                                 useCustomerListPrice, respectPriceLock, recurseThroughChildren, childUseCustomerListPriceCodes,
                                  customerListPriceCodes, discountCodes, useBestDiscountCodePercentage, userContext,
                                  brandID, copyDealerPriceToCustomerPriceForManualLines, twoStepBasePriceType, 
                                  twoStepCompanyDiscounts, customerPricingPreferences);
@@ -605,8 +605,8 @@ namespace ZALDETIA.CommonLibrary
                     {
                         UpdateMarginSetAmountSavedByTieredPromotion(lineItem, tieredPromotion, ref bestTotalAmountSaved, ref bestPromoMods, ref bestCustomerPromotions);
                         // Once set, this stays true even if a later non-tiered promotion wins.
-                        // CustomerPrice below then subtracts the winner's savings from its
-                        // modifier total.
+                        // CustomerPrice below subtracts the savings only when the tiered
+                        // modifiers are the winner's.
                         activeTieredPromo = true;
                         continue;
                     }
@@ -631,7 +631,7 @@ namespace ZALDETIA.CommonLibrary
             if (bestTotalAmountSaved > double.MinValue)
             {
                 lineItem.PricingModifiersCustomerBase.AddRange(bestPromoMods);
-                if (activeTieredPromo)
+                if (activeTieredPromo && ReferenceEquals(bestPromoMods, lineItem.PricingModifiersCustomer))
                 {
                     // Tiered winners keep the full customer modifiers as their base, so the
                     // savings must be subtracted here. For example, modifiers totalling 500 and a
