@@ -257,7 +257,7 @@ namespace ZALDETIA.CommonLibrary
             {
                 CustomerPriceItem.Types types = item.DeterminePricingType();
                 //just like discounts, percentages cannot share an item with lists
-                if ((chosenType & CustomerPriceItem.Types.None) != 0 && types != chosenType)
+                if (chosenType != CustomerPriceItem.Types.None && types != chosenType)
                     continue;
 
                 DiscountCode bestCodeMatch = null;
