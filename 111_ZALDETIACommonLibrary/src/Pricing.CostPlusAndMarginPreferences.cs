@@ -186,6 +186,7 @@ namespace ZALDETIA.CommonLibrary
             {
                 WritePriceTrace("Aborted...");
                 WritePriceTrace("GetQuoteTotals", PriceTraceIndent.UnIndent);
+                returnValue = true;
             }
             return returnValue;
         }
