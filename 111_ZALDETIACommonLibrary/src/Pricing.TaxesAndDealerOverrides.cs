@@ -536,6 +536,10 @@ namespace ZALDETIA.CommonLibrary
                 {
                     newMarkupPercent = 0;
                 }
+                else
+                {
+                    newDealerPrice *= (markupType == MarkupTypes.Markup) ? (1.0 + newMarkupPercent) : (1.0 - newMarkupPercent);
+                }
 
                 if (markupAmount.HasValue)
                 {
@@ -591,6 +595,10 @@ namespace ZALDETIA.CommonLibrary
                 }
 
                 newMarkupAmount += markupAmount.Value;
+            }
+            else if (!applyUpdatesCumulatively)
+            {
+                newDealerPrice += (markupType == MarkupTypes.Markup) ? newMarkupAmount : -newMarkupAmount;
             }
 
             // Return new values (return by alteration of parameters isn't permitted during 'get' calls)...
