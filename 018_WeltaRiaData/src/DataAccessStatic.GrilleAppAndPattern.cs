@@ -231,7 +231,7 @@ namespace WeltaRia.Data
 				{
 					// NOTE: Have to reset here, since we could be using this same object several
 					// times and this could be a repeat check with different data.
-					searchKey.SetData(LinkedObjectsForProductGroups.GrilleApp, null, null, null, null);
+					searchKey.SetData(LinkedObjectsForProductGroups.GrilleApp, null, null, null, GAI);
 					// The CPFR result overrides whatever the product-group checks produced.
 					filterType = DataAccess.CPFRs.DetermineObjectRuleFilterType(searchKey);
 				}
@@ -421,7 +421,7 @@ namespace WeltaRia.Data
 				{
 					// NOTE: Have to reset here, since we could be using this same object several
 					// times and this could be a repeat check with different data.
-					searchKey.SetData(LinkedObjectsForProductGroups.GrillePattern, null, null, null, null);
+					searchKey.SetData(LinkedObjectsForProductGroups.GrillePattern, null, null, null, GPI);
 					filterType = DataAccess.CPFRs.DetermineObjectRuleFilterType(searchKey);
 				}
 				if ((filterType == FilteringTypes.NotFiltered || filterType == FilteringTypes.ShowedByCentralizedProductRules) && useCPFR_GBC)

@@ -285,11 +285,11 @@ namespace WeltaRia.Data
                     oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleApp, grilLoopvar.GAI);
                     oFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, grilLoopvar);
                 }
-                // The CPF object key here carries no IDs at all, so every grille app in the window
-                // gets the same result from this step.
+                // The CPF object key carries the grille app's id, so each grille app gets its own
+                // rule's result from this step.
                 if (bUseCPFObjectConstraintPlus)
                 {
-                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleApp, null, null, null, null);
+                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleApp, null, null, null, grilLoopvar.GAI);
                     oFilterType = CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
                 }
                 // The answer-level CPF check runs only if the grille is still visible after the
@@ -320,7 +320,7 @@ namespace WeltaRia.Data
                 }
                 if (bUseCPFGrillePatternConstraint)
                 {
-                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrillePattern, null, null, null, null);
+                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrillePattern, null, null, null, grilLoopvar.GPI);
                     oFilterType = CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
                 }
                 // As with grille apps, answer-level CPF runs only while the pattern is still NotFiltered

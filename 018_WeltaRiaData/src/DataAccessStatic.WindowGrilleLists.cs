@@ -153,7 +153,7 @@ namespace WeltaRia.Data
                             // Central rules run after the product-group checks and overwrite their
                             // result. A product-group result, filtered or not, can therefore
                             // be replaced here.
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleApp, null, null, null, null);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleApp, null, null, null, nGAI);
 
                             oFilteringType = DataAccess.CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
                         }
@@ -381,7 +381,7 @@ namespace WeltaRia.Data
                         {
                             // Central rules run after product-group filtering and take precedence
                             // over it.
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrillePattern, null, null, null, null);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrillePattern, null, null, null, nGPI);
 
                             oFilteringType = DataAccess.CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
                         }

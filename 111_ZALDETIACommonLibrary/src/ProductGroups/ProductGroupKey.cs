@@ -297,9 +297,9 @@ namespace ZALDETIA.CommonLibrary.ProductGroups
             {
                 case LinkedObjectsForProductGroups.GrillePattern:
                 case LinkedObjectsForProductGroups.GrilleApp:
-                    // Only the link type is stored. Every key of these types set through this
-                    // overload is therefore equal to every other.
-                    CopyToKeyData(Type, null, null, null, null, null);
+                    // The link type and the id in IntValue2 (where a rule keeps its grille app or
+                    // pattern) are stored.
+                    CopyToKeyData(Type, IntValue2, null, null, null, null);
                     break;
                 case LinkedObjectsForProductGroups.Question:
                 case LinkedObjectsForProductGroups.GrilleAppQuestion:
