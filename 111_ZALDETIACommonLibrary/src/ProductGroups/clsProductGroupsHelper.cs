@@ -35,8 +35,8 @@ namespace ZALDETIA.CommonLibrary.ProductGroups
         }
 
         /// <summary>
-        /// Builds the XML by string joining with no escaping, so a Name holding markup characters
-        /// gives malformed XML. Business segments are not written, and the date format uses the
+        /// Builds the XML by string joining, with the Name escaped for markup characters.
+        /// Business segments are not written, and the date format uses the
         /// current culture, unlike WriteProductGroupXML.
         /// </summary>
         public string SerializeProductGroup(clsProductGroup oPG)
@@ -46,7 +46,7 @@ namespace ZALDETIA.CommonLibrary.ProductGroups
             oXML.Append("\n");
             oXML.Append("<ID>" + oPG.ID.ToString() + "</ID>");
             oXML.Append("\n");
-            oXML.Append("<Name>" + oPG.Name + "</Name>");
+            oXML.Append("<Name>" + (oPG.Name ?? String.Empty).Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;") + "</Name>");
             oXML.Append("\n");
             // MinValue dates are written as 0001-01-01. When read back this parses to MinValue, so
             // an unset date stays unset.
@@ -280,10 +280,9 @@ namespace ZALDETIA.CommonLibrary.ProductGroups
                     if( oPG.AppliesToAllBusinessSegments() || String.IsNullOrEmpty(bizSegmentCode) || oPG.BusinessSegmentsThisAppliesTo.Contains(bizSegmentCode))
                     if (oPG.IsInclude == oPG.ClientList.Contains(ClientID)  &&  oPG.ProductGroupType == ProductGroupTypes.Normal)
                     {
-                        // Each matching Normal group overwrites the result, so the last matching
-                        // group in list order decides, not any match. Order of ProductGroups
-                        // therefore matters.
-                        bVisible = oPG.IsAvailableForQuote(refDate);
+                        // Any matching Normal group that is open for the date makes the object
+                        // visible, whatever the order of ProductGroups.
+                        bVisible = bVisible || oPG.IsAvailableForQuote(refDate);
                     }
                 }
             }
