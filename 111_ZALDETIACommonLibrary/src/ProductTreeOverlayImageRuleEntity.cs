@@ -63,8 +63,8 @@ namespace ZALDETIA.CommonLibrary
             TreeNodeType = reader.ReadByte();
             BrandId = reader.ReadInt32();
             ImageId = reader.ReadInt32();
-            StartDate = reader.ReadDateTime();
-            EndDate = reader.ReadDateTime();
+            StartDate = reader.ReadOptimizedDateTime();
+            EndDate = reader.ReadOptimizedDateTime();
 
             // When nested in a list the parent owns the reader, so only a standalone load closes
             // it.
