@@ -1137,11 +1137,9 @@ namespace ZALDETIA.CommonLibrary.Purchasing
                                         //need to use quantity to distributed the discounts 
                                         dPIvalue *= Convert.ToDecimal(ppg.Quantity * ppg.ConversionFactor);
                                         dPartInstructionValue += dPIvalue;
-                                        // This assigns instead of adding, so it replaces any
-                                        // discount already on the group. It is also the unscaled
-                                        // instruction value, not multiplied by Amount, unlike the
-                                        // value in DistributedDiscounts.
-                                        ppg.Discount = dPIvalue;
+                                        // This adds to any discount already on the group, scaled
+                                        // by Amount like the value in DistributedDiscounts.
+                                        ppg.Discount += (dPIvalue * Discount.Amount);
                                         Discount.DistributedDiscounts.Add(ppg, dPIvalue * Discount.Amount);
                                     }
                                 }
