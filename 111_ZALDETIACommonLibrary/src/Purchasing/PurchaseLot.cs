@@ -106,7 +106,7 @@ namespace ZALDETIA.CommonLibrary.Purchasing
             _Lot.DisplayedReceivedUnit = DisplayedReceivedUnit;
             _Lot.DisplayedReceivedUnitConversionFactor = DisplayedReceivedUnitConversionFactor;
             _Lot.SubLocationID = SubLocationID;
-            _Lot.OriginalSubLocationID = SubLocationID;
+            _Lot.OriginalSubLocationID = OriginalSubLocationID;
             return _Lot;
         }
 
