@@ -61,13 +61,13 @@ namespace ZALDETIA.CommonLibrary.Purchasing
 
 					if (OverReceiving)
 					{
-						if (OtherThreshold.OverReceivingPercentage == null && this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage < OtherThreshold.OverReceivingPercentage) return 1;
-						if (this.OverReceivingPercentage == null && this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage > OtherThreshold.OverReceivingPercentage) return -1;
+						if ((OtherThreshold.OverReceivingPercentage == null && this.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage < OtherThreshold.OverReceivingPercentage)) return 1;
+						if ((this.OverReceivingPercentage == null && OtherThreshold.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage > OtherThreshold.OverReceivingPercentage)) return -1;
 					}
 					else
 					{
-						if (OtherThreshold.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage < OtherThreshold.UnderReceivingPercentage) return 1;
-						if (this.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage > OtherThreshold.UnderReceivingPercentage) return -1;
+						if ((OtherThreshold.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage < OtherThreshold.UnderReceivingPercentage)) return 1;
+						if ((this.UnderReceivingPercentage == null && OtherThreshold.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage > OtherThreshold.UnderReceivingPercentage)) return -1;
 					}
 
 					// Same item and both tied to a vendor: no rank between them, so callers must
@@ -95,13 +95,13 @@ namespace ZALDETIA.CommonLibrary.Purchasing
 						{
 							if (OverReceiving)
 							{
-								if (OtherThreshold.OverReceivingPercentage == null && this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage < OtherThreshold.OverReceivingPercentage) return 1;
-								if (this.OverReceivingPercentage == null && this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage > OtherThreshold.OverReceivingPercentage) return -1;
+								if ((OtherThreshold.OverReceivingPercentage == null && this.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage < OtherThreshold.OverReceivingPercentage)) return 1;
+								if ((this.OverReceivingPercentage == null && OtherThreshold.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage > OtherThreshold.OverReceivingPercentage)) return -1;
 							}
 							else
 							{
-								if (OtherThreshold.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage < OtherThreshold.UnderReceivingPercentage) return 1;
-								if (this.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage > OtherThreshold.UnderReceivingPercentage) return -1;
+								if ((OtherThreshold.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage < OtherThreshold.UnderReceivingPercentage)) return 1;
+								if ((this.UnderReceivingPercentage == null && OtherThreshold.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage > OtherThreshold.UnderReceivingPercentage)) return -1;
 							}
 							return 0;
 						}
@@ -132,13 +132,13 @@ namespace ZALDETIA.CommonLibrary.Purchasing
 						{
 							if (OverReceiving)
 							{
-								if (OtherThreshold.OverReceivingPercentage == null && this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage < OtherThreshold.OverReceivingPercentage) return 1;
-								if (this.OverReceivingPercentage == null && this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage > OtherThreshold.OverReceivingPercentage) return -1;
+								if ((OtherThreshold.OverReceivingPercentage == null && this.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage < OtherThreshold.OverReceivingPercentage)) return 1;
+								if ((this.OverReceivingPercentage == null && OtherThreshold.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage > OtherThreshold.OverReceivingPercentage)) return -1;
 							}
 							else
 							{
-								if (OtherThreshold.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage < OtherThreshold.UnderReceivingPercentage) return 1;
-								if (this.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage > OtherThreshold.UnderReceivingPercentage) return -1;
+								if ((OtherThreshold.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage < OtherThreshold.UnderReceivingPercentage)) return 1;
+								if ((this.UnderReceivingPercentage == null && OtherThreshold.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage > OtherThreshold.UnderReceivingPercentage)) return -1;
 							}
 							return 0;
 						}
@@ -152,8 +152,9 @@ namespace ZALDETIA.CommonLibrary.Purchasing
 				}
 
 				// Category against a threshold without a category. That one may carry an item or a
-				// group, or be general. All of these return -1 here.
-				return -1;
+				// group, which ranks lower, or be general, which ranks higher.
+				if (OtherThreshold.ItemMasterID != null || OtherThreshold.ItemGroupID != null) return -1;
+				return 1;
 			}
 
 
@@ -168,13 +169,13 @@ namespace ZALDETIA.CommonLibrary.Purchasing
 				{
 					if (OverReceiving)
 					{
-						if (OtherThreshold.OverReceivingPercentage == null && this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage < OtherThreshold.OverReceivingPercentage) return 1;
-						if (this.OverReceivingPercentage == null && this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage > OtherThreshold.OverReceivingPercentage) return -1;
+						if ((OtherThreshold.OverReceivingPercentage == null && this.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage < OtherThreshold.OverReceivingPercentage)) return 1;
+						if ((this.OverReceivingPercentage == null && OtherThreshold.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage > OtherThreshold.OverReceivingPercentage)) return -1;
 					}
 					else
 					{
-						if (OtherThreshold.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage < OtherThreshold.UnderReceivingPercentage) return 1;
-						if (this.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage > OtherThreshold.UnderReceivingPercentage) return -1;
+						if ((OtherThreshold.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage < OtherThreshold.UnderReceivingPercentage)) return 1;
+						if ((this.UnderReceivingPercentage == null && OtherThreshold.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage > OtherThreshold.UnderReceivingPercentage)) return -1;
 					}
 					return 0;
 				}
