@@ -54,7 +54,7 @@ namespace ZALDETIA.CommonLibrary
 
         protected override Type ChildObjectType
         {
-            get { return typeof(LineItemWarranty); }
+            get { return typeof(QBMSAccount); }
         }
     }
 }
