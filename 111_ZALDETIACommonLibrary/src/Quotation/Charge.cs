@@ -829,6 +829,12 @@ namespace ZALDETIA.CommonLibrary.Quotation
                 oWriter.WriteString(Math.Round(CustomerExtendedPrice, 4).ToString(oformat));
                 oWriter.WriteEndElement();
             }
+            if (Quantity != 1)
+            {
+                oWriter.WriteStartElement("Quantity");
+                oWriter.WriteString(Quantity.ToString(oformat));
+                oWriter.WriteEndElement();
+            }
             oWriter.WriteStartElement("CustomerIsTaxable");
             oWriter.WriteString(CustomerIsTaxable.ToString());
             oWriter.WriteEndElement();
@@ -1129,6 +1135,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
             returnNode = node.SelectSingleNode("CustomerExtendedPrice");
             if (returnNode != null)
                 CustomerExtendedPrice = Double.Parse(returnNode.InnerText, oformat);
+            returnNode = node.SelectSingleNode("Quantity");
+            if (returnNode != null)
+                Quantity = Single.Parse(returnNode.InnerText, oformat);
             returnNode = node.SelectSingleNode("CustomerIsTaxable");
             if (returnNode != null)
                 Boolean.TryParse(returnNode.InnerText, out m_bCustomerIsTaxable);
