@@ -268,9 +268,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         /// <returns></returns>
         public override int GetHashCode()
         {
-            // Returns the reference hash, so two ColorCodes that are Equals usually hash
-            // differently; dictionary and set lookups by value do not find them.
-            return base.GetHashCode();
+            // Hashes the Code, which is what Equals compares, so equal ColorCodes hash alike.
+            return this.Code == null ? 0 : this.Code.GetHashCode();
         }
 
         /// <summary>
