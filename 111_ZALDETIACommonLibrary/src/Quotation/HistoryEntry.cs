@@ -250,7 +250,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
             xw.WriteEndElement();
 
             xw.WriteStartElement("QuoteLastModified");
-            xw.WriteString(this.QuoteLastModified.ToString());
+            xw.WriteString(this.QuoteLastModified.ToString("o", culture));
             xw.WriteEndElement();
 
             xw.WriteStartElement("DetailFK");
@@ -345,13 +345,16 @@ namespace ZALDETIA.CommonLibrary.Quotation
                 this.HistoryEntryDetailHeaderList.LoadSerialization(attrib.InnerText);
             }
 
-            // QuoteLastModified is written with the current culture's default format and read back
-            // with Convert.ToDateTime, so writing and reading under different cultures can fail or
-            // misparse.
+            // QuoteLastModified is written in the invariant round-trip format; older XML written with
+            // the current culture's default format falls back to Convert.ToDateTime.
             attrib = node.SelectSingleNode("QuoteLastModified");
             if (attrib != null)
             {
-              this.QuoteLastModified = Convert.ToDateTime(attrib.InnerText);
+              DateTime dtLastModified;
+              if (DateTime.TryParseExact(attrib.InnerText, "o", CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind, out dtLastModified))
+                this.QuoteLastModified = dtLastModified;
+              else
+                this.QuoteLastModified = Convert.ToDateTime(attrib.InnerText);
             }
 
             attrib = node.SelectSingleNode("DetailFK");
@@ -374,10 +377,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
             writer.WriteOptimized(Convert.ToInt32(this.HistoryAction));
             writer.Write(this.ID);
             writer.Write(this.MachineID);
-            ((BinaryWriter)writer).Write(this.Note);
+            ((BinaryWriter)writer).Write(this.Note ?? string.Empty);
             writer.Write(this.QuoteID);
             writer.WriteOptimized(this.Sequence);
-            ((BinaryWriter)writer).Write(this.UserName);
+            ((BinaryWriter)writer).Write(this.UserName ?? string.Empty);
             writer.WriteOptimized(Convert.ToInt32(this.Status));
             writer.WriteOptimized(Convert.ToInt16(this.HaveValidQuoteStatus));
             ((BinaryWriter)writer).Write(this.AdditionalDetail ?? string.Empty);
