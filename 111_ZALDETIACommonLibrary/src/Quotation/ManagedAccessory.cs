@@ -329,8 +329,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         }
 
         /// <summary>
-        /// Equality is by ID only, while GetHashCode uses the base hash, so equal objects can hash
-        /// differently in hashed collections.
+        /// Equality is by ID only, and GetHashCode uses the ID hash, so equal objects hash alike
+        /// in hashed collections.
         /// </summary>
         public override bool Equals(object obj)
         {
@@ -340,7 +340,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         }
         public override int GetHashCode()
         {
-            return base.GetHashCode();
+            return this.ID.GetHashCode();
         }
 
         #region BinarySerialization
