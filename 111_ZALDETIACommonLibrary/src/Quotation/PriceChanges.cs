@@ -395,15 +395,13 @@ namespace ZALDETIA.CommonLibrary.Quotation
                             this.TwoStepMarkupPercentage = (float)float.Parse(childNode.InnerText, format);
                             break;
                         case "FreightAmount":
-                            // Amounts held as doubles are parsed as floats here, so they come back
-                            // with float precision only.
-                            this.FreightAmt = (double)float.Parse(childNode.InnerText, format);
+                            this.FreightAmt = (double)double.Parse(childNode.InnerText, format);
                             break;
                         case "FreightPercentage":
                             this.FreightPct = (float)float.Parse(childNode.InnerText, format);
                             break;
                         case "LaborAmount":
-                            this.LaborAmt = (double)float.Parse(childNode.InnerText, format);
+                            this.LaborAmt = (double)double.Parse(childNode.InnerText, format);
                             break;
                         case "LaborPercentage":
                             this.LaborPct = (float)float.Parse(childNode.InnerText, format);
@@ -438,10 +436,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
                             this.DealerMarkupAmt = (float)float.Parse(childNode.InnerText, format);
                             break;
                         case "DealerPrice":
-                            this.DealerPrice = (double)float.Parse(childNode.InnerText, format);
+                            this.DealerPrice = (double)double.Parse(childNode.InnerText, format);
                             break;
                         case "DealerDiscount":
-                            this.DealerDiscount = (double)float.Parse(childNode.InnerText, format);
+                            this.DealerDiscount = (double)double.Parse(childNode.InnerText, format);
                             break;
                         case "DealerShippingCharge":
                             this.DealerShippingCharge = (float)float.Parse(childNode.InnerText, format);
@@ -881,14 +879,14 @@ namespace ZALDETIA.CommonLibrary.Quotation
                 if (this.DealerPrice != null && this.DealerPrice >= 0)
                 {
                     results = Pricing.ApplyDealerPriceOverride(priceItem, this.DealerPrice,
-                        quoteDiscount, quoteDiscountIncludesUserEnteredParts, quoteDiscountIncludesUserEnteredParts);
+                        quoteDiscount, canUpdateQuoteDiscount, quoteDiscountIncludesUserEnteredParts);
                 }
 
                 if (this.DealerDiscount != null)
                 {
                     results |= Pricing.ApplyDealerDiscountOverride(priceItem, this.DealerDiscount, 
                         applyDealerMarkupsEvenThoughOverriddenDealerPrice, modType, 
-                        quoteDiscount, quoteDiscountIncludesUserEnteredParts, quoteDiscountIncludesUserEnteredParts);
+                        quoteDiscount, canUpdateQuoteDiscount, quoteDiscountIncludesUserEnteredParts);
                 }
                                 
                 if (this.DealerMarkupPercentage != null || this.DealerMarkupAmt != null)
@@ -897,7 +895,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
                         this.DealerMarkupPercentage == null ? null : (double?)this.DealerMarkupPercentage, 
                         this.DealerMarkupAmt == null ? null : (double?)this.DealerMarkupAmt, applyDealerMarkupsCumulatively, 
                         applyDealerMarkupsEvenThoughOverriddenDealerPrice,
-                        quoteDiscount, quoteDiscountIncludesUserEnteredParts, quoteDiscountIncludesUserEnteredParts);
+                        quoteDiscount, canUpdateQuoteDiscount, quoteDiscountIncludesUserEnteredParts);
                 }
 
                 // The item is added every time a change succeeds, so applying changes twice to the
