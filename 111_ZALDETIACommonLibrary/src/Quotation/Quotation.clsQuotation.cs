@@ -1486,9 +1486,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
                             break;
 						case "DevFundEst":
                             decimal parseDecimalResult;
-						    // The current thread culture applies, not FormatProvider. A value that
+						    // The recorded culture in FormatProvider applies. A value that
 						    // does not parse keeps the previous DevFundEst.
-						    if(decimal.TryParse(oNode.InnerText, out parseDecimalResult))
+						    if(decimal.TryParse(oNode.InnerText, NumberStyles.Number, FormatProvider, out parseDecimalResult))
 						        this.DevFundEst = parseDecimalResult;
 						    break;
                         case "AssociatedProductGroups":

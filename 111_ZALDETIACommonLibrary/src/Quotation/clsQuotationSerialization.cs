@@ -2173,7 +2173,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
             if (SerializeEmptyFields || oRaw.DevFundEst != this.DevFundEst)
             {
                 w.WriteStartElement("DevFundEst");
-                w.WriteString(DevFundEst.ToString());
+                w.WriteString(DevFundEst.ToString(culture));
                 w.WriteEndElement();
             }
 
