@@ -260,10 +260,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
             var d = new DealerVendorQuote();
             d.QuoteID = QuoteID;
             d.VendorID = VendorID;
+            d.VendorQuoteStatus = VendorQuoteStatus;
             d.QuoteNumber = QuoteNumber;
             // Assigning through the setter parses the XML again, so the clone gets its own
-            // clsQuotation rather than sharing this one's. VendorQuoteStatus is not copied, so the
-            // clone keeps the default status.
+            // clsQuotation rather than sharing this one's.
             d.QuoteXML = QuoteXML;
             d.LineItemCount = LineItemCount;
             d.ErrorMessage = ErrorMessage;
@@ -282,9 +282,13 @@ namespace ZALDETIA.CommonLibrary.Quotation
             writer.WriteStartElement("VendorID");
             writer.WriteString(VendorID.ToString());
             writer.WriteEndElement();
+            writer.WriteStartElement("VendorQuoteStatus");
+            writer.WriteString(VendorQuoteStatus.ToString());
+            writer.WriteEndElement();
 
             // QuoteNumber is written only when it is non-empty, and LoadSerialization treats a
-            // missing element as optional. Every other element here is required on load.
+            // missing element as optional. Every other element here except VendorQuoteStatus is
+            // required on load.
             if (!string.IsNullOrEmpty(QuoteNumber))
             {
                 writer.WriteStartElement("QuoteNumber");
@@ -327,6 +331,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
             QuoteID = new Guid(n.InnerText);
             n = node.SelectSingleNode("VendorID");
             VendorID = int.Parse(n.InnerText);
+            n = node.SelectSingleNode("VendorQuoteStatus");
+            if (n != null) VendorQuoteStatus = (QuoteStatus)Enum.Parse(typeof(QuoteStatus), n.InnerText);
 
             n = node.SelectSingleNode("QuoteNumber");
             if (n != null) QuoteNumber = n.InnerText;
