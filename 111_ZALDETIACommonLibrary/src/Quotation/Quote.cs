@@ -45,18 +45,18 @@ namespace ZALDETIA.CommonLibrary.Quotation
 
             foreach (CustomerPriceItem custPriceItem in CustomerPriceItems)
             {
-                // The free units of each additional-units promotion add to the quantity total
-                // before the threshold test, and each such item seen raises the total for all
-                // items after it.
-                if (custPriceItem.TieredDiscountType == CustomerPriceItem.TieredDiscountTypes.AdditionalUnits)
+                // The free units of an additional-units promotion add to the quantity total for
+                // that promotion's own threshold test only.
+                int itemQuantityTotal = quantityTotal;
+                if (custPriceItem.BrandID == brandID && custPriceItem.TieredDiscountType == CustomerPriceItem.TieredDiscountTypes.AdditionalUnits)
                 {
-                    quantityTotal += Convert.ToInt32(custPriceItem.TieredDiscountValue);
+                    itemQuantityTotal = quantityTotal + Convert.ToInt32(custPriceItem.TieredDiscountValue);
                 }
 
                 if (custPriceItem.BrandID == brandID &&
                     (custPriceItem.Type & CustomerPriceItem.Types.Tiered) == CustomerPriceItem.Types.Tiered
                     && custPriceItem.TieredThresholdType == CustomerPriceItem.TieredThresholdTypes.Quantity
-                    && custPriceItem.TieredThresholdValue <= quantityTotal)
+                    && custPriceItem.TieredThresholdValue <= itemQuantityTotal)
                 {
                     results.Add(custPriceItem);
                     // Zero marks "no threshold found yet", so a promotion with a threshold of zero
