@@ -228,8 +228,12 @@ namespace ZALDETIA.CommonLibrary.Quotation
 
 
 
-            // The Tag property has no element here, so it survives binary serialization but is
-            // lost through XML.
+            if (def.Tag != Tag)
+            {
+                w.WriteStartElement("Tag");
+                w.WriteString(Tag);
+                w.WriteEndElement();
+            }
             if (def.IntegrationID != IntegrationID)
             {
                 w.WriteStartElement("IntegrationID");
@@ -333,6 +337,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
             if (xn != null)
             {
                 AdjustmentFactor = float.Parse(xn.InnerText, culture);
+            }
+            xn = node.SelectSingleNode("Tag");
+            if (xn != null)
+            {
+                Tag = xn.InnerText;
             }
             xn = node.SelectSingleNode("IntegrationID");
             if (xn != null)
@@ -438,10 +447,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
         /// <returns>A hash code for the current QuoteShippingInfo.</returns>
         public override int GetHashCode()
         {
-            // The hash is not derived from ClientShippingRecordID, so two records that Equals
-            // calls equal can hash differently, and hash-based collections may treat them as
-            // distinct.
-            return base.GetHashCode();
+            // The hash is derived from ClientShippingRecordID, so two records that Equals calls
+            // equal always hash the same.
+            return ClientShippingRecordID.GetHashCode();
         }
         #endregion Method Override
         #region Binary Serialization
