@@ -1677,10 +1677,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
             this.Tax3ClientsTaxCodeID = reader.ReadOptimizedInt32();
             this.Tax4ClientsTaxCodeID = reader.ReadOptimizedInt32();
             this.BrandID = reader.ReadOptimizedInt32();
-            // The writer used WriteOptimized for ProductCode while this uses
-            // BinaryReader.ReadString; the two encodings must agree for the following fields to
+            // The writer used WriteOptimized for ProductCode, so it is read with
+            // ReadOptimizedString; the two encodings must agree for the following fields to
             // line up.
-            this.ProductCode = ((System.IO.BinaryReader)reader).ReadString();
+            this.ProductCode = reader.ReadOptimizedString();
             DealerVendorID = reader.ReadOptimizedGuid();
 
             // Bit flags
