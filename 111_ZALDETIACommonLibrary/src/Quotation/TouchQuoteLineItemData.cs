@@ -70,7 +70,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		{
 			XmlDocument doc = new XmlDocument();
 			doc.LoadXml(serialization);
-			this.LoadSerialization(doc.DocumentElement);
+			this.LoadSerialization(doc);
 		}
 
 		public void LoadSerialization(XmlNode node)

@@ -284,7 +284,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		{
 			XmlDocument doc = new XmlDocument();
 			doc.LoadXml(serialization);
-			this.LoadSerialization(doc.DocumentElement);
+			this.LoadSerialization(doc);
 		}
 
 		public void LoadSerialization(XmlNode node)
@@ -471,10 +471,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		public TouchQuoteLineItemMasterData Clone()
 		{
 			// The two configuration byte arrays are copied by reference, so the clone shares them
-			// with this object. SecondMeasureStatus is not copied and keeps its default value.
+			// with this object. SecondMeasureStatus is copied with the other values.
 			var tqm = new TouchQuoteLineItemMasterData()
 				{
 					CustomLineName = this.CustomLineName,
+					SecondMeasureStatus = this.SecondMeasureStatus,
 					MisMatches = this.MisMatches.Clone(),
 					TabletInformation = this.TabletInformation.Clone(),
 					TakeoffData = this.TakeoffData.Clone(),
