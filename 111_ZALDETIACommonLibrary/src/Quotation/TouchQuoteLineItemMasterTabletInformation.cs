@@ -161,13 +161,15 @@ namespace ZALDETIA.CommonLibrary.Quotation
         }
 
         /// <summary>
-        /// Expects node to contain a TouchQuoteLineItemMasterTabletInformation child. If there is
-        /// none, aNode is null and the loop throws.
+        /// Expects node to be, or to contain, a TouchQuoteLineItemMasterTabletInformation element.
+        /// If there is none, nothing is loaded.
         /// </summary>
         public void LoadSerialization(XmlNode node)
         {
             IFormatProvider iCul = CultureInfo.InvariantCulture;
-            XmlNode aNode = node.SelectSingleNode("TouchQuoteLineItemMasterTabletInformation");
+            XmlNode aNode = node.Name == "TouchQuoteLineItemMasterTabletInformation" ? node : node.SelectSingleNode("TouchQuoteLineItemMasterTabletInformation");
+            if (aNode == null)
+                return;
             foreach (XmlNode childNode in aNode.ChildNodes)
             {
                 if (childNode.NodeType == XmlNodeType.Element)
