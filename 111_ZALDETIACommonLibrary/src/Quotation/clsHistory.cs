@@ -983,9 +983,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
             this.Discounts.GetBinarySerialization(writer);
             writer.Write(this.NumberOfPackages);
             writer.Write(this.TotalCustomerPrice);
-            // Written with plain Write but read back with ReadOptimizedString; both sides must
-            // stay compatible for the stream to stay aligned.
-            writer.Write(this.Status.ToString());
+            // Written with WriteOptimized because it is read back with ReadOptimizedString; both
+            // sides must stay compatible for the stream to stay aligned.
+            writer.WriteOptimized(this.Status.ToString());
             writer.Write(this.TotalCustomerDiscountAmount);
             writer.Write(this.SortOrderPosition);
             writer.Write(this.IntegrationStatus);
