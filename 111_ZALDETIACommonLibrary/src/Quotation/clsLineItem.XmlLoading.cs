@@ -1477,10 +1477,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
                             }
                             continue;
                         case "PricingComplete":
-                            // XmlNode.Value is always null for an element, and Convert.ToBoolean
-                            // returns false for a null string. So when this element is present,
-                            // PricingComplete always becomes false, whatever the element holds.
-                            this.PricingComplete = Convert.ToBoolean(xmlNode.Value);
+                            // The writer stores the value as the element's text.
+                            this.PricingComplete = Convert.ToBoolean(xmlNode.InnerText);
                             continue;
                         case "AppliedCustomerPromotionList":
                             this.AppliedCustomerPromotions.LoadSerialization(xmlNode);
