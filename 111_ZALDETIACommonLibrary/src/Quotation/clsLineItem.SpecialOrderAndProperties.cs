@@ -1957,12 +1957,15 @@ namespace ZALDETIA.CommonLibrary.Quotation
             //First set quantity 
             this.fQuantity = Quantity;
 
-            // With ComputeExtendedPrices set, the positive path recomputes extended prices from
+            // With ComputeExtendedPrices set, the path matching the quantity's sign recomputes extended prices from
             // the new quantity, but only for this item. Children are handled by the recursive loop
             // below, not by that call.
             if ( ComputeExtendedPrices )
             {
-                this.SetPricesQuantityPositive( ComputeExtendedPrices, false );
+                if ( Quantity < 0 )
+                    this.SetPricesQuantityNegative( ComputeExtendedPrices, false );
+                else
+                    this.SetPricesQuantityPositive( ComputeExtendedPrices, false );
             }
 
             if ( Recursive )
