@@ -637,6 +637,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
                     // stream it was built on.
                     var ms = new MemoryStream();
                     ms.Write(value, 0, value.Length);
+                    ms.Position = 0;
 
                     lock (m_oLock)
                     {

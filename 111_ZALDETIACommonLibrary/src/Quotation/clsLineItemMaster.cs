@@ -1767,6 +1767,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
                     // turn value of image into a memory stream and then into an image
                     MemoryStream ms = new MemoryStream();
                     ms.Write(value, 0, value.Length);
+                    ms.Position = 0;
                     if (imDrawing != null)
                     {
                         imDrawing.Dispose();
