@@ -612,6 +612,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
                     MemoryStream ms = new MemoryStream();
 
                     im.Save(ms, System.Drawing.Imaging.ImageFormat.Png);
+                    im.Dispose();
                     return ms.GetBuffer();
                 }
             }

@@ -1777,24 +1777,29 @@ namespace ZALDETIA.CommonLibrary.Quotation
                                     myXmlTextWriter.WriteStartElement("drawing");
                                     if (imDrawing != null)
                                     {
-                                        MemoryStream ms = new MemoryStream();
-                                        Bitmap cloneBmp;
-                                        // The bitmap is cloned under m_oLock and the clone is
-                                        // encoded outside the lock. The lock is therefore held
-                                        // only for the copy, and the PNG encoding works on a
-                                        // private bitmap.
-                                        lock (m_oLock)
+                                        using (MemoryStream ms = new MemoryStream())
                                         {
-                                            cloneBmp = ((Bitmap)this.imDrawing.Clone());
+                                            Bitmap cloneBmp;
+                                            // The bitmap is cloned under m_oLock and the clone is
+                                            // encoded outside the lock. The lock is therefore held
+                                            // only for the copy, and the PNG encoding works on a
+                                            // private bitmap.
+                                            lock (m_oLock)
+                                            {
+                                                cloneBmp = ((Bitmap)this.imDrawing.Clone());
+                                            }
+                                            // The drawing is always encoded as PNG, read back from the
+                                            // start of the stream, and written as base64 element
+                                            // content.
+                                            using (cloneBmp)
+                                            {
+                                                cloneBmp.Save(ms, System.Drawing.Imaging.ImageFormat.Png);
+                                            }
+                                            byte[] DrawingNative = new byte[ms.Length];
+                                            ms.Position = 0;
+                                            ms.Read(DrawingNative, 0, (int)ms.Length);
+                                            myXmlTextWriter.WriteBase64(DrawingNative, 0, DrawingNative.Length);
                                         }
-                                        // The drawing is always encoded as PNG, read back from the
-                                        // start of the stream, and written as base64 element
-                                        // content.
-                                        cloneBmp.Save(ms, System.Drawing.Imaging.ImageFormat.Png);
-                                        byte[] DrawingNative = new byte[ms.Length];
-                                        ms.Position = 0;
-                                        ms.Read(DrawingNative, 0, (int)ms.Length);
-                                        myXmlTextWriter.WriteBase64(DrawingNative, 0, DrawingNative.Length);
                                     }
                                     else
                                     {

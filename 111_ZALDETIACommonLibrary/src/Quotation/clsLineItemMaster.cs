@@ -1748,6 +1748,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
                     Bitmap bmp = (Bitmap)imDrawing.Clone();
                     MemoryStream myMemoryStream = new MemoryStream();
                     bmp.Save(myMemoryStream, ImageFormat.Png);
+                    bmp.Dispose();
                     return myMemoryStream.GetBuffer();
                 }
                 return null;
