@@ -1520,7 +1520,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 			{
 				numberAttribute = lineItemNode.SelectSingleNode("linenumber").Attributes[0];
 				sLineNumber = numberAttribute.Value;
-				sbLineNumbers.Append(sMasterNumber);
+				sbLineNumbers.Append(sLineNumber);
 				removedAttributes.Add(new GenerateHashCodeRemovedAttribute(numberAttribute, sLineNumber));
 				numberAttribute.Value = string.Empty;
 			}
@@ -4259,7 +4259,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
             if (!forHashing && m_sOriginalHashCode != null
                 && m_sOriginalHashCode.Trim().Length > 0 && !ExcludedFields.Contains("OriginalHashCode"))
             {
-                myXmlTextWriter.WriteString(sHashCode);
+                myXmlTextWriter.WriteString(m_sOriginalHashCode);
             }
             myXmlTextWriter.WriteEndElement();
 
@@ -5667,7 +5667,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
 			this.PKCultureID = reader.ReadOptimizedInt32();
 			this.IntegrationID = reader.ReadString();
 			this.M_eInitialConfigurationMethod = (InitialConfigurationMethods)reader.ReadInt32();
-			if (flags["ReorderDetails"]) { this.ReorderDetails.LoadBinarySerialization(reader); }
+			if (flags["ReorderDetails"])
+			{
+				this.ReorderDetails = new LineItemMasterReorderDetails();
+				this.ReorderDetails.LoadBinarySerialization(reader);
+			}
 			if (flags["AssociatedProductGroups"]) 
 			{
 				this.AssociatedProductGroups = reader.ReadList<string>(); 
