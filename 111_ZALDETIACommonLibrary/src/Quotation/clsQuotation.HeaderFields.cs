@@ -1157,7 +1157,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 			int iMaxMinorNumber = 0;
 			foreach(clsLineItem oSubLI in oLI.LineItems)
 				{
-				int OrigCount = CalculateMaxMinorNumber(oSubLI);
+				int OrigCount = Math.Max(oSubLI.Number, CalculateMaxMinorNumber(oSubLI));
 				if (OrigCount > iMaxMinorNumber)
 					iMaxMinorNumber = OrigCount;
 				}
