@@ -124,9 +124,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
                         // Narrows toward the earliest line item stop date. DateTime.MinValue in
                         // the stored field means no stop date yet, so the first line item with a
                         // real stop date replaces it. A line item whose stop date is MinValue
-                        // still wins the plain less-than test, which sets the field back to
-                        // MinValue.
-                        if (oLine.StopQuoteDate < this.m_dtStopQuoteDate
+                        // is skipped, so it never sets the field back to MinValue.
+                        if ((oLine.StopQuoteDate < this.m_dtStopQuoteDate && oLine.StopQuoteDate != DateTime.MinValue)
                             || (this.m_dtStopQuoteDate == DateTime.MinValue && oLine.StopQuoteDate != DateTime.MinValue))
                             m_dtStopQuoteDate = oLine.StopQuoteDate;
                     }
@@ -148,7 +147,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
                         // Same rule as StopQuoteDate. The earliest line item stop order date is
                         // kept, and MinValue in the field is replaced by the first non-MinValue
                         // line item date. Each read writes the result back into the field.
-                        if (oLine.StopOrderDate < this.m_dtStopOrderDate
+                        if ((oLine.StopOrderDate < this.m_dtStopOrderDate && oLine.StopOrderDate != DateTime.MinValue)
                             || (this.m_dtStopOrderDate == DateTime.MinValue && oLine.StopOrderDate != DateTime.MinValue))
                             m_dtStopOrderDate = oLine.StopOrderDate;
                     }
@@ -170,7 +169,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
                         // Same rule as StopQuoteDate. The earliest line item stop ship date is
                         // kept, and MinValue in the field is replaced by the first non-MinValue
                         // line item date. Each read writes the result back into the field.
-                        if (oLine.StopShipDate < this.m_dtStopShipDate
+                        if ((oLine.StopShipDate < this.m_dtStopShipDate && oLine.StopShipDate != DateTime.MinValue)
                             || (this.m_dtStopShipDate == DateTime.MinValue && oLine.StopShipDate != DateTime.MinValue))
                             m_dtStopShipDate = oLine.StopShipDate;
                     }
