@@ -160,8 +160,8 @@ namespace ZALDETIA.CommonLibrary
             myXmlTextWriter.WriteEndElement();
 
             myXmlTextWriter.WriteStartElement("FormattedAddressInfomation");
-            // Calling ToString() here throws if FormattedAddressInfomation is null.
-            myXmlTextWriter.WriteString(this.FormattedAddressInfomation.ToString());
+            // A null FormattedAddressInfomation is written as empty text.
+            myXmlTextWriter.WriteString(this.FormattedAddressInfomation);
             myXmlTextWriter.WriteEndElement();
 
             myXmlTextWriter.WriteStartElement("LogoID");
