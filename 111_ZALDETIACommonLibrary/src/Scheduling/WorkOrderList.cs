@@ -518,7 +518,7 @@ namespace ZALDETIA.CommonLibrary.Scheduling
                         }
                         else if(oIC is WorkOrder.clsSortBySalesOrderNumberThenLineNumber)
                         {
-                            bMatch = oSortedOrder.SalesOrderNumber == oPreSortedOrder.SalesOrderNumber;
+                            bMatch = oSortedOrder.SalesOrderNumber == oPreSortedOrder.SalesOrderNumber && oSortedOrder.LineNumber == oPreSortedOrder.LineNumber;
                         }
                         else if(oIC is WorkOrder.clsSortByScheduledStatus || oIC is WorkOrder.clsSortByScheduledStatusDesc)
                         {
