@@ -125,7 +125,7 @@ namespace ZALDETIA.CommonLibrary
         public void LoadXmlSerialization(XmlNode parentNode)
         {
             // Any node not named HistoryEntry is ignored silently. The string overload passes the
-            // document itself, whose name is "#document", so that path matches nothing.
+            // document's root element.
             if (parentNode.Name.Equals("HistoryEntry"))
             {
                 foreach (XmlNode childNode in parentNode.ChildNodes)
@@ -175,7 +175,7 @@ namespace ZALDETIA.CommonLibrary
             {
                 var doc = new XmlDocument();
                 doc.LoadXml(xml);
-                LoadXmlSerialization(doc);
+                LoadXmlSerialization(doc.DocumentElement);
             }
         }
 
