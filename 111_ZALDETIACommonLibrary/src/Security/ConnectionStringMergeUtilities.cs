@@ -145,7 +145,7 @@ namespace ZALDETIA.CommonLibrary.Security
                         }
                     }
                 }
-                else
+                else if (originalValue.Trim().Length > 0)
                 {
                     return original;
                 }
