@@ -53,7 +53,7 @@ namespace ZALDETIA.AutoloaderLib
         {
             System.Security.Cryptography.RijndaelManaged rm = new System.Security.Cryptography.RijndaelManaged();
             byte[] keyAndIv = System.Text.Encoding.UTF8.GetBytes(Key);
-            return new System.Security.Cryptography.CryptoStream(BackingStream, rm.CreateEncryptor(keyAndIv, keyAndIv), System.Security.Cryptography.CryptoStreamMode.Read);
+            return new System.Security.Cryptography.CryptoStream(BackingStream, rm.CreateDecryptor(keyAndIv, keyAndIv), System.Security.Cryptography.CryptoStreamMode.Read);
         }
 
         public void Encrypt(string stringToEncrypt, string filedest)

@@ -40,7 +40,7 @@ namespace ZALDETIA.CommonLibrary.Security
         {
             RijndaelManaged rmEncryption = new RijndaelManaged();
             byte[] Key = Encoding.UTF8.GetBytes(this.Key);
-            return new CryptoStream(BackingStream, rmEncryption.CreateEncryptor(Key, Key), CryptoStreamMode.Read);
+            return new CryptoStream(BackingStream, rmEncryption.CreateDecryptor(Key, Key), CryptoStreamMode.Read);
         }
 
         public void Encrypt(string stringToEncrypt, string filedest)
