@@ -570,16 +570,16 @@ namespace ZALDETIA.AutoloaderLib
         public static byte[] EnCrypt(string DataToEncrypt, byte[] EncryptionKey, byte[] EncryptionIV)
         {
             var tdsc = new TripleDESCryptoServiceProvider();
-            char[] CharArrayEncr = DataToEncrypt.ToCharArray();
+            byte[] CharArrayEncr = System.Text.Encoding.UTF8.GetBytes(DataToEncrypt);
 
             MemoryStream ms = new MemoryStream();
             CryptoStream cs = new CryptoStream(ms,
                tdsc.CreateEncryptor(EncryptionKey, EncryptionIV),
                CryptoStreamMode.Write);
 
-            for (int i = 0; i < DataToEncrypt.Length; i++)
+            for (int i = 0; i < CharArrayEncr.Length; i++)
             {
-                cs.WriteByte(Convert.ToByte(CharArrayEncr[i]));
+                cs.WriteByte(CharArrayEncr[i]);
             }
             cs.FlushFinalBlock();
             ms.Flush();

@@ -16,8 +16,8 @@ namespace ZALDETIA.CommonLibrary.Security
             //Declare a encryption Service
             var DES = new TripleDESCryptoServiceProvider();
 
-            //Get the data as an char array
-            var plaintext = DataToEncrypt.ToCharArray();
+            //Get the data as a UTF-8 byte array
+            var plaintext = Encoding.UTF8.GetBytes(DataToEncrypt);
 
             //Define memory stream which will be used to hold encrypted data.
             var objStream = new MemoryStream();
@@ -29,9 +29,9 @@ namespace ZALDETIA.CommonLibrary.Security
                 DES.CreateEncryptor(EncryptionKey, EncryptionIV), 
                 CryptoStreamMode.Write);
 
-            for (int i = 0; i < DataToEncrypt.Length; i++)
+            for (int i = 0; i < plaintext.Length; i++)
             {
-                encStream.WriteByte(Convert.ToByte(plaintext[i]));
+                encStream.WriteByte(plaintext[i]);
             }
 
             encStream.FlushFinalBlock();
