@@ -56,7 +56,7 @@ namespace ZALDETIA.CommonLibrary
         #region Other Overrides
         public override string ToString()
         {
-            return Lot.ToString();
+            return Lot ?? string.Empty;
         }
         #endregion Other Overrides
    
