@@ -180,6 +180,9 @@ namespace ZALDETIA.CommonLibrary
                 m_lShippingCalendarRows = new List<ShippingCalendarRow>();
                 foreach (XmlNode rowNode in rows)
                 {
+                    // The empty Row written for a calendar with no rows carries no data.
+                    if (!rowNode.HasChildNodes)
+                        continue;
                     ShippingCalendarRow row = new ShippingCalendarRow();
                     row.LoadXmlSerialization(rowNode);
                     m_lShippingCalendarRows.Add(row);
@@ -437,7 +440,7 @@ namespace ZALDETIA.CommonLibrary
             {
                 XmlDocument doc = new XmlDocument();
                 doc.LoadXml(xml);
-                LoadXmlSerialization(doc);
+                LoadXmlSerialization(doc.DocumentElement);
             }
         }
 
