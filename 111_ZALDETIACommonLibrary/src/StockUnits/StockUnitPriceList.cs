@@ -70,7 +70,7 @@ namespace ZALDETIA.CommonLibrary.StockUnits
 					if (returnObj.EffectiveTo != DateTime.MinValue)
 						returnObj = this[i];
 				}
-				else if (returnObj.EffectiveTo < this[i].EffectiveTo)
+				else if (returnObj.EffectiveTo != DateTime.MinValue && returnObj.EffectiveTo < this[i].EffectiveTo)
 					returnObj = this[i];
 			}
 
