@@ -311,7 +311,10 @@ namespace ZALDETIA.CommonLibrary
             using (Graphics createGraphics = this.CreateGraphics())
             {
                 // At 96 DPI the page zoom is 100%. At 144 DPI it is 150%.
-                wbLink.Document.Body.Style = string.Format("zoom:{0}%", Convert.ToInt32(100 * (createGraphics.DpiY / 96)));
+                if (wbLink.Document != null && wbLink.Document.Body != null)
+                {
+                    wbLink.Document.Body.Style = string.Format("zoom:{0}%", Convert.ToInt32(100 * (createGraphics.DpiY / 96)));
+                }
             }
         }
         #endregion
