@@ -435,12 +435,12 @@ namespace ZALDETIA.CommonLibrary
 
                                 }
                             }
-                            // Windowgroupings are read from the configuration parent, not from the
-                            // current group. In a room this runs once per window group against the
-                            // same nodes, so a change is added again under the same key and Add
-                            // throws.
-                            XmlNode nWindowingNode = newConfigParentNode.SelectSingleNode("windowgroupings");
-                            XmlNode oWindowingNode = oldConfigParentNode.SelectSingleNode("windowgroupings");
+                        }
+                            // Windowgroupings are read from the current group, so in a room each
+                            // window group compares only its own wrappings, even when it has no
+                            // windowsets.
+                            XmlNode nWindowingNode = typeNode.SelectSingleNode("windowgroupings");
+                            XmlNode oWindowingNode = matchingOldTypeNode.SelectSingleNode("windowgroupings");
 
                             if (nWindowingNode != null && oWindowingNode != null)
                             {
@@ -472,7 +472,6 @@ namespace ZALDETIA.CommonLibrary
                                     }
                                 }
                             }
-                        }
                     }
                 }
             }
