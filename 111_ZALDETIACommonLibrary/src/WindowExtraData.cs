@@ -267,7 +267,7 @@ namespace ZALDETIA.CommonLibrary
         }
 
         /// <summary>
-        /// Each child of the root becomes one WindowExtraData, whatever its element name; the root
+        /// Each element child of the root becomes one WindowExtraData, whatever its name; the root
         /// name is not checked.
         /// </summary>
         public WindowExtraDataList(string sXML)
@@ -282,10 +282,12 @@ namespace ZALDETIA.CommonLibrary
 
                 if (nodeWindows != null)
                 {
-                    // Whitespace or comment children also produce an entry, as each is passed as
-                    // its own XML fragment.
+                    // Only element children produce an entry, as each is passed as its own XML
+                    // fragment.
                     foreach (XmlNode nodeChild in nodeWindows.ChildNodes)
                     {
+                        if (nodeChild.NodeType != XmlNodeType.Element)
+                            continue;
                         WindowExtraData window = new WindowExtraData(nodeChild.OuterXml);
 
                         Add(window);
