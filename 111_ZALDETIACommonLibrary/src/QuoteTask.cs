@@ -528,7 +528,7 @@ namespace ZALDETIA.CommonLibrary
         protected override byte[] GetBinarySerialization(SerializationWriter writer, bool CalledFromParent)
         {
             writer.WriteOptimized(m_iBinarySerializeVersion);
-            base.GetBinarySerialization(writer, CalledFromParent);
+            base.GetBinarySerialization(writer, true);
             writer.WriteOptimized(m_iInstance);
             writer.WriteOptimized(this.SerializationGuid);
             writer.WriteOptimized(m_guidQuoteID);
@@ -559,7 +559,7 @@ namespace ZALDETIA.CommonLibrary
             if (iVersion != m_iBinarySerializeVersion)
                 throw new Exception(SerializationReader.GetVersionMismatchMessage());
 
-            base.LoadBinarySerialization(reader, CalledFromParent);
+            base.LoadBinarySerialization(reader, true);
             m_iInstance = reader.ReadOptimizedInt32();
             this.SerializationGuid = reader.ReadOptimizedGuid();
             m_guidQuoteID = reader.ReadOptimizedGuid();

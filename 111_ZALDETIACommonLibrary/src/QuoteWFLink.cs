@@ -192,7 +192,7 @@ namespace ZALDETIA.CommonLibrary
         protected override byte[] GetBinarySerialization(SerializationWriter writer, bool CalledFromParent)
         {
             writer.WriteOptimized(m_iBinarySerializeVersion);
-            base.GetBinarySerialization(writer, CalledFromParent);
+            base.GetBinarySerialization(writer, true);
             writer.WriteOptimized(ParentTask.Instance);
             writer.WriteOptimized(ParentTask.SerializationGuid);
             writer.WriteOptimized(ChildTask.Instance);

@@ -396,7 +396,7 @@ namespace ZALDETIA.CommonLibrary
             writer.WriteOptimized((short)m_iBinarySerializeVersion);
 
             //Do Base
-            base.GetBinarySerialization(writer, CalledFromParent);
+            base.GetBinarySerialization(writer, true);
 
             writer.WriteOptimized(this.m_iWorkflowID);
             writer.WriteOptimized(this.m_iGroupID);
