@@ -123,7 +123,9 @@ namespace ZALDETIA.CommonLibrary
 
 		public virtual object Clone()
 		{
-			return m_oArrayList.Clone();
+			ZALDETIAArrayList2 clone = (ZALDETIAArrayList2)MemberwiseClone(false);
+			clone.m_oArrayList = (SortedList)m_oArrayList.Clone();
+			return clone;
 		}
 
 		/// <summary>
@@ -140,7 +142,7 @@ namespace ZALDETIA.CommonLibrary
 
 		public override bool Equals(object obj)
 		{
-			return m_oArrayList.Equals(obj);
+			return object.ReferenceEquals(this, obj) || m_oArrayList.Equals(obj);
 		}
 
 		public virtual IEnumerator GetEnumerator()
