@@ -243,7 +243,7 @@ namespace ZALDETIA.CommonLibrary
 
         public override bool Equals(object obj)
         {
-            return m_oArrayList.Equals(obj);
+            return base.Equals(obj);
         }
 
         public virtual IEnumerator GetEnumerator()
@@ -359,10 +359,9 @@ namespace ZALDETIA.CommonLibrary
         public virtual void Reverse(int index, int count) { m_oArrayList.Reverse(index, count); }
 
         /// <summary>
-        /// SetRange, Sort and Reverse skip the index; SetRange replaces items without updating
-        /// their keys.
+        /// Sort and Reverse skip the index; SetRange drops it so the next key lookup rebuilds it.
         /// </summary>
-        public virtual void SetRange(int index, ICollection c) { m_oArrayList.SetRange(index, c); }
+        public virtual void SetRange(int index, ICollection c) { m_oArrayList.SetRange(index, c); m_oHashtable = null; }
 
         public virtual void Sort() { m_oArrayList.Sort(); }
         public virtual void Sort(IComparer comparer) { m_oArrayList.Sort(comparer); }
