@@ -313,7 +313,8 @@ namespace ZALDETIA.CommonLibrary
          // The empty and "." checks run first, so the conversion is never reached with those
          // inputs. Zero is rejected as well, which means the "0.0" default for a new part must be
          // changed before saving.
-         if(this.txtValue.Text.Trim() == "" || this.txtValue.Text.Trim() == "." || System.Convert.ToSingle(this.txtValue.Text) == 0)
+         float fValue;
+         if(this.txtValue.Text.Trim() == "" || this.txtValue.Text.Trim() == "." || !float.TryParse(this.txtValue.Text.Trim(), out fValue) || fValue == 0)
          {
             this.errorProvider1.SetError(this.txtValue, "Value must be filled with number");
             bRetValue = false;
