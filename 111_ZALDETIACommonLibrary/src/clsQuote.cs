@@ -206,14 +206,14 @@ public class QuotePricingTotals
 		myXmlTextWriter.WriteString(DealerUnitTotal.ToString("c"));
 		myXmlTextWriter.WriteEndElement();
 
-		// Because these decimal values also use the "c" format, their output text carries the
+		// Because this decimal value also uses the "c" format, its output text carries the
 		// culture's currency symbol and its decimal places.
 		myXmlTextWriter.WriteStartElement("SurTaxLimit");
 		myXmlTextWriter.WriteString(SurTaxLimit.ToString("c"));
 		myXmlTextWriter.WriteEndElement();
 
 		myXmlTextWriter.WriteStartElement("SurTaxRate");
-		myXmlTextWriter.WriteString(SurTaxRate.ToString("c"));
+		myXmlTextWriter.WriteString(SurTaxRate.ToString());
 		myXmlTextWriter.WriteEndElement();
 
 		myXmlTextWriter.WriteStartElement("TotalCustomerListPrice");
