@@ -28,8 +28,9 @@ namespace FENMERO.ParadigmSqlRetry
                 // never touches Connection never opens one.
                 if (m_oConnection == null)
                 {
-                    m_oConnection = new SqlConnection(m_sConnectionString);
-                    m_oConnection.Open();
+                    SqlConnection oConnection = new SqlConnection(m_sConnectionString);
+                    oConnection.Open();
+                    m_oConnection = oConnection;
                 }
                 return m_oConnection;
             }
