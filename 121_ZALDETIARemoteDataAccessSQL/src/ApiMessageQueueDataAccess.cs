@@ -33,7 +33,11 @@ internal static class ApiMessageQueueDataAccess
         cmd.Parameters.AddWithValue("@Path", path);
         cmd.Parameters.AddWithValue("@ApiMethod", "DELETE");
         cmd.Parameters.AddWithValue("@MethodData", DBNull.Value);
-        cmd.Parameters.AddWithValue("@TargetType", APIMessageAPITargetPathType.Main);
+
+        if (path.Contains("webmp"))
+            cmd.Parameters.AddWithValue("@TargetType", APIMessageAPITargetPathType.WebMP);
+        else
+            cmd.Parameters.AddWithValue("@TargetType", APIMessageAPITargetPathType.Main);
 
         cmd.ExecuteNonQuery();
     }
