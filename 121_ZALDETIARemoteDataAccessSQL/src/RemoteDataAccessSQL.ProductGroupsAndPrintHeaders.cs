@@ -623,9 +623,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             StringBuilder strUsers = new StringBuilder();
 
                             // Removes every assignment of this header whose user is not in
-                            // RelatedUsers. With an empty RelatedUsers the list becomes "NOT IN
-                            // ()", which SQL Server rejects, so the whole save fails for a header
-                            // with no related users.
+                            // RelatedUsers. With an empty RelatedUsers the list is an empty
+                            // subquery, so every assignment of the header is removed.
                             strUsers.Append("DELETE FROM UsersToQuotePrintHeaders WHERE UserID NOT IN (");
                             foreach (Guid relateduser in quoteHeader.RelatedUsers)
                             {
@@ -639,6 +638,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 // Drops the trailing comma left by the loop; with zero users there
                                 // is no comma to remove.
                                 strUsers.Remove(strUsers.Length - 1, 1);
+                            }
+                            else
+                            {
+                                strUsers.Append("SELECT UserID FROM UsersToQuotePrintHeaders WHERE 1 = 0");
                             }
                             strUsers.Append(") AND QuotePrintHeaderID=@QuotePrintHeaderID");
 
