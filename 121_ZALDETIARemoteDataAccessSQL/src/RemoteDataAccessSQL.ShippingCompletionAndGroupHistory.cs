@@ -50,7 +50,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 UNION All
                                 Select count(*) as TotalNumberOfChanges from ClientGroupingHistory", conn))
                 {
-                    comm.Parameters.AddWithValue("@UserID", gUserID);
+                    comm.Parameters.AddWithValue("@UserID", UserID);
 
                     using (SqlDataReader dr = comm.ExecuteReader())
                     {
@@ -670,8 +670,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
             {
                 List<ShippingCalendarRow> lRows = new List<ShippingCalendarRow>();
 
-                // These are declared once, outside the row loop, so a NULL column keeps the value
-                // read from the previous row rather than resetting.
+                // These are declared once, outside the row loop, and reset for each row so a NULL
+                // column gives the default value rather than the previous row's.
                 Guid gShippingCalendarRowID = Guid.Empty;
                 int iBranchID = -1;
                 DateTime dtCompletionDate = DateTime.MinValue;
@@ -694,6 +694,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         {
                             while (dr.Read())
                             {
+                                gShippingCalendarRowID = Guid.Empty;
+                                iBranchID = -1;
+                                dtCompletionDate = DateTime.MinValue;
+                                dtLoadDate = DateTime.MinValue;
+                                dtShipDate = DateTime.MinValue;
+                                strIntegrationID = null;
                                 if (dr["ID"] != DBNull.Value)
                                 {
                                     gShippingCalendarRowID = (Guid)dr["ID"];
