@@ -22,6 +22,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		{
 			// Every statement below runs in one retried transaction. The calendar row, its row
 			// deletes, updates, inserts and ERP sends all share it.
+			bool isNewCalendar = shippingCalendar.ID == Guid.Empty;
 			return m_oRetry.ExecuteWithRetry(delegate(SqlConnection conn, SqlTransaction trans)
 			{
 				using (SqlCommand c = new SqlCommand("", conn, trans))
@@ -48,7 +49,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 					else // Not deleted
 					{
 						// If the shipping calendar was flagged as new, generate a GUID and insert a new row.
-						if (shippingCalendar.ID == Guid.Empty)
+						if (isNewCalendar)
 						{
 							// The new ID is written back to the caller's object before the INSERT.
 							// If the transaction rolls back, the object still holds an ID that has
@@ -210,9 +211,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
 						{
 							while (reader.Read())
 							{
-								// These locals live outside the loop and are reset only once. A
-								// NULL column keeps the value from the previous row rather than
-								// Guid.Empty.
+								// These locals live outside the loop and are reset for every row,
+								// so a NULL column gives Guid.Empty.
+								oClientID = Guid.Empty;
+								oShippingCalendarID = Guid.Empty;
+								oShippingBranchID = Guid.Empty;
+								oClientShipAddressID = Guid.Empty;
 								oShippingCalendarAssociationID = (Guid)reader["ID"];
 								if (reader["ClientID"] != DBNull.Value)
 									oClientID = (Guid)reader["ClientID"];
@@ -638,10 +642,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
 					{
 						if (versionFilter.AllClients)
 						{
-							// This short cut is taken only if no newer rule seen so far restricted
-							// anyone. Rules come in list order, so a restricting rule later in the
-							// list is not counted here.
-							if (restrictedClientIDs.Count == 0)
+							// This short cut is taken only if no newer rule on a different publish
+							// version exists anywhere in the list.
+							if (restrictedClientIDs.Count == 0 && !versionFilterRules.Any(r => r.BrandVersion > pkVersion && GetPublishVersion(brandID, r.BrandVersion) != PublishVersion))
 							{
 								return GetClientsForBrand(brandID);
 							}
