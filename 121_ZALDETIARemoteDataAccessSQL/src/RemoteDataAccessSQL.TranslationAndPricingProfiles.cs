@@ -480,6 +480,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 //Notifies active clients that translation tables have changed.
                 UpdateUsersLastServerUpdate(conn, false, trans);
 
+                isSuccessful = true;
                 return isSuccessful;
             });
             }
