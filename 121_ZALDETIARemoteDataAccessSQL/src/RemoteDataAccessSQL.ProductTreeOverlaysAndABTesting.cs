@@ -575,7 +575,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 updateCommand.Parameters.Add("@Code", SqlDbType.VarChar, 50, "Code");
 
                 deleteCommand.Parameters.AddWithValue("@QuoteID", quotationID);
-                deleteCommand.Parameters.Add("@Code", SqlDbType.VarChar, 50);
+                deleteCommand.Parameters.Add("@Code", SqlDbType.VarChar, 50, "Code");
 
                 insertCommand.Parameters.AddWithValue("@QuoteID", quotationID);
                 insertCommand.Parameters.Add("@Code", SqlDbType.VarChar, 50, "Code");
