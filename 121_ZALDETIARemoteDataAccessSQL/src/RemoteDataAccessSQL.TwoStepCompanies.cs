@@ -417,6 +417,7 @@ namespace ZALDETIA.RemoteDataAccessSQL {
                         }
                     }
                 }
+                retVal = true;
                 return retVal;
             });
 
