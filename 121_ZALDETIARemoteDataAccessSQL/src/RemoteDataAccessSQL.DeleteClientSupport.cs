@@ -505,6 +505,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 while (ppreader.Read())
                 {
                     ppslim = new StandardLineItemMaster();
+                    iMinFields = STD_LIM_FIELDS;
 
                     // handle the unit drawings data
                     // Following Steps:
@@ -603,7 +604,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     if (fieldCount > iMinFields)
                     {
                         AdditionalFieldList afl = new AdditionalFieldList();
-                        for (int fld = STD_QUOTE_FIELDS; fld < fieldCount; fld++)
+                        for (int fld = iMinFields; fld < fieldCount; fld++)
                         {
                             if (ppreader[fld] != DBNull.Value)
                             {

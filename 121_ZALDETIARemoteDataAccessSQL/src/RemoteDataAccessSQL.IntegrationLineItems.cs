@@ -368,9 +368,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     if (sqlFieldCount > (fieldCount))
                     {
                         AdditionalFieldList list = new AdditionalFieldList();
-                        // Extra columns are read from index STD_QUOTE_FIELDS up to the last column
+                        // Extra columns are read from index fieldCount up to the last column
                         // the reader reports.
-                        for (int x = STD_QUOTE_FIELDS; x < sqlFieldCount; x++)
+                        for (int x = fieldCount; x < sqlFieldCount; x++)
                         {
                             if (sqlReader[x] != System.DBNull.Value)
                             {
