@@ -353,7 +353,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         // When drawings are not requested the three drawing columns are not
                         // counted, so the threshold for treating a row as having extra columns
                         // drops by three.
-                        fieldCount -= 3;
+                        fieldCount = STD_LI_FIELDS - 3;
                     }
 
 
