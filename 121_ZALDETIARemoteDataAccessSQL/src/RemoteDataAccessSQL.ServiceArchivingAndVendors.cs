@@ -87,13 +87,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         }
                     }
                     // With no rows the list stays "()", which is not valid SQL, so the rule query
-                    // would fail for an empty result.
+                    // is skipped for an empty result.
                     if (sIDString.EndsWith(", ")) sIDString = sIDString.TrimEnd(new char[] { ',', ' ' });
                     sIDString += ")";
 
                     // The rules query runs on the same connection after the first reader has been
                     // disposed, since an open reader would block a second command.
-                    if (!bLimitedInfo)
+                    if (!bLimitedInfo && templates.Count > 0)
                     {
                         sSQL = new StringBuilder();
                         sSQL.Append("select ConformanceRuleID, PKAutomationTemplateID from PKAutomationTemplateConformanceRules where PKAutomationTemplateID in ");
