@@ -554,9 +554,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			switch(version)
 			{
 				case QuoteRowSchemaVersions.Column:
-					// FlagMessage.GetType() throws NullReferenceException if the caller passes a
-					// null FlagMessage in the column layout.
-					ViewFieldForQuote(QuoteID, "FlagMessage", ref message, FlagMessage.GetType());
+					// The message column is read as a string whatever value the caller passes in.
+					ViewFieldForQuote(QuoteID, "FlagMessage", ref message, typeof(string));
 					FlagMessage = Convert.ToString(message);
 					break;
 				case QuoteRowSchemaVersions.Table:
