@@ -245,6 +245,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     sql = @"select ParentClientID, ClientID from ClientsToClients where ParentClientID = @ClientID OR ClientID = @ClientID";
                     cmd = new SqlCommand(sql, conn, tran);
                     CreateParams(cmd, "@ClientID", SqlDbType.UniqueIdentifier, options.ClientID);
+                    var links = new List<Tuple<bool, Guid>>();
                     using (SqlDataReader reader = await cmd.ExecuteReaderAsync())
                     {
                         while (reader.Read())
@@ -252,30 +253,35 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             //ClientID is the resource reference, so remove the qouteId!
                             bool removeRef = reader.GetGuid(reader.GetOrdinal("ClientID")) != options.ClientID;
 
-                            string table = "ClientsToClients";
-                            // Ordinal 0 is ParentClientID, from the column order of the select
-                            // above, so refID is always the parent of the link row, whichever side
+                            // Ordinal 0 is ParentClientID and ordinal 1 is ClientID, from the column
+                            // order of the select above, so refID is the side of the link row
                             // this client is on.
-                            Guid refID = reader.GetGuid(0);
-
-                            // The table name is a fixed literal wrapped in brackets and only the
-                            // ID is passed as a parameter; the column name comes from a two-way
-                            // choice, never from input.
-                            sql = String.Format("DELETE FROM {0} WHERE {1} = @refID", string.Format("[{0}]", table),
-                                (removeRef) ? "ParentClientID" : "ClientID");
-
-                            cmd = new SqlCommand(sql, conn, tran);
-                            CreateParams(cmd, "@refID", SqlDbType.UniqueIdentifier, refID);
-
-                            await cmd.ExecuteNonQueryAsync();
+                            links.Add(Tuple.Create(removeRef, reader.GetGuid(removeRef ? 0 : 1)));
                         }
+                    }
+
+                    foreach (var link in links)
+                    {
+                        bool removeRef = link.Item1;
+                        string table = "ClientsToClients";
+                        Guid refID = link.Item2;
+
+                        // The table name is a fixed literal wrapped in brackets and only the
+                        // ID is passed as a parameter; the column name comes from a two-way
+                        // choice, never from input.
+                        sql = String.Format("DELETE FROM {0} WHERE {1} = @refID", string.Format("[{0}]", table),
+                            (removeRef) ? "ParentClientID" : "ClientID");
+
+                        cmd = new SqlCommand(sql, conn, tran);
+                        CreateParams(cmd, "@refID", SqlDbType.UniqueIdentifier, refID);
+
+                        await cmd.ExecuteNonQueryAsync();
                     }
                 }
 
-                // Only deleteTables is walked here, so a table reaching allDeletionTables only
-                // through _clientAssociationTables is never deleted in this loop, and this check
-                // never skips anything.
-                foreach (string table in deleteTables)
+                // allDeletionTables is walked here, so the tables from _clientAssociationTables
+                // are deleted in this loop as well, and this check never skips anything.
+                foreach (string table in allDeletionTables)
                 {
                     // not needed for this method.
                     if (!allDeletionTables.Contains(table))
@@ -346,7 +352,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                     SendClientShipAddressDelete(ID);
                                 break;
                             // ClientsToPayTerms, ClientsToSalesRep and Discounts2Clients can only
-                            // reach this switch if they are in deleteTables, because only that
+                            // reach this switch if they are in allDeletionTables, because only that
                             // list builds tableResults.
                             case "ClientsToPayTerms":
                                 SendClientsToPayTermsUpdate(options.ClientID, new NameValue.NameGUIDList(), table.DeletedRecordIDs);
