@@ -28,6 +28,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <param name="updateClients">A <see cref="ClientShipData"/> containing client info</param>
         public override void SaveClientShipping(ClientShipData updateClients)
         {
+            ClientContactList deletedContacts = null;
+            ClientContactList savedContacts = null;
             m_oRetry.ExecuteWithRetry((conn, trans) =>
             {
                 // Everything inside this lambda, including the contact save, runs in one
@@ -224,7 +226,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 myCommand.Update(ds, "ClientsShipAddresses");
 
                 // Save the Contact Information
-                SaveClientContacts(updateClients.ID, updateClients.ClientContacts, conn, false, trans);
+                deletedContacts = SaveClientContacts(updateClients.ID, updateClients.ClientContacts, conn, false, trans);
+                if ((this.AppConfig != null) && this.AppConfig.DataSyncConfiguration.SyncClientDataToERP)
+                    savedContacts = GetClientContacts(updateClients.ID, false, conn, trans);
 
             }); ;
 
@@ -233,6 +237,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // used elsewhere.
             if (this.AppConfig.DataSyncConfiguration.SyncClientDataToERP)
             {
+                if (deletedContacts != null && savedContacts != null)
+                {
+                    this.SendClientContactsDelete(deletedContacts, false, updateClients.ID);
+                    this.SendClientContactsUpdate(savedContacts, false, updateClients.ID);
+                }
                 this.SendClientShipAddressUpdate(updateClients);
             }
         }
@@ -456,7 +465,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             }
         }
 
-        private void SaveClientContacts(Guid gClientID, ClientContactList alClientContacts, SqlConnection pplusConn, bool bForClient, SqlTransaction trans)
+        private ClientContactList SaveClientContacts(Guid gClientID, ClientContactList alClientContacts, SqlConnection pplusConn, bool bForClient, SqlTransaction trans)
         {
             // Get the contact in the DataBase, but not in the AlClientContacts
             ClientContactList alDeleteContacts = new ClientContactList();
@@ -526,13 +535,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 command.ExecuteNonQuery();
             }
 
-            if ((this.AppConfig != null) && (this.AppConfig.DataSyncConfiguration.SyncClientDataToERP))
-            {
-                this.SendClientContactsDelete(alDeleteContacts, bForClient, gClientID);
-                // Send the updated Client contacts to the ERP if Client ERP sync is enabled
-                ClientContactList orderContacts = GetClientContacts(gClientID, bForClient, pplusConn, trans);
-                this.SendClientContactsUpdate(orderContacts, bForClient, gClientID);
-            }
+            // The callers send the deleted and saved contacts to the ERP after their transaction commits.
+            return alDeleteContacts;
         }
         #endregion
 

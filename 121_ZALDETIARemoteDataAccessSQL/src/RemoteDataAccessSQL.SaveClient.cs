@@ -18,6 +18,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <param name="userId"></param>
         public override void SaveClient(ClientData updateClients, System.Guid userId)
         {
+            ClientContactList deletedContacts = null;
+            ClientContactList savedContacts = null;
             m_oRetry.ExecuteWithRetry((conn, trans) =>
             {
                 SqlDataAdapter oAdapter = new SqlDataAdapter(new SqlCommand("Select * from Clients where ClientID = @ClientID", conn, trans)
@@ -387,7 +389,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 UpdateUsersLastServerUpdate(conn, false, trans);
 
                 SaveCompanies(updateClients.ClientID, updateClients.Company, conn, trans);
-                SaveClientContacts(updateClients.ClientID, updateClients.ClientContacts, conn, true, trans);
+                deletedContacts = SaveClientContacts(updateClients.ClientID, updateClients.ClientContacts, conn, true, trans);
+                if (AppConfig != null && AppConfig.DataSyncConfiguration.SyncClientDataToERP)
+                    savedContacts = GetClientContacts(updateClients.ClientID, true, conn, trans);
                 if (!string.IsNullOrEmpty(updateClients.SerializedQuotingPreferences))
                 {
                     QuotingPreferences updateClientsPreferenes = new QuotingPreferences();
@@ -409,7 +413,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
             // do the outside of the retry block because we want to avoid retrying it if something goes wrong.
             if (AppConfig != null && AppConfig.DataSyncConfiguration.SyncClientDataToERP)
+            {
+                if (deletedContacts != null && savedContacts != null)
+                {
+                    SendClientContactsDelete(deletedContacts, true, updateClients.ClientID);
+                    SendClientContactsUpdate(savedContacts, true, updateClients.ClientID);
+                }
                 SendClientUpdate(updateClients);
+            }
         }
         #endregion
 
