@@ -515,7 +515,7 @@ namespace ZALDETIA.LocalDataAccess
                                 FROM ClientShipAddrDiscountEffectiveDates
                                 WHERE ClientShipAddrID=@ShipId
                                 AND NOT StartDate > @EffectiveDate
-                                AND NOT EndDate < @EffectiveDate
+                                AND (EndDate IS NULL OR NOT EndDate < @EffectiveDate)
                                 AND DiscountID IN (@DiscountIds)";
                 var sb = new StringBuilder();
                 foreach (Guid id in discountIds)

@@ -603,8 +603,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		#endregion
 
 		/// <summary>
-		/// Returns only the rows whose date range contains effectiveDate. A null EndDate fails "NOT
-		/// EndDate &lt; x" only when the comparison is true, so an open-ended row still matches.
+		/// Returns only the rows whose date range contains effectiveDate. A null EndDate is matched
+		/// explicitly with IS NULL, so an open-ended row still matches.
 		/// Rows are keyed by DiscountID, and Add throws if two rows for the same discount overlap
 		/// the date. An empty discountIds skips the query because "IN ()" is invalid SQL.
 		/// </summary>
@@ -625,7 +625,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 FROM ClientShipAddrDiscountEffectiveDates
                                 WHERE ClientShipAddrID=@ShipId
                                 AND NOT StartDate > @EffectiveDate
-                                AND NOT EndDate < @EffectiveDate
+                                AND (EndDate IS NULL OR NOT EndDate < @EffectiveDate)
                                 AND DiscountID IN (" + idParams.ToString() + ")", conn))
 				{
 					cmd.Parameters.Add(new SqlParameter("ShipId", shippingId));
