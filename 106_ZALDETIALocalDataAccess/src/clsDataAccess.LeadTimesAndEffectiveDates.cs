@@ -373,7 +373,7 @@ namespace ZALDETIA.LocalDataAccess
                                 FROM ClientDiscountEffectiveDates
                                 WHERE ClientID = @ClientId
                                 AND NOT StartDate > @EffectiveDate
-                                AND NOT EndDate < @EffectiveDate
+                                AND (EndDate IS NULL OR NOT EndDate < @EffectiveDate)
                                 AND DiscountID IN (@DiscountIds)";
                 // IDs are written into the SQL as literals in the provider's GUID syntax, because
                 // one parameter cannot hold a list. With two IDs the text becomes "a,b," and the
@@ -453,7 +453,7 @@ namespace ZALDETIA.LocalDataAccess
                 var stSQL = @"SELECT PresetDiscountID, Value, StartDate, EndDate, LastUpdated 
                                 FROM PresetDiscountEffectiveDates
                                 WHERE NOT StartDate > @EffectiveDate 
-                                AND NOT EndDate < @EffectiveDate
+                                AND (EndDate IS NULL OR NOT EndDate < @EffectiveDate)
                                 AND PresetDiscountID IN (@PresetIds)";
                 var sb = new StringBuilder();
                 foreach (Guid id in presetIds)

@@ -257,13 +257,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     discountParams.Add("@DiscountId" + i);
 
                 // "NOT StartDate > d" keeps rows whose start is on or before d. Under SQL's
-                // three-valued logic, a NULL end makes "NOT EndDate < d" unknown, so rows with a
-                // NULL EndDate are not returned by this filter.
+                // three-valued logic, a NULL end makes "NOT EndDate < d" unknown, so a NULL
+                // EndDate is tested separately and such open-ended rows are returned.
                 using (SqlCommand dCmd = new SqlCommand("SELECT DiscountID, Value, PresetDiscountID, StartDate, EndDate, LastUpdated " +
                                 "FROM ClientDiscountEffectiveDates" +
                                 " WHERE ClientID = @ClientId " +
                                 "AND NOT StartDate > @EffectiveDate " +
-                                "AND NOT EndDate < @EffectiveDate " +
+                                "AND (EndDate IS NULL OR NOT EndDate < @EffectiveDate) " +
                                 "AND DiscountID IN (" + String.Join(",", discountParams.ToArray()) + ")", conn))
                 {
                     dCmd.Parameters.Add(new SqlParameter("ClientId", clientId));
@@ -316,7 +316,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 using (SqlCommand dCmd = new SqlCommand("SELECT PresetDiscountID, Value, StartDate, EndDate, LastUpdated " +
                                 "FROM PresetDiscountEffectiveDates" +
                                 " WHERE NOT StartDate > @EffectiveDate " +
-                                "AND NOT EndDate < @EffectiveDate " +
+                                "AND (EndDate IS NULL OR NOT EndDate < @EffectiveDate) " +
                                 "AND PresetDiscountID IN (" + String.Join(",", presetParams.ToArray()) + ")", conn))
                 {
                     dCmd.Parameters.Add(new SqlParameter("EffectiveDate", effectiveDate));
