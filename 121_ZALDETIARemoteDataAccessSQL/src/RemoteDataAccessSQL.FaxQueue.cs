@@ -146,7 +146,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // Expects an open connection from the caller and does not close it. It returns an
             // empty list when no secondary targets exist.
             FaxQueueSecondaryList SecList = new FaxQueueSecondaryList();
-            using (SqlCommand cmdFaxSec = new SqlCommand("Select * from FaxQueueSecondary where ID = @ID", pplusConn))
+            using (SqlCommand cmdFaxSec = new SqlCommand("Select * from FaxQueueSecondary where FaxQueueID = @ID", pplusConn))
             {
                 cmdFaxSec.CommandTimeout = CommandTimeOut;
                 cmdFaxSec.CommandType = CommandType.Text;
@@ -277,15 +277,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // list is passed to the ERP sync.
                     List<Guid> oDeletedClientToPayTermsIDs = new List<Guid>();
 
-                    //Delete all of the ClientToPayTermss associated with the client ID
-                    DeleteClientToPayTerms(conn, ClientID, trans);
-
-                    // With an empty alData the client ends up with no pay terms at all: the delete
-                    // above still runs and nothing is inserted.
-                    if (alData.Count > 0)
+                    // With an empty alData the client ends up with no pay terms at all: every stored
+                    // pay term is listed as removed, the delete below still runs and nothing is
+                    // inserted.
                     {
                         // This runs inside the same transaction as the delete, so the select sees
-                        // the post-delete state of ClientsToPayTerms.
+                        // the pre-delete state of ClientsToPayTerms.
                         using (SqlCommand cmd = new SqlCommand("SELECT * FROM ClientsToPayTerms where ClientID = @ClientID", conn, trans))
                         {
                             cmd.Parameters.AddWithValue("@ClientID", ClientID);
@@ -308,6 +305,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                     oDeletedClientToPayTermsIDs.Add(Guid.Parse(drCompare["PayTermsID"].ToString()));
                                 }
                             }
+
+                            //Delete all of the ClientToPayTermss associated with the client ID
+                            DeleteClientToPayTerms(conn, ClientID, trans);
 
                             // One row is added per entry. Duplicate IDs in alData produce
                             // duplicate inserts, which will fail if the table has a composite key.

@@ -277,7 +277,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         //NOTE: the use of pplusconn in the method is a second connection to the same DB
         private void DeleteFaxQueueSecondary(Guid FaxQueueID, SqlConnection pplusConn, SqlTransaction trans)
         {
-            SqlCommand myCmd = new SqlCommand("delete from FaxQueueSecondary where ID = @ID",
+            SqlCommand myCmd = new SqlCommand("delete from FaxQueueSecondary where FaxQueueID = @ID",
                 pplusConn, trans);
             myCmd.Parameters.AddWithValue("@ID", FaxQueueID);
             myCmd.ExecuteNonQuery();
