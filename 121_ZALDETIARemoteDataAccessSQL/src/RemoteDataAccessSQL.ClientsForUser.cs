@@ -556,8 +556,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 }
                                 else
                                 {
-                                    // This branch casts ClientName without a DBNull check.
-                                    oE.Name = ((string) oSqlDR["ClientName"]).Trim();
+                                    // Convert.ToString turns a DBNull ClientName into an empty string.
+                                    oE.Name = Convert.ToString(oSqlDR["ClientName"]).Trim();
                                 }
                             }
                             else
