@@ -622,7 +622,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 						user.UserID = (Guid)dr["UserID"];
 						user.UserName = (string)dr["UserName"];
 						if (dr["Salt"] != DBNull.Value)
-							user.HashedPassword = (byte[])dr["Salt"];
+							user.Salt = (byte[])dr["Salt"];
 
 						if (dr["HashedPassword"] != DBNull.Value)
 							user.HashedPassword = (byte[])dr["HashedPassword"];
