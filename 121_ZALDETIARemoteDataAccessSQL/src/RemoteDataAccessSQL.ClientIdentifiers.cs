@@ -293,7 +293,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 return m_oRetry.ExecuteWithRetry(delegate(SqlConnection conn)
                {
                    List<Guid> clientIDList = new List<Guid>();
-                   string query = "SELECT ChildClientID FROM ClientsToClients WHERE (Deleted = NULL OR Deleted = 0) AND ClientID = '" + ParentClientID.ToString() + "'";
+                   string query = "SELECT ChildClientID FROM ClientsToClients WHERE (Deleted IS NULL OR Deleted = 0) AND ClientID = '" + ParentClientID.ToString() + "'";
                    using (SqlCommand myCommand = new SqlCommand(query, conn))
                    {
                        myCommand.CommandTimeout = CommandTimeOut;
@@ -336,12 +336,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
                    if (!IsManufacturer)
                    {
                        cmdText = cmdText + "INNER JOIN UsersToClients ON Clients.ClientID = UsersToClients.ClientID WHERE " +
-                           "UsersToClients.UserID = '" + UserID.ToString() + "' AND (ClientsToClients.Deleted = NULL OR " +
+                           "UsersToClients.UserID = '" + UserID.ToString() + "' AND (ClientsToClients.Deleted IS NULL OR " +
                            "ClientsToClients.Deleted = 0)";
                    }
                    else
                    {
-                       cmdText = cmdText + " WHERE (ClientsToClients.Deleted = NULL OR " +
+                       cmdText = cmdText + " WHERE (ClientsToClients.Deleted IS NULL OR " +
                            "ClientsToClients.Deleted = 0)";
                    }
 
@@ -390,12 +390,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
                    if (!IsManufacturer)
                    {
                        cmdText = cmdText + "INNER JOIN UsersToClients ON Clients.ClientID = UsersToClients.ClientID WHERE " +
-                           "UsersToClients.UserID = '" + UserID.ToString() + "' AND (ClientsToClients.Deleted = NULL OR " +
+                           "UsersToClients.UserID = '" + UserID.ToString() + "' AND (ClientsToClients.Deleted IS NULL OR " +
                            "ClientsToClients.Deleted = 0)";
                    }
                    else
                    {
-                       cmdText = cmdText + " WHERE (ClientsToClients.Deleted = NULL OR " +
+                       cmdText = cmdText + " WHERE (ClientsToClients.Deleted IS NULL OR " +
                            "ClientsToClients.Deleted = 0)";
                    }
                    using (SqlCommand myCommand = new SqlCommand(cmdText, conn))
