@@ -657,12 +657,17 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         public ZALDETIA.IDataAccess.IDataAccess GetPKVendorDataAccess(int vendorID)
         {
-            // This read happens outside the lock, so it can run while
-            // GetPKVendorDataAccess(vendor) is adding an entry. A miss falls through to the locked
-            // path.
-            if (m_oPKVendorClientDAs != null && m_oPKVendorClientDAs.ContainsKey(vendorID))
+            // This read takes the same lock as GetPKVendorDataAccess(vendor), so it cannot run
+            // while an entry is being added. A miss falls through to the locked path.
+            RemoteDataAccessSQL cachedDA = null;
+            lock (m_oLockObject)
             {
-                return m_oPKVendorClientDAs[vendorID];
+                if (m_oPKVendorClientDAs != null)
+                    m_oPKVendorClientDAs.TryGetValue(vendorID, out cachedDA);
+            }
+            if (cachedDA != null)
+            {
+                return cachedDA;
             }
             else
             {
