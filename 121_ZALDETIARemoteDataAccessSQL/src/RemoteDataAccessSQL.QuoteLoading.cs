@@ -388,10 +388,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         oSetupCharge.Tax3 = Convert.ToDouble(reader["Tax3"]);
                         oSetupCharge.Tax4 = Convert.ToDouble(reader["Tax4"]);
                         oSetupCharge.TwoStepMarkupAmt = Convert.ToSingle(reader["TwoStepMarkupAmt"]);
-                        // TwoStepMarkupPct is filled from the TwoStepMarkupAmt column, so after a
-                        // load it holds the same number as TwoStepMarkupAmt and not a percentage
-                        // read from the row.
-                        oSetupCharge.TwoStepMarkupPct = Convert.ToSingle(reader["TwoStepMarkupAmt"]);
+                        // TwoStepMarkupPct is filled from its own TwoStepMarkupPct column.
+                        oSetupCharge.TwoStepMarkupPct = Convert.ToSingle(reader["TwoStepMarkupPct"]);
                         oSetupCharge.TwoStepPrice = Convert.ToSingle(reader["TwoStepPrice"]);
                         oSetupCharge.DealerFreight = Convert.ToSingle(reader["DealerFreight"]);
                         oSetupCharge.DealerHandling = Convert.ToSingle(reader["DealerHandling"]);
