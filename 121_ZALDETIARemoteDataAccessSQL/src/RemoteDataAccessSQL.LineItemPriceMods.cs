@@ -339,10 +339,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         private void UpdateLineItemPromotions(clsLineItem oLI, SqlConnection pplusConn, long? lineItemIDInt, SqlTransaction trans)
         {
-            // A line with no promotions returns early, so any promotions already stored for it are
-            // left as they are.
+            // A line with no promotions has any promotions already stored for it deleted, then
+            // returns early.
             if (oLI.AppliedPromotions.Count == 0)
+            {
+                DeleteLineItemPromotions(lineItemIDInt, pplusConn, trans);
                 return;
+            }
 
             // Existing rows are deleted first and then reinserted inside the same transaction, so
             // a failed insert rolls back the delete as well.
