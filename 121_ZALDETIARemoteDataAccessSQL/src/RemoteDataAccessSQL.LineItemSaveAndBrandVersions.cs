@@ -367,10 +367,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         cmd.Parameters.AddWithValue("@PKVersion", PKVersion);
                         using (SqlDataReader r = cmd.ExecuteReader())
                         {
-                            // Only the first matching row is read, so the list holds at most one
-                            // brand ID.
-                            if (r.Read() && !r.IsDBNull(0))
-                                results.Add(r.GetInt32(0));
+                            // Every matching row is read, and null brand IDs are skipped.
+                            while (r.Read())
+                                if (!r.IsDBNull(0))
+                                    results.Add(r.GetInt32(0));
                         }
                     }
                 }
@@ -432,6 +432,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             else
                                 GlobalSettings["EnableCatalogVersionFilteringRules"].Value = Enabled.ToString();
 
+                            dr.Close();
                             return true;
                         }
                     }
