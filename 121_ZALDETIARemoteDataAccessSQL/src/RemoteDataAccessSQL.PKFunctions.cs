@@ -60,11 +60,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             if (!alreadyExists)
                             {   // unlisted stuff always gets let through
                                 int iBrandID = pkDLLInfo.BrandID;
-                                // This filter is the reverse of the stored-dependency path: here a
+                                // This filter matches the stored-dependency path: here a
                                 // DLL entry is kept when its brand is unlisted (0), when there is
-                                // no brand filter, or when its brand is not among BrandsToCheck. A
+                                // no brand filter, or when its brand is among BrandsToCheck. A
                                 // null BrandsToCheck lets every entry through.
-                                if ((iBrandID == 0) || (BrandsToCheck == null) || !BrandsToCheck.Contains(iBrandID))
+                                if ((iBrandID == 0) || (BrandsToCheck == null) || BrandsToCheck.Contains(iBrandID))
                                 {
                                     PKBrandDependencies pkdep = dependencies.GetPKBrandDependencies(extraPKVersion);
                                     if (pkdep == null)
@@ -86,12 +86,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                         // call, so a cycle that leads back to it stops at this
                                         // check rather than recursing again.
                                         AlreadyChecked.Add(extraPKVersion);
-                                        // The recursion starts with a new, empty AlreadyChecked
-                                        // list, so only the outer list guards against expanding
-                                        // the same version twice at this level. Results from the
-                                        // recursion come back with extraPKVersion itself already
-                                        // removed.
-                                        PKBrandDependenciesList parentsDependencies = GetUsedPKVersions(ConfiguratorID, new int[] { extraPKVersion }, new List<int>(), BrandsToCheck, conn, trans);
+                                        // The recursion shares the same AlreadyChecked list, so
+                                        // a version is not expanded twice anywhere in the call.
+                                        // Results from the recursion come back with
+                                        // extraPKVersion itself already removed.
+                                        PKBrandDependenciesList parentsDependencies = GetUsedPKVersions(ConfiguratorID, new int[] { extraPKVersion }, AlreadyChecked, BrandsToCheck, conn, trans);
                                         foreach (PKBrandDependencies parentPK in parentsDependencies)
                                         {
                                             PKBrandDependencies pk2 = dependencies.GetPKBrandDependencies(parentPK.PKVersion);
