@@ -495,9 +495,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     object status = cmd.ExecuteScalar();
 
                     string verificationStatus;
-                    // Only null is checked here. A DBNull scalar turns into "" and Enum.Parse then
-                    // throws ArgumentException.
-                    if (status != null)
+                    // A null or DBNull scalar falls back to None.
+                    if (status != null && status != System.DBNull.Value)
                     {
                         verificationStatus = status.ToString();
                     }

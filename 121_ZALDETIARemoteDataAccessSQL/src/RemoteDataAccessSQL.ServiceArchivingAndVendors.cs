@@ -618,7 +618,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             {
                 conn = new SqlConnection(m_ConnectionString);
                 conn.Open();
-                // NA is returned when the procedure gives no row.
+                // NA is returned when the procedure gives no row or a NULL status.
                 Quotation.QuoteVerificationStatuses result = Quotation.QuoteVerificationStatuses.NA;
 
                 using (SqlCommand command = new SqlCommand("GetQuoteVerificationStatus", conn))
@@ -631,7 +631,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     using (SqlDataReader reader = command.ExecuteReader())
                     {
                         //should only be one
-                        if (reader.Read())
+                        if (reader.Read() && reader["QuoteVerificationStatus"] != DBNull.Value)
                         {
                             result = (Quotation.QuoteVerificationStatuses)(Convert.ToByte(reader["QuoteVerificationStatus"]));
                         }
