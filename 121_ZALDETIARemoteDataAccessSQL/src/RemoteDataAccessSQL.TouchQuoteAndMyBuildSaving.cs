@@ -289,6 +289,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         oComm.Parameters.Add("@AssessmentPKCultureID", SqlDbType.Int).Value = DBNull.Value;
                         oComm.Parameters.Add("@AssessmentUnitConfigurationComp", SqlDbType.VarBinary).Value = DBNull.Value;
                         oComm.Parameters.Add("@AssessmentStackedUnitConfigurationComp", SqlDbType.VarBinary).Value = DBNull.Value;
+                        oComm.Parameters.Add("@ProductId", SqlDbType.Int).Value = DBNull.Value;
                     }
                     // Mismatches are serialized to a string and zipped before being stored as
                     // binary. Code that reads them back has to unzip before deserializing.
