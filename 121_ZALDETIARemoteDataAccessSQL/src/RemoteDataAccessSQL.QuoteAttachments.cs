@@ -524,6 +524,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         foreach (WorkflowStatus wsTemp in wsl) //Calculate the value of StepsIncrement
         {
+          if (wsTemp.StatusID > stepId)
+            stepId = wsTemp.StatusID;
           if (wsTemp.StatusOrder == 0) //This is a special Status - either the In Progress Status or the First Status
           {
             if (wsTemp.StatusType == Convert.ToInt32(WorkflowStatusType.InProgress))
@@ -536,8 +538,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
         foreach (WorkflowStatus ws in wsl)
         {
           DataRow dr = ds.Tables[0].NewRow();
-          // A new status (ID 0) gets one more than the highest ID seen earlier in the list. For
-          // example, IDs 3 then 0 give 4.
+          // A new status (ID 0) gets one more than the highest ID in the list or given out so far.
+          // For example, IDs 0 then 3 give the first status 4.
           if (ws.StatusID == 0)
           {
             ws.StatusID = stepId + 1;
@@ -546,11 +548,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
           dr["Name"] = ws.StatusName.Trim();
           dr["Type"] = ws.StatusType;
           // Order 0 marks a default status. It keeps 0 and is not shifted.
-          if (ws.StatusOrder != 0) //If the ws.Step is the default statuses, ignore because the ws.Order value will be 0.
+          int iStatusOrder = ws.StatusOrder;
+          if (iStatusOrder != 0) //If the ws.Step is the default statuses, ignore because the ws.Order value will be 0.
           {
-            ws.StatusOrder = ws.StatusOrder + StepsIncrement;
+            iStatusOrder = iStatusOrder + StepsIncrement;
           }
-          dr["StatusOrder"] = ws.StatusOrder;
+          dr["StatusOrder"] = iStatusOrder;
           ds.Tables[0].Rows.Add(dr);
           if (ws.StatusID > stepId)
             stepId = ws.StatusID;
