@@ -41,8 +41,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
             foreach (QuoteTask task in quote.Tasks.OrderBy(t => t.TaskID).ThenByDescending(t => ((QuoteTask)t).Instance).ToList())
             {
                 // The UPDATE matches the row by ID; only when no row with that ID exists does it
-                // fall back to a row with the same QuoteID, TaskID and LineItemID whose Row or
-                // Status equals the new values. OUTPUT INSERTED.ID returns one ID per updated row,
+                // fall back to a row with the same QuoteID, TaskID and LineItemID whose Row
+                // equals the new value. OUTPUT INSERTED.ID returns one ID per updated row,
                 // so an empty result means nothing matched.
                 SqlCommand myCommand = new SqlCommand(
                             "UPDATE QuoteWFTasks \r\n" +
@@ -68,7 +68,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             "                             OUTPUT INSERTED.ID \r\n" +
                             "                             WHERE ID = @ID OR\r\n" +
                             "                                    (NOT EXISTS (SELECT ID FROM QuoteWFTasks WHERE ID = @ID) AND\r\n" +
-                            "                                     ((Row = @Row OR Status = @Status) AND \r\n" +
+                            "                                     (Row = @Row AND \r\n" +
                             "                                      QuoteID = @QuoteID AND \r\n" +
                             "                                      TaskID = @TaskID AND \r\n" +
                             "                                      LineItemID = @LineItemID))", connection, trans);
