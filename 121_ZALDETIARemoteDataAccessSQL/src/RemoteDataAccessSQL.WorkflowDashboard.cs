@@ -357,26 +357,28 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				{
 					SqlCommand.Append("AND (LIM.BrandID = 0 OR LIM.BrandID IS NULL ");
 
-					if (brandIDs.Contains(0))
+					List<int> lBrandIDs = new List<int>(brandIDs);
+
+					if (lBrandIDs.Contains(0))
 					{
-						// This removes 0 from the caller's own list, because brand 0 is already
+						// This removes 0 from a local copy of the list, because brand 0 is already
 						// covered by the first condition. If 0 was the only entry, no IN list is
 						// added.
-						brandIDs.Remove(0);
+						lBrandIDs.Remove(0);
 					}
 
-					if (brandIDs.Count > 0)
+					if (lBrandIDs.Count > 0)
 					{
 						SqlCommand.Append(" OR LIM.BrandID IN (");
 
-						for (int i = 0; i < brandIDs.Count; i++)
+						for (int i = 0; i < lBrandIDs.Count; i++)
 						{
 							if (i > 0)
 							{
 								SqlCommand.Append(", ");
 							}
 
-							SqlCommand.Append(brandIDs[i]);
+							SqlCommand.Append(lBrandIDs[i]);
 						}
 
 						SqlCommand.Append(")");
