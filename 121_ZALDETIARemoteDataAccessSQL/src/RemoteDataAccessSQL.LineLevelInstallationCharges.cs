@@ -112,6 +112,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				SaveLineLevelInstallationCharges(LineItemID, InstallationCharges, UpdateLIMHashCode, LineItemMasterID, HashCode, QuoteID, conn, trans);
 			});
 
+			foreach (Charge charge in InstallationCharges)
+				charge.Dirty = false;
+
 		}
 
 		/// <summary>
@@ -383,9 +386,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
 						//save it
 						cmd.ExecuteNonQuery();
-						// The flag is cleared right after its own insert succeeds. A later failure
-						// in this method leaves the charges already written marked clean.
-						charge.Dirty = false;
+						// The flag is cleared by the caller once the whole save has completed.
 
 						commit = true;
 					}
@@ -559,9 +560,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				using (SqlCommand cmd = conn.CreateCommand())
 				{
 					//  set up the where clause
-					cmd.CommandText = "SELECT " + string.Format(LINE_ITEM_INSTALLATION_RANGE_COLUMNS, "IR.") + ",LIIC.ChargeID FROM InstallationRanges IR INNER JOIN LineItemInstallationCharges LIIC ON IR.ChargeID = LIIC.ChargeID " +
+					cmd.CommandText = "SELECT " + string.Format(LINE_ITEM_INSTALLATION_RANGE_COLUMNS, "IR.") + ",IR.ChargeID FROM InstallationRanges IR WHERE IR.ChargeID IN (SELECT LIIC.ChargeID FROM LineItemInstallationCharges LIIC " +
                                       "INNER JOIN LineItems LI ON LI.LineItemID = LIIC.LineItemID INNER JOIN LineItemMaster LIM ON LIM.LineItemMasterID = LI.LineItemMasterID " +
-                                      "WHERE LIM.QuoteID = @QuoteID ORDER BY IR.MinimumBound";
+                                      "WHERE LIM.QuoteID = @QuoteID) ORDER BY IR.MinimumBound";
 					cmd.CommandTimeout = CommandTimeOut;
 
 					cmd.Parameters.AddWithValue("@QuoteID", QuoteID);
@@ -582,8 +583,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				foreach (Tuple<int, InstallationRange> range in ranges)
 				{
 					// This is a plain nested scan: with 50 ranges and 20 charges it makes up to
-					// 1000 comparisons. The break stops at the first matching charge, so each
-					// range is added to one charge only.
+					// 1000 comparisons. Each range is added to every matching charge.
 					foreach (Tuple<Guid, Charge> charge in charges)
 					{
 						if (charge.Item2.ChargeID.Equals(range.Item1))
@@ -593,12 +593,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
 							if (range.Item2.Type == InstallationRangeTypes.Labor)
 							{
 								charge.Item2.LaborRanges.Add(range.Item2);
-								break;
 							}
 							else if (range.Item2.Type == InstallationRangeTypes.Material)
 							{
 								charge.Item2.MaterialRanges.Add(range.Item2);
-								break;
 							}
 						}
 					}
