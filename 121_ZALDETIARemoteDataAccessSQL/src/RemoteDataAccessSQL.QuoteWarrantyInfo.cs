@@ -360,11 +360,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
         //save Quote Date group
         private void SaveQuoteProductGroupDates(clsQuotation oQD,System.Data.SqlClient.SqlConnection pplusConn,System.Data.SqlClient.SqlTransaction trans)
         {
-            if (oQD.StartQuoteDate != DateTime.MinValue &&
-                oQD.StartOrderDate != DateTime.MinValue &&
-                oQD.StartShipDate != DateTime.MinValue &&
-                oQD.StopQuoteDate != DateTime.MinValue &&
-                oQD.StopOrderDate != DateTime.MinValue &&
+            if (oQD.StartQuoteDate != DateTime.MinValue ||
+                oQD.StartOrderDate != DateTime.MinValue ||
+                oQD.StartShipDate != DateTime.MinValue ||
+                oQD.StopQuoteDate != DateTime.MinValue ||
+                oQD.StopOrderDate != DateTime.MinValue ||
                 oQD.StopShipDate != DateTime.MinValue)
             {
                 //get existing data
