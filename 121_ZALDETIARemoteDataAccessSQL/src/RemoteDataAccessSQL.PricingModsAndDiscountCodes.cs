@@ -165,9 +165,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 cmd.Parameters["@LineItemID"].Value = oLI.LineItemID;
                 cmd.Parameters["@ModName"].Value = iNV.Name;
 
-                // The value is converted to float before being passed to a Money parameter, so
-                // amounts are limited to single precision.
-                cmd.Parameters["@ModValue"].Value = Convert.ToSingle(iNV.Value);
+                // The value is converted to double before being passed to a Money parameter, so
+                // amounts keep double precision.
+                cmd.Parameters["@ModValue"].Value = Convert.ToDouble(iNV.Value);
                 cmd.Parameters["@ModQuantity"].Value = iNV.ModQuantity;
                 cmd.Parameters["@ModVisible"].Value = iNV.Visible;
                 cmd.Parameters["@ModOrder"].Value = ModOrder;
@@ -245,14 +245,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         cmd.Parameters.AddWithValue("@LineItemID", oLI.LineItemID);
                     }
                     cmd.Parameters.AddWithValue("@ModName", cmod.Name);
-                    cmd.Parameters.AddWithValue("@ModValue", Convert.ToSingle(cmod.Value));
+                    cmd.Parameters.AddWithValue("@ModValue", Convert.ToDouble(cmod.Value));
                     cmd.Parameters.AddWithValue("@ModVisible", cmod.Visible);
                     cmd.Parameters.AddWithValue("@ModOrder", ModOrder);
                     cmd.Parameters.AddWithValue("@Custom", cmod.Custom);
                     cmd.Parameters.AddWithValue("@OverRide", cmod.Override);
                     // An empty OriginalValue falls back to the current Value. OriginalValue must
                     // not be null, because .Length is read.
-                    cmd.Parameters.AddWithValue("@OriginalValue", cmod.OriginalValue.Length > 0 ? Convert.ToSingle(cmod.OriginalValue) : Convert.ToSingle(cmod.Value));
+                    cmd.Parameters.AddWithValue("@OriginalValue", cmod.OriginalValue.Length > 0 ? Convert.ToDouble(cmod.OriginalValue) : Convert.ToDouble(cmod.Value));
                     cmd.Parameters.AddWithValue("@ModItemNumber", !string.IsNullOrEmpty(cmod.ModItemNumber) ? (object)cmod.ModItemNumber : DBNull.Value);
                     cmd.Parameters.AddWithValue("@ModQuantity", cmod.ModQuantity);
                     cmd.Parameters.AddWithValue("@ModOverrideType", (int)cmod.ModOverrideType);
@@ -316,12 +316,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         cmd.Parameters.AddWithValue("@LineItemID", oLI.LineItemID);
                     }
                     cmd.Parameters.AddWithValue("@ModName", cMod.Name);
-                    cmd.Parameters.AddWithValue("@ModValue", Convert.ToSingle(cMod.Value));
+                    cmd.Parameters.AddWithValue("@ModValue", Convert.ToDouble(cMod.Value));
                     cmd.Parameters.AddWithValue("@ModVisible", cMod.Visible);
                     cmd.Parameters.AddWithValue("@ModOrder", ModOrder);
                     cmd.Parameters.AddWithValue("@Custom", cMod.Custom);
                     cmd.Parameters.AddWithValue("@OverRide", cMod.Override);
-                    cmd.Parameters.AddWithValue("@OriginalValue", Convert.ToSingle(cMod.Value));
+                    cmd.Parameters.AddWithValue("@OriginalValue", Convert.ToDouble(cMod.Value));
                     cmd.Parameters.AddWithValue("@ModItemNumber", !string.IsNullOrEmpty(cMod.ModItemNumber) ? (object)cMod.ModItemNumber : DBNull.Value);
                     cmd.Parameters.AddWithValue("@ModQuantity", cMod.ModQuantity);
                     cmd.Parameters.AddWithValue("@ModOverrideType", (int)cMod.ModOverrideType);
