@@ -388,12 +388,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // as manually applied.
                 if (customerPriceItem == null || customerPriceItem.ManuallyApplied == false)
                 {
-                    using (var dc = new SqlCommand("DeleteQuoteManualCustomerPriceItem", pplusConn, trans))
+                    using (var dc = new SqlCommand("delete from QuoteManualCustomerPriceItems where quoteid = @QuoteID and CustomerPriceItemID = @CustomerPriceItemID", pplusConn, trans))
                     {
-                        dc.CommandType = CommandType.StoredProcedure;
+                        dc.CommandType = CommandType.Text;
+                        dc.CommandTimeout = CommandTimeOut;
+                        dc.Parameters.Add("@QuoteID", SqlDbType.UniqueIdentifier).Value = oQD.QuotationID;
                         dc.Parameters.Add("@CustomerPriceItemID", SqlDbType.Int);
 
-                        // The procedure receives only the price item ID, not the quote ID. The
+                        // The delete is limited to this quote's link. The
                         // stored string is converted back to the int it was read from.
                         dc.Parameters["@CustomerPriceItemID"].Value = Convert.ToInt32(item);
 
