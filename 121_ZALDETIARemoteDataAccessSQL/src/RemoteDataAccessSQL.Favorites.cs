@@ -104,10 +104,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// </summary>
         public override bool SaveFavorite(Favorite favorite)
         {
+            bool isNewFavorite = favorite.FavoriteID == 0;
             return m_oRetry.ExecuteWithRetry((conn, trans) =>
             {
                 string cmdString;
-                if (favorite.FavoriteID == 0)
+                if (isNewFavorite)
                 {
                     cmdString = @"INSERT INTO Favorites
 	                                (UserID, ClientID, BrandID, Name, [Description], LastUpdated, UnitConfigHashCode, UnitConfigHashCheckDigit, UnitDrawingHashCode, UnitDrawingHashCheckDigit, Tags) 
