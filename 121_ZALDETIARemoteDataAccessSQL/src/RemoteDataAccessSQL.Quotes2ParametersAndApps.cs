@@ -33,6 +33,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
             lock (m_oLockObject)
                m_oRetry.ExecuteWithRetry((conn, trans) =>
                {
+                    lAppsToAdd.Clear();
+                    lAppsToRemove.Clear();
                     string StrSQLStatement;
                     string StrSQLInsertion;
                     ApplicationsList oApps;
@@ -163,22 +165,22 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         }
                     }
 
-                    // When every flag is false, no insert runs and no ERP update is sent. The
-                    // delete above still removes all of the group's apps.
+                    // When every flag is false, no insert runs. The delete above still removes
+                    // all of the group's apps, and the ERP update below reports them as removed.
                     if (StrSQLStatement.Length > 0)
                     {
                         using (var cmd = new SqlCommand(StrSQLStatement, conn, trans))
                         {
                             cmd.CommandType = CommandType.Text;
                             cmd.ExecuteNonQuery();
-
-                            // The ERP update is sent from inside the transaction, after the
-                            // inserts succeed. If the send throws, the save does not complete.
-                            if (AppConfig.DataSyncConfiguration.SyncUserMasterDataToERP)
-                            {
-                                SendGroupToApplicationUpdate(GroupID, lAppsToAdd, lAppsToRemove);
-                            }
                         }
+                    }
+
+                    // The ERP update is sent from inside the transaction, after any
+                    // inserts succeed. If the send throws, the save does not complete.
+                    if (AppConfig.DataSyncConfiguration.SyncUserMasterDataToERP)
+                    {
+                        SendGroupToApplicationUpdate(GroupID, lAppsToAdd, lAppsToRemove);
                     }
                 });
         }
@@ -201,6 +203,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                 m_oRetry.ExecuteWithRetry((conn, trans) =>
                 {
+                    lAppsToAdd.Clear();
+                    lAppsToRemove.Clear();
                     string StrSQLStatement = "";
                     ApplicationsList oApps;
                     string StrSQLInsertion;
@@ -327,22 +331,22 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         }
                     }
 
-                    // With no app selected nothing is inserted and no ERP update is sent, even
-                    // though the delete has already removed the user's apps.
+                    // With no app selected nothing is inserted, but the ERP update is still sent,
+                    // since the delete has already removed the user's apps.
                     if (StrSQLStatement.Length > 0)
                     {
                         using (var cmd = new SqlCommand(StrSQLStatement, conn, trans))
                         {
                             cmd.CommandType = CommandType.Text;
                             cmd.ExecuteNonQuery();
-
-                            // Sent only after the inserts succeed. Both lists still include apps
-                            // that were kept, because kept apps appear in lAppsToAdd as well.
-                            if (AppConfig.DataSyncConfiguration.SyncUserMasterDataToERP)
-                            {
-                                SendUserToAppUpdate(UserID, lAppsToAdd, lAppsToRemove);
-                            }
                         }
+                    }
+
+                    // Sent only after any inserts succeed. Kept apps are in lAppsToAdd only;
+                    // lAppsToRemove holds just the apps the user lost.
+                    if (AppConfig.DataSyncConfiguration.SyncUserMasterDataToERP)
+                    {
+                        SendUserToAppUpdate(UserID, lAppsToAdd, lAppsToRemove);
                     }
                 });
             }
