@@ -784,7 +784,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         command.CommandType = CommandType.StoredProcedure;
 
                         //use the existing if for an update, or generate a new guid if an add is happening.
-                        command.Parameters.AddWithValue("@MessageID", (MOTD.ID == Guid.Empty ? Guid.NewGuid() : MOTD.ID));
+                        if (MOTD.ID == Guid.Empty)
+                            MOTD.ID = Guid.NewGuid();
+                        command.Parameters.AddWithValue("@MessageID", MOTD.ID);
 
                         // Optional values are sent only when they are set: a non-empty string, a
                         // Priority of 0 or more, or a date other than DateTime.MinValue. Otherwise
