@@ -221,10 +221,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                                             oSqlDataAdaper.UpdateBatchSize = 0;
 
                                                             //build insert statement
-                                                            oSqlDataAdaper.InsertCommand = new SqlCommand("dbo.SavePKTestSessionResults");
+                                                            oSqlDataAdaper.InsertCommand = new SqlCommand("dbo.SavePKTestSessionResults", conn);
                                                             oSqlDataAdaper.InsertCommand.CommandType = CommandType.StoredProcedure;
-                                                            // The connection is not passed to this command, so
-                                                            // it is not set here before Update runs.
+                                                            // The connection is passed to this command, and the
+                                                            // transaction is set here before Update runs.
                                                             oSqlDataAdaper.InsertCommand.Transaction = trans;
                                                             oSqlDataAdaper.InsertCommand.UpdatedRowSource = UpdateRowSource.None;
 
@@ -662,6 +662,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             m_oRetry.ExecuteWithRetry((conn, trans) =>
                                                     {
                                                         string sSql;
+                                                        object insertedID = null;
                                                         // An ID of -1 means a new template and is saved with
                                                         // INSERT; any other ID updates the existing row.
                                                         if (template.ID == -1)
@@ -670,7 +671,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                                                      ([Name], [Type], [Active], [RunAsUser], 
                                                                       [EmailFromAddress], [EmailSubject], [EmailToAddress], [EmailReportID], [BrandID]) 
                                                                      VALUES (@Name, @Type, @Active, @RunAsUser, 
-                                                                             @EmailFromAddress, @EmailSubject, @EmailToAddress, @EmailReportID, @BrandID)";
+                                                                             @EmailFromAddress, @EmailSubject, @EmailToAddress, @EmailReportID, @BrandID); SELECT SCOPE_IDENTITY()";
                                                         }
                                                         else
                                                         {
@@ -730,16 +731,16 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                                                             command.Parameters.AddWithValue("@BrandID", template.BrandID);
 
-                                                            command.ExecuteNonQuery();
+                                                            insertedID = command.ExecuteScalar();
                                                         }
 
-                                                        //get IDENT_CURRENT for this record
-                                                        using (SqlCommand command2 = new SqlCommand("SELECT IDENT_CURRENT('dbo.PKAutomationTemplate')", conn))
+                                                        //get the ID for this record
+                                                        using (SqlCommand command2 = new SqlCommand("SELECT IDENT_CURRENT('dbo.PKAutomationTemplate')", conn, trans))
                                                         {
                                                             command2.CommandType = CommandType.Text;
                                                             command2.Connection = conn;
 
-                                                            object o = command2.ExecuteScalar();
+                                                            object o = template.ID == -1 ? insertedID : template.ID;
                                                             int newAutomationTemplateID;
                                                             // A NULL result gives an empty string here, which
                                                             // does not parse, so the ID becomes -1 and the child
