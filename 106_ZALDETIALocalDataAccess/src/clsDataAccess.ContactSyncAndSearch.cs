@@ -211,7 +211,7 @@ namespace ZALDETIA.LocalDataAccess
 
 				int maxRows = -1;
 				sqlDto = new StringBuilder();
-				sqlDto.Append("SELECT COUNT(*) as MaxContacts FROM ");
+				sqlDto.Append("SELECT COUNT(*) as MaxContacts FROM ( SELECT DISTINCT Contacts.[ClientID] FROM ");
 				if (SecurityOnClientsAssociatedToUser && !SeeAllContactsAllowed)
 				{
 					sqlDto.Append(" (Contacts INNER JOIN ContactsToClients ON Contacts.[ClientID] = ContactsToClients.[ContactID]) INNER JOIN UsersToClients ON ContactsToClients.[ClientID] = UsersToClients.[ClientID] ");
@@ -221,6 +221,7 @@ namespace ZALDETIA.LocalDataAccess
 					sqlDto.Append(" Contacts ");
 				}
 				sqlDto.Append(sqlWc);
+				sqlDto.Append(" ) countquery");
 
 				DbCommand TierCommand = DBFactory.GetCommand(m_eCenterpointDBType, sqlDto.ToString(), Connection);
 				TierCommand.CommandType = CommandType.Text;
@@ -338,7 +339,7 @@ namespace ZALDETIA.LocalDataAccess
 					}
 					else
 					{
-						sqlDto.Append(" ) subquery ORDER BY ShipLastName DESC" + middleLimit + " ) subquery2 ORDER BY ShipLastName ASC");
+						sqlDto.Append(" ) subquery ORDER BY ShipLastName" + (ascending ? " DESC" : " ASC") + middleLimit + " ) subquery2 ORDER BY ShipLastName" + (ascending ? " ASC" : " DESC"));
 					}
 				}
 

@@ -342,7 +342,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 //Prep full SQL Query String
                 int contactsFound = -1;
                 sqlBuildSelect = new StringBuilder();
-                sqlBuildSelect.Append("SELECT COUNT(*) as MaxContacts FROM Contacts ");
+                sqlBuildSelect.Append("SELECT COUNT(DISTINCT Contacts.ContactID) as MaxContacts FROM Contacts ");
                 if (seeAllContactsForClients && !seeAllContacts)
                 {
                     sqlBuildSelect.Append(" INNER JOIN ContactsToClients ON Contacts.ContactID = ContactsToClients.ContactID ");
@@ -409,7 +409,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     }
                     else
                     {
-                        sqlBuildSelect.Append(" ) subquery ORDER BY ShipLastName DESC ) subquery2 ORDER BY ShipLastName ASC");
+                        sqlBuildSelect.Append(" ) subquery ORDER BY ShipLastName" + (ascending ? " DESC" : " ASC") + " ) subquery2 ORDER BY ShipLastName" + (ascending ? " ASC" : " DESC"));
                     }
                 }
 
