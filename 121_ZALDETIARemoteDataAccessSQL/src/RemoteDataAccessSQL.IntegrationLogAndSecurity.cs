@@ -604,7 +604,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         /// <summary>
         /// Apart from IntegrationID, the group values are passed as they are. A null string here
-        /// goes to AddWithValue unconverted, not as DBNull.
+        /// is passed as DBNull.
         /// </summary>
         private void UpdateGroupSecuritys(SqlConnection conn, GroupSecuritys oGroupSecuritys, bool bCanUpdate, SqlTransaction trans)
         {
@@ -627,11 +627,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
             {
                 cmd.CommandTimeout = CommandTimeOut;
                 cmd.Parameters.AddWithValue("@GroupID", oGroupSecuritys.GroupID);
-                cmd.Parameters.AddWithValue("@groupname", oGroupSecuritys.GroupName);
-                cmd.Parameters.AddWithValue("@groupDescription", oGroupSecuritys.GroupDescription);
+                cmd.Parameters.AddWithValue("@groupname", (object) oGroupSecuritys.GroupName ?? DBNull.Value);
+                cmd.Parameters.AddWithValue("@groupDescription", (object) oGroupSecuritys.GroupDescription ?? DBNull.Value);
                 cmd.Parameters.AddWithValue("@groupSecurityLevel", oGroupSecuritys.GroupSecurityLevel);
                 cmd.Parameters.AddWithValue("@OrderBy", oGroupSecuritys.OrderBy);
-                cmd.Parameters.AddWithValue("@groupSecurityXML", oGroupSecuritys.GroupSecurityXML);
+                cmd.Parameters.AddWithValue("@groupSecurityXML", (object) oGroupSecuritys.GroupSecurityXML ?? DBNull.Value);
                 // An empty IntegrationID is stored as NULL, so "not linked" always reads back as
                 // NULL and never as an empty string.
                 if(!String.IsNullOrEmpty(oGroupSecuritys.IntegrationID))
