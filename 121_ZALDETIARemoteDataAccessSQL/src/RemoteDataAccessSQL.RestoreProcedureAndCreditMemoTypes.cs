@@ -204,7 +204,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                      sComparisonColumn = sParentTableName + "ToRestoreID";
                  }
 
-                 string sDeleteStoredProcedure = "DELETE FROM [" + sTableName + "] WHERE ";
+                 string sDeleteStoredProcedure = "DELETE FROM [" + sTableToOperateOn + "] WHERE ";
                  // Children of Quotes are matched on @QuoteID directly, because no
                  // @QuotesToRestore variable is declared.
                  if (sParentTableName == "Quotes")
@@ -561,10 +561,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
          /// </summary>
          public override bool SaveCreditMemoType(CreditMemoType creditMemoType)
          {
+             bool bIsNew = creditMemoType.ID == Guid.Empty;
              m_oRetry.ExecuteWithRetry((conn, trans) =>
              {
                  string sSaveCme;
-                 if (creditMemoType.ID == Guid.Empty)
+                 if (bIsNew)
                  {
                      creditMemoType.ID = Guid.NewGuid();
                      sSaveCme = " INSERT INTO [CreditMemoType] ([ID], [Name]) VALUES(@ID, @Name) ";
