@@ -46,6 +46,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				" ,SpecialOrderEngineerOnOrder, SpecialOrderAssignedToUserID, EngineeringDate,FirstSentToEngineeringDate, SourceQuoteID  " +
 				" ,IsInvoiced, NextChildNumber, AuthorizationNumber, ShipHash, RevisionNumber, PromotionID, ChangeOrderNumber, QuoteHeaderExpandableField, PriceBookID, QuoteTemplateID, QuoteHeaderExpandableBitField, QuoteHeaderExpandableDateField   " +
 				" ,OrderDateTime,ContactID, SpecialOrderOwnerUserID " +
+				" , Quotes.IntegrationID2, Quotes.IntegrationIDINT, Quotes.IntegrationIDINT2 " +
 				" , SiteMeasurementStatus, SiteMeasurementDate, Clients.IntegrationID As ClientIntegrationID, Clients.IntegrationID2 As ClientIntegrationID2" +
 				" , QuoteVerificationStatus, QuoteVerificationCompletedUserID, QuoteVerificationStatusModifiedUserID, ForceQuoteVerification, Quotes.PreServerProcessingStatus, Quotes.EarliestLRD, Quotes.ConstructionType, Quotes.ConstructionSubType, Quotes.CurrencyID" +
 				" , LastQuoteHeaderChange, TotalSurtax" +
@@ -396,7 +397,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         {
                             oQD.IntegrationID2 = Convert.ToString(myDR["IntegrationID2"]);
                         }
-                        // IntegrationID2, IntegrationIDINT and IntegrationIDINT2 are not in the
+                        // IntegrationID2, IntegrationIDINT and IntegrationIDINT2 are in the
                         // SELECT list; the reader throws IndexOutOfRangeException for a column
                         // name it does not return, so these lookups depend on the column list
                         // above.
