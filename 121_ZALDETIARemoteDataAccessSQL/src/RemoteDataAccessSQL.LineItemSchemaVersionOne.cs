@@ -71,7 +71,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                                       " TwoStepMarkupAmt, TwoStepMarkupPct, FreightCharge, Tax1, Tax2, Tax3, Tax4, ManufacturerFreight, " +
                                                       " FreightPct, LaborBucketAmt, LaborBucketPct, LaborTaxable,  FreightTaxable, IntegrationData, " +
                                                       " ListPrice, OriginalDealerPrice, OriginalListPrice, OriginalManufacturerPrice, " +
-                                                      " Field1, Field2, Field3, Field4, Field5, Field6, Field7, Field8, Field9, Field10, " +
+                                                      " Field1, Field2, Field3, Field4, Field5, Field6, Field7, Field8, Field9, Field10, Field11, Field12, " +
                                                       " CategoryCode, DealerPrice, DealerExtendedPrice, TwoStepPrice, TwoStepExtendedPrice, " +
                                                       " CustomerExtendedPrice, CustomerPrice, ManufacturerExtendedPrice, ManufacturerPrice, " +
                                                       " ManufacturerExtendedCost, ManufacturerCost, ConfiguratorID, ConfiguratorType, " +
@@ -85,7 +85,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                                       " LastModified " +
                                                       " ,GLCode, RestockPct, SourceLineItem, DescriptionXML, OSMCount, Installable," +
                                                       " OrderDate " +
-                                                      ",OverriddenDealerPrice,ApplyDiscToOverriddenDealerPrice,BackorderTiny, LastRepriceDate " +
+                                                      ",OverriddenDealerPrice,ApplyDiscToOverriddenDealerPrice,BackorderTiny, BackorderSource, LastRepriceDate " +
                                                       ",InstallationCharge" +
                                                       ", CustomTextField1,IsScreen,DelayedReleaseStatus " +
                                                       ", ManufacturerPricingLocked " +
@@ -368,14 +368,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 }
 
 
-                // Both of these blocks set TwoStepMarkupPct. The selected columns
-                // TwoStepMarkupAmt, MarkupAmt-style amounts and the like are read elsewhere;
-                // TwoStepMarkupAmt is not read anywhere in this method.
+                // These blocks set TwoStepMarkupPct and TwoStepMarkupAmt. Other markup
+                // amounts are read elsewhere in this method.
                 if (rsLineItem["TwoStepMarkupPct"] != DBNull.Value)
                     oLI.TwoStepMarkupPct = Convert.ToSingle(rsLineItem["TwoStepMarkupPct"]);
 
-                if (rsLineItem["TwoStepMarkupPct"] != DBNull.Value)
-                    oLI.TwoStepMarkupPct = Convert.ToSingle(rsLineItem["TwoStepMarkupPct"]);
+                if (rsLineItem["TwoStepMarkupAmt"] != DBNull.Value)
+                    oLI.TwoStepMarkupAmt = Convert.ToSingle(rsLineItem["TwoStepMarkupAmt"]);
 
                 if (rsLineItem["Tax1"] != DBNull.Value)
                     oLI.Tax1 = Convert.ToDouble(rsLineItem["Tax1"]);
@@ -484,8 +483,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                 for (int j = 1; j <= 12; j++)
                 {
-                    // Field11 and Field12 are not in the select, so with j above 10 the indexer
-                    // throws IndexOutOfRangeException. The list is also handed to oLI by
+                    // Field1 through Field12 are all in the select. The list is handed to oLI by
                     // reference.
                     if (rsLineItem["field" + j] != DBNull.Value)
                         vCF = (string)rsLineItem["field" + j];
@@ -846,8 +844,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 if (rsLineItem["SourceLineItem"] != DBNull.Value)
                     oLI.SourceLineItem = (Guid)rsLineItem["SourceLineItem"];
 
-                // BackorderSource is read but is not in the select list. The indexer throws
-                // IndexOutOfRangeException whenever a row is read.
+                // BackorderSource is read from the select list.
                 if (rsLineItem["BackorderSource"] != DBNull.Value)
                 {
                     oLI.BackorderSource = (Guid)rsLineItem["BackorderSource"];
