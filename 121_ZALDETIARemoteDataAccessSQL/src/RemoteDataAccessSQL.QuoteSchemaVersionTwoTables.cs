@@ -641,15 +641,15 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // section that is not enabled is neither saved nor deleted.
                 if (AppConfig.EnableSoldToSearch.Contains("Shipping"))
                 {
-                    AddIfNotEmpty("@Name", quote.clientinfo.ShipName);
-                    AddIfNotEmpty("@Address1", quote.clientinfo.ShipAddr1);
-                    AddIfNotEmpty("@Address2", quote.clientinfo.ShipAddr2);
-                    AddIfNotEmpty("@City", quote.clientinfo.ShipCity);
-                    AddIfNotEmpty("@State", quote.clientinfo.ShipState);
-                    AddIfNotEmpty("@PostalCode", quote.clientinfo.ShipZip);
-                    AddIfNotEmpty("@Phone", quote.clientinfo.ShipPhone);
-                    AddIfNotEmpty("@MobilePhone", quote.clientinfo.ShipMobilePhone);
-                    AddIfNotEmpty("@Email", quote.clientinfo.ShipEmail);
+                    AddIfNotEmpty("@Name", quote.clientinfo?.ShipName);
+                    AddIfNotEmpty("@Address1", quote.clientinfo?.ShipAddr1);
+                    AddIfNotEmpty("@Address2", quote.clientinfo?.ShipAddr2);
+                    AddIfNotEmpty("@City", quote.clientinfo?.ShipCity);
+                    AddIfNotEmpty("@State", quote.clientinfo?.ShipState);
+                    AddIfNotEmpty("@PostalCode", quote.clientinfo?.ShipZip);
+                    AddIfNotEmpty("@Phone", quote.clientinfo?.ShipPhone);
+                    AddIfNotEmpty("@MobilePhone", quote.clientinfo?.ShipMobilePhone);
+                    AddIfNotEmpty("@Email", quote.clientinfo?.ShipEmail);
                     SaveOrDelete("SaveQuoteSoldToShippingAddress", "DeleteQuoteSoldToShippingAddress");
                 }
 
@@ -658,15 +658,15 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // Without this clear, the shipping fields and @QuoteID would still be
                     // attached, and the billing procedure would receive them.
                     c.Parameters.Clear();
-                    AddIfNotEmpty("@Name", quote.clientinfo.BillName);
-                    AddIfNotEmpty("@Address1", quote.clientinfo.BillAddr1);
-                    AddIfNotEmpty("@Address2", quote.clientinfo.BillAddr2);
-                    AddIfNotEmpty("@City", quote.clientinfo.BillCity);
-                    AddIfNotEmpty("@State", quote.clientinfo.BillState);
-                    AddIfNotEmpty("@PostalCode", quote.clientinfo.BillZip);
-                    AddIfNotEmpty("@Phone", quote.clientinfo.BillPhone);
-                    AddIfNotEmpty("@MobilePhone", quote.clientinfo.BillMobilePhone);
-                    AddIfNotEmpty("@Email", quote.clientinfo.BillEmail);
+                    AddIfNotEmpty("@Name", quote.clientinfo?.BillName);
+                    AddIfNotEmpty("@Address1", quote.clientinfo?.BillAddr1);
+                    AddIfNotEmpty("@Address2", quote.clientinfo?.BillAddr2);
+                    AddIfNotEmpty("@City", quote.clientinfo?.BillCity);
+                    AddIfNotEmpty("@State", quote.clientinfo?.BillState);
+                    AddIfNotEmpty("@PostalCode", quote.clientinfo?.BillZip);
+                    AddIfNotEmpty("@Phone", quote.clientinfo?.BillPhone);
+                    AddIfNotEmpty("@MobilePhone", quote.clientinfo?.BillMobilePhone);
+                    AddIfNotEmpty("@Email", quote.clientinfo?.BillEmail);
                     SaveOrDelete("SaveQuoteSoldToBillingAddress", "DeleteQuoteSoldToBillingAddress");
                 }
 
@@ -675,15 +675,15 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // As with billing, this resets the parameters left over from the previous
                     // section.
                     c.Parameters.Clear();
-                    AddIfNotEmpty("@Name", quote.clientinfo.JobName);
-                    AddIfNotEmpty("@Address1", quote.clientinfo.JobAddress);
-                    AddIfNotEmpty("@Address2", quote.clientinfo.JobAddress2);
-                    AddIfNotEmpty("@City", quote.clientinfo.JobCity);
-                    AddIfNotEmpty("@State", quote.clientinfo.JobState);
-                    AddIfNotEmpty("@PostalCode", quote.clientinfo.JobZip);
-                    AddIfNotEmpty("@Phone", quote.clientinfo.JobPhone);
-                    AddIfNotEmpty("@MobilePhone", quote.clientinfo.JobMobilePhone);
-                    AddIfNotEmpty("@Email", quote.clientinfo.JobEmail);
+                    AddIfNotEmpty("@Name", quote.clientinfo?.JobName);
+                    AddIfNotEmpty("@Address1", quote.clientinfo?.JobAddress);
+                    AddIfNotEmpty("@Address2", quote.clientinfo?.JobAddress2);
+                    AddIfNotEmpty("@City", quote.clientinfo?.JobCity);
+                    AddIfNotEmpty("@State", quote.clientinfo?.JobState);
+                    AddIfNotEmpty("@PostalCode", quote.clientinfo?.JobZip);
+                    AddIfNotEmpty("@Phone", quote.clientinfo?.JobPhone);
+                    AddIfNotEmpty("@MobilePhone", quote.clientinfo?.JobMobilePhone);
+                    AddIfNotEmpty("@Email", quote.clientinfo?.JobEmail);
                     SaveOrDelete("SaveQuoteSoldToJobInfoAddress", "DeleteQuoteSoldToJobInfoAddress");
                 }
             }
