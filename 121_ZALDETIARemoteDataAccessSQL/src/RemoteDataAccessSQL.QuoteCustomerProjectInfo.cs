@@ -800,8 +800,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     case 0:
                         break;
 
-                    // With a single part, OwnerLastName is not assigned. On an existing row the
-                    // earlier stored last name stays in place.
+                    // With a single part, OwnerLastName is written as DBNull, so an earlier
+                    // stored last name is cleared.
                     case 1:
                         if (nameArray[0].Trim().Length > 50)
                         {
@@ -811,6 +811,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         {
                             dr["OwnerFirstName"] = nameArray[0].Trim();
                         }
+                        dr["OwnerLastName"] = DBNull.Value;
                         break;
 
                     // With two parts the result matches the default branch. For example, "John
@@ -866,6 +867,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         break;
                 }//end switch
             } //end if owner info exists
+            else
+            {
+                dr["OwnerFirstName"] = DBNull.Value;
+                dr["OwnerLastName"] = DBNull.Value;
+            }
 
             // Existing rows are already in the table and are modified in place. Adding them again
             // would throw, so only new rows are added.
