@@ -538,7 +538,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             #region Added To Stores
                             if (((oCGChangeLog.ClientGroupChangeActionType & ClientGroupingChangeActionType.StoresAdded) == ClientGroupingChangeActionType.StoresAdded))
                             {
-                                foreach (KeyValuePair<Guid, string> obj in FindParentCustomGroups(oCGChangeLog.GroupID, conn, true, trans))
+                                foreach (ClientGroupingChangeStoreDetails oStore in oCGChangeLog.AddedStores)
+                                foreach (KeyValuePair<Guid, string> obj in FindParentCustomGroups(oStore.StoreID, conn, true, trans))
                                 {
                                     if (!dDeletedCustomGroups.ContainsKey(obj.Key))
                                         dDeletedCustomGroups.Add(obj.Key, obj.Value);
@@ -548,7 +549,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             #region Deleted From Stores
                             if ((oCGChangeLog.ClientGroupChangeActionType & ClientGroupingChangeActionType.StoresDeleted) == ClientGroupingChangeActionType.StoresDeleted)
                             {
-                                foreach (KeyValuePair<Guid, string> obj in FindParentCustomGroups(oCGChangeLog.GroupID, conn, true, trans))
+                                foreach (ClientGroupingChangeStoreDetails oStore in oCGChangeLog.DeletedStores)
+                                foreach (KeyValuePair<Guid, string> obj in FindParentCustomGroups(oStore.StoreID, conn, true, trans))
                                 {
                                     if (!dDeletedCustomGroups.ContainsKey(obj.Key))
                                         dDeletedCustomGroups.Add(obj.Key, obj.Value);
