@@ -440,7 +440,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 						if (ret)
 						{
 							StringBuilder sbSelectTemplateCommand = new StringBuilder();
-							sbSelectTemplateCommand.AppendLine("SELECT TemplateID FROM Templates WHERE QuoteID = @QuoteID");
+							sbSelectTemplateCommand.AppendLine("SELECT TemplateID FROM Templates WHERE QuoteID = @QuoteID ORDER BY TemplateID DESC");
 
 							using (SqlCommand selectTemplateCommand = new SqlCommand(sbSelectTemplateCommand.ToString(), conn, trans))
 							{
