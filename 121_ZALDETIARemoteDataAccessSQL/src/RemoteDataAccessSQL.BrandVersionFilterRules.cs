@@ -408,8 +408,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     #endregion
 
                     #region Update last updated times to affected users
-                    // This dereferences the rule loaded above. If RuleID does not exist, that rule
-                    // is null.
+                    // This uses the rule loaded above. If RuleID does not exist, that rule
+                    // is null and no users are updated.
+                    if (rule == null)
+                        return;
+
                     if (rule.AllClients)
                     {
                         // update all
