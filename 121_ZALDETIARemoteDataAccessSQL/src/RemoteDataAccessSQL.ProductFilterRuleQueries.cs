@@ -228,7 +228,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // way Convert.ToDateTime below never receives DBNull, and that value stands for
                 // "no date". UserName comes through a left join, so a missing user turns into an
                 // empty string.
-                using (SqlCommand cmd = new SqlCommand("select BVFHT.BrandID,BVFHT.BrandVersion,U.UserName,HistoryID,ActionType,ModifiedDate,DetailDescription,EditHistoryDescription = dbo.fnGetBrandVersionFilterRuleLog(BVFHT.HistoryID,'/br/'),EffectiveDate = isnull(EffectiveDate,'1/1/2000'),EndDate = isnull(EndDate,'1/1/2000')  from BrandVersionFilteringRuleHistory BVFHT JOIN BrandVersionFilteringRules BVFT ON BVFT.RuleID = BVFHT.RuleID LEFT OUTER JOIN Users U ON BVFHT.LastUserID = U.UserID WHERE 1 = 1" + whereClause.ToString() + " ORDER BY  BVFHT.HistoryID desc", conn))
+                using (SqlCommand cmd = new SqlCommand("select BVFHT.BrandID,BVFHT.BrandVersion,U.UserName,HistoryID,ActionType,ModifiedDate,DetailDescription,EditHistoryDescription = dbo.fnGetBrandVersionFilterRuleLog(BVFHT.HistoryID,'/br/'),EffectiveDate = isnull(EffectiveDate,'1/1/2000'),EndDate = isnull(EndDate,'1/1/2000')  from BrandVersionFilteringRuleHistory BVFHT JOIN BrandVersionFilteringRules BVFT ON BVFT.RuleID = BVFHT.RuleID LEFT OUTER JOIN Users U ON BVFHT.LastUserID = U.UserID WHERE 1 = 1 AND BVFHT.BrandID = @BrandID AND ISNULL(BVFT.RuleType, 0) = @RuleType" + whereClause.ToString() + " ORDER BY  BVFHT.HistoryID desc", conn))
                 {
                     cmd.CommandType = CommandType.Text;
 
@@ -415,6 +415,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         {
                             CentralizedProductFilterRule newRule = new CentralizedProductFilterRule();
                             newRule.RuleID = (int)reader["RuleID"];
+                            newRule.AllClients = (bool)reader["AllClients"];
                             // The object ID columns are optional. The ternary turns DBNull into a
                             // null nullable rather than letting the cast throw.
                             newRule.ObjectIDGuid1 = reader["ObjectIDGuid1"] != DBNull.Value ? (Guid?)reader["ObjectIDGuid1"] : null;
