@@ -252,9 +252,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <returns></returns>
         public override int SaveBrandVersionFilterRule(VersionFilterRule oRule, VersionFilterRuleForAdmin oAdminRule, Int32 BrandID, string UserName)
         {
+            int OriginalRuleID = oRule.RuleID;
             return m_oRetry.ExecuteWithRetry((conn, trans) =>
             {
                 int returnValue = -1;
+                oRule.RuleID = OriginalRuleID;
                 // A RuleID of -1 marks a new rule. The procedure returns the new or existing ID,
                 // and -1 is taken as a failed save, which skips every step after it.
                 bool isNewRule = oRule.RuleID == -1;

@@ -21,10 +21,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // Kept outside the retried delegate so the out parameter can be assigned after the
             // retry helper returns, since a lambda cannot set an out parameter directly.
             int RuleOrderTemp = 0;
+            int OriginalRuleID = oRule.RuleID;
 
             int iRuleID = m_oRetry.ExecuteWithRetry((conn, trans) =>
             {
                 int RuleID = -1;
+                oRule.RuleID = OriginalRuleID;
                 // Captured before the call because oRule.RuleID is overwritten with the id
                 // returned by the procedure; -1 marks a rule not yet stored.
                 bool Created = oRule.RuleID == -1;
