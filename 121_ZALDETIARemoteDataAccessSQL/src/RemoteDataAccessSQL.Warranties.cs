@@ -363,10 +363,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         cmdUpdate.Parameters.AddWithValue("@WarrantyLengthID", warrantyLength.ID);
                         cmdUpdate.Parameters.AddWithValue("@WarrantyID", warrantyLength.WarrantyID);
                         cmdUpdate.Parameters.AddWithValue("@Length", warrantyLength.Length);
-                        // The dates are always sent, even when unset; DateTime.MinValue is outside
-                        // SQL datetime's range.
-                        cmdUpdate.Parameters.AddWithValue("@StartDate", warrantyLength.StartDate);
-                        cmdUpdate.Parameters.AddWithValue("@StopDate", warrantyLength.StopDate);
+                        // The dates are always sent; an unset date (DateTime.MinValue, outside
+                        // SQL datetime's range) is sent as NULL.
+                        cmdUpdate.Parameters.AddWithValue("@StartDate", warrantyLength.StartDate != DateTime.MinValue ? (object)warrantyLength.StartDate : DBNull.Value);
+                        cmdUpdate.Parameters.AddWithValue("@StopDate", warrantyLength.StopDate != DateTime.MinValue ? (object)warrantyLength.StopDate : DBNull.Value);
                         cmdUpdate.Parameters.AddWithValue("@Status", warrantyLength.Status);
                         // Deleted is only sent when true.
                         if (warrantyLength.Deleted) cmdUpdate.Parameters.AddWithValue("@Deleted", warrantyLength.Deleted);
