@@ -28,10 +28,18 @@ namespace ZALDETIA.RemoteDataAccessSQL
         {
             // The whole batch runs in one retried transaction, so either every held item type is
             // saved or none is, and the last-update stamp moves with them.
+            // Each attempt starts from the IDs the objects had before the first attempt.
+            List<int> lOriginalIDs = new List<int>();
+            foreach (HeldItemType oItem in lHeldItems)
+            {
+                lOriginalIDs.Add(oItem.HeldItemTypeID);
+            }
             return m_oRetry.ExecuteWithRetry(delegate(SqlConnection conn, SqlTransaction trans)
             {
+                int iIndex = 0;
                 foreach (HeldItemType oHeldItemType in lHeldItems)
                 {
+                    oHeldItemType.HeldItemTypeID = lOriginalIDs[iIndex++];
                     SqlCommand cmdSave = new SqlCommand("SaveHeldItemType", conn, trans);
                     cmdSave.CommandType = CommandType.StoredProcedure;
                     cmdSave.CommandTimeout = CommandTimeOut;
