@@ -545,8 +545,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				SqlParameter previousLineDescriptionParam = new SqlParameter("@PreviousLineDescription", SqlDbType.VarChar, 512);
 				command.Parameters.Add(previousLineDescriptionParam);
 
-				// This throws if reorderLines is null.
-				foreach (var reorderLine in reorderLines)
+				// A null reorderLines is treated as an empty list.
+				foreach (var reorderLine in reorderLines ?? new LineItemMasterReorderLineList())
 				{
 					// Be careful to insert null for it the previous line item master id is Guid.Empty.  This can happen
 					// if the line item was hand-edited (two-step scenario), and Guid.Empty is used as a placeholder in that case.
