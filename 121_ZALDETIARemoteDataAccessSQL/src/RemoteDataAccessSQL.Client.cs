@@ -426,6 +426,25 @@ namespace ZALDETIA.RemoteDataAccessSQL
             m_oRetry.ExecuteWithRetry((conn, trans) =>
             {
                 List<Guid> oDeletedItems = new List<Guid>();
+                // Existing links that are not in the new list are reported to the sync as removals.
+                using (SqlCommand existingCommand = new SqlCommand("SELECT SalesRepID FROM ClientsToSalesRep WHERE ClientID = @ClientID", conn, trans))
+                {
+                    existingCommand.Parameters.AddWithValue("@ClientID", ClientID);
+                    existingCommand.CommandType = CommandType.Text;
+                    existingCommand.CommandTimeout = CommandTimeOut;
+                    using (SqlDataReader oExistingReader = existingCommand.ExecuteReader())
+                    {
+                        while (oExistingReader.Read())
+                        {
+                            Guid existingSalesRepID = Guid.Parse(oExistingReader["SalesRepID"].ToString());
+                            if (!alData.Contains(existingSalesRepID))
+                            {
+                                oDeletedItems.Add(existingSalesRepID);
+                            }
+                        }
+                    }
+                }
+
                 // Existing links are removed first, so the saved list replaces the client's sales
                 // reps outright. An empty list simply clears them.
                 DeleteClientToSalesRep(conn, ClientID, trans);
