@@ -283,11 +283,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 "Discounts2Clients"
             };
 
-            // Without MARS a single connection cannot run more than one command at once, so the
-            // table copies are then awaited one by one; with it they share the connection and run
-            // together.
+            // A single connection and transaction cannot safely run more than one command at once,
+            // so the table copies are awaited one by one whether or not MARS is on.
             bool marsEnabled = IsMultipleActiveResultSetsEnabled(m_oRetry.ConnectionString).GetValueOrDefault();
 
+            try
+            {
             return await m_oRetry.ExecuteWithRetryAsync<CopyClientResult>(async (conn, trans) =>
             {
                 // gUserID is a field, so the grouping change log picks up this user; calls running
@@ -319,6 +320,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                         if (marsEnabled)
                         {
+                            await task;
                             taskList.Add(task);
                         }
                         else
@@ -337,10 +339,16 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 catch (Exception sqlEx)
                 {
                     copyResult = new CopyClientResult(copyOptions, sqlEx.Message);
+                    throw;
                 }
 
                 return copyResult;
             });
+            }
+            catch (Exception ex)
+            {
+                return new CopyClientResult(copyOptions, ex.Message);
+            }
         }
 
         private async Task CopyClientsTableAsync(SqlConnection conn, SqlTransaction trans, CopyClientOptions copyOptions)
@@ -807,6 +815,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     var task = GetCheckTableForClientDataTaskAsync(conn, clientID, tableName);
                     if (marsEnabled)
                     {
+                        await task;
                         taskList.Add(task);
                     }
                     else

@@ -283,8 +283,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
         public async Task<bool> CopyClientTableDataAsync(Guid copyClientID, Guid newClientID, CopyClientOptions copyOptions)
         {
             bool ret = false;
-            // Several commands can be in flight on one connection only when MARS is on. Without it
-            // each copy must finish before the next starts.
+            // One connection and transaction cannot safely run more than one command at once, so
+            // each copy must finish before the next starts, whether or not MARS is on.
             bool marsEnabled = ApplicationConfig.Option(ZALDETIA.ApplicationConfiguration.ApplicationOption.EnableMARS);
 
             using (SqlConnection conn = new SqlConnection(m_ConnectionString))
@@ -301,12 +301,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // Insert into all other tables
                     foreach (var tablename in _clientAssociationTables)
                     {
-                        // Calling the async method starts the copy at once, so with MARS enabled
-                        // the tables are copied concurrently inside the same transaction.
+                        // Calling the async method starts the copy at once. One connection and
+                        // transaction cannot safely run commands concurrently, so each copy is
+                        // awaited before the next starts, with or without MARS.
                         Task copyTask = GetCopyClientTableTaskAsync(conn, trans, copyClientID, newClientID, tablename);
 
                         if (marsEnabled)
                         {
+                            await copyTask;
                             tasks.Add(copyTask);
                         }
                         else
@@ -315,7 +317,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         }
                     }
 
-                    // Wait for the copy tasks that were started together
+                    // Wait for the copy tasks (each already awaited above)
                     if (tasks.Count > 0)
                     {
                         await Task.WhenAll(tasks);
@@ -371,12 +373,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // Delete data from tables except Clients before Clients to avoid Sql FK Constraint errors
                     foreach (var tablename in allDeletionTables)
                     {
-                        // As in the copy, the task starts immediately. Concurrent execution on the
-                        // shared connection is only safe with MARS enabled.
+                        // As in the copy, the task starts immediately and is awaited before the
+                        // next starts, because the shared connection and transaction cannot run
+                        // commands concurrently.
                         var deleteTask = GetDeleteClientTableTaskAsync(conn, trans, clientId, tablename, syncEnabled);
 
                         if (marsEnabled)
                         {
+                            await deleteTask;
                             tasks.Add(deleteTask);
                         }
                         else
@@ -385,7 +389,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         }
                     }
 
-                    // Wait for the delete tasks that were started together
+                    // Collect the results of the delete tasks (each already awaited above)
                     if (tasks.Count > 0)
                     {
                         // WhenAll returns results in the order the tasks were added, so both paths
