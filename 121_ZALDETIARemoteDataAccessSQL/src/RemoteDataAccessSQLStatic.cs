@@ -614,10 +614,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
             UpdateUserUIConfigParams retVal = new UpdateUserUIConfigParams();
 
-            // Unlike the presentations query, this one uses OR between AllUsers and AllClients, so
-            // a row flagged for either audience is returned to every user.
+            // Like the presentations query, this one uses AND between AllUsers and AllClients, so
+            // only a row flagged for both audiences is returned to every user.
             string getConfigQuery =
-                "SELECT titlebarcolor, activebuttoncolor, titlebarlogo, watermarklogo, U2B.UserID, C2B.ClientID\r\n                                FROM UIConfiguration UIC\r\n                                LEFT OUTER JOIN UsersToUIConfiguration U2B ON UIC.UIConfigurationID = U2B.UIConfigurationID \r\n                                LEFT OUTER JOIN ClientsToUIConfiguration C2B ON UIC.UIConfigurationID = C2B.UIConfigurationID\r\n                                WHERE U2B.UserID = @UserID OR C2B.ClientID = @ClientID OR (UIC.AllUsers = 1 OR UIC.AllClients = 1)\r\n                                ORDER BY UIC.AllClients, UIC.AllUsers";
+                "SELECT titlebarcolor, activebuttoncolor, titlebarlogo, watermarklogo, U2B.UserID, C2B.ClientID\r\n                                FROM UIConfiguration UIC\r\n                                LEFT OUTER JOIN UsersToUIConfiguration U2B ON UIC.UIConfigurationID = U2B.UIConfigurationID \r\n                                LEFT OUTER JOIN ClientsToUIConfiguration C2B ON UIC.UIConfigurationID = C2B.UIConfigurationID\r\n                                WHERE U2B.UserID = @UserID OR C2B.ClientID = @ClientID OR (UIC.AllUsers = 1 AND UIC.AllClients = 1)\r\n                                ORDER BY UIC.AllClients, UIC.AllUsers";
 
             using (SqlCommand Command = new SqlCommand(getConfigQuery, Connection))
             {
