@@ -30,8 +30,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
     public partial class RemotedDataAccessSQL : ARemoteDataAccessSQL, IUserManagementDataAccess
     {
         /// <summary>
-        /// Saves one line item only when its freshly computed hash differs from the stored one.
-        /// When the two hashes match, nothing is sent and the call reports success.
+        /// Saves one line item only when its freshly computed hash differs from the stored one, or when ForceSaveAllLines is set.
+        /// When the two hashes match and no forced save is requested, nothing is sent and the call reports success.
         /// </summary>
         private bool AddSmartLineItemMasterP(Guid QuoteID, clsLineItemMaster oIM, Guid quoteHistoryID, bool ForceSaveAllLines, DateTime? quoteLastModified, HistoryAction? overrideHistoryAction, QuoteHashCodeTypeVersion? quoteHashCodeTypeVersion)
         {
@@ -41,8 +41,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
             oIM.GenerateStandardHashCodes(oIM.GetSerialization(this.AppConfig.UploadCustomerPricing, true, false), (QuoteHashCodeTypeVersion)m_oDataAccess.GetQuoteHashCodeTypeVersion(QuoteID));
 
             // Equal hashes mean the serialized line is unchanged since it was last stored, so the
-            // remote save can be skipped.
-            if (oIM.LineItemMasterHashCode.HashCode != oIM.HashCode)
+            // remote save can be skipped unless the caller forces a save of all lines.
+            if (ForceSaveAllLines || oIM.LineItemMasterHashCode.HashCode != oIM.HashCode)
             {
                 // Only the configuration and drawing hashes are sent to the service, not the full
                 // unit data. The service then reports which units changed.
