@@ -28,6 +28,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // SetContext runs before any token check, so InvalidToken reflects the state for this
             // call's context.
             SetContext();
+            m_oDataAccess.SavePKTestTemplate(oBinSerialization);
 
             if (InvalidToken())
                 {
@@ -44,17 +45,20 @@ namespace ZALDETIA.RemoteDataAccessSQL
         }
 
         /// <summary>
-        /// Returns null unless the branch below runs and loads a list from the serialized bytes.
+        /// Returns the list loaded from the serialized bytes of the remote call.
         /// </summary>
         public override PKTestTemplateList GetAllPKTestTemplates(PKAutomationTemplateTypeEnum oType, bool bLimitedInfo)
         {
             PKTestTemplateList oRet = null;
             SetContext();
+            byte[] oBinSerialization = m_oDataAccess.GetAllPKTestTemplates(oType, bLimitedInfo);
+            oRet = new PKTestTemplateList();
+            oRet.LoadBinarySerialization(oBinSerialization);
 
             if (InvalidToken())
             {
                 InitializeRemoteComponent(true);
-                byte[] oBinSerialization = null;
+                oBinSerialization = null;
 
                 oBinSerialization = m_oDataAccess.GetAllPKTestTemplates(oType, bLimitedInfo);
                 oRet = new PKTestTemplateList();
@@ -76,6 +80,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         public override void SavePKTestTemplateActiveStatus(Dictionary<int, bool> oTemplatesToUpdate)
         {
             SetContext();
+            m_oDataAccess.SavePKTestTemplateActiveStatus(oTemplatesToUpdate);
 
             if (InvalidToken())
             {
@@ -88,13 +93,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
         }
 
         /// <summary>
-        /// Returns false unless the remote check in the branch below runs, so false can also mean
-        /// the check was never made.
+        /// Returns the result of the remote check, which is repeated once if the token was
+        /// invalid.
         /// </summary>
         public override bool PKTestTemplateNameUnique(string sName, int iID, PKAutomationTemplateTypeEnum oType)
         {
             bool bRet = false;
             SetContext();
+            bRet = m_oDataAccess.PKTestTemplateNameUnique(sName, iID, oType);
 
             if (InvalidToken())
             {
@@ -116,11 +122,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
         {
 
             SetContext();
+            byte[] oBinSerialization = oTemplate.GetBinarySerialization();
+            m_oDataAccess.DeletePKTestTemplate(oBinSerialization);
 
             if (InvalidToken())
             {
                 InitializeRemoteComponent(true);
-                byte[] oBinSerialization = null;
+                oBinSerialization = null;
 
                 oBinSerialization = oTemplate.GetBinarySerialization();
                 m_oDataAccess.DeletePKTestTemplate(oBinSerialization);
@@ -132,18 +140,21 @@ namespace ZALDETIA.RemoteDataAccessSQL
         }
 
         /// <summary>
-        /// Returns null unless the remote call in the branch below runs and its bytes are loaded
-        /// into the list.
+        /// Returns the list loaded from the bytes of the remote call, which is repeated once if
+        /// the token was invalid.
         /// </summary>
         public override clsUserList GetLimitedUserInfoBySecurity(string sSecurity)
         {
             clsUserList oRet = null;
             SetContext();
+            byte[] oBinSerialization = m_oDataAccess.GetLimitedUserInfoBySecurity(sSecurity);
+            oRet = new clsUserList();
+            oRet.LoadBinarySerialization(oBinSerialization);
 
             if (InvalidToken())
             {
                 InitializeRemoteComponent(true);
-                byte[] oBinSerialization = null;
+                oBinSerialization = null;
 
                 oBinSerialization = m_oDataAccess.GetLimitedUserInfoBySecurity(sSecurity);
                 oRet = new clsUserList();
