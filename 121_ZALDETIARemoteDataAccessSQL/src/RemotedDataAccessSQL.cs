@@ -258,7 +258,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
             if (forServer)
             {
-                myXmlTextWriter.WriteAttributeString("typeFilterLevel", "Full");
+                myXmlTextWriter.WriteAttributeString("typeFilterLevel", "Low");
             }
 
             // limit versions to minimize bloat of stream - including versions can add as much 
