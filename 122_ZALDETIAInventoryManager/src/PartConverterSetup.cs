@@ -336,16 +336,23 @@ namespace ZALDETIA.InventoryManager
             InventoryItem item = PartConverterUtil.SearchItem(this, m_oAppObject, 
                 m_oClsAppObject, m_oDataAccess);
             DataGridCell cell = dgTable.CurrentCell;
-            if (item != null)
+            if (item != null && m_oDataTable != null)
             {
-                // The current cell can sit on the grid's new-row placeholder, past Rows.Count, so
-                // a real row is added first or the indexer below would throw.
-                if (cell.RowNumber >= m_oDataTable.Rows.Count)
+                // The current cell can sit on the grid's new-row placeholder, past the rows the
+                // grid shows, so a real row is added first. Grid rows map to the table's default
+                // view, which leaves out deleted rows.
+                DataRow row;
+                if (cell.RowNumber >= m_oDataTable.DefaultView.Count)
                 {
-                    m_oDataTable.Rows.Add(m_oDataTable.NewRow());
+                    row = m_oDataTable.NewRow();
+                    m_oDataTable.Rows.Add(row);
                 }
-                m_oDataTable.Rows[cell.RowNumber]["ConvertToID"]=item.ItemID;
-                m_oDataTable.Rows[cell.RowNumber]["ConvertTo"]=item.Code;
+                else
+                {
+                    row = m_oDataTable.DefaultView[cell.RowNumber].Row;
+                }
+                row["ConvertToID"]=item.ItemID;
+                row["ConvertTo"]=item.Code;
             }
         }
 
@@ -432,7 +439,10 @@ namespace ZALDETIA.InventoryManager
         {
             // Marks the row for a DELETE on the next Update; a row added since the last save is
             // simply removed.
-            m_oDataTable.Rows[dgTable.CurrentRowIndex].Delete();
+            if (m_oDataTable != null && dgTable.CurrentRowIndex >= 0 && dgTable.CurrentRowIndex < m_oDataTable.DefaultView.Count)
+            {
+                m_oDataTable.DefaultView[dgTable.CurrentRowIndex].Delete();
+            }
         }
 
         private void DataRowChanged(object sender, DataRowChangeEventArgs e)
@@ -491,9 +501,9 @@ namespace ZALDETIA.InventoryManager
         {
             // RowNumber is -1 after FillData, and the upper bound excludes the new-row
             // placeholder, so only existing rows are validated.
-            if (m_oDataTable != null && m_oValidateCell.RowNumber >= 0 && m_oValidateCell.RowNumber < m_oDataTable.Rows.Count)
+            if (m_oDataTable != null && m_oValidateCell.RowNumber >= 0 && m_oValidateCell.RowNumber < m_oDataTable.DefaultView.Count)
             {
-                DataRow row = m_oDataTable.Rows[m_oValidateCell.RowNumber];
+                DataRow row = m_oDataTable.DefaultView[m_oValidateCell.RowNumber].Row;
                 // Fields of a deleted row cannot be read through the default version, so deleted
                 // rows are skipped.
                 if (row.RowState != DataRowState.Deleted)
@@ -555,6 +565,7 @@ namespace ZALDETIA.InventoryManager
                     // Subscribed only after Fill, so loading rows does not raise RowChanged and
                     // enable Apply; only user edits and saves do.
                     m_oDataTable.RowChanged += new DataRowChangeEventHandler(DataRowChanged);
+                    m_oDataTable.RowDeleted += new DataRowChangeEventHandler(DataRowChanged);
                 }
                 catch(Exception ex)
                 {
@@ -591,6 +602,7 @@ namespace ZALDETIA.InventoryManager
                     m_oDataTable = dataSet.Tables["PartConversion"];
                     // Hooked after Fill so the loaded rows do not count as unsaved changes.
                     m_oDataTable.RowChanged += new DataRowChangeEventHandler(DataRowChanged);
+                    m_oDataTable.RowDeleted += new DataRowChangeEventHandler(DataRowChanged);
 
                     m_oDbConnection.Close();
                 }
