@@ -922,9 +922,6 @@ namespace ZALDETIA.CommonLibrary.Hashing
 			public Window(int Wid, string Height, string Width, string StartX, string StartY, int Facing, 
 				QuestionList Questions, DimensionList Dimensions)
 			{
-				this.Questions = new QuestionList();
-				this.Dimensions = new DimensionList();
-
 				m_alGlassList = new GlassList();
 
 				m_iWid = Wid;
@@ -1131,7 +1128,6 @@ namespace ZALDETIA.CommonLibrary.Hashing
 			public GrilleApp(){ Questions = new QuestionList();	}
 			public GrilleApp(int ID, QuestionList Questions)
 			{
-				this.Questions = new QuestionList();
 				m_iID = ID;
 				m_alQuestions = Questions;
 			}
@@ -1180,7 +1176,6 @@ namespace ZALDETIA.CommonLibrary.Hashing
 			}
 			public GrillePattern(int ID, QuestionList Questions)
 			{
-				this.Questions = new QuestionList();
 				m_alGrilleBars = new GrilleBarList();
 
 				m_iID = ID;
