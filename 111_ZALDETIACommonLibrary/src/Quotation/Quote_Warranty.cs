@@ -614,7 +614,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         /// <summary>
         /// Override method for hashcode since the equals method is being overwritten.
         /// </summary>
-        /// <returns>Base method result.</returns>
+        /// <returns>The hash of ID.</returns>
         public override int GetHashCode()
         {
             // Equality compares ID alone, so the hash is taken from ID too.
