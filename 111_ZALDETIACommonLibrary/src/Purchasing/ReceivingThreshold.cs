@@ -59,20 +59,9 @@ namespace ZALDETIA.CommonLibrary.Purchasing
 				{
 					if (OtherThreshold.VendorID == null) return 1;	// If the this is a specific item and specific vendor, then it should be lower than the other one, which is only specific item without specific vendor
 
-					if (OverReceiving)
-					{
-						if ((OtherThreshold.OverReceivingPercentage == null && this.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage < OtherThreshold.OverReceivingPercentage)) return 1;
-						if ((this.OverReceivingPercentage == null && OtherThreshold.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage > OtherThreshold.OverReceivingPercentage)) return -1;
-					}
-					else
-					{
-						if ((OtherThreshold.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage < OtherThreshold.UnderReceivingPercentage)) return 1;
-						if ((this.UnderReceivingPercentage == null && OtherThreshold.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage > OtherThreshold.UnderReceivingPercentage)) return -1;
-					}
-
-					// Same item and both tied to a vendor: no rank between them, so callers must
-					// break the tie some other way.
-					return 0;
+					// Same item and both tied to a vendor: the percentages rank them; equal ones give no rank,
+					// so callers must break the tie some other way.
+					return ComparePercentages(OtherThreshold, OverReceiving);
 				}
 
 				if (OtherThreshold.VendorID != null) return -1;		// If this is a specific item and general vendor, it is higher than the other one, which is specific item with specific vendor
@@ -93,17 +82,7 @@ namespace ZALDETIA.CommonLibrary.Purchasing
 					{
 						if (OtherThreshold.VendorID != null)
 						{
-							if (OverReceiving)
-							{
-								if ((OtherThreshold.OverReceivingPercentage == null && this.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage < OtherThreshold.OverReceivingPercentage)) return 1;
-								if ((this.OverReceivingPercentage == null && OtherThreshold.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage > OtherThreshold.OverReceivingPercentage)) return -1;
-							}
-							else
-							{
-								if ((OtherThreshold.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage < OtherThreshold.UnderReceivingPercentage)) return 1;
-								if ((this.UnderReceivingPercentage == null && OtherThreshold.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage > OtherThreshold.UnderReceivingPercentage)) return -1;
-							}
-							return 0;
+							return ComparePercentages(OtherThreshold, OverReceiving);
 						}
 
 						return 1; // If this is an item group and specific vendor, then it should be lower than the other one, which is only item group without specific vendor
@@ -130,17 +109,7 @@ namespace ZALDETIA.CommonLibrary.Purchasing
 					{
 						if (OtherThreshold.VendorID != null)
 						{
-							if (OverReceiving)
-							{
-								if ((OtherThreshold.OverReceivingPercentage == null && this.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage < OtherThreshold.OverReceivingPercentage)) return 1;
-								if ((this.OverReceivingPercentage == null && OtherThreshold.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage > OtherThreshold.OverReceivingPercentage)) return -1;
-							}
-							else
-							{
-								if ((OtherThreshold.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage < OtherThreshold.UnderReceivingPercentage)) return 1;
-								if ((this.UnderReceivingPercentage == null && OtherThreshold.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage > OtherThreshold.UnderReceivingPercentage)) return -1;
-							}
-							return 0;
+							return ComparePercentages(OtherThreshold, OverReceiving);
 						}
 
 						return 1; // If the this is a specific item category and specific vendor, then it should be lower than the other one, which is only specific item category without specific vendor
@@ -167,22 +136,27 @@ namespace ZALDETIA.CommonLibrary.Purchasing
 			{
 				if (this.VendorID == OtherThreshold.VendorID)
 				{
-					if (OverReceiving)
-					{
-						if ((OtherThreshold.OverReceivingPercentage == null && this.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage < OtherThreshold.OverReceivingPercentage)) return 1;
-						if ((this.OverReceivingPercentage == null && OtherThreshold.OverReceivingPercentage != null) || (this.OverReceivingPercentage != null && OtherThreshold.OverReceivingPercentage != null && this.OverReceivingPercentage > OtherThreshold.OverReceivingPercentage)) return -1;
-					}
-					else
-					{
-						if ((OtherThreshold.UnderReceivingPercentage == null && this.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage < OtherThreshold.UnderReceivingPercentage)) return 1;
-						if ((this.UnderReceivingPercentage == null && OtherThreshold.UnderReceivingPercentage != null) || (this.UnderReceivingPercentage != null && OtherThreshold.UnderReceivingPercentage != null && this.UnderReceivingPercentage > OtherThreshold.UnderReceivingPercentage)) return -1;
-					}
-					return 0;
+					return ComparePercentages(OtherThreshold, OverReceiving);
 				}
 			}
 
 			// Reached when this threshold is fully general, or the vendors differ. No order is set
 			// between the two.
+			return 0;
+		}
+
+		/// <summary>
+		/// Ranks two thresholds of the same level by the percentage OverReceiving picks: a set
+		/// percentage ranks lower than a missing one, and a smaller one lower than a larger one.
+		/// Equal or both missing gives 0.
+		/// </summary>
+		private int ComparePercentages(ReceivingThreshold OtherThreshold, bool OverReceiving)
+		{
+			Decimal? thisPercentage = OverReceiving ? this.OverReceivingPercentage : this.UnderReceivingPercentage;
+			Decimal? otherPercentage = OverReceiving ? OtherThreshold.OverReceivingPercentage : OtherThreshold.UnderReceivingPercentage;
+
+			if ((otherPercentage == null && thisPercentage != null) || (thisPercentage != null && otherPercentage != null && thisPercentage < otherPercentage)) return 1;
+			if ((thisPercentage == null && otherPercentage != null) || (thisPercentage != null && otherPercentage != null && thisPercentage > otherPercentage)) return -1;
 			return 0;
 		}
 	}
