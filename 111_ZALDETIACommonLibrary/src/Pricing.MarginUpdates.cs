@@ -590,7 +590,6 @@ namespace ZALDETIA.CommonLibrary
             // MinValue means no candidate has won yet. Any candidate that is evaluated beats it,
             // even with zero or negative savings.
             double bestTotalAmountSaved = double.MinValue;
-            bool activeTieredPromo = false;
 
             // Exclude dealer & enforce tiered quantity requirements before evaluating for customer pricing item values
             foreach (CustomerPriceItem tieredPromotion in FilterPriceItemsByPromotions(customerPriceItems, brandID, true))
@@ -604,10 +603,6 @@ namespace ZALDETIA.CommonLibrary
                                 (tieredPromotion.TieredDiscountType == CustomerPriceItem.TieredDiscountTypes.Amount))
                     {
                         UpdateMarginSetAmountSavedByTieredPromotion(lineItem, tieredPromotion, ref bestTotalAmountSaved, ref bestPromoMods, ref bestCustomerPromotions);
-                        // Once set, this stays true even if a later non-tiered promotion wins.
-                        // CustomerPrice below subtracts the savings only when the tiered
-                        // modifiers are the winner's.
-                        activeTieredPromo = true;
                         continue;
                     }
                 }
@@ -631,8 +626,9 @@ namespace ZALDETIA.CommonLibrary
             if (bestTotalAmountSaved > double.MinValue)
             {
                 lineItem.PricingModifiersCustomerBase.AddRange(bestPromoMods);
-                if (activeTieredPromo && ReferenceEquals(bestPromoMods, lineItem.PricingModifiersCustomer))
+                if (ReferenceEquals(bestPromoMods, lineItem.PricingModifiersCustomer))
                 {
+                    // Only a tiered winner's modifiers are the line's own customer modifier list.
                     // Tiered winners keep the full customer modifiers as their base, so the
                     // savings must be subtracted here. For example, modifiers totalling 500 and a
                     // tier value of 50 give 450.
