@@ -18,32 +18,8 @@ namespace ZALDETIA.AutoloaderLib
 		/// <returns>A byte array of Encrypted data.</returns>
 		public byte[] Encrypt(string Data)
 		{
-			//Create a Triple DES cryptography service provider.
-			TripleDESCryptoServiceProvider tdes = new TripleDESCryptoServiceProvider();
-
-			//Convert the string to a character array
-			char[] iData = Data.ToCharArray();
-
-			//Create the outgoing memory stream.
-			MemoryStream oMS = new MemoryStream();
-
-			//Create a cryptomemory stream of the encrypted data
-			CryptoStream cMS = new CryptoStream(oMS, tdes.CreateEncryptor(m_EncryptionKey, m_EncryptionIV), CryptoStreamMode.Write);
-
-			//Write in the data to encrypt, as UTF-8 (the form Decrypt's callers read).
-			byte[] result = Encoding.UTF8.GetBytes(Data);
-			cMS.Write(result, 0, result.Length);
-			
-			cMS.FlushFinalBlock();
-			oMS.Flush();
-
-			//Create a byte array from the encrypted data.
-			byte[] atData = oMS.ToArray();
-
-			cMS.Close();
-
-			//Return the encrypted data.
-			return atData;
+			//Written as UTF-8 (the form Decrypt's callers read), the same bytes as UnicodeEncrypt.
+			return UnicodeEncrypt(Data);
 		}
 
 		/// <summary>

@@ -15,23 +15,8 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 
      public byte[] Encrypt(string Data)
      {
-         TripleDESCryptoServiceProvider SEC = new TripleDESCryptoServiceProvider();
-
-         char[] B = Data.ToCharArray();
-
-         MemoryStream FIL = new MemoryStream();
-         CryptoStream EN = new CryptoStream(FIL, SEC.CreateEncryptor(m_EncryptionKey, m_EncryptionIV), CryptoStreamMode.Write);
-
-         byte[] DataUtf8 = System.Text.Encoding.UTF8.GetBytes(Data);
-         EN.Write(DataUtf8, 0, DataUtf8.Length);
-
-         EN.FlushFinalBlock();
-         FIL.Flush();
-
-         byte[] encrypted = FIL.ToArray();
-
-         EN.Close();
-         return encrypted;
+         // Written as UTF-8, the same bytes as UnicodeEncrypt.
+         return UnicodeEncrypt(Data);
      }
 
      public byte [] UnicodeEncrypt(string Data)
