@@ -504,14 +504,6 @@ namespace ZALDETIA.CommonLibrary.Preferences
                 case "GlobalChange":
                     oMatch = PrefListMatchXML(oUserPref, oXmlNode.FirstChild, translatingXml);
                     break;
-                case "Groups":
-                    foreach (XmlNode oChildNode in oXmlNode.ChildNodes)
-                    {
-                        oMatch = PrefListMatchXML(oUserPref, oChildNode, translatingXml);
-                        if (oMatch != null)
-                            break;
-                    }
-                    break;
                 case "Group":
                     // Look for the Group name and Brand ID
                     if (oXmlNode.Attributes[0].Value != oUserPref.GroupName)
@@ -520,6 +512,7 @@ namespace ZALDETIA.CommonLibrary.Preferences
                         break;
                     oMatch = PrefListMatchXML(oUserPref, oXmlNode.FirstChild, translatingXml);
                     break;
+                case "Groups":
                 case "Headers":
                     foreach(XmlNode oChildNode in oXmlNode.ChildNodes)
                     {
