@@ -1957,15 +1957,12 @@ namespace ZALDETIA.CommonLibrary.Quotation
             //First set quantity 
             this.fQuantity = Quantity;
 
-            // With ComputeExtendedPrices set, the path matching the quantity's sign recomputes extended prices from
-            // the new quantity, but only for this item. Children are handled by the recursive loop
-            // below, not by that call.
+            // With ComputeExtendedPrices set, the prices take the quantity's sign and extended
+            // prices are recomputed from the new quantity, but only for this item. Children are
+            // handled by the recursive loop below, not by that call.
             if ( ComputeExtendedPrices )
             {
-                if ( Quantity < 0 )
-                    this.SetPricesQuantityNegative( ComputeExtendedPrices, false );
-                else
-                    this.SetPricesQuantityPositive( ComputeExtendedPrices, false );
+                this.SetPricesQuantity( Quantity < 0, ComputeExtendedPrices, false );
             }
 
             if ( Recursive )
