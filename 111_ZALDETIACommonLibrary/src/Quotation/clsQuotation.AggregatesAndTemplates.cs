@@ -125,8 +125,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
                         // the stored field means no stop date yet, so the first line item with a
                         // real stop date replaces it. A line item whose stop date is MinValue
                         // is skipped, so it never sets the field back to MinValue.
-                        if ((oLine.StopQuoteDate < this.m_dtStopQuoteDate && oLine.StopQuoteDate != DateTime.MinValue)
-                            || (this.m_dtStopQuoteDate == DateTime.MinValue && oLine.StopQuoteDate != DateTime.MinValue))
+                        if (oLine.StopQuoteDate != DateTime.MinValue
+                            && (oLine.StopQuoteDate < this.m_dtStopQuoteDate || this.m_dtStopQuoteDate == DateTime.MinValue))
                             m_dtStopQuoteDate = oLine.StopQuoteDate;
                     }
                 }
@@ -147,8 +147,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
                         // Same rule as StopQuoteDate. The earliest line item stop order date is
                         // kept, and MinValue in the field is replaced by the first non-MinValue
                         // line item date. Each read writes the result back into the field.
-                        if ((oLine.StopOrderDate < this.m_dtStopOrderDate && oLine.StopOrderDate != DateTime.MinValue)
-                            || (this.m_dtStopOrderDate == DateTime.MinValue && oLine.StopOrderDate != DateTime.MinValue))
+                        if (oLine.StopOrderDate != DateTime.MinValue
+                            && (oLine.StopOrderDate < this.m_dtStopOrderDate || this.m_dtStopOrderDate == DateTime.MinValue))
                             m_dtStopOrderDate = oLine.StopOrderDate;
                     }
                 }
@@ -169,8 +169,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
                         // Same rule as StopQuoteDate. The earliest line item stop ship date is
                         // kept, and MinValue in the field is replaced by the first non-MinValue
                         // line item date. Each read writes the result back into the field.
-                        if ((oLine.StopShipDate < this.m_dtStopShipDate && oLine.StopShipDate != DateTime.MinValue)
-                            || (this.m_dtStopShipDate == DateTime.MinValue && oLine.StopShipDate != DateTime.MinValue))
+                        if (oLine.StopShipDate != DateTime.MinValue
+                            && (oLine.StopShipDate < this.m_dtStopShipDate || this.m_dtStopShipDate == DateTime.MinValue))
                             m_dtStopShipDate = oLine.StopShipDate;
                     }
                 }
