@@ -327,12 +327,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		{
             XmlNode n;
             
-            n = node.SelectSingleNode("QuoteID");
-            QuoteID = new Guid(n.InnerText);
-            n = node.SelectSingleNode("VendorID");
-            VendorID = int.Parse(n.InnerText);
-            n = node.SelectSingleNode("VendorQuoteStatus");
-            if (n != null) VendorQuoteStatus = (QuoteStatus)Enum.Parse(typeof(QuoteStatus), n.InnerText);
+            base.LoadSerialization(node);
 
             n = node.SelectSingleNode("QuoteNumber");
             if (n != null) QuoteNumber = n.InnerText;
