@@ -570,17 +570,14 @@ namespace ZALDETIA.AutoloaderLib
         public static byte[] EnCrypt(string DataToEncrypt, byte[] EncryptionKey, byte[] EncryptionIV)
         {
             var tdsc = new TripleDESCryptoServiceProvider();
-            byte[] CharArrayEncr = System.Text.Encoding.UTF8.GetBytes(DataToEncrypt);
+            byte[] plaintext = System.Text.Encoding.UTF8.GetBytes(DataToEncrypt);
 
             MemoryStream ms = new MemoryStream();
             CryptoStream cs = new CryptoStream(ms,
                tdsc.CreateEncryptor(EncryptionKey, EncryptionIV),
                CryptoStreamMode.Write);
 
-            for (int i = 0; i < CharArrayEncr.Length; i++)
-            {
-                cs.WriteByte(CharArrayEncr[i]);
-            }
+            cs.Write(plaintext, 0, plaintext.Length);
             cs.FlushFinalBlock();
             ms.Flush();
             byte[] arrTemp = ms.ToArray();

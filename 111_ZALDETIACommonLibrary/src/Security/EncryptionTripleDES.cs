@@ -29,10 +29,7 @@ namespace ZALDETIA.CommonLibrary.Security
                 DES.CreateEncryptor(EncryptionKey, EncryptionIV), 
                 CryptoStreamMode.Write);
 
-            for (int i = 0; i < plaintext.Length; i++)
-            {
-                encStream.WriteByte(plaintext[i]);
-            }
+            encStream.Write(plaintext, 0, plaintext.Length);
 
             encStream.FlushFinalBlock();
             objStream.Flush();
