@@ -471,7 +471,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		public TouchQuoteLineItemMasterData Clone()
 		{
 			// The two configuration byte arrays are copied by reference, so the clone shares them
-			// with this object. SecondMeasureStatus is copied with the other values.
+			// with this object.
 			var tqm = new TouchQuoteLineItemMasterData()
 				{
 					CustomLineName = this.CustomLineName,
