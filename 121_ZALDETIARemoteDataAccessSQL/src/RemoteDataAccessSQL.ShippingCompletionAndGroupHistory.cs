@@ -670,15 +670,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
             {
                 List<ShippingCalendarRow> lRows = new List<ShippingCalendarRow>();
 
-                // These are declared once, outside the row loop, and reset for each row so a NULL
-                // column gives the default value rather than the previous row's.
-                Guid gShippingCalendarRowID = Guid.Empty;
-                int iBranchID = -1;
-                DateTime dtCompletionDate = DateTime.MinValue;
-                DateTime dtLoadDate = DateTime.MinValue;
-                DateTime dtShipDate = DateTime.MinValue;
-                string strIntegrationID = null;
-
                 ShippingCalendar oReturn;
                 // An empty calendar ID returns null without a query; otherwise a calendar is
                 // always returned, with an empty row list if nothing matches.
@@ -694,12 +685,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         {
                             while (dr.Read())
                             {
-                                gShippingCalendarRowID = Guid.Empty;
-                                iBranchID = -1;
-                                dtCompletionDate = DateTime.MinValue;
-                                dtLoadDate = DateTime.MinValue;
-                                dtShipDate = DateTime.MinValue;
-                                strIntegrationID = null;
+                                // These are declared for each row, so a NULL column gives the
+                                // default value rather than the previous row's.
+                                Guid gShippingCalendarRowID = Guid.Empty;
+                                int iBranchID = -1;
+                                DateTime dtCompletionDate = DateTime.MinValue;
+                                DateTime dtLoadDate = DateTime.MinValue;
+                                DateTime dtShipDate = DateTime.MinValue;
+                                string strIntegrationID = null;
                                 if (dr["ID"] != DBNull.Value)
                                 {
                                     gShippingCalendarRowID = (Guid)dr["ID"];
