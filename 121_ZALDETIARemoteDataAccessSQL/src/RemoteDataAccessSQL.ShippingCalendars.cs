@@ -186,10 +186,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			// querying.
 			return m_oRetry.ExecuteWithRetry(delegate(SqlConnection conn)
 			{
-				Guid oClientID = Guid.Empty;
-				Guid oShippingCalendarID = Guid.Empty;
-				Guid oShippingBranchID = Guid.Empty;
-				Guid oClientShipAddressID = Guid.Empty;
 				Guid oShippingCalendarAssociationID = Guid.Empty;
 				ClientShippingCalendarAssociation oShippingCalendarAssociation;
 				List<ClientShippingCalendarAssociation> oShippingCalendarAssociations = new List<ClientShippingCalendarAssociation>();
@@ -211,12 +207,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
 						{
 							while (reader.Read())
 							{
-								// These locals live outside the loop and are reset for every row,
-								// so a NULL column gives Guid.Empty.
-								oClientID = Guid.Empty;
-								oShippingCalendarID = Guid.Empty;
-								oShippingBranchID = Guid.Empty;
-								oClientShipAddressID = Guid.Empty;
+								// These locals are declared for every row, so a NULL column gives
+								// Guid.Empty.
+								Guid oClientID = Guid.Empty;
+								Guid oShippingCalendarID = Guid.Empty;
+								Guid oShippingBranchID = Guid.Empty;
+								Guid oClientShipAddressID = Guid.Empty;
 								oShippingCalendarAssociationID = (Guid)reader["ID"];
 								if (reader["ClientID"] != DBNull.Value)
 									oClientID = (Guid)reader["ClientID"];
