@@ -481,7 +481,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
             {
                 bool bIncludeDrawings = false;
                 bool bIncludeUnitConfigXML = false;
-                int iMinFields = STD_LIM_FIELDS;
                 // A missing setting leaves the flag false, so drawings and unit config XML are
                 // excluded unless asked for.
                 GetAdditionalIntegrationSettingBool(additionalSettings, "IncludeDrawings", ref bIncludeDrawings);
@@ -505,7 +504,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 while (ppreader.Read())
                 {
                     ppslim = new StandardLineItemMaster();
-                    iMinFields = STD_LIM_FIELDS;
+                    int iMinFields = STD_LIM_FIELDS;
 
                     // handle the unit drawings data
                     // Following Steps:
