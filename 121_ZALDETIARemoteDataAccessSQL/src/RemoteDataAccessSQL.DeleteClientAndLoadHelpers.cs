@@ -245,7 +245,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     sql = @"select ParentClientID, ClientID from ClientsToClients where ParentClientID = @ClientID OR ClientID = @ClientID";
                     cmd = new SqlCommand(sql, conn, tran);
                     CreateParams(cmd, "@ClientID", SqlDbType.UniqueIdentifier, options.ClientID);
-                    var links = new List<Tuple<bool, Guid>>();
+                    var links = new List<bool>();
                     using (SqlDataReader reader = await cmd.ExecuteReaderAsync())
                     {
                         while (reader.Read())
@@ -253,18 +253,16 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             //ClientID is the resource reference, so remove the qouteId!
                             bool removeRef = reader.GetGuid(reader.GetOrdinal("ClientID")) != options.ClientID;
 
-                            // Ordinal 0 is ParentClientID and ordinal 1 is ClientID, from the column
-                            // order of the select above, so refID is the side of the link row
-                            // this client is on.
-                            links.Add(Tuple.Create(removeRef, reader.GetGuid(removeRef ? 0 : 1)));
+                            links.Add(removeRef);
                         }
                     }
 
-                    foreach (var link in links)
+                    foreach (bool removeRef in links)
                     {
-                        bool removeRef = link.Item1;
                         string table = "ClientsToClients";
-                        Guid refID = link.Item2;
+                        // Every row read above has this client on the side that removeRef
+                        // names, so refID is this client's own ID.
+                        Guid refID = options.ClientID;
 
                         // The table name is a fixed literal wrapped in brackets and only the
                         // ID is passed as a parameter; the column name comes from a two-way
