@@ -339,16 +339,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         private void UpdateLineItemPromotions(clsLineItem oLI, SqlConnection pplusConn, long? lineItemIDInt, SqlTransaction trans)
         {
-            // A line with no promotions has any promotions already stored for it deleted, then
-            // returns early.
-            if (oLI.AppliedPromotions.Count == 0)
-            {
-                DeleteLineItemPromotions(lineItemIDInt, pplusConn, trans);
-                return;
-            }
-
             // Existing rows are deleted first and then reinserted inside the same transaction, so
-            // a failed insert rolls back the delete as well.
+            // a failed insert rolls back the delete as well. A line with no promotions is left
+            // with none stored.
             DeleteLineItemPromotions(lineItemIDInt, pplusConn, trans);
 
             if (oLI.AppliedPromotions.Count > 0)
