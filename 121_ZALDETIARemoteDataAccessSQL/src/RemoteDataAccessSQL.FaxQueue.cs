@@ -280,46 +280,44 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // With an empty alData the client ends up with no pay terms at all: every stored
                     // pay term is listed as removed, the delete below still runs and nothing is
                     // inserted.
+                    // This runs inside the same transaction as the delete, so the select sees
+                    // the pre-delete state of ClientsToPayTerms.
+                    using (SqlCommand cmd = new SqlCommand("SELECT * FROM ClientsToPayTerms where ClientID = @ClientID", conn, trans))
                     {
-                        // This runs inside the same transaction as the delete, so the select sees
-                        // the pre-delete state of ClientsToPayTerms.
-                        using (SqlCommand cmd = new SqlCommand("SELECT * FROM ClientsToPayTerms where ClientID = @ClientID", conn, trans))
+                        cmd.Parameters.AddWithValue("@ClientID", ClientID);
+                        cmd.CommandType = CommandType.Text;
+                        cmd.CommandTimeout = CommandTimeOut; //Set this new command timeout to using the wait a lot of time for our stored procedures to return
+                        SqlDataAdapter da = new SqlDataAdapter(cmd);
+                        SqlCommandBuilder builder = new SqlCommandBuilder(da); //required to update the data set and reflect those changes back to the database
+                        da.MissingSchemaAction = MissingSchemaAction.AddWithKey;
+                        DataSet ds = new DataSet();
+                        da.Fill(ds, "ClientsToPayTerms");
+                        DataRow dr;
+
+                        //Check for deleted ClientsToPayTerms records
+                        foreach (DataRow drCompare in ds.Tables[0].Select("ClientID = '" + ClientID.ToString() + "'"))
                         {
-                            cmd.Parameters.AddWithValue("@ClientID", ClientID);
-                            cmd.CommandType = CommandType.Text;
-                            cmd.CommandTimeout = CommandTimeOut; //Set this new command timeout to using the wait a lot of time for our stored procedures to return
-                            SqlDataAdapter da = new SqlDataAdapter(cmd);
-                            SqlCommandBuilder builder = new SqlCommandBuilder(da); //required to update the data set and reflect those changes back to the database
-                            da.MissingSchemaAction = MissingSchemaAction.AddWithKey;
-                            DataSet ds = new DataSet();
-                            da.Fill(ds, "ClientsToPayTerms");
-                            DataRow dr;
-
-                            //Check for deleted ClientsToPayTerms records
-                            foreach (DataRow drCompare in ds.Tables[0].Select("ClientID = '" + ClientID.ToString() + "'"))
+                            // The comparison goes through the string form of PayTermsID and
+                            // the NameGUIDList's Contains with a Guid.
+                            if (!alData.Contains(Guid.Parse(drCompare["PayTermsID"].ToString())))
                             {
-                                // The comparison goes through the string form of PayTermsID and
-                                // the NameGUIDList's Contains with a Guid.
-                                if (!alData.Contains(Guid.Parse(drCompare["PayTermsID"].ToString())))
-                                {
-                                    oDeletedClientToPayTermsIDs.Add(Guid.Parse(drCompare["PayTermsID"].ToString()));
-                                }
+                                oDeletedClientToPayTermsIDs.Add(Guid.Parse(drCompare["PayTermsID"].ToString()));
                             }
-
-                            //Delete all of the ClientToPayTermss associated with the client ID
-                            DeleteClientToPayTerms(conn, ClientID, trans);
-
-                            // One row is added per entry. Duplicate IDs in alData produce
-                            // duplicate inserts, which will fail if the table has a composite key.
-                            foreach (NameGUID ng in alData)
-                            {
-                                dr = ds.Tables[0].NewRow();
-                                dr["ClientID"] = ClientID;
-                                dr["PayTermsID"] = ng.ID;
-                                ds.Tables[0].Rows.Add(dr);
-                            }
-                            da.Update(ds, "ClientsToPayTerms");
                         }
+
+                        //Delete all of the ClientToPayTermss associated with the client ID
+                        DeleteClientToPayTerms(conn, ClientID, trans);
+
+                        // One row is added per entry. Duplicate IDs in alData produce
+                        // duplicate inserts, which will fail if the table has a composite key.
+                        foreach (NameGUID ng in alData)
+                        {
+                            dr = ds.Tables[0].NewRow();
+                            dr["ClientID"] = ClientID;
+                            dr["PayTermsID"] = ng.ID;
+                            ds.Tables[0].Rows.Add(dr);
+                        }
+                        da.Update(ds, "ClientsToPayTerms");
                     }
 
                     // The ERP sync is called from inside the retried delegate, before the
