@@ -280,7 +280,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // With an empty alData the client ends up with no pay terms at all: every stored
                     // pay term is listed as removed, the delete below still runs and nothing is
                     // inserted.
-                    // This runs inside the same transaction as the delete, so the select sees
+                    // This runs before the delete, in the same transaction, so the select sees
                     // the pre-delete state of ClientsToPayTerms.
                     using (SqlCommand cmd = new SqlCommand("SELECT * FROM ClientsToPayTerms where ClientID = @ClientID", conn, trans))
                     {
