@@ -69,7 +69,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             cmd.Parameters.Add("@QuantityCanHaveDecimalTiny", SqlDbType.TinyInt).Value = Convert.ToInt32(oIM.QuantityCanHaveDecimal);
             cmd.Parameters.Add("@ItemID", SqlDbType.Int).Value = oIM.ItemID;
             // Price is stored as a double-precision value in a Float column.
-            cmd.Parameters.Add("@TotalPrice", SqlDbType.Float).Value = (double)oIM.Price;
+            cmd.Parameters.Add("@TotalPrice", SqlDbType.Float).Value = oIM.Price;
             cmd.Parameters.Add("@LeadTime", SqlDbType.Int).Value = oIM.LeadTime;
             cmd.Parameters.Add("@PurchasingLeadTime", SqlDbType.Int).Value = oIM.PurchasingLeadTime;
             cmd.Parameters.Add("@LineNumber", SqlDbType.Int).Value = oIM.Number;
