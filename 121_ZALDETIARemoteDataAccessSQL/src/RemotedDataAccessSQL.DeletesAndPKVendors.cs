@@ -23,54 +23,22 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// </summary>
         public override void SavePKTestTemplate(PKTestTemplate oTemplate)
         {
-            byte[] oBinSerialization = null;
-            oBinSerialization = oTemplate.GetBinarySerialization();
-            // SetContext runs before any token check, so InvalidToken reflects the state for this
-            // call's context.
-            SetContext();
-            m_oDataAccess.SavePKTestTemplate(oBinSerialization);
-
-            if (InvalidToken())
-                {
-                    // Passing true to InitializeRemoteComponent rebuilds the remote component and
-                    // its session before the single repeat call below.
-                    InitializeRemoteComponent(true);
-                    m_oDataAccess.SavePKTestTemplate(oBinSerialization);
-
-                    // A token that is still invalid after one refresh throws instead of retrying
-                    // again, so the remote call runs at most once more.
-                    if (InvalidToken())
-                        throw CommonFunctions.CreateInvalidTokenMessageException();
-                }
+            byte[] oBinSerialization = oTemplate.GetBinarySerialization();
+            Reconnecting(() => m_oDataAccess.SavePKTestTemplate(oBinSerialization));
         }
 
         /// <summary>
-        /// Returns the list loaded from the serialized bytes of the remote call.
+        /// Returns the list loaded from the serialized bytes of the remote call. It is not built
+        /// locally.
         /// </summary>
         public override PKTestTemplateList GetAllPKTestTemplates(PKAutomationTemplateTypeEnum oType, bool bLimitedInfo)
         {
-            PKTestTemplateList oRet = null;
-            SetContext();
-            byte[] oBinSerialization = m_oDataAccess.GetAllPKTestTemplates(oType, bLimitedInfo);
-            oRet = new PKTestTemplateList();
-            oRet.LoadBinarySerialization(oBinSerialization);
-
-            if (InvalidToken())
+            return Reconnecting(() =>
             {
-                InitializeRemoteComponent(true);
-                oBinSerialization = null;
-
-                oBinSerialization = m_oDataAccess.GetAllPKTestTemplates(oType, bLimitedInfo);
-                oRet = new PKTestTemplateList();
-                // The list is filled from the bytes returned by the remote call. It is not built
-                // locally.
-                oRet.LoadBinarySerialization(oBinSerialization);
-
-                if (InvalidToken())
-                    throw CommonFunctions.CreateInvalidTokenMessageException();
-            }
-
-            return oRet;
+                PKTestTemplateList oRet = new PKTestTemplateList();
+                oRet.LoadBinarySerialization(m_oDataAccess.GetAllPKTestTemplates(oType, bLimitedInfo));
+                return oRet;
+            });
         }
 
         /// <summary>
@@ -79,17 +47,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// </summary>
         public override void SavePKTestTemplateActiveStatus(Dictionary<int, bool> oTemplatesToUpdate)
         {
-            SetContext();
-            m_oDataAccess.SavePKTestTemplateActiveStatus(oTemplatesToUpdate);
-
-            if (InvalidToken())
-            {
-                InitializeRemoteComponent(true);
-                m_oDataAccess.SavePKTestTemplateActiveStatus(oTemplatesToUpdate);
-
-                if (InvalidToken())
-                    throw CommonFunctions.CreateInvalidTokenMessageException();
-            }
+            Reconnecting(() => m_oDataAccess.SavePKTestTemplateActiveStatus(oTemplatesToUpdate));
         }
 
         /// <summary>
@@ -98,20 +56,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// </summary>
         public override bool PKTestTemplateNameUnique(string sName, int iID, PKAutomationTemplateTypeEnum oType)
         {
-            bool bRet = false;
-            SetContext();
-            bRet = m_oDataAccess.PKTestTemplateNameUnique(sName, iID, oType);
-
-            if (InvalidToken())
-            {
-                InitializeRemoteComponent(true);
-                bRet = m_oDataAccess.PKTestTemplateNameUnique(sName, iID, oType);
-
-                if (InvalidToken())
-                    throw CommonFunctions.CreateInvalidTokenMessageException();
-            }
-
-            return bRet;
+            return Reconnecting(() => m_oDataAccess.PKTestTemplateNameUnique(sName, iID, oType));
         }
 
         /// <summary>
@@ -120,23 +65,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// </summary>
         public override void DeletePKTestTemplate(PKTestTemplate oTemplate)
         {
-
-            SetContext();
-            byte[] oBinSerialization = oTemplate.GetBinarySerialization();
-            m_oDataAccess.DeletePKTestTemplate(oBinSerialization);
-
-            if (InvalidToken())
-            {
-                InitializeRemoteComponent(true);
-                oBinSerialization = null;
-
-                oBinSerialization = oTemplate.GetBinarySerialization();
-                m_oDataAccess.DeletePKTestTemplate(oBinSerialization);
-
-                if (InvalidToken())
-                    throw CommonFunctions.CreateInvalidTokenMessageException();
-            }
-
+            Reconnecting(() => m_oDataAccess.DeletePKTestTemplate(oTemplate.GetBinarySerialization()));
         }
 
         /// <summary>
@@ -145,26 +74,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// </summary>
         public override clsUserList GetLimitedUserInfoBySecurity(string sSecurity)
         {
-            clsUserList oRet = null;
-            SetContext();
-            byte[] oBinSerialization = m_oDataAccess.GetLimitedUserInfoBySecurity(sSecurity);
-            oRet = new clsUserList();
-            oRet.LoadBinarySerialization(oBinSerialization);
-
-            if (InvalidToken())
+            return Reconnecting(() =>
             {
-                InitializeRemoteComponent(true);
-                oBinSerialization = null;
-
-                oBinSerialization = m_oDataAccess.GetLimitedUserInfoBySecurity(sSecurity);
-                oRet = new clsUserList();
-                oRet.LoadBinarySerialization(oBinSerialization);
-
-                if (InvalidToken())
-                    throw CommonFunctions.CreateInvalidTokenMessageException();
-            }
-
-            return oRet;
+                clsUserList oRet = new clsUserList();
+                oRet.LoadBinarySerialization(m_oDataAccess.GetLimitedUserInfoBySecurity(sSecurity));
+                return oRet;
+            });
         }
 
         /// <summary>
