@@ -283,10 +283,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 "Discounts2Clients"
             };
 
-            // A single connection and transaction cannot safely run more than one command at once,
-            // so the table copies are awaited one by one whether or not MARS is on.
-            bool marsEnabled = IsMultipleActiveResultSetsEnabled(m_oRetry.ConnectionString).GetValueOrDefault();
-
             try
             {
             return await m_oRetry.ExecuteWithRetryAsync<CopyClientResult>(async (conn, trans) =>
@@ -294,53 +290,31 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // gUserID is a field, so the grouping change log picks up this user; calls running
                 // at the same time on one instance would overwrite each other's value.
                 gUserID = userId;
-                try
+
+                #region Copy Clients
+
+                // The Clients row must exist before the association rows that point at the new
+                // ClientID are written.
+                await CopyClientsTableAsync(conn, trans, copyOptions);
+
+                // Success is set before the other tables run; a failure in any of them
+                // replaces this result with the exception message.
+                copyResult = new CopyClientResult(copyOptions, true);
+
+                #endregion
+
+                #region Copy Other Tables
+
+                // ClientsToClientGroupings has no plain copy statement and goes through
+                // grouping versioning instead. A single connection and transaction cannot safely
+                // run more than one command at once, so the table copies are awaited one by one
+                // whether or not MARS is on.
+                foreach (string tableName in multiCopyTables)
                 {
-                    #region Copy Clients
-
-                    // The Clients row must exist before the association rows that point at the new
-                    // ClientID are written.
-                    await CopyClientsTableAsync(conn, trans, copyOptions);
-
-                    // Success is set before the other tables run; a failure in any of them
-                    // replaces this result with the exception message.
-                    copyResult = new CopyClientResult(copyOptions, true);
-
-                    #endregion
-
-                    #region Copy Other Tables
-
-                    List<Task> taskList = new List<Task>();
-
-                    // ClientsToClientGroupings has no plain copy statement and goes through
-                    // grouping versioning instead.
-                    foreach (string tableName in multiCopyTables)
-                    {
-                        var task = GetCopyClientTableTaskAsync(conn, trans, copyOptions.CopyClientID, copyOptions.NewClientID, tableName);
-
-                        if (marsEnabled)
-                        {
-                            await task;
-                            taskList.Add(task);
-                        }
-                        else
-                        {
-                            await task;
-                        }
-                    }
-
-                    if (taskList.Count > 0)
-                    {
-                        await Task.WhenAll(taskList);
-                    }
-
-                    #endregion
+                    await GetCopyClientTableTaskAsync(conn, trans, copyOptions.CopyClientID, copyOptions.NewClientID, tableName);
                 }
-                catch (Exception sqlEx)
-                {
-                    copyResult = new CopyClientResult(copyOptions, sqlEx.Message);
-                    throw;
-                }
+
+                #endregion
 
                 return copyResult;
             });
@@ -803,30 +777,15 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         private async Task<List<string>> CheckForClientTablesIsUseAsync(Guid clientID, List<string> tablesToCheck)
         {
-            bool marsEnabled = IsMultipleActiveResultSetsEnabled(m_oRetry.ConnectionString).GetValueOrDefault();
-
             var checkResults = await m_oRetry.ExecuteWithRetryAsync(async (conn) =>
             {
                 List<string> resultList = new List<string>();
-                List<Task<string>> taskList = new List<Task<string>>();
 
+                // One connection cannot safely run more than one command at once, so each check
+                // is awaited before the next starts, whether or not MARS is on.
                 foreach (string tableName in tablesToCheck)
                 {
-                    var task = GetCheckTableForClientDataTaskAsync(conn, clientID, tableName);
-                    if (marsEnabled)
-                    {
-                        await task;
-                        taskList.Add(task);
-                    }
-                    else
-                    {
-                        resultList.Add(await task);
-                    }
-                }
-
-                if (taskList.Count > 0)
-                {
-                    resultList.AddRange(await Task.WhenAll(taskList));
+                    resultList.Add(await GetCheckTableForClientDataTaskAsync(conn, clientID, tableName));
                 }
 
                 return resultList;

@@ -283,9 +283,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
         public async Task<bool> CopyClientTableDataAsync(Guid copyClientID, Guid newClientID, CopyClientOptions copyOptions)
         {
             bool ret = false;
-            // One connection and transaction cannot safely run more than one command at once, so
-            // each copy must finish before the next starts, whether or not MARS is on.
-            bool marsEnabled = ApplicationConfig.Option(ZALDETIA.ApplicationConfiguration.ApplicationOption.EnableMARS);
 
             using (SqlConnection conn = new SqlConnection(m_ConnectionString))
             {
@@ -293,34 +290,16 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                 using (SqlTransaction trans = conn.BeginTransaction())
                 {
-                    List<Task> tasks = new List<Task>();
-
                     // Insert into clients table first
                     await CopyClientsTableAsync(conn, trans, copyOptions);
 
                     // Insert into all other tables
                     foreach (var tablename in _clientAssociationTables)
                     {
-                        // Calling the async method starts the copy at once. One connection and
-                        // transaction cannot safely run commands concurrently, so each copy is
-                        // awaited before the next starts, with or without MARS.
-                        Task copyTask = GetCopyClientTableTaskAsync(conn, trans, copyClientID, newClientID, tablename);
-
-                        if (marsEnabled)
-                        {
-                            await copyTask;
-                            tasks.Add(copyTask);
-                        }
-                        else
-                        {
-                            await copyTask;
-                        }
-                    }
-
-                    // Wait for the copy tasks (each already awaited above)
-                    if (tasks.Count > 0)
-                    {
-                        await Task.WhenAll(tasks);
+                        // One connection and transaction cannot safely run commands
+                        // concurrently, so each copy is awaited before the next starts, with or
+                        // without MARS.
+                        await GetCopyClientTableTaskAsync(conn, trans, copyClientID, newClientID, tablename);
                     }
 
                     // Create mapping from selected user to new client, if needed
@@ -355,9 +334,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             var allDeletionTables = options.TablesToDelete;
 
             bool syncEnabled = false;
-            bool marsEnabled = false;
 
-            marsEnabled = ApplicationConfig.Option(ZALDETIA.ApplicationConfiguration.ApplicationOption.EnableMARS);
             // This flag is always true here, so every table delete is called with sync enabled.
             syncEnabled = true;
 
@@ -368,34 +345,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 using (SqlTransaction trans = conn.BeginTransaction())
                 {
                     List<DeleteClientTableResult> results = new List<DeleteClientTableResult>();
-                    var tasks = new List<Task<DeleteClientTableResult>>();
 
                     // Delete data from tables except Clients before Clients to avoid Sql FK Constraint errors
                     foreach (var tablename in allDeletionTables)
                     {
-                        // As in the copy, the task starts immediately and is awaited before the
-                        // next starts, because the shared connection and transaction cannot run
-                        // commands concurrently.
-                        var deleteTask = GetDeleteClientTableTaskAsync(conn, trans, clientId, tablename, syncEnabled);
-
-                        if (marsEnabled)
-                        {
-                            await deleteTask;
-                            tasks.Add(deleteTask);
-                        }
-                        else
-                        {
-                            results.Add(await deleteTask);
-                        }
-                    }
-
-                    // Collect the results of the delete tasks (each already awaited above)
-                    if (tasks.Count > 0)
-                    {
-                        // WhenAll returns results in the order the tasks were added, so both paths
-                        // return them in the order of TablesToDelete.
-                        var arrResults = await Task.WhenAll(tasks);
-                        results.AddRange(arrResults);
+                        // As in the copy, each delete is awaited before the next starts, because
+                        // the shared connection and transaction cannot run commands concurrently,
+                        // so the results come in the order of TablesToDelete.
+                        results.Add(await GetDeleteClientTableTaskAsync(conn, trans, clientId, tablename, syncEnabled));
                     }
 
                     // Finally delete the Client itself (that way we don't get FK Constraint errors)
