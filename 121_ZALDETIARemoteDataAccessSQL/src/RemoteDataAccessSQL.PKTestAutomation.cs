@@ -735,76 +735,70 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                                         }
 
                                                         //get the ID for this record
-                                                        using (SqlCommand command2 = new SqlCommand("SELECT IDENT_CURRENT('dbo.PKAutomationTemplate')", conn, trans))
+                                                        object o = template.ID == -1 ? insertedID : template.ID;
+                                                        int newAutomationTemplateID;
+                                                        // A NULL result gives an empty string here, which
+                                                        // does not parse, so the ID becomes -1 and the child
+                                                        // rows are skipped.
+                                                        if (!int.TryParse(o.ToString(), out newAutomationTemplateID))
                                                         {
-                                                            command2.CommandType = CommandType.Text;
-                                                            command2.Connection = conn;
+                                                            newAutomationTemplateID = -1;
+                                                        }
 
-                                                            object o = template.ID == -1 ? insertedID : template.ID;
-                                                            int newAutomationTemplateID;
-                                                            // A NULL result gives an empty string here, which
-                                                            // does not parse, so the ID becomes -1 and the child
-                                                            // rows are skipped.
-                                                            if (!int.TryParse(o.ToString(), out newAutomationTemplateID))
+                                                        if (newAutomationTemplateID > -1)
+                                                        {
+                                                            // Child package, folder and brand rows are only
+                                                            // inserted; rows that already exist for the template
+                                                            // are not removed first.
+                                                            if (template.SourcePL != null)
                                                             {
-                                                                newAutomationTemplateID = -1;
+                                                                string sSqlPackages = @"INSERT INTO [PKAutomationPackage] ([PKAutomationTemplateID], [PLID], [PackageName], [Recycle], [RunAsUserEmail])
+                                                                                Values (@PKAutomationTemplateID, @PLID, @PackageName, @Recycle, @RunAsUserEmail)";
+                                                                using (SqlCommand commandForPackages = new SqlCommand(sSqlPackages, conn, trans))
+                                                                {
+                                                                    commandForPackages.Parameters.AddWithValue("@PKAutomationTemplateID", newAutomationTemplateID);
+                                                                    commandForPackages.Parameters.AddWithValue("@PLID", template.SourcePL.PlId.Id);
+                                                                    commandForPackages.Parameters.AddWithValue("@PackageName", template.SourcePL.Name);
+                                                                    commandForPackages.Parameters.AddWithValue("@Recycle", template.SourcePL.Recycle);
+                                                                    commandForPackages.Parameters.AddWithValue("@RunAsUserEmail", template.SourcePL.RunAsUserEmail);
+
+                                                                    commandForPackages.ExecuteNonQuery();
+                                                                }
                                                             }
 
-                                                            if (newAutomationTemplateID > -1)
+                                                            //save the Stock Units
+                                                            if (template.StockUnits != null)
                                                             {
-                                                                // Child package, folder and brand rows are only
-                                                                // inserted; rows that already exist for the template
-                                                                // are not removed first.
-                                                                if (template.SourcePL != null)
+                                                                foreach (PKAutomationTestFolder folder in template.StockUnits)
                                                                 {
-                                                                    string sSqlPackages = @"INSERT INTO [PKAutomationPackage] ([PKAutomationTemplateID], [PLID], [PackageName], [Recycle], [RunAsUserEmail])
-                                                                                    Values (@PKAutomationTemplateID, @PLID, @PackageName, @Recycle, @RunAsUserEmail)";
+                                                                    string sSqlPackages = @"INSERT INTO [PKAutomationTestFolder] ([PKAutomationTemplateID], [TestFolderGUID], [Recycle], [RunAsUserEmail])
+                                                                                        Values (@PKAutomationTemplateID, @TestFolderGUID, @Recycle, @RunAsUserEmail)";
                                                                     using (SqlCommand commandForPackages = new SqlCommand(sSqlPackages, conn, trans))
                                                                     {
                                                                         commandForPackages.Parameters.AddWithValue("@PKAutomationTemplateID", newAutomationTemplateID);
-                                                                        commandForPackages.Parameters.AddWithValue("@PLID", template.SourcePL.PlId.Id);
-                                                                        commandForPackages.Parameters.AddWithValue("@PackageName", template.SourcePL.Name);
-                                                                        commandForPackages.Parameters.AddWithValue("@Recycle", template.SourcePL.Recycle);
-                                                                        commandForPackages.Parameters.AddWithValue("@RunAsUserEmail", template.SourcePL.RunAsUserEmail);
+                                                                        commandForPackages.Parameters.AddWithValue("@TestFolderGUID", folder.TestFolderID);
+                                                                        commandForPackages.Parameters.AddWithValue("@Recycle", folder.Recycle);
+                                                                        commandForPackages.Parameters.AddWithValue("@RunAsUserEmail", folder.RunAsUserEmail);
 
                                                                         commandForPackages.ExecuteNonQuery();
                                                                     }
                                                                 }
+                                                            }
 
-                                                                //save the Stock Units
-                                                                if (template.StockUnits != null)
+                                                            //save the BrandID
+                                                            if (template.BrandID > -1)
+                                                            {
+
+                                                                string sSqlBrandID = @"INSERT INTO [PKAutomationTemplateBrand] ([PKAutomationTemplateID], [BrandID])
+                                                                                        Values (@PKAutomationTemplateID, @BrandID)";
+                                                                using (SqlCommand commandForBrands = new SqlCommand(sSqlBrandID, conn, trans))
                                                                 {
-                                                                    foreach (PKAutomationTestFolder folder in template.StockUnits)
-                                                                    {
-                                                                        string sSqlPackages = @"INSERT INTO [PKAutomationTestFolder] ([PKAutomationTemplateID], [TestFolderGUID], [Recycle], [RunAsUserEmail])
-                                                                                            Values (@PKAutomationTemplateID, @TestFolderGUID, @Recycle, @RunAsUserEmail)";
-                                                                        using (SqlCommand commandForPackages = new SqlCommand(sSqlPackages, conn, trans))
-                                                                        {
-                                                                            commandForPackages.Parameters.AddWithValue("@PKAutomationTemplateID", newAutomationTemplateID);
-                                                                            commandForPackages.Parameters.AddWithValue("@TestFolderGUID", folder.TestFolderID);
-                                                                            commandForPackages.Parameters.AddWithValue("@Recycle", folder.Recycle);
-                                                                            commandForPackages.Parameters.AddWithValue("@RunAsUserEmail", folder.RunAsUserEmail);
+                                                                    commandForBrands.Parameters.AddWithValue("@PKAutomationTemplateID", newAutomationTemplateID);
+                                                                    commandForBrands.Parameters.AddWithValue("@BrandID", template.BrandID);
 
-                                                                            commandForPackages.ExecuteNonQuery();
-                                                                        }
-                                                                    }
+                                                                    commandForBrands.ExecuteNonQuery();
                                                                 }
 
-                                                                //save the BrandID
-                                                                if (template.BrandID > -1)
-                                                                {
-
-                                                                    string sSqlBrandID = @"INSERT INTO [PKAutomationTemplateBrand] ([PKAutomationTemplateID], [BrandID])
-                                                                                            Values (@PKAutomationTemplateID, @BrandID)";
-                                                                    using (SqlCommand commandForBrands = new SqlCommand(sSqlBrandID, conn, trans))
-                                                                    {
-                                                                        commandForBrands.Parameters.AddWithValue("@PKAutomationTemplateID", newAutomationTemplateID);
-                                                                        commandForBrands.Parameters.AddWithValue("@BrandID", template.BrandID);
-
-                                                                        commandForBrands.ExecuteNonQuery();
-                                                                    }
-
-                                                                }
                                                             }
                                                         }
                                                     });
