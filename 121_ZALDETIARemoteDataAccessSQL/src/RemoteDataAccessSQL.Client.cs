@@ -468,16 +468,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         DataSet oData = new DataSet();
                         adapter.Fill(oData, "ClientsToSalesRep");
 
-                        // Any row still read here whose SalesRepID is not in the new list is
-                        // reported to the sync as a removal.
-                        foreach (DataRow drDelete in oData.Tables[0].Select("ClientID = '" + ClientID.ToString() + "'"))
-                        {
-                            if (!alData.Contains(Guid.Parse(drDelete["SalesRepID"].ToString())))
-                            {
-                                oDeletedItems.Add(Guid.Parse(drDelete["SalesRepID"].ToString()));
-                            }
-                        }
-
                         // ClientID is always present here, so don't check for DBNull values
                         foreach (NameGUID nValue in alData)
                         {
