@@ -60,9 +60,9 @@ namespace WeltaRia
                 //apply restrictions captured for quote (by order affected by restriction type or lead times)
                 foreach (var pair in this.oQuote.ShipDateExclusions)
                 {
-                    // Any exclusion on this date that is not OrderIndependent excludes the date
+                    // Any exclusion on this date that is OrderIndependent excludes the date
                     // outright, whatever branch is selected.
-                    if (pair.Value.Where(x => x.Type != ShipDateExclusionTypes.OrderIndependent).Any())
+                    if (pair.Value.Where(x => x.Type == ShipDateExclusionTypes.OrderIndependent).Any())
                     {
                         dtShipDate.ExcludedDays.ExcludedDayList.Add(pair.Key);
                         continue;
@@ -77,7 +77,7 @@ namespace WeltaRia
                     {
                         foreach (clsLineItemMaster bo in this.oQuote.LineItemMasters)
                         {
-                            // An order-independent exclusion only applies if one of its line items
+                            // An order-dependent exclusion only applies if one of its line items
                             // is manufactured at the currently selected shipping branch; the first
                             // match excludes the date and ends the search for this date.
                             if (bo.GetAllLineItems().Where(x => (x.ManufacturingBranchID == oSelectedBranch.ID && oGridMessage.LineItemIDs.Contains(x.LineItemID))).Any())
@@ -457,7 +457,7 @@ namespace WeltaRia
                     int oldPromotionID = oQuote.PromotionID;
                     oQuote.PromotionID = ((Promotion)cmbPromotion.SelectedItem).ID;
                     // If the line items cannot be updated for the new promotion, the combo is set
-                    // back to the old one; oQuote.PromotionID itself keeps the new value here.
+                    // back to the old one and oQuote.PromotionID is restored with it.
                     if (UpdateLineItems(false))
                     {
                         QuoteUpdatePricing(true);
@@ -466,6 +466,7 @@ namespace WeltaRia
                     else
                     {
                         // reset back to the previous
+                        oQuote.PromotionID = oldPromotionID;
                         foreach (Promotion p in cmbPromotion.Items)
                         {
                             if (p.ID == oldPromotionID)
