@@ -20,6 +20,7 @@ namespace WeltaRia
         private SalesRep m_oMajorRep;
         private DataTable m_oDataSource;
         private bool m_bLoading;
+        private bool m_bReadOnly;
 
         private const string FORM_NAME = "Split Commission";
         private const string COLUMN_NAME_SALES = "RepName";
@@ -108,6 +109,7 @@ namespace WeltaRia
                 if(value)
                 {
                     butAccept.Visible = false;
+                    m_bReadOnly = true;
                     dgvCommissionSplit.Enabled = false;
                     this.Text = "Split Commission Read only";
                     butCancel.Text = "&OK";
@@ -180,7 +182,7 @@ namespace WeltaRia
         private void ValidateDirty()
         {
 
-            if(!butAccept.Visible)
+            if(m_bReadOnly)
             {
                 //Not in Edit mode
                 lblPercentage.Text = "100%";
@@ -244,7 +246,7 @@ namespace WeltaRia
 
                 if(sOldName == "") return;
                 var oComboBoxColumn = (DataGridViewComboBoxColumn)dgvCommissionSplit.Columns[COLUMN_NAME_SALES];
-                int iComboIndex = oComboBoxColumn.Items.IndexOf(sOldName);
+                int iComboIndex = oComboBoxColumn.Items.Cast<SalesRep>().ToList().FindIndex(r => r != null && r.RepName == sOldName);
                 if(iComboIndex == -1)
                 {
                     //Bad value leave this row alone.
@@ -333,7 +335,7 @@ namespace WeltaRia
                 if(fCommission <= 0)
                 {
                     //Empty row
-                    break;
+                    continue;
                 }
 
                 string sRepID = oRow.Cells[COLUMN_NAME_SALES_ID].Value.ToString();
@@ -388,7 +390,7 @@ namespace WeltaRia
 
         private void Delete_Click(object sender, EventArgs e)
         {
-            if(dgvCommissionSplit.SelectedRows.Count > 0 && dgvCommissionSplit.Rows.Count > 1)
+            if(dgvCommissionSplit.SelectedRows.Count > 0 && dgvCommissionSplit.Rows.Count > 1 && !dgvCommissionSplit.SelectedRows[0].IsNewRow)
             {
                 dgvCommissionSplit.Rows.RemoveAt(dgvCommissionSplit.SelectedRows[0].Index);
                 ValidateDirty();
