@@ -207,6 +207,7 @@ namespace WeltaRia
             }
 
             //Group messages by type
+            iGridMessages.GroupObject.Clear();
             iGridMessages.GroupObject.Add(TYPE_COL_KEY);
             iGridMessages.Group();
             iGridMessages.EndUpdate();
