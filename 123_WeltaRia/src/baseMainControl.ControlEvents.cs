@@ -415,9 +415,9 @@ namespace WeltaRia
 					// Get the old value
 					object oldValue = m_oCurrentConfigurableFieldValues[key];
 
-					// This throws if the new value is null, for example when a ComboBox has no
+					// The new value may be null, for example when a ComboBox has no
 					// selected item.
-					if (!newValue.Equals(oldValue))
+					if (!object.Equals(newValue, oldValue))
 					{
 						AfterConfigurableDataChangedInfo info = new AfterConfigurableDataChangedInfo(FieldName, FieldIndex, newValue, oldValue, this.oQuote, appObject);
 
