@@ -263,9 +263,10 @@ namespace WeltaRia
 				// Only the panel height follows the add-on; the panel keeps its own width.
 				panelSoldTo.Size = new Size(panelSoldTo.Size.Width, QuoteDataControl1.Size.Height);
 				QuoteDataControl1.Size = panelSoldTo.Size;
-				// This dereferences the header add-on, so InitQuoteHeaderDealerControl must have
-				// created it before this point.
-				quoteHeaderCustomControl1.Location = panelCustomControl.Location;
+				// The header add-on is repositioned only when InitQuoteHeaderDealerControl has
+				// created it.
+				if(quoteHeaderCustomControl1 != null)
+					quoteHeaderCustomControl1.Location = panelCustomControl.Location;
 				QuoteDataControl1.TabIndex = 1;
 				ResumeLayout(true);
 
@@ -419,7 +420,7 @@ namespace WeltaRia
 			bool enableInstallation = false;
 
 			// With no quote, installation stays disabled; the later uses of oQuote.IsNewQuote and
-			// ShippingBranchID still need a quote.
+			// ShippingBranchID are skipped as well.
 			if(oQuote != null)
 			{
 				enableInstallation = appObject.UserCanChangeInstallableFlag(oQuote);
@@ -461,7 +462,7 @@ namespace WeltaRia
 			comboBusinessSegment.SelectedIndex = -1;
 			comboOrderType.SelectedIndex = -1;
 
-			if(oQuote.IsNewQuote)
+			if(oQuote != null && oQuote.IsNewQuote)
 				SetBlankAnswer(comboOrderType);
 
 			cmbHeldItemDeliveryMethod.Items.Clear();
@@ -549,7 +550,7 @@ namespace WeltaRia
 
 			// The branch ID is read before LoadShippingBranches runs and is selected again
 			// afterwards, so the quote's branch is restored once the list is reloaded.
-			Guid shippingBranchId = oQuote.ShippingBranchID;
+			Guid shippingBranchId = oQuote == null ? Guid.Empty : oQuote.ShippingBranchID;
 			LoadShippingBranches(BaseQuoteHeaderAvailableData.ShippingBranches);
 			if(shippingBranchId != Guid.Empty)
 			{
