@@ -401,12 +401,11 @@ namespace WeltaRia
             , ZALDETIA.IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions VisibleHandling)
         {
             // Fields missing from ConfigValues are skipped and keep whatever visibility they had.
-            // When a field is found, oQuote must be non-null here, because ChildType is read from
-            // it.
+            // When no quote is loaded, the default child type is passed.
             if (ConfigValues.TryGetValue(FieldName, out BaseQuoteHeaderFieldWriteable baseQuoteHeaderFieldWriteable))
             {
                 baseQuoteHeaderFieldWriteable.ShowControlToUser = IASIQuoteHeader.QuoteHeaderStatic.GetControlVisibility(baseQuoteHeaderFieldWriteable, DealerClientType, VisibleHandling
-                    , clsUserObject, oQuote.ChildType);
+                    , clsUserObject, oQuote != null ? oQuote.ChildType : default);
             }
         }
 
