@@ -295,7 +295,7 @@ namespace WeltaRia
 								// Index 0 is the blank method, which has UseCalender false, so an
 								// unknown name normally clears the date restrictions. After
 								// SetBlankAnswer, SelectedItem is null.
-								if (((ShippingMethods)comShippingMethod.SelectedItem).UseCalender)
+								if (comShippingMethod.SelectedItem != null && ((ShippingMethods)comShippingMethod.SelectedItem).UseCalender)
 								{
 									LoadShippingDatesIntoCalender();
 								}
@@ -643,10 +643,10 @@ namespace WeltaRia
 							}
 						}
 						//check to see if term was in list. if not, retrieve it from the db and add it to the select term dropdwon
-						if (comboSalesTerms.SelectedItem != null)
+						if (comboSalesTerms.SelectedItem == null || ((PayTerms)comboSalesTerms.SelectedItem).PayTermsCode != childNode.Value)
 						{
 							//we have a term that isn't on the list
-							if (((PayTerms)comboSalesTerms.SelectedItem).PayTermsCode != childNode.Value)
+							if (comboSalesTerms.SelectedItem == null || ((PayTerms)comboSalesTerms.SelectedItem).PayTermsCode != childNode.Value)
 							{
 								//this should return our term
 								PayTerms terms = this.appObject.DataAccess.GetPayTermByCode(childNode.Value);
