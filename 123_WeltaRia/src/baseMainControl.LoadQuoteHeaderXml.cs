@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
+using System.Linq;
 using System.Windows.Forms;
 using System.Xml;
 using ZALDETIA.ApplicationObject;
@@ -538,7 +539,7 @@ namespace WeltaRia
 
 	                        // This fix treats the symptom but not the cause of the issue, but in order to get a better fix
 	                        // would take significant changes to how the code below works.
-							int index = this.comboSalesPerson.Items.IndexOf(attr.Value); 
+							int index = this.comboSalesPerson.Items.Cast<SalesRep>().ToList().FindIndex(r => r.RepName == attr.Value); 
 		                    if (index > -1)
 		                    {
 			                    oCurrSR = (SalesRep)this.comboSalesPerson.Items[index];

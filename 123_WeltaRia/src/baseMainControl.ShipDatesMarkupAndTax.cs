@@ -717,7 +717,7 @@ namespace WeltaRia
         {
             // If the name is not in the list, the selection is left as it is and the current item,
             // possibly null, is returned.
-            int index = this.comboSalesPerson.Items.IndexOf(SelectSalesRepName);
+            int index = this.comboSalesPerson.Items.Cast<SalesRep>().ToList().FindIndex(r => r.RepName == SelectSalesRepName);
             if (index > -1)
             {
                 this.comboSalesPerson.SelectedIndex = index;
@@ -738,7 +738,7 @@ namespace WeltaRia
                 {
                     // If the index lookup finds nothing, the selection is unchanged and the
                     // currently selected item is returned.
-                    int index = comboSalesPerson.Items.IndexOf(item.RepName);
+                    int index = comboSalesPerson.Items.IndexOf(item);
                     if (index > -1)
                     {
                         this.comboSalesPerson.SelectedIndex = index;
