@@ -723,9 +723,8 @@ namespace WeltaRia
                     SetBlankAnswer(comboAlternateQuote);
                 }
 
-                // Pricing type is set only when the alternate quote combo is not blanked. Note
-                // that this reuses the alternate-quote check, not one on the pricing type combo.
-                if (!SetBlankAnswer(comboAlternateQuote))
+                // Pricing type is set only when the pricing type combo is not blanked.
+                if (!SetBlankAnswer(comboPricingType))
                 {
                     comboPricingType.SelectedItem = oQuote.MarkupType;
                 }
