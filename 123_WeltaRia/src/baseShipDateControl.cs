@@ -325,7 +325,7 @@ namespace WeltaRia
                 SetGeneralShipDateRestrictions();
 
                 //the following checks if the server / security rights don't allow the rush override on shipdates and this quote is rush, then the rush wins and does not apply these restrictions
-                if ((AppObject.AppConfig.RushOverridesShipDateRestrictions || AppObject.User.ValidateSecurity("RushOverridesShipDateRestrictions")) && oQuote.Rush)
+                if ((AppObject.AppConfig.RushOverridesShipDateRestrictions || AppObject.User.ValidateSecurity("RushOverridesShipDateRestrictions")) && oQuote != null && oQuote.Rush)
                 {
                 }
                 else
@@ -609,7 +609,7 @@ namespace WeltaRia
             m_lMasterExclusionDates.Clear();
 
             // skip if user and server settings state this rush quote should override the restriction
-            if (!(AppObject.AppConfig.RushOverridesShipDateRestrictions || AppObject.User.ValidateSecurity("RushOverridesShipDateRestrictions")) || !oQuote.Rush)
+            if (oQuote != null && (!(AppObject.AppConfig.RushOverridesShipDateRestrictions || AppObject.User.ValidateSecurity("RushOverridesShipDateRestrictions")) || !oQuote.Rush))
             {
                 btnShipDateExclusionMessages.Enabled = true;
                 
