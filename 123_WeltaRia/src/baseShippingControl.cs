@@ -978,15 +978,25 @@ namespace WeltaRia
                             }
                             catch { }
 
+                            if (!row.IsNull("Tax1"))
+                                dTax1 = System.Convert.ToDouble(row["Tax1"]);
+
+                            if (!row.IsNull("Tax2"))
+                                dTax2 = System.Convert.ToDouble(row["Tax2"]);
+
                             gID = (Guid)row["ID"];
 
                             //assign new value: quote shipping address ID.
                             QuoteShippingChanged(gID);
+
+                            if (bUpdateLines)
+                            {
+                                UpdatePricing(m_oQuote.LineItemMasters);
+                            }
                         }
                     }
                 }
-                // This fallback also reads Tax1 and Tax2, which the matched-default branch does
-                // not. Only this branch can call UpdatePricing.
+                // This fallback reads the first row when no row matches the default shipping ID.
                 if (bFound == false)
                 {
                     if (!dsData.Tables[0].Rows[0].IsNull("Name"))
