@@ -544,6 +544,14 @@ namespace ZALDETIA.AutoloaderLib
             DirectoryInfo cacheDirectory = new DirectoryInfo(cachePath);
             //Read the lock file that contains the name of the user and machine who has the cache locked.
             string[] userGuid = File.ReadAllText(cacheDirectory.GetFiles(@"*" + WRITE_LOCK_EXT).FirstOrDefault().FullName).Split(new char[] { ':' });
+            if (userGuid.Length < 3)
+            {
+                //Regular write locks only contain the machine name.
+                lockedUserName = string.Empty;
+                lockedUserID = Guid.Empty;
+                lockedMachineName = userGuid[0];
+                return;
+            }
             lockedUserName = userGuid[0];
             lockedUserID = new Guid(userGuid[1]);
             lockedMachineName = userGuid[2];
