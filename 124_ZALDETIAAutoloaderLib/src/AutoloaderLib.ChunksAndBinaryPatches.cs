@@ -1155,7 +1155,7 @@ namespace ZALDETIA.AutoloaderLib
                             return false;
                         }
                     }
-                    else
+                    else if (Parameters != null)
                     {
                         // This method clears old locks when it finds them.
                         // On server startup when the locks belong to stopped/failed instances of the updater, we want that method to block.
