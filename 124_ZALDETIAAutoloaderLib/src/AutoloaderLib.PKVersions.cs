@@ -716,6 +716,7 @@ namespace ZALDETIA.AutoloaderLib
             catch (Exception ex)
             {
                 PostMessageToLogFile(ex.ToString(), "GetTopPKBrandVersions", true);
+                throw;
             }
 
             return neededVersions;
