@@ -111,7 +111,7 @@ namespace ZALDETIA.AutoloaderLib
                                 if (m.DocumentElement != null)
                                 {
                                     XmlNodeList nodelist = m.DocumentElement.SelectNodes("file");
-                                    if (nodelist != null)
+                                    if (nodelist != null && nodelist.Count > 0)
                                     {
                                         FileCount = nodelist.Count;
                                         XmlNode nodeFile = nodelist[0].Attributes.GetNamedItem("name");
@@ -135,6 +135,8 @@ namespace ZALDETIA.AutoloaderLib
                                     List<string> missingPKs = new List<string>();
                                     // check that cache data is valid
                                     cacheNeedsRefreshed = (m_oDataAccessModule.IsCacheDataValid(filePath, filename, FileCount, brandName, null, ref missingPKs, false) != AutoloaderCacheCode.NeedReadLock);
+                                    if (cacheNeedsRefreshed == true)
+                                        break;
                                 }
                             }
                         }
@@ -509,7 +511,7 @@ namespace ZALDETIA.AutoloaderLib
                 if (doc.DocumentElement != null)
                 {
                     XmlNodeList nodelist = doc.DocumentElement.SelectNodes("file");
-                    if (nodelist != null)
+                    if (nodelist != null && nodelist.Count > 0)
                     {
                         FileCount = nodelist.Count;
                         // Only the first file name is used as the format pattern. This assumes
