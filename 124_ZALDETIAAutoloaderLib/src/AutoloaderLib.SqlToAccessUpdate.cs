@@ -950,7 +950,7 @@ namespace ZALDETIA.AutoloaderLib
             {
                 if (oLogUtil != null)
                 {
-                    oLogUtil.PostMessage("Failed to read DatabaseVersion table from " + oleConnection.DataSource + ": " + ex.Message, "AutoloaderLib.GetLocalCenterpointDatabaseSchemaVersions", true);
+                    oLogUtil.PostMessage("Failed to read DatabaseVersion table from " + (oleConnection != null ? oleConnection.DataSource : databaseLocation) + ": " + ex.Message, "AutoloaderLib.GetLocalCenterpointDatabaseSchemaVersions", true);
                 }
             }
             finally
