@@ -424,12 +424,13 @@ namespace ZALDETIA.AutoloaderLib
             {
                 if (m_oDataAccessModule.GetPKManifest(out pkManualManifest, cacheManualLocation + "\\" + manifestName).Equals(AutoloaderReturnCode.Success))
                 {
-                    // A corrupted manual manifest is emptied, yet the success message below is
-                    // still logged and the flag can still be set.
+                    // A corrupted manual manifest is emptied and the method returns without
+                    // logging success or setting the flag.
                     if (!string.IsNullOrEmpty(CheckPKManifestCorruption(pkManualManifest, manifestName, bUsePKPatchFiles ? PKManifestFileType.PatchManual : PKManifestFileType.Manual)))
                     {
                         pkManualManifest = String.Empty;
                         oLogUtil.PostMessage("Product knowledge manifest " + manifestName + " is corrupted.", "AutoloaderLib.GetZippedPKManifest", false);
+                        return;
                     }
 
                     oLogUtil.PostMessage("Successfully retrieved product knowledge manifest " + manifestName + " from the cache.", "AutoloaderLib.GetZippedPKManifest", false);
