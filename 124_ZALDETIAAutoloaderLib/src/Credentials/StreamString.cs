@@ -25,7 +25,9 @@ namespace ZALDETIA.AutoloaderLib.Credentials
             len = this.ioStream.ReadByte() * 256;
             len += this.ioStream.ReadByte();
             byte[] inBuffer = new byte[len];
-            this.ioStream.Read(inBuffer, 0, len);
+            int read = 0, n;
+            while (read < len && (n = this.ioStream.Read(inBuffer, read, len - read)) > 0)
+                read += n;
 
             return this.streamEncoding.GetString(inBuffer);
         }
