@@ -52,6 +52,8 @@ namespace ZALDETIA.AutoloaderLib
 
             // start a loop to goto each patch file..
 
+            try
+            {
             thisConnection.Open();
 
             foreach (string sFile in this.m_sFiles)
@@ -176,7 +178,12 @@ namespace ZALDETIA.AutoloaderLib
                     }
                 }
             }
-            thisConnection.Close();
+            }
+            finally
+            {
+                thisConnection.Close();
+                thisConnection.Dispose();
+            }
 
             return true;
         }
