@@ -82,7 +82,7 @@ namespace ZALDETIA.AutoloaderLib
                     // Attribute 1 of the Database node, taken by position, is the target database
                     // file name. VerifyDB throws rather than returning false when the names
                     // differ.
-                    if (VerifyDB(nodeAttr.Item(1).Value, DatabaseLocation) && VerifyDBVersion(version, xhtmlVersions, ref xhtmlTables))
+                    if (VerifyDB(nodeAttr.Item(1).Value, DatabaseLocation) && VerifyDBVersion(version, xhtmlVersions, ref xhtmlTables) && xhtmlTables != null)
                     {
                         // Starts true so that the &= below turns the result false if any single
                         // row fails to apply.
