@@ -498,12 +498,11 @@ namespace ZALDETIA.AutoloaderLib
 			try
 			{
                 // The performance data goes through a separate, uninitialised web services
-                // instance. The cookie is assigned to the shared instance, not to the one that
-                // sends.
+                // instance. The cookie is assigned to the instance that sends.
                 AutoloaderWebDataAccess webAcc = new AutoloaderWebDataAccess();
                 if (m_oSessionCookie != null)
                 {
-                    m_oWebServicesDataAccess.SessionCookie = m_oSessionCookie;
+                    webAcc.SessionCookie = m_oSessionCookie;
                 }
 				webAcc.ProcessPerformanceData(BaseCampWebServices, XML);
 			}
