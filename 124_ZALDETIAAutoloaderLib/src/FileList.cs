@@ -317,6 +317,7 @@ namespace ZALDETIA.AutoloaderLib
 			clonedList.ListName = ListName;
 			clonedList.ManifestFileName = ManifestFileName;
 			clonedList.UnzipDestination = UnzipDestination;
+			clonedList.Version = Version;
 
 			//Now clone all of the files in the list.
 			foreach (FileStruct fs in this)
