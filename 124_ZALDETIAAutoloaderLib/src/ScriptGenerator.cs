@@ -43,7 +43,7 @@ namespace ZALDETIA.AutoloaderLib
             // unchanged.
             if (columns.Count > 0)
             {
-                m_sbScript.AppendFormat("ALTER TABLE [{0}] ", m_sTableName);
+                m_sbScript.AppendFormat("ALTER TABLE [{0}] ADD ", m_sTableName);
                 columns.ForEach(col =>
                 {
                     if (col.CharacterMaxLength > 0)
@@ -54,13 +54,13 @@ namespace ZALDETIA.AutoloaderLib
                         {
                             case "ntext":                                
                             case "image":
-                                m_sbScript.AppendFormat("ADD [{0}] {1} {2} {3} {4}, ", col.ColumnName, col.DataType,
+                                m_sbScript.AppendFormat("[{0}] {1} {2} {3} {4}, ", col.ColumnName, col.DataType,
                                 (col.IsNullable == YesNoOptionEnum.YES ? "NULL" : "NOT NULL"),
                                 (col.ColumnHasDefault ? "DEFAULT " + col.ColumnDefault : string.Empty),
                                 Environment.NewLine);
                                 break;
                             default:
-                                m_sbScript.AppendFormat("ADD [{0}] {1}({2}) {3} {4} {5}, ", col.ColumnName, col.DataType, col.CharacterMaxLength,
+                                m_sbScript.AppendFormat("[{0}] {1}({2}) {3} {4} {5}, ", col.ColumnName, col.DataType, col.CharacterMaxLength,
                                 (col.IsNullable == YesNoOptionEnum.YES ? "NULL" : "NOT NULL"),
                                 (col.ColumnHasDefault ? "DEFAULT " + col.ColumnDefault : string.Empty),
                                 Environment.NewLine);
@@ -69,7 +69,7 @@ namespace ZALDETIA.AutoloaderLib
                     }
                     else if (col.NumericPrecision > 0 && col.NumericScale > 0 && (col.DataType.ToLower().IndexOf("date") < 0) )
                     {
-                        m_sbScript.AppendFormat("ADD [{0}] {1}({2},{3}) {4} {5} {6}, ", col.ColumnName, col.DataType, 
+                        m_sbScript.AppendFormat("[{0}] {1}({2},{3}) {4} {5} {6}, ", col.ColumnName, col.DataType, 
                             col.NumericPrecision, col.NumericScale,
                             (col.IsNullable == YesNoOptionEnum.YES ? "NULL" : "NOT NULL"),
                             (col.ColumnHasDefault ? "DEFAULT " + col.ColumnDefault : string.Empty),
@@ -77,7 +77,7 @@ namespace ZALDETIA.AutoloaderLib
                     }
                     else
                     {
-                        m_sbScript.AppendFormat("ADD [{0}] {1} {2} {3} {4} {5}, ", col.ColumnName, col.DataType, 
+                        m_sbScript.AppendFormat("[{0}] {1} {2} {3} {4} {5}, ", col.ColumnName, col.DataType, 
                             (0 != col.SeedValue && 0 != col.IncrementValue ? "IDENTITY(" + col.SeedValue.ToString() + "," + col.IncrementValue.ToString() + ")" : string.Empty),
                             (col.IsNullable == YesNoOptionEnum.YES ? "NULL" : "NOT NULL"),
                             (col.ColumnHasDefault ? "DEFAULT " + col.ColumnDefault : string.Empty),
