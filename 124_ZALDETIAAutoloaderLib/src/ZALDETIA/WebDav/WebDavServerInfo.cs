@@ -188,6 +188,7 @@ namespace ZALDETIA.WebDav
             State.AutoResetEvent.WaitOne();
             bool Result = State.CheckStatusCode();
             ResultError = State.Error;
+            try { System.IO.File.Delete(State.FilePath); } catch { }
 
             return Result;
         }
@@ -233,6 +234,7 @@ namespace ZALDETIA.WebDav
             State.AutoResetEvent.WaitOne();
             bool Result = State.CheckStatusCode();
             ResultError = State.Error;
+            try { System.IO.File.Delete(State.FilePath); } catch { }
 
             return Result;
         }
@@ -351,7 +353,7 @@ namespace ZALDETIA.WebDav
                                 // Each path is built unencoded, without base-path URL encoding,
                                 // then Base64-encoded, and the encoded values are joined with
                                 // commas.
-                                Content += Convert.ToBase64String(Encoding.UTF8.GetBytes(GetServerURLWithoutServerInfo(State, remoteFilePaths[Index], 0, false)));
+                                Content += Uri.EscapeDataString(Convert.ToBase64String(Encoding.UTF8.GetBytes(GetServerURLWithoutServerInfo(State, remoteFilePaths[Index], 0, false))));
                             }
                             State.ContentBytes = Encoding.UTF8.GetBytes(Content);
                             State.ContentType = GlobalCacheHTTPRequestContentTypes.Application_X_WWW_FORM_URLENCODED;
