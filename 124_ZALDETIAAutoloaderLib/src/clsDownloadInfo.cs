@@ -253,8 +253,11 @@ namespace ZALDETIA.AutoloaderLib
                 m_nTotalFileKB = m_nTotalFileKB * (-1);
 
             // The rate is KB per second, coming from StopTimer. A zero rate, such as at Initialize
-            // with no history, makes the float division infinite before the int cast.
-            m_nEstTimeLeft = (int)(m_nTotalFileKB / transferRate);
+            // with no history, gives no estimate and leaves the time at zero.
+            if (transferRate > 0)
+                m_nEstTimeLeft = (int)(m_nTotalFileKB / transferRate);
+            else
+                m_nEstTimeLeft = 0;
             UpdateEstTimeLeft();
         }
 
