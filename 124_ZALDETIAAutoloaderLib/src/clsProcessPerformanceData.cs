@@ -18,6 +18,7 @@ namespace ZALDETIA.AutoloaderLib
         string m_sWebServices;
 
         string m_sErrorInfo;
+        bool m_bSendFailed;
 
         int m_iFilesProcessedCount;
         List <string> m_oFilesProcessedList;
@@ -159,15 +160,16 @@ namespace ZALDETIA.AutoloaderLib
                     }
 
                     // Nothing is uploaded when there is no data from an earlier day.
+                    m_bSendFailed = false;
                     if (performanceData.Count > 0)
                     {
                         // send the data
                         SendPerformanceData(performanceData);
                     }
 
-                    // Deletion runs even when the upload failed, because SendPerformanceData
-                    // catches its own exceptions. Files collected in this run are removed either
-                    // way.
+                    // Deletion is skipped when the upload failed, so the files stay for a later
+                    // run. SendPerformanceData catches its own exceptions and records the failure.
+                    if (!m_bSendFailed)
                     foreach (string fileName in m_oFilesProcessedList)
                     {
                         if (File.Exists(fileName))
@@ -203,6 +205,7 @@ namespace ZALDETIA.AutoloaderLib
             }
             catch (Exception ex)
             {
+                m_bSendFailed = true;
                 SetErrorInfo(ex);
             }            
         }
