@@ -374,7 +374,7 @@ namespace ZALDETIA.AutoloaderLib
                         {
                             if (tableIndex.TableName == sTableName && tableIndex.ColumnName == columnNameMap.Item(0).Value)
                             {
-                                using (SqlCeCommand dropCmd = new SqlCeCommand("DROP INDEX " + sTableName + "." + columnNameMap.Item(0).Value, connection, trans))
+                                using (SqlCeCommand dropCmd = new SqlCeCommand("DROP INDEX " + sTableName + "." + tableIndex.IndexName, connection, trans))
                                 {
                                     dropCmd.ExecuteNonQuery();
                                     break;
