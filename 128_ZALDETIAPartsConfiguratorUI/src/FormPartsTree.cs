@@ -1466,7 +1466,7 @@ namespace ZALDETIA.PartsConfigurator.UI
                 oTemp.PartNumber = parms.PartNumber;
                 oTemp.Description = parms.Description;
                 oTemp.UnitOfMeasure = parms.UOM;
-                oTemp.PricingUnitOfMeasure = parms.UOM;
+                oTemp.PricingUnitOfMeasure = parms.PricingUOM;
 
                 // The description must have at least four dot-separated segments, for example
                 // "B.C.P.S"; with fewer, indexing the split result throws
@@ -1480,7 +1480,7 @@ namespace ZALDETIA.PartsConfigurator.UI
                 if (arrSplit[2] != string.Empty)
                     oTemp.Product = arrSplit[2];
                 if (arrSplit[3] != string.Empty)
-                    oTemp.Product = arrSplit[3];
+                    oTemp.StyleShape = arrSplit[3];
                 oTemp.CustomPartCost = parms.Price;
 
                 partsTree.CustomPart = oTemp;
@@ -1575,9 +1575,8 @@ namespace ZALDETIA.PartsConfigurator.UI
                     }
                     else
                     {
-                        // The price row is removed from the panel outright, and nothing here adds
-                        // it back. After the first such part, the price row stays gone for every
-                        // later part in this form.
+                        // The price row is removed from the panel outright. The branch for other
+                        // parts below adds it back.
                         if (pnlPBPartDetail.Contains(lblPBPartPricelbl))
                         {
                             pnlPBPartDetail.Controls.Remove(lblPBPartPricelbl);
@@ -1617,11 +1616,12 @@ namespace ZALDETIA.PartsConfigurator.UI
 
                     if (m_SelectedPart != null)
                     {
-                        if (pnlPBPartDetail.Contains(lblPBPartPricelbl))
+                        if (!pnlPBPartDetail.Contains(lblPBPartPricelbl))
                         {
-                            pnlPBPartDetail.Controls.Remove(lblPBPartPricelbl);
-                            pnlPBPartDetail.Controls.Remove(lblPBPartPrice);
+                            pnlPBPartDetail.Controls.Add(lblPBPartPricelbl);
+                            pnlPBPartDetail.Controls.Add(lblPBPartPrice);
                         }
+                        this.lblPBPartPrice.Text = m_sPriceString;
 
                         if (!lblPBDescriptionlbl.Visible)
                         {
