@@ -34,7 +34,10 @@ namespace ZALDETIA.PartsConfigurator.UI
                 if ((object)m_oCustomPart != (object)value)
                 {
                     m_oCustomPart = value;
-                    LoadTree(true);
+                    if (m_bInitialized)
+                    {
+                        LoadTree(true);
+                    }
                 }
             }
         }
@@ -445,7 +448,10 @@ namespace ZALDETIA.PartsConfigurator.UI
                 switch (partNode.Type)
                 {
                     case PartTreeNodeType.Part:
-                        PartSelected(partNode.ID, partNode.AdditionalDatabaseID,partNode.StockItem, partNode.AssociatedProductGroups);
+                        if (PartSelected != null)
+                        {
+                            PartSelected(partNode.ID, partNode.AdditionalDatabaseID,partNode.StockItem, partNode.AssociatedProductGroups);
+                        }
                         break;
                     case PartTreeNodeType.Custom:
                         OnCustomPartSelected(partNode.CustomPart);
