@@ -333,6 +333,7 @@ namespace ZALDETIA.Autoloader
                     {
                         oAutoloaderLib.PostMessageToLogFile(db.DBName + " doesn't exist in the database", "Autoloader.IsSQLToAccessDBExist", true);
                         // Entries after a failed lookup keep whatever TotalSize they already had.
+                        bReturn = false;
                         break;
                     }
                 }
@@ -389,7 +390,7 @@ namespace ZALDETIA.Autoloader
                             bFileFound = oAutoloaderLib.GetTotalFileChunk(ref intFileSize, db.DBPath, -1, db.DBVersion);
                         }
                     }
-                    databases[i++].TotalSize = intFileSize;
+                    databases[i].TotalSize = intFileSize;
 
                     if (!bFileFound)
                     {
@@ -397,6 +398,7 @@ namespace ZALDETIA.Autoloader
                         break;
                     }
                 }
+                i++;
             }
             
             // checkForUpdate decides what "nothing to download" means: false with it, true without
