@@ -128,6 +128,10 @@ namespace ZALDETIA.Autoloader
                             // itself contain spaces. Everything after the first token is rejoined
                             // with single spaces to rebuild the time text.
                             string[] splitResult = line.Split(new string[] { " " }, StringSplitOptions.RemoveEmptyEntries);
+                            if (splitResult.Length == 0)
+                            {
+                                continue;
+                            }
 
                             // combine all but the first item
                             string dtResult = string.Empty;
