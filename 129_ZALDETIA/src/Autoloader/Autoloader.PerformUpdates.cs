@@ -43,6 +43,7 @@ namespace ZALDETIA.Autoloader
             // server. It is cleared only when the start timestamp could not be written, so a run
             // that was never recorded as started sends no report.
             bool bIsUpdateStarted = true;
+            int nFinalExitCode = 0;
 
             if (oAutoloaderLib.DataAccessModule.UpdateMachinesAutoloaderLastStarted(UpdateServer, SessionID, this.m_gMachineID) == AutoloaderReturnCode.Success)
             {
@@ -184,6 +185,7 @@ namespace ZALDETIA.Autoloader
                 if (eExitCode.HasValue)
                 {
                     int nExitCode = Convert.ToInt32(eExitCode.Value);
+                    nFinalExitCode = nExitCode;
                     // In silent mode there is no UI thread to marshal to, so the exit code is set
                     // directly. Otherwise it goes through the UI delegate.
                     if (this.IsSilentMode)
@@ -387,16 +389,16 @@ namespace ZALDETIA.Autoloader
                     {
                         oAutoloaderLib.WriteErrorLogSummary();
                     }
-                    // After the outcome code set above, the exit code is written again as 0 just
+                    // The outcome code set above, or 0 if none was set, is written again just
                     // before the form is closed.
                     if (this.IsSilentMode)
                     {
-                        m_oALThreadHelper.oThreadedUI.UpdateExitCode(0);
+                        m_oALThreadHelper.oThreadedUI.UpdateExitCode(nFinalExitCode);
                         m_oALThreadHelper.oThreadedUI.CloseFormByDelegateOnly(true);
                     }
                     else
                     {
-                        RunDelegateOnThreadedUI(m_oALThreadHelper.oThreadedUI, m_oALThreadHelper.oDUpdateExitCode, 0);
+                        RunDelegateOnThreadedUI(m_oALThreadHelper.oThreadedUI, m_oALThreadHelper.oDUpdateExitCode, nFinalExitCode);
                         RunDelegateOnThreadedUI(m_oALThreadHelper.oThreadedUI, m_oALThreadHelper.oDCloseForm, true);
                     }
                 }
