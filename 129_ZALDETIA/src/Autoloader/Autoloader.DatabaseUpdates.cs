@@ -339,9 +339,10 @@ namespace ZALDETIA.Autoloader
                             ZALDETIA.AutoloaderLib.Resources.Strings.ConnectingToTheServer);
 
                         // Get new branded db's
-                        laReturn &= GetDatabaseMdb(ThreadHelper, newWay, oDB.DBPath, oDB.DBVersion, false, string.Empty, oDB.ForCachePopulation, out ds);
+                        bool bDownloaded = GetDatabaseMdb(ThreadHelper, newWay, oDB.DBPath, oDB.DBVersion, false, string.Empty, oDB.ForCachePopulation, out ds);
+                        laReturn &= bDownloaded;
 
-                        if (laReturn)
+                        if (bDownloaded)
                         {
                             UpdateDBIntegrationSubTables(ThreadHelper, newWay, oDB, oDB.ForCachePopulation);
 
