@@ -560,10 +560,9 @@ namespace ZALDETIA.Autoloader
                     XmlReader.XmlResolver = null;
 
                     var XmlFile = new XmlDocument();
-                    // Before the first Read, Value is empty for an XmlTextReader, so this branch
-                    // is normally skipped and the status file is rewritten with Number="1",
-                    // leaving NumberOfTrail at 0.
-                    if (!XmlReader.Value.Equals(string.Empty))
+                    // An empty status file skips this branch, so the file is rewritten with
+                    // Number="1", leaving NumberOfTrail at 0.
+                    if (Info.Length != 0)
                     {
                         XmlFile.Load(XmlReader);
                         CreateStatusFile = false;
