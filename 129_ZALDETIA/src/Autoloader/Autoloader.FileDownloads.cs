@@ -658,7 +658,7 @@ namespace ZALDETIA.Autoloader
 
                             //take apart the file and write it to the file system...
                             Byte[] unzippedData = Ionic.Zlib.DeflateStream.UncompressBuffer(savedFileData);
-                            using (FileStream fs = ExtractedFileInfo.Create())
+                            using (FileStream fs = modval == 60 ? ExtractedFileInfo.Create() : new FileStream(ExtractedFileInfo.FullName, FileMode.Append))
                             {
                                 fs.Write(unzippedData, 0, unzippedData.Length);
                                 fs.Flush();
@@ -690,7 +690,18 @@ namespace ZALDETIA.Autoloader
                                 case ZipTypes.Compression:
                                     savedFileData = new Byte[oSavedData.Length];
                                     oSavedData.Read(savedFileData, 0, (int)oSavedData.Length);
-                                    ExtractSingleFileFromCompressedBinaryData(savedFileData, ExtractedFileInfo);
+                                    if (modval > 60)
+                                    {
+                                        Byte[] unzippedData = Ionic.Zlib.DeflateStream.UncompressBuffer(savedFileData);
+                                        using (FileStream fs = new FileStream(ExtractedFileInfo.FullName, FileMode.Append))
+                                        {
+                                            fs.Write(unzippedData, 0, unzippedData.Length);
+                                        }
+                                    }
+                                    else
+                                    {
+                                        ExtractSingleFileFromCompressedBinaryData(savedFileData, ExtractedFileInfo);
+                                    }
                                     break;
                                 case ZipTypes.GZip:
                                     // GZip reads straight from the buffer stream, which is rewound
