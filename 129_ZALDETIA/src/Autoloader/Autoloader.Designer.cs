@@ -1657,13 +1657,6 @@ namespace ZALDETIA.Autoloader
                         break;
                 }
             }
-            finally
-            {
-                DirectoryInfo di;
-
-                di = new DirectoryInfo(TempDirectory);
-                DeleteDirectoryRecursively(di);
-            }
 
             try
             {
