@@ -598,6 +598,7 @@ namespace ZALDETIA.Autoloader
                     m_oDownloadInfo.StartTimer();
 
                     bool fileLoaded = false;
+                    b = false;
                     // A chunk left in a previous temp directory is reused instead of downloaded; b
                     // then marks that the chunk already sits on disk.
                     foreach (string localTempDirectory in m_alPreviousTempDirectories)
