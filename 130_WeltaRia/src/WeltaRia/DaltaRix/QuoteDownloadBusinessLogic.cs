@@ -121,8 +121,7 @@ namespace WeltaRia.DaltaRix
             bool acquiredLock = false;
             try
             {
-                bool hadToWaitForLock = false;
-                switch (OkToDownloadQuote(quoteID, overWriteLocalQuote, true, false, true, out hadToWaitForLock))
+                switch (OkToDownloadQuote(quoteID, overWriteLocalQuote, true, false, true, out acquiredLock))
                 {
                     case OkToDownloadReturnCodes.SkipMessage:
                         downloadSkipped = true;
