@@ -2837,7 +2837,7 @@ namespace WeltaRia.DECGraphic
                 }
                 else
                 {
-                    await AutoAdvanceFromSpecifiedQuestionForStepsAsync(SameQuestion, sameStep, true);
+                    await AutoAdvanceFromSpecifiedQuestionForStepsAsync(SameQuestion, sameStep, AutoCloseIfNoNextQuestion);
                 }
             }
             else
@@ -3285,7 +3285,7 @@ namespace WeltaRia.DECGraphic
             this.GetDrawingSize(out iWidth, out iHeight);
             // The backing bitmap is recreated only when the size changes, and the last primes are
             // redrawn into it.
-            if (m_iDrawingHeight != iHeight || m_iDrawingWidth != iWidth)
+            if ((m_iDrawingHeight != iHeight || m_iDrawingWidth != iWidth) && iWidth > 0 && iHeight > 0)
             {
                 UpdateDrawingBitmap(iWidth, iHeight);
                 UpdateDrawing(this.m_oLatestPrimes);
