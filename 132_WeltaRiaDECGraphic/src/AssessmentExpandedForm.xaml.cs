@@ -33,10 +33,11 @@ namespace WeltaRia.DECGraphic
 				m_ContentRendered = true;
 				ZALDETIA.CommonLibrary.UIHelper.RECT oParentWindowRect;
 				ZALDETIA.CommonLibrary.UIHelper.GetWindowRect(new WindowInteropHelper(m_oParentWindow).Handle, out oParentWindowRect);
-				Left = oParentWindowRect.Left;
+				System.Windows.Point oParentTopLeft = PresentationSource.FromVisual(m_oParentWindow).CompositionTarget.TransformFromDevice.Transform(new System.Windows.Point(oParentWindowRect.Left, oParentWindowRect.Top));
+				Left = oParentTopLeft.X;
 				// Centres the window vertically on the parent, using the actual height known only
 				// after render. For example, a 900 parent and a 500 window give Top + 200.
-				Top = oParentWindowRect.Top + (m_oParentWindow.ActualHeight - ActualHeight) / 2;
+				Top = oParentTopLeft.Y + (m_oParentWindow.ActualHeight - ActualHeight) / 2;
 			}
 		}
 	}
