@@ -101,7 +101,7 @@ namespace WeltaRia.DECGraphic.BuildMore
 
             HeaderCells = new System.Collections.ObjectModel.ObservableCollection<BuildMoreCell>();
 
-            // Keyed by the column counter at the moment the question was seen. The row loop below
+            // Keyed by the question's position among the drop-down questions. The row loop below
             // reads each question back by the answer's position within a combination.
             Dictionary<int, BuildMoreQuestion> completeColumnQuestions = new Dictionary<int, BuildMoreQuestion>();
 
@@ -136,7 +136,7 @@ namespace WeltaRia.DECGraphic.BuildMore
                             HeaderCells.Add(new BuildMoreCell(q.DisplayName, true, q.ToolTipText));
 
                             //Give the row the values for this question
-                            completeColumnQuestions.Add(columnCounter, q);
+                            completeColumnQuestions.Add(completeColumnQuestions.Count, q);
 
                             columnCounter++;
                         }
