@@ -74,11 +74,14 @@ namespace WeltaRia.DECGraphic.BuildMore
                 DataContext = null;
             }
 
-            // Closing overwrites any DialogResult set earlier: a close that is not cancelled
-            // reports true, even after Cancel asked for false.
+            // Closing keeps any DialogResult set earlier: a close that is not cancelled
+            // reports true only when no result was set before.
             if (e.Cancel == false)
             {
-                DialogResult = true;
+                if (DialogResult == null)
+                {
+                    DialogResult = true;
+                }
             }
             else
             {
