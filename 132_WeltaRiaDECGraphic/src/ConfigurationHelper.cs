@@ -622,9 +622,9 @@ namespace WeltaRia.DECGraphic
                     // The first accepted point adds a maker without a mull, for the leftmost edge.
                     if (points.Count == 0)
                     {
-                        makers.Add(new PointMaker(dialog.SelectedPoint.CloneMe()));
                         if (dialog.SelectedPoint != null)
                         {
+                            makers.Add(new PointMaker(dialog.SelectedPoint.CloneMe()));
                             points.Add(dialog.SelectedPoint);
                         }
                     }
@@ -1125,6 +1125,7 @@ namespace WeltaRia.DECGraphic
                         if (loadedBitmap == null)
                         {
                             loadedBitmap = new BitmapImage(new Uri("pack://application:,,,/DecGraphic;component/resources/i.png"));
+                            loadedBitmap.Freeze();
                         }
                         SetCombinedConfiguratorAnswerImageDelegate overlaySetAnswerImage = new SetCombinedConfiguratorAnswerImageDelegate(nextImageData.SetImage);
                         nextImageData.Dispatcher.BeginInvoke(overlaySetAnswerImage, loadedBitmap, true);
