@@ -173,7 +173,7 @@ namespace WeltaRia.DECGraphic
                 SelectedDrawingInformation drawingInfo = GetSelectedDrawingInformation();
                 // Matching needs all four fields to agree with the selected drawing; if none
                 // matches, or no drawing is selected, an empty preview is shown.
-                previewDrawing = previewDrawings.FirstOrDefault(x =>
+                previewDrawing = drawingInfo == null ? null : previewDrawings.FirstOrDefault(x =>
                     x.DS.DetailsDrawingsID == drawingInfo.DetailDrawingID
                     && x.DS.DisplayName == drawingInfo.DisplayName
                     && x.DS.DrawMeNumber == drawingInfo.DrawMeNumber
@@ -313,9 +313,8 @@ namespace WeltaRia.DECGraphic
         public void ClearStyles()
         {
             tbPreviewLabel.Style = null;
-            // This removes the polygon itself, so later style calls that cast the brush visual to
-            // a Polygon find no polygon.
-            vbrPreviewLabel.Visual = null;
+            // Only the polygon's style is cleared; the polygon stays so later style calls can set it again.
+            ((Polygon)vbrPreviewLabel.Visual).Style = null;
             wpAdditionalDrawings.Style = null;
         }
         #endregion styles
