@@ -31,8 +31,8 @@ namespace WeltaRia.DECGraphic
         private AnswerGridDimensionTypes DimensionType { get; set; }
 
         /// <summary>
-        /// dimensionType is taken but not stored by this constructor; headers stay null, so the
-        /// focus methods would throw on this instance.
+        /// dimensionType is taken but not stored by this constructor; headers stay null, so
+        /// SetFocus would throw on this instance.
         /// </summary>
         public GridAnswerControlWPF(AnswerGridDimensionTypes dimensionType)
         {
@@ -240,8 +240,10 @@ namespace WeltaRia.DECGraphic
             // The headers mirror this cell's focus so the matching row and column light up
             // together.
             brdAnswer.IsAnswerFocused = true;
-            m_oWidthHeader.IsAnswerFocused = true;
-            m_oHeightHeader.IsAnswerFocused = true;
+            if (m_oWidthHeader != null)
+                m_oWidthHeader.IsAnswerFocused = true;
+            if (m_oHeightHeader != null)
+                m_oHeightHeader.IsAnswerFocused = true;
         }
 
         /// <summary>
@@ -250,8 +252,10 @@ namespace WeltaRia.DECGraphic
         public override void DisplayAsUnfocused()
         {
             brdAnswer.IsAnswerFocused = false;
-            m_oWidthHeader.IsAnswerFocused = false;
-            m_oHeightHeader.IsAnswerFocused = false;
+            if (m_oWidthHeader != null)
+                m_oWidthHeader.IsAnswerFocused = false;
+            if (m_oHeightHeader != null)
+                m_oHeightHeader.IsAnswerFocused = false;
         }
 
         /// <summary>
