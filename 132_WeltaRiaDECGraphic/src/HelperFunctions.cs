@@ -38,7 +38,7 @@ namespace WeltaRia.DECGraphic
                         {
                             Question oCorrespondingQuestion = oCorrespondingQuestionGroup.Questions[oQ.BackendName];
 
-                            if (oCorrespondingQuestion != null)
+                            if (oCorrespondingQuestion != null && oCorrespondingQuestion.Visible)
                             {
                                 bAllUnitsSelected = !oCorrespondingQuestion.Visible;
 
