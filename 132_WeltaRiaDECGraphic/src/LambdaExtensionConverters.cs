@@ -66,7 +66,7 @@ namespace WeltaRia.DECGraphic {
         }
 
         /// <summary>
-        /// As LambdaMultiValueConverter: one parameter per value, all typed to the first call's targetType.
+        /// As LambdaMultiValueConverter: one parameter per value, each typed to the runtime type of its value in the first call.
         /// </summary>
         public object Convert(object[] values, Type targetType, object parameter, CultureInfo culture) {
             return this.forward.Convert(values, targetType, parameter, culture);

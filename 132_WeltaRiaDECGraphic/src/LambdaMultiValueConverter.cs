@@ -14,7 +14,7 @@ namespace WeltaRia.DECGraphic {
 
         /// <summary>
         /// Compiled once, from the first call: one parameter per value, named param1, param2 and so
-        /// on, all typed to targetType.
+        /// on, each typed to the runtime type of its value.
         /// </summary>
         public object Convert(object[] values, Type targetType, object parameter, System.Globalization.CultureInfo culture) {
             if ((this.parser == null)) {
@@ -23,7 +23,7 @@ namespace WeltaRia.DECGraphic {
                 int i = 0;
                 foreach (object value in values) {
                     this.parser.Params[i] = new LambdaParameter() {
-                        ParamType=targetType,
+                        ParamType=((value != null) ? value.GetType() : typeof(object)),
                         ParamName=("param" + (1 + i))};
                     i = (i + 1);
                 }
