@@ -52,9 +52,9 @@ namespace WeltaRia.DECGraphic
         /// </summary>
         public string HardStopSource
         {
-            // ToString throws when the value is unset, because the default is null. Reading before
-            // assignment fails.
-            get { return GetValue(HardStopSourceProperty).ToString(); }
+            // The default is null, so reading before
+            // assignment returns null.
+            get { return (string)GetValue(HardStopSourceProperty); }
             set { SetValue(HardStopSourceProperty, value); }
         }
 
@@ -63,7 +63,7 @@ namespace WeltaRia.DECGraphic
         /// </summary>
         public string SoftStopSource
         {
-            get { return GetValue(SoftStopSourceProperty).ToString(); }
+            get { return (string)GetValue(SoftStopSourceProperty); }
             set { SetValue(SoftStopSourceProperty, value); }
         }
 
@@ -72,7 +72,7 @@ namespace WeltaRia.DECGraphic
         /// </summary>
         public string UnitIsCompleteSource
         {
-            get { return GetValue(UnitIsCompleteSourceProperty).ToString(); }
+            get { return (string)GetValue(UnitIsCompleteSourceProperty); }
             set { SetValue(UnitIsCompleteSourceProperty, value); }
         }
     }
