@@ -69,7 +69,10 @@ namespace WeltaRia.DECGraphic
 
         private void butBack_Click(object sender, RoutedEventArgs e)
         {
-            BackButtonClicked(sender, e);
+            if (BackButtonClicked != null)
+            {
+                BackButtonClicked(sender, e);
+            }
         }
 
         private void lsvParts_SelectionChanged(object sender, SelectionChangedEventArgs e)
@@ -707,6 +710,10 @@ namespace WeltaRia.DECGraphic
                             lblCustPriceText.Content = (calculatedValue < m_oConfiguration.PartsAppConfigObject.CustomerPricingMinValue ||
                                                         calculatedValue > m_oConfiguration.PartsAppConfigObject.CustomerPricingMaxValue)
                                                        ? m_oConfiguration.PartsAppConfigObject.InvalidCustomerPriceMessage : calculatedValue.ToString("c");
+                        }
+                        else
+                        {
+                            lblCustPriceText.Content = m_oConfiguration.PartsAppConfigObject.InvalidCustomerPriceMessage;
                         }
                     }
                     else
