@@ -1262,7 +1262,7 @@ namespace WeltaRia.DECGraphic
                 }
             }
 
-            if (Result == true)
+            if (Result == true && window.SubUnits != null)
             {
                 foreach (AWindow SubWindow in window.SubUnits)
                 {
