@@ -120,11 +120,13 @@ namespace WeltaRia.DECGraphic
                 }
             }
 
-            treeViewPriceMods.BeginUpdate();
-            treeViewPriceMods.Nodes.Clear();
             // This is passed as the state object, and LoadPriceModsDisplayProcessing casts it back
             // and adds each line's total into it.
             BusinessLogicDEC.PricingTabTotalListPrice TotalListPrice = new WeltaRia.BusinessLogic.BusinessLogicDEC.PricingTabTotalListPrice();
+            treeViewPriceMods.BeginUpdate();
+            try
+            {
+            treeViewPriceMods.Nodes.Clear();
 
             BusinessLogicDEC.ComputePricingForDisplayLogic(m_oDECConfiguration.WindowGroup, m_oDECConfiguration.AppConfig, m_oConfigApp, false, LoadPriceModsDisplayProcessing, TotalListPrice);
             
@@ -185,7 +187,11 @@ namespace WeltaRia.DECGraphic
                 treeViewPriceMods.SelectedNode = SelectedNode;
             }
 
-            treeViewPriceMods.EndUpdate();
+            }
+            finally
+            {
+                treeViewPriceMods.EndUpdate();
+            }
 
             // The "c" format uses the current culture's currency symbol and decimals.
             labelListPriceDisplay.Text = TotalListPrice.TotalListPrice.ToString("c");
