@@ -96,6 +96,8 @@ namespace WeltaRia.DECGraphic
             m_iMode = (MullWindowGroupID == Guid.Empty) ? SelectionModes.None : SelectionModes.SingleWrap;
             m_gMullWindowGroupID = MullWindowGroupID;
             m_gWindowSetID = Guid.Empty;
+            if (m_alWindows == null)
+                m_alWindows = new List<Guid>();
             m_alWindows.Clear();
             // Passing false makes RefreshData call Initialize on the wrapping list for the new
             // group, not just Update.
@@ -111,6 +113,8 @@ namespace WeltaRia.DECGraphic
         {
             m_gMullWindowGroupID = Guid.Empty;
             m_gWindowSetID = Guid.Empty;
+            if (m_alWindows == null)
+                m_alWindows = new List<Guid>();
             m_alWindows.Clear();
             if (MullIDs == null  || (MullIDs.Count==0)  || (MullIDs[0]==Guid.Empty))
             {
@@ -822,14 +826,14 @@ namespace WeltaRia.DECGraphic
                             SelectQuestion(CreateGrillePatternData(m_alWindows, oWindowTag.oW.AllGrillePatterns, oWindowTag.oW.Grillepattern));
                             break;
                         case WindowQuestionType.Facing:
-                            // This builds the data for Facing and StartX but does not raise
-                            // SelectQuestion here. These picks still count as non-questions for
+                            // This builds the data for Facing and StartX and raises
+                            // SelectQuestion with it. These picks still count as non-questions for
                             // the toggles.
-                            CreateSpecialQuestionData(m_alWindows, AnswerControlDataTypes.WindowFacing);
+                            SelectQuestion(CreateSpecialQuestionData(m_alWindows, AnswerControlDataTypes.WindowFacing));
                             m_bLastSelectionWasQuestion = false;
                             break;
                         case WindowQuestionType.StartX:
-                            CreateSpecialQuestionData(m_alWindows, AnswerControlDataTypes.WindowStartX);
+                            SelectQuestion(CreateSpecialQuestionData(m_alWindows, AnswerControlDataTypes.WindowStartX));
                             m_bLastSelectionWasQuestion = false;
                             break;
                         default:

@@ -237,6 +237,8 @@ namespace WeltaRia.DECGraphic
         public void SetSelectedWrapping(Guid MullWindowGroupID)
         {
             m_gMullWindowGroupID = MullWindowGroupID;
+            if (m_alWindows == null)
+                m_alWindows = new List<Guid>();
             m_alWindows.Clear();
             RefreshData();
         }
