@@ -401,10 +401,10 @@ namespace WeltaRia.DECGraphic
                 case NodeTypes.QuestionGroup:
                     LoadQuestionGroup((QuestionGroup)oND.Tag, node);
                     break;
-                case NodeTypes.StartX:
+                case NodeTypes.StartXGroup:
                     LoadStartX((AWindow)oND.Tag, node);
                     break;
-                case NodeTypes.Facing:
+                case NodeTypes.FacingGroup:
                     LoadFacing((AWindow)oND.Tag, node);
                     break;
                 case NodeTypes.GrilleAppGroup:
@@ -1403,9 +1403,9 @@ namespace WeltaRia.DECGraphic
                         case NodeTypes.WSDimension:
                         case NodeTypes.TipToTipDimension:
                         case NodeTypes.TipToTipDimensionDisplay:
-                            if (SelectDimension != null && m_alWindows.Count > 0)
+                            if (SelectDimension != null)
                             {
-                                SelectDimension(CreateDimensionData((Dimension)oND.Tag, GetWindowSet(m_alWindows[0]), oND.NodeType));
+                                SelectDimension(CreateDimensionData((Dimension)oND.Tag, GetWindowSet(m_gWindowSetID), oND.NodeType));
                             }
                             break;
                         case NodeTypes.Dimension:
