@@ -170,8 +170,9 @@ namespace WeltaRia.DECGraphic.Steps.Pricing
             this.DataContext = _rootPricing;
 
             // The banner shows only with valid pricing, at least one promotion and a positive
-            // saving; it is never hidden here, so a later call without savings leaves the old
-            // banner visible.
+            // saving; it is hidden first so a later call without savings clears the old
+            // banner.
+            textBlockPromotion.Visibility = Visibility.Collapsed;
             if (pricingOutput.PricingValid && pricingOutput.Promotions != null && pricingOutput.Promotions.Count > 0 && pricingOutput.TotalSavings > 0)
             {
                 string message = string.Format(Strings.PromotionSaving, pricingOutput.TotalSavings.ToString("c"));
