@@ -162,7 +162,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
                         answerPredicionParameters = new AnswerPredictionParameters()
                         {
                             CurrentAnswerPricing = _currentCustomerPricing,
-                            Question = _currentQuestion,
+                            Question = subquestion,
                             TipToTipDimensions = _tipToTipDimensionList,
                             WindowGroupSnapShot = _windowGroupCloneSnapshot,
                             DataAccess = _clonedDataAccess,
