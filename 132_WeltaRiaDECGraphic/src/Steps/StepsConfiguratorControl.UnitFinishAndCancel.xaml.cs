@@ -534,10 +534,9 @@ namespace WeltaRia.DECGraphic.Steps
             if (flag && this.SubconfiguratorContextInformation != null && this._configInfo.ConfiguratorAppConfig.EnableGrilleCopyMirror && this.WindowGroup.GrilleEngine != null && this.Context != ConfigurationSessionContexts.SideBySide && !this._configInfo.User.ValidateSecurity("HideCopyMirrorGrillesInWindowConfigurator"))
             {
                 List<Guid> selectedUnits = this.GetCurrentlySelectedUnitsInDrawing();
-                // Copy/mirror grilles is offered only when at most one unit is selected and that
-                // unit is a window in the group. With an empty selection list, indexing the first
-                // element throws.
-                if (selectedUnits != null && selectedUnits.Count <= 1)
+                // Copy/mirror grilles is offered only when exactly one unit is selected and that
+                // unit is a window in the group.
+                if (selectedUnits != null && selectedUnits.Count == 1)
                 {
                     Guid selectedUnitID = selectedUnits[0];
                     foreach (AWindow window in (ArrayList)this.WindowGroup.GetAllWindows())
