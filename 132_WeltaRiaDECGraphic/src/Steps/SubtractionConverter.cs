@@ -15,13 +15,18 @@ namespace WeltaRia.DECGraphic.Steps
     {
         /// <summary>
         /// Returns values[0] minus every later value, for example {200, 30, 20} gives 150. Null or
-        /// empty input gives 0. Each element must be a boxed double, or the cast throws.
+        /// empty input gives 0. An unset placeholder value gives DependencyProperty.UnsetValue.
+        /// Otherwise each element must be a boxed double, or the cast throws.
         /// </summary>
         public object Convert(object[] values, Type targetType, object parameter, CultureInfo culture)
         {
             double result = 0;
             if (values != null && values.Length > 0)
             {
+                if (Array.IndexOf(values, DependencyProperty.UnsetValue) >= 0)
+                {
+                    return DependencyProperty.UnsetValue;
+                }
                 result = (double)values[0];
                 if (values.Length > 1)
                 {
