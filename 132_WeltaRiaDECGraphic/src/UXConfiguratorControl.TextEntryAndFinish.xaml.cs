@@ -787,8 +787,11 @@ namespace WeltaRia.DECGraphic
 				{
 					// apply the custom flag to the question
 					BusinessLogicDEC.SetCustomProcess(this.WindowGroup, limitationsForm.SpecialOrderSelected);
-					SpecialOrderQuestion.QuestionInfo.IsSpecialOrder = limitationsForm.SpecialOrderSelected;
-					SpecialOrderQuestion.UpdateAnswerText(SpecialOrderQuestion.QuestionInfo.IsSpecialOrder.Value ? BusinessLogic.Resources.Strings.Yes : BusinessLogic.Resources.Strings.No, string.Empty);
+					if (SpecialOrderQuestion != null)
+					{
+						SpecialOrderQuestion.QuestionInfo.IsSpecialOrder = limitationsForm.SpecialOrderSelected;
+						SpecialOrderQuestion.UpdateAnswerText(SpecialOrderQuestion.QuestionInfo.IsSpecialOrder.Value ? BusinessLogic.Resources.Strings.Yes : BusinessLogic.Resources.Strings.No, string.Empty);
+					}
 					bCustom = BusinessLogicDEC.HaveCustomLine(this.WindowGroup);
 				}
 
