@@ -115,7 +115,7 @@ namespace WeltaRia.DECGraphic
                                         if (complexMullWorkflow)
                                         {
                                             SyncWindowSetObjects.SyncWindowSetData(WindowGroup, dlg.SelectedWindowSet, ref wsToUse, false, WindowGroup.ParadigmPlusAppConfig.CustomDimensionNameWidth,
-                                                                                        WindowGroup.ParadigmPlusAppConfig.CustomDimensionNameWidth, true, true, SynchronizationContext.DEC, true);
+                                                                                        WindowGroup.ParadigmPlusAppConfig.CustomDimensionNameHeight, true, true, SynchronizationContext.DEC, true);
                                             MullCopyWindowsetParameters mullCopyWindowsetParameters = new MullCopyWindowsetParameters(WindowGroup, dlg.SelectedSites, dlg.SelectedWindowSet, wsToUse);
                                             WindowGroup.LibraryObject.MullCopyWindowsetSetup(mullCopyWindowsetParameters);
                                             WindowGroup.StackingInProgress = false;

@@ -135,7 +135,7 @@ namespace WeltaRia.DECGraphic.Steps
                                             // copy parameters are built, so the mull copies the
                                             // synced settings and not the freshly retrieved
                                             // defaults.
-                                            SyncWindowSetObjects.SyncWindowSetData(this.WindowGroup, chosenAdd, ref wsetClone, false, this.WindowGroup.ParadigmPlusAppConfig.CustomDimensionNameWidth, this.WindowGroup.ParadigmPlusAppConfig.CustomDimensionNameWidth, true, true, global::WeltaRia.SynchronizationContext.Copy);
+                                            SyncWindowSetObjects.SyncWindowSetData(this.WindowGroup, chosenAdd, ref wsetClone, false, this.WindowGroup.ParadigmPlusAppConfig.CustomDimensionNameWidth, this.WindowGroup.ParadigmPlusAppConfig.CustomDimensionNameHeight, true, true, global::WeltaRia.SynchronizationContext.Copy);
                                             MullCopyWindowsetParameters parms = new MullCopyWindowsetParameters(
                                                                                         this.WindowGroup,
                                                                                         formChooseMullingOptions.SelectedSites,
