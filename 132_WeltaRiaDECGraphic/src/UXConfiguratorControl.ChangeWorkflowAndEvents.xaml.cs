@@ -179,9 +179,9 @@ namespace WeltaRia.DECGraphic
             if (this.TentativeInitialConfigurationMethod == ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods.GuidedProductSelection)
             {
               m_iSelectedGuidedProductSelectionNodeID = GetCurrentGuidedProductSelectionLeafNodeID();
-              // A non-zero leaf node means guided selection reached a product, and the method is
+              // A zero leaf node means guided selection did not reach a product, and the method is
               // then recorded as UserMadeUnknown.
-              if (m_iSelectedGuidedProductSelectionNodeID != 0)
+              if (m_iSelectedGuidedProductSelectionNodeID == 0)
               {
                 this.TentativeInitialConfigurationMethod = ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods.UserMadeUnknown;
               }
