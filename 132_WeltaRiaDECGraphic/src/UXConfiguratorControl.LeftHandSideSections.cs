@@ -456,6 +456,19 @@ namespace WeltaRia.DECGraphic
             if (oQuestionInfoForReselection != null)
             {
                 controlToSelect = FindCorrespondingQuestion(oQuestionInfoForReselection);
+                if (controlToSelect != null && oQuestionInfoForReselection.QuestionInformation.IsDiffersBreakoutQuestion)
+                {
+                    string strParentText = oQuestionInfoForReselection.ParentQuestionInformation != null
+                                               ? oQuestionInfoForReselection.ParentQuestionInformation.QuestionText
+                                               : oQuestionInfoForReselection.QuestionInformation.QuestionText;
+                    QuestionControlWPF oParentControl = FindQuestion(oQuestionInfoForReselection.QuestionInformation.UniqueIdentifier, oQuestionInfoForReselection.SectionIsDimensions,
+                                                                     oQuestionInfoForReselection.QuestionInformation.QuestionClass, strParentText,
+                                                                     oQuestionInfoForReselection.SectionHeaderText, oQuestionInfoForReselection.QuestionInformation.Windowset);
+                    if (oParentControl != null && oParentControl.DiffersBreakoutQuestions != null)
+                    {
+                        oDiffersBreakouts = oParentControl.DiffersBreakoutQuestions.ToList();
+                    }
+                }
             }
             // Without auto advance, the found question, or null, is selected as it is.
             if (AutoAdvance)
