@@ -511,13 +511,14 @@ namespace WeltaRia.DECGraphic
                 SelectQuestion(qcActivationQuestion, !bSectionQuickCodeAdded, QuestionSelectedScrollBehavior.BringIntoView);
             }
 
-            // This runs only when quick codes are not filtered by brand, because the
-            // brand-filtered case was already set up inside the first quick code block.
+            // This runs unless quick codes are filtered by brand with a separate tree node per
+            // brand, because that case was already set up inside the first quick code block.
             // CurrentProductTree is used here without a null check. It was assigned in the product
             // selection block, which always runs when bDoingNormalNewLineLogic is true, since that
             // flag requires NewLine without a starting configuration.
             if (bDoingNormalNewLineLogic
-                && Configuration.ConfiguratorAppConfig.FilterQuickCodesByBrand == false)
+                && !(Configuration.ConfiguratorAppConfig.EachBrandUsesSeparateNodeInProductTree == true
+                    && Configuration.ConfiguratorAppConfig.FilterQuickCodesByBrand == true))
             {
                 if (Configuration.ConfiguratorAppConfig.FilterQuickCodesByProductTree)
                 {
