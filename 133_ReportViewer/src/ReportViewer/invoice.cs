@@ -588,11 +588,13 @@ namespace ReportViewer
 			{
 				ErrorHandler er = new ErrorHandler(eX);
 				er.ShowDialog(this);
+				bReturn = false;
 			}
 			catch (Exception eX)
 			{
                 ErrorHandler er = new ErrorHandler(eX);
                 er.ShowDialog(this);
+				bReturn = false;
 			}
 			return bReturn;
 		}
