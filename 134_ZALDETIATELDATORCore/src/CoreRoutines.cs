@@ -372,10 +372,11 @@ namespace ZALDETIA.TELDATORCore
         /// <returns>The deepest child element</returns>
         public static XmlElement GetDeepestChild(XmlElement SourceElement)
         {
-            // Only the first child is followed at each level, and every child is cast to
-            // XmlElement, so a text or comment node as first child throws.
-            if (SourceElement.ChildNodes.Count > 0)
-                return GetDeepestChild((XmlElement)(SourceElement.ChildNodes[0]));
+            // Only the first child element is followed at each level; text and comment nodes
+            // are skipped.
+            XmlElement firstElement = (XmlElement)SourceElement.SelectSingleNode("*");
+            if (firstElement != null)
+                return GetDeepestChild(firstElement);
             else
                 return SourceElement;
         }
