@@ -233,12 +233,11 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.LineComponent
         public override CodeStatementCollection GeneratePostStatements()
         {
             //Call "base" logic
-            CodeStatementCollection oStatementCollection = base.GeneratePreStatements();
+            CodeStatementCollection oStatementCollection = base.GeneratePostStatements();
 
             //Add this objects post-creation statements
             oStatementCollection.AddRange(StartPoint.GeneratePostStatements());
-            // The base part comes from base.GeneratePreStatements, the same call
-            // GeneratePreStatements uses.
+            // The base part comes from base.GeneratePostStatements.
             oStatementCollection.AddRange(EndPoint.GeneratePostStatements());
 
             return oStatementCollection;
