@@ -133,10 +133,9 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.LineComponent
             StartPointLengthAngleLineComponent oSource = (StartPointLengthAngleLineComponent)SourceObject;
 
             oStartPoint = (TwoDimensionalPoint)oSource.oStartPoint.DeepClone();
-            // Throws NullReferenceException when the source Length or Angle is still null, as it
-            // is on a default instance.
-            oLength = (AValue)oSource.oLength.DeepClone();
-            oAngle = (AValue)oSource.oAngle.DeepClone();
+            // A null source Length or Angle, as on a default instance, stays null in the copy.
+            oLength = oSource.oLength != null ? (AValue)oSource.oLength.DeepClone() : null;
+            oAngle = oSource.oAngle != null ? (AValue)oSource.oAngle.DeepClone() : null;
 
         }
         #endregion
@@ -237,10 +236,11 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.LineComponent
 
             //Add this objects pre-creation statements
             oStatementCollection.AddRange(StartPoint.GeneratePreStatements());
-            // Throws NullReferenceException when Length or Angle is null, unlike
-            // GenerateExpression, which checks for null.
-            oStatementCollection.AddRange(Length.GeneratePreStatements());
-            oStatementCollection.AddRange(Angle.GeneratePreStatements());
+            // A null Length or Angle is skipped, as in GenerateExpression.
+            if (Length != null)
+                oStatementCollection.AddRange(Length.GeneratePreStatements());
+            if (Angle != null)
+                oStatementCollection.AddRange(Angle.GeneratePreStatements());
 
             return oStatementCollection;
         }
@@ -251,13 +251,15 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.LineComponent
         public override CodeStatementCollection GeneratePostStatements()
         {
             //Call "base" logic
-            CodeStatementCollection oStatementCollection = base.GeneratePreStatements();
+            CodeStatementCollection oStatementCollection = base.GeneratePostStatements();
 
             //Add this objects post-creation statements
             oStatementCollection.AddRange(StartPoint.GeneratePostStatements());
-            // The base part again comes from GeneratePreStatements.
-            oStatementCollection.AddRange(Length.GeneratePostStatements());
-            oStatementCollection.AddRange(Angle.GeneratePostStatements());
+            // A null Length or Angle is skipped.
+            if (Length != null)
+                oStatementCollection.AddRange(Length.GeneratePostStatements());
+            if (Angle != null)
+                oStatementCollection.AddRange(Angle.GeneratePostStatements());
 
             return oStatementCollection;
         }
