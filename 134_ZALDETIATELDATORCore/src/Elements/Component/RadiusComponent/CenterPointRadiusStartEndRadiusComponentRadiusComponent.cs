@@ -249,8 +249,8 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
         } // GenerateExpression.
 
         /// <summary>
-        /// Pre and post statements are gathered from every member with no null checks, so all four
-        /// members must be set before code generation.
+        /// Pre and post statements are gathered from every member that is set; the center point
+        /// must be set before code generation.
         /// </summary>
         public override CodeStatementCollection GeneratePreStatements()
         {
@@ -259,9 +259,9 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
 
             // Add.
             NewCollection.AddRange(CenterPoint.GeneratePreStatements());
-            NewCollection.AddRange(Radius.GeneratePreStatements());
-            NewCollection.AddRange(StartAngle.GeneratePreStatements());
-            NewCollection.AddRange(EndAngle.GeneratePreStatements());
+            if (Radius != null) { NewCollection.AddRange(Radius.GeneratePreStatements()); }
+            if (StartAngle != null) { NewCollection.AddRange(StartAngle.GeneratePreStatements()); }
+            if (EndAngle != null) { NewCollection.AddRange(EndAngle.GeneratePreStatements()); }
 
             // Return.
             return NewCollection;
@@ -278,9 +278,9 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
 
             // Add.
             NewCollection.AddRange(CenterPoint.GeneratePostStatements());
-            NewCollection.AddRange(Radius.GeneratePostStatements());
-            NewCollection.AddRange(StartAngle.GeneratePostStatements());
-            NewCollection.AddRange(EndAngle.GeneratePostStatements());
+            if (Radius != null) { NewCollection.AddRange(Radius.GeneratePostStatements()); }
+            if (StartAngle != null) { NewCollection.AddRange(StartAngle.GeneratePostStatements()); }
+            if (EndAngle != null) { NewCollection.AddRange(EndAngle.GeneratePostStatements()); }
 
             // Return.
             return NewCollection;

@@ -212,7 +212,7 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
         } // GenerateExpression.
 
         /// <summary>
-        /// Needs all three values to be non-null; a null member throws NullReferenceException.
+        /// Skips any of the three values that is null, as GenerateExpression tolerates them being null.
         /// </summary>
         public override CodeStatementCollection GeneratePreStatements()
         {
@@ -220,9 +220,9 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
             CodeStatementCollection NewCollection = base.GeneratePreStatements();
 
             // Add.
-            NewCollection.AddRange(Radius.GeneratePreStatements());
-            NewCollection.AddRange(StartAngle.GeneratePreStatements());
-            NewCollection.AddRange(EndAngle.GeneratePreStatements());
+            if (Radius != null) { NewCollection.AddRange(Radius.GeneratePreStatements()); }
+            if (StartAngle != null) { NewCollection.AddRange(StartAngle.GeneratePreStatements()); }
+            if (EndAngle != null) { NewCollection.AddRange(EndAngle.GeneratePreStatements()); }
 
             // Return.
             return NewCollection;
@@ -237,9 +237,9 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
             CodeStatementCollection NewCollection = new CodeStatementCollection();
 
             // Add.
-            NewCollection.AddRange(Radius.GeneratePostStatements());
-            NewCollection.AddRange(StartAngle.GeneratePostStatements());
-            NewCollection.AddRange(EndAngle.GeneratePostStatements());
+            if (Radius != null) { NewCollection.AddRange(Radius.GeneratePostStatements()); }
+            if (StartAngle != null) { NewCollection.AddRange(StartAngle.GeneratePostStatements()); }
+            if (EndAngle != null) { NewCollection.AddRange(EndAngle.GeneratePostStatements()); }
 
             // Return.
             return NewCollection;
