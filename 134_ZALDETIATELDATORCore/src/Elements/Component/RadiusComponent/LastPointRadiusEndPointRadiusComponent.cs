@@ -77,9 +77,9 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
                 {
                     oEndPoint = value;
                     OnEndPointChanged();
-                    // The event name passed here is "EndAngle"; listeners watching "EndPoint" by
-                    // name get no notice.
-                    OnPropertyChanged("EndAngle");
+                    // The event name passed here is "EndPoint", so listeners watching it by name
+                    // get notice.
+                    OnPropertyChanged("EndPoint");
                 } // If.
             } // Set.
         } // EndPoint.
@@ -225,8 +225,7 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
         } // GenerateExpression.
 
         /// <summary>
-        /// Requires both Radius and EndPoint to be set, even though GenerateExpression tolerates
-        /// them being null.
+        /// Skips Radius or EndPoint when null, as GenerateExpression tolerates them being null.
         /// </summary>
         public override CodeStatementCollection GeneratePreStatements()
         {
@@ -234,8 +233,8 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
             CodeStatementCollection NewCollection = base.GeneratePreStatements();
 
             // Add.
-            NewCollection.AddRange(Radius.GeneratePreStatements());
-            NewCollection.AddRange(EndPoint.GeneratePreStatements());
+            if (Radius != null) { NewCollection.AddRange(Radius.GeneratePreStatements()); }
+            if (EndPoint != null) { NewCollection.AddRange(EndPoint.GeneratePreStatements()); }
 
             // Return.
             return NewCollection;
@@ -247,8 +246,8 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
             CodeStatementCollection NewCollection = new CodeStatementCollection();
 
             // Add.
-            NewCollection.AddRange(Radius.GeneratePostStatements());
-            NewCollection.AddRange(EndPoint.GeneratePostStatements());
+            if (Radius != null) { NewCollection.AddRange(Radius.GeneratePostStatements()); }
+            if (EndPoint != null) { NewCollection.AddRange(EndPoint.GeneratePostStatements()); }
 
             // Return.
             return NewCollection;
