@@ -342,11 +342,11 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
 		{
 			CodeStatementCollection ReturnCollection = base.GeneratePreStatements();
 
-            // Unlike GenerateExpression, these members are not checked for null, so generating
-            // code for an incomplete component throws NullReferenceException.
-            ReturnCollection.AddRange(this.StartPoint.GeneratePreStatements());
-            ReturnCollection.AddRange(this.Radius.GeneratePreStatements());
-            ReturnCollection.AddRange(this.EndPoint.GeneratePreStatements());
+            // Like GenerateExpression, these members are checked for null, so an incomplete
+            // component contributes statements only for the members that are set.
+            if (this.StartPoint != null) ReturnCollection.AddRange(this.StartPoint.GeneratePreStatements());
+            if (this.Radius != null) ReturnCollection.AddRange(this.Radius.GeneratePreStatements());
+            if (this.EndPoint != null) ReturnCollection.AddRange(this.EndPoint.GeneratePreStatements());
    
 			return ReturnCollection;
 		}
@@ -357,9 +357,9 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
             // statements are included.
             CodeStatementCollection ReturnCollection = new CodeStatementCollection();
 
-            ReturnCollection.AddRange(this.StartPoint.GeneratePostStatements());
-            ReturnCollection.AddRange(this.Radius.GeneratePostStatements());
-            ReturnCollection.AddRange(this.EndPoint.GeneratePostStatements());
+            if (this.StartPoint != null) ReturnCollection.AddRange(this.StartPoint.GeneratePostStatements());
+            if (this.Radius != null) ReturnCollection.AddRange(this.Radius.GeneratePostStatements());
+            if (this.EndPoint != null) ReturnCollection.AddRange(this.EndPoint.GeneratePostStatements());
 
 			return ReturnCollection;
 		}
