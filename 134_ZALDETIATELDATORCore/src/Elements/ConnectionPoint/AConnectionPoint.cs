@@ -171,9 +171,9 @@ namespace ZALDETIA.TELDATORCore.Elements.ConnectionPoint
             AConnectionPoint LSourceObject = (AConnectionPoint)SourceObject;
 
             sID = LSourceObject.sID;
-            // Throws NullReferenceException when the source point is null, unlike the
-            // null-tolerant deep copy of radius components.
-            oPoint = (TwoDimensionalPoint)LSourceObject.oPoint.DeepClone();
+            // A null source point is copied as null, like the null-tolerant deep copy of
+            // radius components.
+            oPoint = LSourceObject.oPoint == null ? null : (TwoDimensionalPoint)LSourceObject.oPoint.DeepClone();
         }
         #endregion
         #region Namespace TELDATOR Methods
