@@ -253,8 +253,8 @@ namespace ZALDETIA.TELDATORCore.Elements.Value
             CodePropertyReferenceExpression CodeExpression = new CodePropertyReferenceExpression();
 
 
-            // Throws NullReferenceException when TargetProperty is null, even though
-            // IsElementValid accepts a null property.
+            // Throws NullReferenceException when TargetProperty is null; IsElementValid
+            // rejects a null property.
             CodeExpression.PropertyName = this.TargetProperty.ID;
 
 
@@ -330,6 +330,11 @@ namespace ZALDETIA.TELDATORCore.Elements.Value
                         // The property writes its own reason into ValidationErrorMessage.
                         bReturn = false;
                     }
+                }
+                else
+                {
+                    ValidationErrorMessage += "\r\nA target property is required.";
+                    bReturn = false;
                 }
 
                 // Ensure a target element is specified...
