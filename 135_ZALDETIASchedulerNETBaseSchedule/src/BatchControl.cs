@@ -69,10 +69,16 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 					if(_currentSchedule != null)
 					{
 						lvBatch.BeginUpdate();
-						lvBatch.Items.Clear();
-						DataTable resultsTable = _dataAccess.GetBatchesProcessing(_currentSchedule.ScheduleID);
-						PopulateProcessing(resultsTable);
-						lvBatch.EndUpdate();
+						try
+						{
+							lvBatch.Items.Clear();
+							DataTable resultsTable = _dataAccess.GetBatchesProcessing(_currentSchedule.ScheduleID);
+							PopulateProcessing(resultsTable);
+						}
+						finally
+						{
+							lvBatch.EndUpdate();
+						}
 					}//end if schedule != null
 				}
 				else
@@ -80,10 +86,16 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 					if(_currentSchedule != null)
 					{
 						lvProcessed.BeginUpdate();
-						lvProcessed.Items.Clear();
-						DataTable resultsTable = _dataAccess.GetBatchesProcessed(_currentSchedule.ScheduleID);
-						PopulateProcessed(resultsTable);
-						lvProcessed.EndUpdate();
+						try
+						{
+							lvProcessed.Items.Clear();
+							DataTable resultsTable = _dataAccess.GetBatchesProcessed(_currentSchedule.ScheduleID);
+							PopulateProcessed(resultsTable);
+						}
+						finally
+						{
+							lvProcessed.EndUpdate();
+						}
 					}//end if schedule != null
 				}//end if processed tab selected				
 			}//end try
@@ -337,6 +349,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			for (int ii = 0; ii < resultsTable.Rows.Count; ii++)
 			{
 				DataRow row = resultsTable.Rows[ii];
+				batchId = batchName = numAttempts = dateAdded = releaseProcessed = "";
+				reportsProcessed = machinesProcessed = hasError = releaseQueueId = numAssemblies = "";
 
 				if (resultsTable.Columns.Contains("BatchID") && row["BatchID"] != DBNull.Value)
 					batchId = row["BatchID"].ToString();
@@ -403,6 +417,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			for (int ii = 0; ii < resultsTable.Rows.Count; ii++)
 			{
 				DataRow row = resultsTable.Rows[ii];
+				batchId = batchName = numAssemblies = startDate = completionDate = "";
 
 				// BID takes precedence, and BatchID is used only when BID is absent or null.
 				if (resultsTable.Columns.Contains("BID") && row["BID"] != DBNull.Value)
