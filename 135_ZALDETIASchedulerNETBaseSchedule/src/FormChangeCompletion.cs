@@ -500,8 +500,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 else
                 {
                     // With no completed date, the shift runs from the initial date to the picked
-                    // one, e.g. initial 10 Mar and picked 7 Mar gives 3.
-                    oDifferenceInDays = m_dtInitialCompleteDate.Subtract(dtCompletionDate.Value);
+                    // one, e.g. initial 10 Mar and picked 7 Mar gives -3.
+                    oDifferenceInDays = dtCompletionDate.Value.Subtract(m_dtInitialCompleteDate);
                 }
 
                 // If a work order ID appears twice in the list, its first entry is kept.
