@@ -750,11 +750,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                     DateTime dtNewStart = DateTime.MinValue;
                                     if (dt != DateTime.MinValue)
                                     {
-                                        // This lookup is by tag.WorkOrderID, but
-                                        // UpdateNumDaysChangedByWO keyed the entry by
-                                        // alWorkOrderIDs[i]. So the two lists must be parallel,
-                                        // with each work order ID at the same index as its view
-                                        // item, or the key is missing.
+                                        // This lookup is by tag.WorkOrderID, the same key
+                                        // UpdateNumDaysChangedByWO uses for each view item.
                                         dtNewStart = dt.AddDays(Convert.ToDouble(this.dcNumDaysChangedByWO[tag.WorkOrderID].ToString()));
                                     }
 
@@ -901,15 +898,15 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         dt = tag.StartDate;
                     else
                     {
-                        dt = GetLatestStartDate(alWorkOrderIDs[i]);                     
+                        dt = GetLatestStartDate(tag.WorkOrderID);                     
                     }
 
                     // A tag start three days before the picked date gives 3 for that work order.
                     // If neither source yields a date, dt stays MinValue, so the count spans from
                     // year one.
                     TimeSpan tsDaysChanged = dtStartDate.Value.Subtract(dt);
-                    if (!dcNumDaysChangedByWO.ContainsKey(alWorkOrderIDs[i]))
-                        dcNumDaysChangedByWO.Add(alWorkOrderIDs[i], tsDaysChanged.Days);
+                    if (!dcNumDaysChangedByWO.ContainsKey(tag.WorkOrderID))
+                        dcNumDaysChangedByWO.Add(tag.WorkOrderID, tsDaysChanged.Days);
                 }
             }
         }
