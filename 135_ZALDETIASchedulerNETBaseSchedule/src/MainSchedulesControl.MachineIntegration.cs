@@ -301,6 +301,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 				{
 					path = oMachineIntegration.OutputFilePath1;
 					oM.FilePath = path;
+					if(!path.EndsWith("\\"))
+						path = path.Trim() + "\\";
 				}
 			}
 
@@ -550,6 +552,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 				if(oMachineIntegration.OutputFilePath1 != string.Empty && System.IO.Directory.Exists(oMachineIntegration.OutputFilePath1))
 				{
 					path = oMachineIntegration.OutputFilePath1;
+					if(!path.EndsWith("\\"))
+						path = path.Trim() + "\\";
 				}
 			}
 
