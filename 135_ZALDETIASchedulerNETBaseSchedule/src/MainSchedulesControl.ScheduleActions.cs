@@ -731,9 +731,15 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			{
 				this.Cursor = Cursors.WaitCursor;
 				ScheduleTypes scheduleType = ScheduleTypes.ScheduleNone;
-				// Stays ScheduleNone when no schedule is loaded.
+				// Without a loaded schedule the user is asked to choose one and nothing is released.
 				if (m_oCurrentMasterSchedule != null)
 					scheduleType = m_oCurrentMasterSchedule.ScheduleType;
+				else
+				{
+					this.Cursor = Cursors.Default;
+					ZALDETIABox.Show("Please choose a schedule.", "Warning", MessageBoxButtons.OK);
+					return;
+				}
 
 				MasterScheduleList mslist = m_oDataAccess.GetRelatedSchedulesCount(m_oCurrentMasterSchedule.ScheduleID, m_clsAppObject.User.UserID.ToString());
 				DialogResult msgresult = DialogResult.No;
