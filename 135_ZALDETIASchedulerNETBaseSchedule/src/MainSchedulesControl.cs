@@ -395,20 +395,20 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 				}
 
 				// After a reload the previously selected node is found again by its key, since the
-				// old TreeNode no longer belongs to the tree. IndexOfKey returns -1 when the key
-				// is gone, and indexing with -1 throws, which lands in the catch below.
+				// old TreeNode no longer belongs to the tree. The key indexer returns null when
+				// the key is gone, and then no node is reselected.
 				if (m_oSelectedNode != null)
 				{
 					TreeNode oNodeToSelect = null;
 
 					if (m_oSelectedNode.Parent != null)
 					{
-						TreeNode parentNode = tvSchedules.Nodes[tvSchedules.Nodes.IndexOfKey(m_oSelectedNode.Parent.Name)];
-						oNodeToSelect = parentNode.Nodes[parentNode.Nodes.IndexOfKey(m_oSelectedNode.Name)];
+						TreeNode parentNode = tvSchedules.Nodes[m_oSelectedNode.Parent.Name];
+						oNodeToSelect = parentNode != null ? parentNode.Nodes[m_oSelectedNode.Name] : null;
 					}
 					else
 					{
-						oNodeToSelect = tvSchedules.Nodes[tvSchedules.Nodes.IndexOfKey(m_oSelectedNode.Name)];
+						oNodeToSelect = tvSchedules.Nodes[m_oSelectedNode.Name];
 					}
 
 					if (oNodeToSelect != null)
@@ -453,6 +453,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			}
 			catch(System.Exception exp)
 			{
+				tvSchedules.EndUpdate();
 				((Form)(new ErrorHandler(exp))).ShowDialog();
 			}
 		}
