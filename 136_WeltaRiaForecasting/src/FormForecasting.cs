@@ -64,8 +64,8 @@ namespace WeltaRia.Forecasting
         }
 
         /// <summary>
-        /// Row i of the grid is read back into m_oQuoteList[i], so this relies on
-        /// LoadForecastingForm adding one row per quote in list order, with no rows added or
+        /// The row whose Tag holds i is read back into m_oQuoteList[i], so this relies on
+        /// LoadForecastingForm adding one row per quote, with no rows added or
         /// deleted since.
         /// </summary>
         private bool UpdateQuoteObjects()
@@ -76,9 +76,10 @@ namespace WeltaRia.Forecasting
                 // and the restore after a No answer can use it.
                 bool oldFlag = this.m_oQuoteList[i].Forecast;
 
-                if (this.grdForecast.Rows[i] != null && this.grdForecast.Rows[i].Cells[CHECK_COLUMN] != null)
+                DataGridViewRow oRow = this.GetRowForQuote(i);
+                if (oRow != null && oRow.Cells[CHECK_COLUMN] != null)
                 {
-                    this.m_oQuoteList[i].Forecast = Convert.ToBoolean(this.grdForecast.Rows[i].Cells[CHECK_COLUMN].Value);
+                    this.m_oQuoteList[i].Forecast = Convert.ToBoolean(oRow.Cells[CHECK_COLUMN].Value);
                 }
                 else
                 {
@@ -115,6 +116,16 @@ namespace WeltaRia.Forecasting
             return true;
         }
 
+        private DataGridViewRow GetRowForQuote(int index)
+        {
+            foreach (DataGridViewRow row in this.grdForecast.Rows)
+            {
+                if (row.Tag is int && (int)row.Tag == index)
+                    return row;
+            }
+            return null;
+        }
+
         #endregion
 
 
@@ -143,6 +154,7 @@ namespace WeltaRia.Forecasting
                 //check for readonly
                 bool wasBooked = oQuotationTemp.BookDate > DateTime.MinValue || oQuotationTemp.WasBooked || oQuotationTemp.Status == QuoteStatus.OpenSaved;
                 iRow = grdForecast.Rows.Add();
+                grdForecast.Rows[iRow].Tag = iRow;
 
                 // Every row starts editable except the first, which follows
                 // m_bEnableChildEditOnly; the checks below can only lock a row further.
