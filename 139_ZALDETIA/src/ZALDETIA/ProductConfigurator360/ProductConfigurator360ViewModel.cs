@@ -254,8 +254,10 @@ namespace ZALDETIA.ProductConfigurator360
             childLine.PartNumber = -1;
 
             // Must run before ManufacturerPrice is copied, because that copy takes the ListPrice
-            // set inside CalculatePrices.
-            CalculatePrices(childLine);
+            // set here.
+            childLine.CustomerPrice = CurrentLine.CustomerPrice ?? 0;
+            childLine.DealerPrice = CurrentLine.DealerPrice ?? 0;
+            childLine.ListPrice = CurrentLine.ListPrice ?? 0;
             childLine.ManufacturerPrice = childLine.ListPrice;
             // The line is always marked shippable.
             childLine.POLineItem.Shippable = true;
