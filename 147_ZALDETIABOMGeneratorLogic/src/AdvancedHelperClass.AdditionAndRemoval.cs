@@ -57,7 +57,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddValueRuleToVirtualFunctionRelationship(IValueRule oSourceValueRule, VirtualFunction oSourceVirtualFunction)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "INSERT INTO " + oSettings.ValueRuleToVirtualFunctionTableName + " ";
@@ -117,7 +117,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddValueRuleToStoredProcedureRelationship(IValueRule oSourceValueRule, StoredProcedure oSourceStoredProcedure)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "INSERT INTO " + oSettings.ValueRuleToStoredProcedureTableName + " ";
@@ -156,7 +156,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             bool rBoolean = false;
             int iLoopCount = 0;
             int iLoopLimit = 10;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL = "";
             IValueRuleList PotentialValueRuleList = new IValueRuleList();
 
@@ -247,7 +247,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveBaseUnit(BaseUnit SourceBaseUnit)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             if (SourceBaseUnit != null)
@@ -276,7 +276,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveAssembly(Assembly SourceAssembly)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.AssemblyTableName + " WHERE asm_ID = " + SourceAssembly.ID + ";";
@@ -298,7 +298,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveInstruction(Instruction SourceInstruction)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.InstructionTableName + " WHERE inst_ID = " + SourceInstruction.ID + ";";
@@ -324,7 +324,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveInstructionToUnitOfMeasure(BindingList<InstructToUOM> oUOMList)
         {
             bool ReturnValue = false;
-            int Result = -1;
+            int Result = 0;
 
             // The list must not be empty, because indexing entry 0 of an empty BindingList throws
             // ArgumentOutOfRangeException.
@@ -345,7 +345,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveUnitOfMeasure(UnitOfMeasure oUOM)
         {
             bool ReturnValue = false;
-            int Result = -1;
+            int Result = 0;
 
             string SQL = "DELETE FROM BOM_UnitOfMeasure WHERE ID = " + oUOM.ID.ToString() + ";";
 
@@ -361,7 +361,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemovePart(Part SourcePart)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.PartTableName + " WHERE prt_ID = " + SourcePart.ID + ";";
@@ -386,7 +386,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveRoutingCode(RoutingCode SourceRoutingCode)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM BOM_RoutingCodes WHERE rc_ID = " + SourceRoutingCode.ID + ";";
@@ -408,7 +408,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveAssemblyType(AssemblyType SourceAssemblyType)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.AssemblyTypeTableName + " WHERE at_ID = " + SourceAssemblyType.ID + ";";
@@ -430,7 +430,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveInstructionType(InstructionType SourceInstructionType)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.InstructionTypeTableName + " WHERE it_ID = " + SourceInstructionType.ID + ";";
@@ -452,7 +452,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveValueRule(IValueRule oSourceValueRule)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.ValueRuleTableName + " WHERE vr_ID = " + oSourceValueRule.ID + ";";
@@ -474,7 +474,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveVirtualFunction(VirtualFunction oSourceVirtualFunction)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.VirtualFunctionTableName + " WHERE vf_ID = " + oSourceVirtualFunction.ID + ";";
@@ -496,7 +496,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveStoredProcedure(StoredProcedure oSourceStoredProcedure)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.StoredProcedureTableName + " WHERE sp_ID = " + oSourceStoredProcedure.ID + ";";
@@ -524,7 +524,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveShortDescToAssemblyRelationship(BaseUnit SourceBaseUnit, Assembly SourceAssembly)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.ShortDescriptionToAssemblyTableName +
@@ -553,7 +553,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveShortDescToAssemblyInstructionRelationship(BaseUnit SourceBaseUnit, Assembly SourceAssembly, Instruction SourceInstruction)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.ShortDescriptionToAssemblyInstructionTableName +
@@ -583,7 +583,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveShortDescToAssemblyPartRelationship(BaseUnit SourceBaseUnit, Assembly SourceAssembly, Part SourcePart)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.ShortDescriptionToAssemblyPartTableName +
@@ -614,7 +614,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveShortDescToAssemblyPartInstructionRelationship(BaseUnit SourceBaseUnit, Assembly SourceAssembly, Part SourcePart, Instruction SourceInstruction)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.ShortDescriptionToPartInstructionTableName +
@@ -646,7 +646,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveShortDescToRoutingCodeRelationship(BaseUnit SourceBaseUnit, Assembly SourceAssembly, RoutingCode SourceRoutingCode)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             // The rows in this table are matched on sd2rc_ columns.
@@ -681,7 +681,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveAssemblyInstructionToValueRuleRelationship(Instruction oSourceAssemblyInstruction, IValueRule oSouceValueRule)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             // A NULL column must be tested with IS NULL, because "= NULL" matches no row in SQL.
@@ -713,7 +713,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveAssemblyInstructionToValueRuleRelationship(Instruction oSourceAssemblyInstruction, BaseUnit oSourceBaseUnit, IValueRule oSouceValueRule)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.AssemblyInstructionToValueRuleTableName +
@@ -744,7 +744,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveAssemblyInstructionToValueRuleRelationship(Instruction oSourceAssemblyInstruction, Assembly oSourceAssembly, IValueRule oSouceValueRule)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.AssemblyInstructionToValueRuleTableName +
@@ -810,7 +810,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveAssemblyPartToValueRuleRelationship(Part oSourceAssemblyPart, IValueRule oSourceValueRule)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.AssemblyPartToValueRuleTableName +
@@ -841,7 +841,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveAssemblyPartToValueRuleRelationship(Part oSourceAssemblyPart, BaseUnit oSourceBaseUnit, IValueRule oSourceValueRule)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.AssemblyPartToValueRuleTableName +
@@ -872,7 +872,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveAssemblyPartToValueRuleRelationship(Part oSourceAssemblyPart, Assembly oSourceAssembly, IValueRule oSourceValueRule)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.AssemblyPartToValueRuleTableName +
@@ -903,7 +903,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool RemoveAssemblyPartToValueRuleRelationship(Part oSourceAssemblyPart, BaseUnit oSourceBaseUnit, Assembly oSourceAssembly, IValueRule oSourceValueRule)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.AssemblyPartToValueRuleTableName +
@@ -938,7 +938,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         private bool p_RemoveAssemblyPartIDToValueRuleRelationship(Part oSourceAssemblyPart, BaseUnit oSourceBaseUnit, Assembly oSourceAssembly, IValueRule oSourceValueRule)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.AssemblyPartIDToValueRuleTableName;
@@ -1012,7 +1012,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         private bool p_RemovePartInstructionToValueRuleRelationship(Instruction oSourceInstruction, BaseUnit oSourceBaseUnit, Assembly oSourceAssembly, Part oSourcePart, IValueRule oSourceValueRule)
         {
             bool rBoolean = false;
-            int iReturn = -1;
+            int iReturn = 0;
             string sSQL;
 
             sSQL = "DELETE FROM " + oSettings.PartInstructionToValueRuleTableName;
