@@ -529,6 +529,8 @@ namespace ZALDETIA.BOMGenerator.Logic
 				}
 				sSQLCmd = sSQLCmd + "'";
 			}
+			else
+			{ sSQLCmd = sSQLCmd + ", vf_FunctionParametersString = NULL"; }
 			sSQLCmd = sSQLCmd + ", vf_Script = '" + HelperRoutines.MakeStringSQLSafe(oSourceVirtualFunction.Script) + "'";		
 
 			if (oSourceVirtualFunction.RepositoryFunction)
