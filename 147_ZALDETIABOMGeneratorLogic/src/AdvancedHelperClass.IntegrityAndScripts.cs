@@ -397,13 +397,15 @@ namespace ZALDETIA.BOMGenerator.Logic
               {
                 szStmt += ", ";
               }
-              // Only nvarchar and text values are quoted. Every other type is inserted as its
-              // ToString() text, so null values become empty literals.
-              if ( SourceTableSignature.Columns[ JoinColumn.NewColumnName ].DataType == "nvarchar" || SourceTableSignature.Columns[ JoinColumn.NewColumnName ].DataType == "text" )
-                szStmt += "'";
-              szStmt += DRow[ JoinColumn.OldColumnName ].ToString().Replace( "'", "''" );
-              if ( SourceTableSignature.Columns[ JoinColumn.NewColumnName ].DataType == "nvarchar" || SourceTableSignature.Columns[ JoinColumn.NewColumnName ].DataType == "text" )
-                szStmt += "'";
+              // Null values are inserted as NULL. Every other value is inserted as a quoted
+              // literal, with dates in an unambiguous format, and SQL Server converts it to the column type.
+              object oValue = DRow[ JoinColumn.OldColumnName ];
+              if ( oValue == DBNull.Value )
+                szStmt += "NULL";
+              else if ( oValue is DateTime )
+                szStmt += "'" + ( ( DateTime ) oValue ).ToString( "yyyy-MM-ddTHH:mm:ss.fff", System.Globalization.CultureInfo.InvariantCulture ) + "'";
+              else
+                szStmt += "'" + oValue.ToString().Replace( "'", "''" ) + "'";
 
             }
             szStmt += ")";
@@ -421,6 +423,7 @@ namespace ZALDETIA.BOMGenerator.Logic
       var RetreivedData = new DataSet();
       ArrayList JoinColumns;
       ArrayList NewColumns;
+      var CreatedTables = new ArrayList();
       bool DataTableExists = false;
       // Old tables are renamed in descending CreateOrder and new tables are created in ascending
       // CreateOrder, so tables created later are handled first on removal and last on creation.
@@ -459,6 +462,7 @@ namespace ZALDETIA.BOMGenerator.Logic
           // The USE prefix makes the create statement run in the configured database even if the
           // connection's default database differs.
           ExecuteSQLNonQuery( oSettings.ConnectionString, "USE [" + HelperRoutines.GetDatabaseNameFromConnectionString( oSettings.ConnectionString ) + "];" + oTableSignature.CreateStatement );
+          CreatedTables.Add( oTableSignature.TableName );
           if ( oTableSignature.UpdateMappings.UpdateMappingsExist )
           {
             DataTableExists = false;
@@ -516,6 +520,10 @@ namespace ZALDETIA.BOMGenerator.Logic
       if ( DatabaseUpdated )
       {
         DatabaseUpdated = false;
+        for ( int i = CreatedTables.Count - 1; i >= 0; i-- )
+        {
+          ExecuteSQLNonQuery( oSettings.ConnectionString, "DROP TABLE " + CreatedTables[ i ] );
+        }
         foreach ( TableSignature oTableSignature in OldTableSignatures )
         {
           int ParentObjID = GetTableObjectID( oTableSignature.TableName + "BACKUP" );
@@ -530,8 +538,8 @@ namespace ZALDETIA.BOMGenerator.Logic
               ExecuteSQLNonQuery(oSettings.ConnectionString, "sp_rename " + DRow["name"].ToString() + ", " + DRow["name"].ToString().Replace("BACKUP", ""));
             }
           }
-          // The backup is renamed back without dropping any new table created under the same name
-          // before the failure. That rename therefore needs the name to be free.
+          // Any new table created under the same name before the failure was dropped above, so
+          // the name is free for the backup to be renamed back.
           ExecuteSQLNonQuery( oSettings.ConnectionString, "sp_rename " + oTableSignature.TableName + "BACKUP, " + oTableSignature.TableName );
         }
       }
@@ -745,7 +753,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         // This searches for "'<CS_Script>" only within the span between the hook's start node and
         // the first end node after it, so a script tag belonging to another hook is not picked up.
         int szStartTag = ExistingScript.IndexOf( "'<CS_Script>", ExistingScript.IndexOf( SourceHook.XMLStartNodeName ), ExistingScript.IndexOf( SourceHook.XMLEndNodeName, ExistingScript.IndexOf( SourceHook.XMLStartNodeName ) ) - ExistingScript.IndexOf( SourceHook.XMLStartNodeName ) );
-        int szEndTag = ExistingScript.IndexOf( "'</CS_Script>", szStartTag );
+        int szEndTag = szStartTag >= 0 ? ExistingScript.IndexOf( "'</CS_Script>", szStartTag ) : -1;
         if ( szStartTag >= 0 && szEndTag >= 0 )
         {
           // 12 is the length of "'<CS_Script>", so the returned text excludes the tag itself. For
