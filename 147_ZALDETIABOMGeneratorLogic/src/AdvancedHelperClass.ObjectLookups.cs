@@ -290,7 +290,7 @@ namespace ZALDETIA.BOMGenerator.Logic
 
             oDataSet = ExecuteSQLQuery(this.Settings.ConnectionString, sQuery);
 
-            if (oDataSet.Tables.Count > 0)
+            if (oDataSet.Tables.Count > 0 && oDataSet.Tables[0].Rows.Count > 0)
             {
                 DataRow oDataRow = oDataSet.Tables[0].Rows[0];
 
