@@ -375,7 +375,10 @@ namespace ZALDETIA.BOMGenerator.Logic
                 }
                 else if (HelperRoutines.ObjectExists(oAssembly))
                 {
-                    ovrResult.AssignmentLevel = AssignmentLevels.Assembly_PartInstruction;
+                    if (HelperRoutines.ObjectExists(oPart))
+                    { ovrResult.AssignmentLevel = AssignmentLevels.Assembly_Part_PartInstruction; }
+                    else
+                    { ovrResult.AssignmentLevel = AssignmentLevels.Assembly_PartInstruction; }
                 }
                 else if (HelperRoutines.ObjectExists(oPart))
                 {
