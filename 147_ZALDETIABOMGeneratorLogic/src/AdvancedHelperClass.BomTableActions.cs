@@ -327,7 +327,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddAssemblyType(BOMGenerator.Logic.Other.AssemblyType SourceAssemblyType)
         {
             bool blnSuccess = false;
-            int intCount = -1;
+            int intCount = 0;
             string strAddQuery = "INSERT INTO " + this.oSettings.AssemblyTypeTableName + " ";
             strAddQuery += "(";
             strAddQuery += "at_Name";
@@ -360,7 +360,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddInstructionType(BOMGenerator.Logic.Other.InstructionType SourceInstructionType)
         {
             bool blnSuccess = false;
-            int intCount = -1;
+            int intCount = 0;
             string strAddQuery = "INSERT INTO " + this.oSettings.InstructionTypeTableName + " ";
             strAddQuery += "(";
             strAddQuery += "it_Name";
@@ -469,8 +469,8 @@ namespace ZALDETIA.BOMGenerator.Logic
                 {
                     strAddQuery += ", 0";
                 }
-                // The date is formatted with ToShortDateString, which follows the current culture.
-                strAddQuery += ", '" + ((BOMGenerator.Logic.DataObjects.ValueObjects.CustomLogicValueRule)(oSourceValueRule)).AddedDate.ToShortDateString() + "'";
+                // The date is formatted as yyyyMMdd with the invariant culture, independent of the current culture.
+                strAddQuery += ", '" + ((BOMGenerator.Logic.DataObjects.ValueObjects.CustomLogicValueRule)(oSourceValueRule)).AddedDate.ToString("yyyyMMdd", CultureInfo.InvariantCulture) + "'";
             }
             strAddQuery += ");";
             // The INSERT runs with SELECT scope_identity(), and the new value rule ID comes back
@@ -489,7 +489,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddVirtualFunction(BOMGenerator.Logic.DataObjects.VirtualFunctionObjects.VirtualFunction oSourceVirtualFunction)
         {
             bool blnSuccess = false;
-            int intCount = -1;
+            int intCount = 0;
             string strAddQuery = "INSERT INTO " + this.oSettings.VirtualFunctionTableName + " ";
             strAddQuery += "(";
             strAddQuery += "vf_Name";
@@ -576,7 +576,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddStoredProcedure(BOMGenerator.Logic.DataObjects.StoredProcedureObjects.StoredProcedure oSourceStoredProcedure)
         {
             bool blnSuccess = false;
-            int intCount = -1;
+            int intCount = 0;
             string strAddQuery = "INSERT INTO " + this.oSettings.StoredProcedureTableName + " ";
             strAddQuery += "(";
             strAddQuery += "sp_Name";
@@ -626,7 +626,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddShortDescToAssemblyRelationship(BOMGenerator.Logic.BaseObjects.BaseUnit SourceBaseUnit, BOMGenerator.Logic.BaseObjects.Assembly SourceAssembly)
         {
             bool blnSuccess = false;
-            int intCount = -1;
+            int intCount = 0;
             string strAddQuery = "INSERT INTO " + this.oSettings.ShortDescriptionToAssemblyTableName + " ";
             strAddQuery += "(";
             strAddQuery += "sd2asm_ShortDescID";
@@ -665,7 +665,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddShortDescToAssemblyInstructionRelationship(BOMGenerator.Logic.BaseObjects.BaseUnit SourceBaseUnit, BOMGenerator.Logic.BaseObjects.Assembly SourceAssembly, BOMGenerator.Logic.BaseObjects.Instruction SourceInstruction)
         {
             bool blnSuccess = false;
-            int intCount = -1;
+            int intCount = 0;
             string strAddQuery = "INSERT INTO " + this.oSettings.ShortDescriptionToAssemblyInstructionTableName + " (sd2ai_ShortDescID, sd2ai_AssemblyID, sd2ai_InstructionID) VALUES (" + SourceBaseUnit.ID + ", " + SourceAssembly.ID + ", " + SourceInstruction.ID + ");";
             intCount += this.ExecuteSQLNonQuery(this.oSettings.ConnectionString, strAddQuery);
             if (intCount > 0)
@@ -685,7 +685,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddShortDescToAssemblyPartRelationship(BOMGenerator.Logic.BaseObjects.BaseUnit SourceBaseUnit, BOMGenerator.Logic.BaseObjects.Assembly SourceAssembly, BOMGenerator.Logic.BaseObjects.Part SourcePart)
         {
             bool blnSuccess = false;
-            int intCount = -1;
+            int intCount = 0;
             string strAddQuery = "INSERT INTO " + this.oSettings.ShortDescriptionToAssemblyPartTableName + " (sd2ap_ShortDescID, sd2ap_AssemblyID, sd2ap_PartID) VALUES (" + SourceBaseUnit.ID + ", " + SourceAssembly.ID + ", " + SourcePart.ID + ");";
             intCount += this.ExecuteSQLNonQuery(this.oSettings.ConnectionString, strAddQuery);
             if (intCount > 0)
@@ -706,7 +706,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddShortDescToAssemblyPartInstructionRelationship(BOMGenerator.Logic.BaseObjects.BaseUnit SourceBaseUnit, BOMGenerator.Logic.BaseObjects.Assembly SourceAssembly, BOMGenerator.Logic.BaseObjects.Part SourcePart, BOMGenerator.Logic.BaseObjects.Instruction SourceInstruction)
         {
             bool blnSuccess = false;
-            int intCount = -1;
+            int intCount = 0;
             string strAddQuery = "INSERT INTO " + this.oSettings.ShortDescriptionToPartInstructionTableName + " (sd2pi_ShortDescID, sd2pi_AssemblyID, sd2pi_PartID, sd2pi_InstructionID) VALUES (" + SourceBaseUnit.ID + ", " + SourceAssembly.ID + ", " + SourcePart.ID + ", " + SourceInstruction.ID + ");";
             intCount += this.ExecuteSQLNonQuery(this.oSettings.ConnectionString, strAddQuery);
             if (intCount > 0)
