@@ -25,9 +25,9 @@ namespace ZALDETIA.BOMGenerator.Logic
             // Returns true only when the statements report at least one newly written row, so a
             // call where every link already exists returns false even though nothing failed.
             bool Success = false;
-            // The execution result is added to this starting value of -1, and success needs the
+            // The execution result is added to this starting value of 0, and success needs the
             // sum to be above zero.
-            int RecordsAffected = -1;
+            int RecordsAffected = 0;
 
             string CommandText = "";
             int RowsInQuery = 0;
@@ -125,7 +125,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             // Returns true only when at least one new row was written. A call where every link
             // already exists returns false.
             bool Success;
-            int RecordsAffected = -1;
+            int RecordsAffected = 0;
 
             string CommandText = "";
             int RowsInQuery = 0;
@@ -210,7 +210,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         {
             // Returns true only when at least one new row was written.
             bool Success = false;
-            int RecordsAffected = -1;
+            int RecordsAffected = 0;
 
             string CommandText = "";
             int RowsInQuery = 0;
@@ -295,7 +295,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         {
             // Returns true only when at least one new row was written.
             bool Success;
-            int RecordsAffected = -1;
+            int RecordsAffected = 0;
 
             string CommandText = "";
             int RowsInQuery = 0;
@@ -383,7 +383,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         {
             // Returns true only when at least one new row was written.
             bool Success;
-            int RecordsAffected = -1;
+            int RecordsAffected = 0;
 
             string CommandText = "";
             int RowsInQuery = 0;
