@@ -162,6 +162,11 @@ namespace ZALDETIA.BOMGenerator.Logic
         {   // not deployed
             //ensure to use override
             this.oSettings = NewSettings;
+            // Drop the connection made with the default settings so the next Execute call
+            // connects using the supplied settings.
+            if (m_oConnection != null)
+                m_oConnection.Close();
+            m_oConnection = null;
         }
         #endregion Constuctor(s)
 
@@ -706,7 +711,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             // A null brand goes back to the local settings source. All other brands go through the
             // tools configuration when it is present.
             if (BrandToUse == null)
-                this.ReloadSettings(false);
+                oSettings = this.ReloadSettings(false);
             else
             {
                 // ToolsConfig is set only by ReloadLocalSettings. Deployed settings always take
