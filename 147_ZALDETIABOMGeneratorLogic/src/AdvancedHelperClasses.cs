@@ -68,9 +68,9 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddWrappingBaseUnit(BaseUnit SourceBaseUnit)
         {
             bool blnRetVal = false;
-            // The counter starts at -1 and the row count is added to it. So true needs the count
-            // to be at least 2 once added.
-            int rowaffected = -1;
+            // The counter starts at 0 and the row count is added to it. So true needs the count
+            // to be at least 1 once added.
+            int rowaffected = 0;
             
             string strSQL = "INSERT INTO " + oSettings.ShortDescriptionIDTableName + " ";
             strSQL += "(";
@@ -98,7 +98,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddAssembly(Assembly SourceAssembly)
         {
             bool blnRetVal = false;
-            int rowaffected = -1;
+            int rowaffected = 0;
             
             string strSQL = "INSERT INTO " + oSettings.AssemblyTableName + " ";
             strSQL += "(";
@@ -140,7 +140,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddInstruction(Instruction SourceInstruction)
         {
             bool blnRetVal = false;
-            int rowaffected = -1;
+            int rowaffected = 0;
             
             string strSQL = "INSERT INTO " + oSettings.InstructionTableName + " ";
             strSQL += "(";
@@ -259,7 +259,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddUnitOfMeasure(string Name, int Type, string Description, int UOMType)
         {
             bool blnRetVal = false;
-            int rowaffected = -1;
+            int rowaffected = 0;
 
             System.Text.StringBuilder sbCmdText = new System.Text.StringBuilder();
 
@@ -290,7 +290,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddPart(Part SourcePart)
         {
             bool blnRetVal = false;
-            int rowaffected = -1;
+            int rowaffected = 0;
 
             string strSQL = "INSERT INTO " + oSettings.PartTableName + " ";
             strSQL += "(";
@@ -324,7 +324,7 @@ namespace ZALDETIA.BOMGenerator.Logic
         public bool AddRoutingCode(RoutingCode SourceRoutingCode)
         {
             bool blnRetVal = false;
-            int rowaffected = -1;
+            int rowaffected = 0;
             
             string strSQL = "INSERT INTO BOM_RoutingCodes ";
             strSQL += "(";
