@@ -107,7 +107,7 @@ namespace ZALDETIA.BOMGenerator.Logic.DataObjects.Other
             List.Remove(value);
         }
 
-        public void Insert(int index, Shape value)
+        public void Insert(int index, ProductType value)
         {
             List.Insert(index, value);
         }
