@@ -242,6 +242,10 @@ namespace ZALDETIA.BOMGenerator.Logic
             {
                 // do nothing 
             }
+            finally
+            {
+                objConn.Dispose();
+            }
             return oReturnVal;
         }
 
