@@ -200,7 +200,7 @@ namespace ZALDETIA.BOMGenerator.Logic.BaseObjects
             Name = oObject.Name;
             Order = oObject.Order;
 
-            if (ParentAssembly != null)
+            if (oObject.ParentAssembly != null)
                 ParentAssembly = (Assembly)oObject.ParentAssembly.Clone();
 
             AssignedStatus = oObject.AssignedStatus;
