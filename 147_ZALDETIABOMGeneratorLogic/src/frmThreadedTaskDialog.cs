@@ -168,6 +168,11 @@ namespace ZALDETIA.BOMGenerator.Logic
 					break;
 			}
 
+			if (lblTextBox == null || pbStatusBar == null)
+			{
+				return;
+			}
+
 			//Check to see if the method must be marshaled.
 			if (pbStatusBar.InvokeRequired || lblTextBox.InvokeRequired)
 			{
