@@ -50,9 +50,9 @@ public static class CashDepositsHelper
                 //does the refunded payment have other non-voided refunds associated with it?
                 if (!hasAnotherValidRefund && qp.IsRefund && qp.PaymentID != voidedPayment.PaymentID && qp.RefundedPaymentID == voidedPayment.RefundedPaymentID)
                 {
-                    // A refund whose own void was cancelled or denied still stands, so the
-                    // original payment keeps a refund.
-                    if (qp.VoidStatus == TransactionStatuses.VoidCriteriaNotMetVoidCanceled || qp.VoidStatus == TransactionStatuses.VoidTransactionDenied)
+                    // A refund that was never voided, or whose own void was cancelled or denied,
+                    // still stands, so the original payment keeps a refund.
+                    if (qp.CanVoid() || qp.VoidStatus == TransactionStatuses.VoidCriteriaNotMetVoidCanceled || qp.VoidStatus == TransactionStatuses.VoidTransactionDenied)
                     {
                         hasAnotherValidRefund = true;
                     }
