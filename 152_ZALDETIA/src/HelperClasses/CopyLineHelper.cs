@@ -302,8 +302,8 @@ namespace ZALDETIA.HelperClasses
       {
          shouldRefreshAllLines = false;
          shouldDisplayQuote = false;
-         // This writes to the source line, not the copy.
-         lineToCopy.CreatedByInternalUser = appObject.User.Manufacturer;
+         // The copy records whether its creator is an internal user.
+         copy.CreatedByInternalUser = appObject.User.Manufacturer;
 
          bool useCustomerListPriceCodes = appObject.UseCustomerListPriceCodes(quote.ClientID);
 
