@@ -444,8 +444,9 @@ namespace ZALDETIA.HelperClasses
                // Implement AddALine programming point call
                if (!programmingPoints.AfterInsertLineItem(quote, limSelected, limNew, appObject))
                {
-                  // A rejected line is skipped but the insert index has already moved on, so the
-                  // next line goes one place further down.
+                  // A rejected line is skipped and the insert index is moved back, so the next
+                  // line takes its place.
+                  selectedLineItemMaster--;
                   continue;
                }
 
@@ -505,19 +506,21 @@ namespace ZALDETIA.HelperClasses
          {
             // Lines that were skipped or rejected by a programming point are not found here, so
             // they are left out of the quantity pass.
-            limNew = quote.LineItemMasters.GetLineItemMaster(tuple.Item1);
-            if (limNew != null)
+            clsLineItemMaster limFound = quote.LineItemMasters.GetLineItemMaster(tuple.Item1);
+            if (limFound != null)
             {
+               limNew = limFound;
                bool changeQuantityLine = tuple.Item2;
                // A quantity of exactly 1 needs no change, since the saved-off old quantities are
                // all set to 1 below.
                if (limNew.Quantity != 1.0f)
                //make sure we change the quantity back to the view is consistent with the window shown
                {
-                  // Assumes the first line item has a POLineItem whenever changeQuantityLine is
-                  // true. Because || stops early, that PO line is only read for lines that were
+                  // A cleared line whose first line item has no POLineItem is treated as having no
+                  // order quantity. Because || stops early, that PO line is only read for lines that were
                   // cleared.
-                  if (!changeQuantityLine || ((clsLineItem)limNew.LineItems[0]).POLineItem.OrderQty < 1)
+                  if (!changeQuantityLine || ((clsLineItem)limNew.LineItems[0]).POLineItem == null
+                     || ((clsLineItem)limNew.LineItems[0]).POLineItem.OrderQty < 1)
                   {
                      //Create the dictionary for the Lines.
                      Dictionary<Guid, float> oldQuantities = limNew.SaveOffQuantities();
@@ -565,7 +568,7 @@ namespace ZALDETIA.HelperClasses
                results.DisplayQuote = true;
             }
             // limNew is the last LineItemMaster found in the quantity pass, or the last item in
-            // the batch if none were found there. It is not necessarily one of the lines that were
+            // the batch if none were found there. Lines found in that pass are lines that were
             // added.
             results.LineToSelect = limNew.LineItemMasterID;
 
