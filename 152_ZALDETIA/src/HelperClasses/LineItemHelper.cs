@@ -141,6 +141,14 @@ namespace ZALDETIA.HelperClasses
                 var defaultDate = defaultShipDate.HasValue ? defaultShipDate.Value : GetDefaultShipDateForLines(quote);
                 foreach (var lineItem in lineItemsWithoutShipDates)
                 {
+                    // A screen child is visited here on its own as well, so it is held back when
+                    // the client must release screens, as its parent's recursive setter does.
+                    if (lineItem.IsScreen && !lineItemMaster.LineItems.Contains(lineItem))
+                    {
+                        var info = appObject.DataAccess.GetConfiguratorClientInfo(quote.ClientID);
+                        if (info != null && info.ReleaseScreensOption != ReleaseScreensOption.ImmediateRelease)
+                            continue;
+                    }
                     SetDefaultLineItemShipDate(quote, lineItem, appObject, defaultDate);
                 }
             }
