@@ -366,7 +366,7 @@ namespace ZALDETIA.HelperClasses
 									double dDealerTotal = 0;
 									double retval = GetDiscount(appObject.DataAccess.GetDiscountsForClient(quote.ClientID, discountDate), 
 																oRange.setupChargeDiscount);
-									dDealerTotal = dDealerTotal + oData.ListPrice - (oData.ListPrice * retval) * (oData.QtyValue);
+									dDealerTotal = dDealerTotal + oData.ListPrice - (oData.ListPrice * retval);
 									oData.DealerPrice = dDealerTotal;							 
 								}
 								else if (oRange.setupChargeDiscount.DiscountType == SetupChargeDiscountTypes.CalculatedFromLine)
@@ -379,7 +379,7 @@ namespace ZALDETIA.HelperClasses
 										{
 											dDiscount = (oLineItem.ListPrice - oLineItem.DealerPrice)/oLineItem.ListPrice;
 										}
-										dDealerTotal = dDealerTotal + oData.ListPrice - (oData.ListPrice * dDiscount) * (oData.QtyValue);
+										dDealerTotal = dDealerTotal + (oLineItem.LineItemValue * oRange.Price) * (1 - dDiscount);
 									}
 									oData.DealerPrice = dDealerTotal;
 								}
