@@ -585,28 +585,28 @@ namespace ZALDETIA.HelperClasses
 
                     // Each FilterOptionN names a property of the quote's client. Reflection copies
                     // that property's value as a string, and blank or unknown names leave the
-                    // filter untouched. A property that exists but holds null throws on
-                    // ToString().
+                    // filter untouched. A property that exists but holds null yields an empty
+                    // string.
                     if (!string.IsNullOrEmpty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption1) &&
                         quoteClient.GetType().GetProperty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption1) != null)
                     {
-                        param.FilterOption1 = quoteClient.GetType().GetProperty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption1).GetValue(quoteClient, null).ToString();
+                        param.FilterOption1 = Convert.ToString(quoteClient.GetType().GetProperty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption1).GetValue(quoteClient, null));
                     }
                     if (!string.IsNullOrEmpty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption2) &&
                         quoteClient.GetType().GetProperty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption2) != null)
                     {
-                        param.FilterOption2 = quoteClient.GetType().GetProperty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption2).GetValue(quoteClient, null).ToString();
+                        param.FilterOption2 = Convert.ToString(quoteClient.GetType().GetProperty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption2).GetValue(quoteClient, null));
                     }
                     if (!string.IsNullOrEmpty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption3) &&
                         quoteClient.GetType().GetProperty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption3) != null)
                     {
-                        param.FilterOption3 = quoteClient.GetType().GetProperty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption3).GetValue(quoteClient, null).ToString();
+                        param.FilterOption3 = Convert.ToString(quoteClient.GetType().GetProperty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption3).GetValue(quoteClient, null));
                     }
 
                     if (!string.IsNullOrEmpty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption4) &&
                         quoteClient.GetType().GetProperty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption4) != null)
                     {
-                        param.FilterOption4 = quoteClient.GetType().GetProperty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption4).GetValue(quoteClient, null).ToString();
+                        param.FilterOption4 = Convert.ToString(quoteClient.GetType().GetProperty(param.AppObject.AppConfig.ProductBuilderConfiguration.FilterOption4).GetValue(quoteClient, null));
                     }
                 }
             }
