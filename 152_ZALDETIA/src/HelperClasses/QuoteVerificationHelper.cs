@@ -575,24 +575,22 @@ namespace ZALDETIA.HelperClasses
                         //if the client's setting can't bypass the verification
                         if (m_oAppConfig.RequireQuoteVerificationForAllClients || m_oRDASql.IsQuoteVerificationRequiredForClient(Quote.ClientID))
                         {
-                            bQuoteVerificationRequired = true;
-                        }
-
-                        // But we now check to see if they're allowed to bypass the quote verification
-                        if (Quote.ForceQuoteVerification)
-                        {
-                            bQuoteVerificationRequired = true;
-                        }
-                        else
-                        {
-                            Guid gOldUserID = m_oRDASql.UserID;
-                            m_oRDASql.UserID = ActionUserID;
-                            string sUserSecurity = m_oRDASql.GetUserSecurity();
-                            m_oRDASql.UserID = gOldUserID;
-
-                            if (!UserSecurityParser.ValidateSecurity(sUserSecurity, "DoesNotNeedToVerifyQuotes") || m_eMode == QuoteVerificationMode.ClientApplication)
+                            // But we now check to see if they're allowed to bypass the quote verification
+                            if (Quote.ForceQuoteVerification)
                             {
                                 bQuoteVerificationRequired = true;
+                            }
+                            else
+                            {
+                                Guid gOldUserID = m_oRDASql.UserID;
+                                m_oRDASql.UserID = ActionUserID;
+                                string sUserSecurity = m_oRDASql.GetUserSecurity();
+                                m_oRDASql.UserID = gOldUserID;
+
+                                if (!UserSecurityParser.ValidateSecurity(sUserSecurity, "DoesNotNeedToVerifyQuotes") || m_eMode == QuoteVerificationMode.ClientApplication)
+                                {
+                                    bQuoteVerificationRequired = true;
+                                }
                             }
                         }
                     }

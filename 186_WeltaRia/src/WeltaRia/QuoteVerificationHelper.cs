@@ -698,13 +698,12 @@ namespace WeltaRia
                 }
                 else if (m_oAppConfig.RequireQuoteVerificationForExternalUsers)
                 {
-                    // For external users this result is set but never cleared afterwards; the
-                    // branches below can only add to it, never turn it back off.
-                    if (m_oAppConfig.RequireQuoteVerificationForAllClients || m_oRDASql.IsQuoteVerificationRequiredForClient(Quote.ClientID))
+                    // A client that needs no verification leaves the result false; otherwise the
+                    // forced flag or the acting user's bypass right decides it, as for internal users.
+                    if (!m_oAppConfig.RequireQuoteVerificationForAllClients && !m_oRDASql.IsQuoteVerificationRequiredForClient(Quote.ClientID))
                     {
-                        bResult = true;
                     }
-                    if (Quote.ForceQuoteVerification)
+                    else if (Quote.ForceQuoteVerification)
                     {
                         bResult = true;
                     }
