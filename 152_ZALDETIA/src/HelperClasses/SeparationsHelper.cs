@@ -92,6 +92,9 @@ namespace ZALDETIA.HelperClasses
       {
         MPStatusCheckResult responseObj = new MPStatusCheckResult();
         List<MPLineItemInfo> allLineItemInfos = new List<MPLineItemInfo>();
+        List<string> allOutOfSyncLines = new List<string>();
+        bool anyDataOutOfSync = false;
+        MPStatusCheckResult failedResult = null;
         // Each saved line is queried on its own, which means one login and one request per line.
         if (ShouldCheckCalnoVioForStatusUpdates(Quote, AppObject))
         {
@@ -100,8 +103,8 @@ namespace ZALDETIA.HelperClasses
             // A LastModified of DateTime.MinValue marks a line that has never been saved.
             if (li.LastModified != DateTime.MinValue)
             {
-              // responseObj is replaced for every line, so the flags and OutOfSyncLines returned
-              // come from the last line handled. Only LineItemInfos is gathered across all lines.
+              // responseObj is replaced for every line, so LineItemInfos, OutOfSyncLines and
+              // DataOutOfSync are gathered across all lines, and the first failed result is kept.
               responseObj = GetCalnoVioStatusUpdatesForLineItem(li.LineItemID, AppObject);
               if (responseObj.Success)
               {
@@ -109,9 +112,13 @@ namespace ZALDETIA.HelperClasses
                 // only after one info is added.
                 bool dataOutOfSyncForCurrentLine = CheckMPLineItemInfoForLineItem(li, responseObj.LineItemInfos[0], UpdateLineItemInfo);
                 if (dataOutOfSyncForCurrentLine)
-                  responseObj.OutOfSyncLines.Add($"{LIM.Number}-{li.Number}");
-                responseObj.DataOutOfSync = responseObj.DataOutOfSync || dataOutOfSyncForCurrentLine;
+                  allOutOfSyncLines.Add($"{LIM.Number}-{li.Number}");
+                anyDataOutOfSync = anyDataOutOfSync || dataOutOfSyncForCurrentLine;
                 allLineItemInfos.AddRange(responseObj.LineItemInfos);
+              }
+              else if (failedResult == null)
+              {
+                failedResult = responseObj;
               }
             }
             else
@@ -131,6 +138,10 @@ namespace ZALDETIA.HelperClasses
         {
           responseObj.CheckNotNeeded = true;
         }
+        if (failedResult != null)
+          responseObj = failedResult;
+        responseObj.OutOfSyncLines = allOutOfSyncLines;
+        responseObj.DataOutOfSync = anyDataOutOfSync;
         // The per-line result holds just one line's infos, so the list gathered from all lines
         // replaces it.
         responseObj.LineItemInfos = allLineItemInfos;
