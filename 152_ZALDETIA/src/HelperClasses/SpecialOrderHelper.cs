@@ -71,8 +71,8 @@ public class SpecialOrderHelper
                         return false;
                     }
                 }
-                else if (line.specialOrderStatus != SpecialOrderStatus.ResubmitEngineering
-                         && line.specialOrderStatus != SpecialOrderStatus.InEngineering
+                else if (line.specialOrderStatus != SpecialOrderStatus.Error
+                         && line.specialOrderStatus != SpecialOrderStatus.Finished
                          && lineItemMaster.LastEngineeringTime != DateTime.MinValue
                          && line.Canceled != CanceledStatus.True)
                 {
