@@ -734,7 +734,7 @@ namespace ZALDETIA.HelperClasses {
 									// The per-configurator limit and warning are looked up by the
 									// numeric value of the line's ConfiguratorType. When no entry
 									// exists the value stays null, and comparisons with null are
-									// false, so no limit or warning applies.
+									// false, so only the global maximum applies.
 									if (appObject.AppConfig.ConfiguratorQtyLimits.Count > 0 && appObject.AppConfig.ConfiguratorQtyLimits.ContainsKey((int)li.ConfiguratorType)) {
 										val = appObject.AppConfig.ConfiguratorQtyLimits[(int)li.ConfiguratorType];
 									}
@@ -748,7 +748,7 @@ namespace ZALDETIA.HelperClasses {
 									// maximum of 100 and a limit of 50, a quantity of 60 is
 									// reported against 50.
 									if ((li.Quantity > appObject.AppConfig.MaximumLineQty && appObject.AppConfig.MaximumLineQty > -1) || (val > -1 && li.Quantity > val)) { //Error, add to invalid quotes message (Hardstop if global max is lower)
-										if (appObject.AppConfig.MaximumLineQty < val && appObject.AppConfig.MaximumLineQty > -1) {
+										if ((appObject.AppConfig.MaximumLineQty < val || !(val > -1)) && appObject.AppConfig.MaximumLineQty > -1) {
 											sb.Append(string.Format(ZALDETIA.HelperClasses.Resources.Strings.LineQuantityOverMaxMessage, appObject.AppConfig.MaximumLineQty, lim.NumberForDisplay.ToString(), li.Number.ToString()));
 											sb.Append(System.Environment.NewLine);
 											qtyError = true;
