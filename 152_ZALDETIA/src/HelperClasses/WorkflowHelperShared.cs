@@ -1669,6 +1669,11 @@ namespace ZALDETIA.HelperClasses
                 }
             }
 
+            if (foundLineItem == null)
+            {
+                return;
+            }
+
             // Approval and process-complete are set together, and approval time is stamped with
             // server time so it does not depend on the client clock.
             foundLineItem.SpecialOrderApproval = lineComplete;
@@ -2215,7 +2220,7 @@ namespace ZALDETIA.HelperClasses
 
                                 if (oChild.StartDate.Subtract(newDeadline).Days - 1 < 0)
                                 {
-                                    newDeadline = oChild.StartDate;
+                                    newDeadline = oChild.StartDate.AddDays(-1);
                                 }
                             }
                         }
