@@ -131,7 +131,7 @@ namespace ZALDETIA.UpdatePK
                     // The flag starts true on every pass and only turns false here, inside a
                     // detected change. An unchanged price type keeps it true, so the override
                     // block below also runs for types that did not change.
-                    isClassicUpdatePriceChange = !ShouldPriceBeHidden(pt, appObject, quote.QuoteType, quote.ClientID, isTwoStepUser, newLIM.DealerVendor.VendorID);
+                    isClassicUpdatePriceChange = !ShouldPriceBeHidden(pt, appObject, quote.QuoteType, quote.ClientID, isTwoStepUser, newLIM.DealerVendor?.VendorID ?? 0);
                     if (isClassicUpdatePriceChange)
                     {
                         switch (pt)
@@ -507,7 +507,7 @@ namespace ZALDETIA.UpdatePK
                     }
 
                     // Turns a discount into a multiplier percentage. For example, 25 becomes 75.
-                    if (discountQuoteHeaderConfigField.Multiplier)
+                    if (discountQuoteHeaderConfigField.Multiplier && customerDiscount != -1)
                         customerDiscount = 100 - customerDiscount;
                 }
             }
