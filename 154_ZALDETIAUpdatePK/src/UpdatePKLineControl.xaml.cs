@@ -126,8 +126,10 @@ namespace ZALDETIA.UpdatePK
             if (result != null && result.HasChanges)
             {
                 this.butExpandCollapse.Visibility = System.Windows.Visibility.Visible;
-                // Each call with changes adds a further LineInfoControl to the grid, and only the
-                // newest one is kept in m_oLineInfo.
+                // Each call with changes replaces any earlier LineInfoControl in the grid, and the
+                // current one is kept in m_oLineInfo.
+                if (this.m_oLineInfo != null)
+                    this.grdLineRightSide.Children.Remove(this.m_oLineInfo);
                 this.m_oLineInfo = new LineInfoControl(result, this.m_dicStyles, this.m_bShowExtraPriceFields);
 
                 System.Windows.Controls.Grid.SetRow(this.m_oLineInfo, 1);
