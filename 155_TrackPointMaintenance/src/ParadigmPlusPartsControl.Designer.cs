@@ -200,7 +200,7 @@ namespace TrackPointMaintenance
             this.chActive.HeaderText = "Active";
             this.chActive.Name = "chActive";
             this.chActive.ReadOnly = true;
-            this.chActive.TrueValue = false;
+            this.chActive.TrueValue = true;
             this.chActive.Width = 75;
             // 
             // chAvailableForPartsOnlyDealers
