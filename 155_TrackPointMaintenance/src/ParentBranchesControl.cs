@@ -25,7 +25,7 @@ namespace TrackPointMaintenance
 
 			this.m_bsParentBranches = new BindingSource();
 			this.m_bsParentBranches.DataSource = new DataView(this.m_dsTrackPoint.Tables[SharedConstants.PARENTBRANCHES_TABLE]);
-			this.m_bsParentBranches.Filter = "IsActive = 1";
+			this.m_bsParentBranches.Filter = "BranchID <> 0 AND IsActive = 1";
 			this.dgvParentBranches.DataSource = this.m_bsParentBranches;
 
 			// The columns are hidden, not removed, so their values stay bound.
