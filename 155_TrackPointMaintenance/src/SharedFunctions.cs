@@ -177,7 +177,7 @@ namespace TrackPointMaintenance
             string clipboardText = Clipboard.GetText();
 
             //Split the data on new lines
-            string[] aLines = clipboardText.Split('\n');
+            string[] aLines = clipboardText.TrimEnd('\r', '\n').Replace("\r\n", "\n").Split('\n');
 
             //Break out of function if we don't have a current location to start pasting
             Point startLocation = dgvToPasteTo.CurrentCellAddress;
@@ -230,7 +230,7 @@ namespace TrackPointMaintenance
                         int DataIndex = 0;
 
                         //Loop over each value in the tokenized line
-                        while (DataIndex < aVals.Length)
+                        while (DataIndex < aVals.Length && CurrentColumnIndex < dgvToPasteTo.Columns.Count)
                         {
                             //NON Computed columns need a valid source of data to set
                             
@@ -345,8 +345,8 @@ namespace TrackPointMaintenance
                                 DataIndex++;
                             }
                                 
-                            // No bounds check is made. Pasting more values than there are columns
-                            // to the right makes Columns[CurrentColumnIndex] throw.
+                            // Values beyond the last column to the right are not pasted; the loop
+                            // stops once CurrentColumnIndex passes the last column.
                             CurrentColumnIndex++;
                         }
                     }
