@@ -140,11 +140,21 @@ namespace TrackPointMaintenance
         private void ItemLocationsControl_TableNewRow(object sender, DataTableNewRowEventArgs e)
         {
             // A new location row takes the ItemMasterID of the item that is current in the grid's
-            // binding. With no current item, the ID is left unset.
+            // binding. With an empty child list, the row is tied to the current item master
+            // through the relation instead.
             CurrencyManager cm = this.m_bsItemLocations.CurrencyManager;
             if (cm.Position >= 0)
             {
                 e.Row[chItemLocationItemMasterID.DataPropertyName] = ((DataRowView)cm.Current).Row[chItemLocationItemMasterID.DataPropertyName];
+            }
+            else
+            {
+                BindingSource bsItemMasters = this.m_bsItemLocations.DataSource as BindingSource;
+                DataRowView drvItemMaster = (bsItemMasters != null) ? bsItemMasters.Current as DataRowView : null;
+                if (drvItemMaster != null)
+                {
+                    e.Row.SetParentRow(drvItemMaster.Row, m_dsTrackPoint.Relations[SharedConstants.ITEMMASTERS_TO_ITEMLOCATIONS_RELATION]);
+                }
             }
 
             // Every column the grid binds gets a value here, so a new row never starts with nulls

@@ -165,13 +165,22 @@ namespace TrackPointMaintenance
         private void StandardCostingControl_TableNewRow(object sender, DataTableNewRowEventArgs e)
         {
             // The list here is the grid's child list. When it is empty, Position is -1 and
-            // ItemMasterID is left unset on the new row.
+            // the new row is tied to the current item master through the relation instead.
             CurrencyManager cmCurrencyManager = m_bsStandardCosting.CurrencyManager;
             if (cmCurrencyManager.Position >= 0)
             {
                 // Copies ItemMasterID from the current row so new rows stay tied to the item
                 // shown.
                 e.Row[chItemMasterID.DataPropertyName] = (((DataRowView)cmCurrencyManager.Current).Row[chItemMasterID.DataPropertyName]);
+            }
+            else
+            {
+                BindingSource bsItemMasters = m_bsStandardCosting.DataSource as BindingSource;
+                DataRowView drvItemMaster = (bsItemMasters != null) ? bsItemMasters.Current as DataRowView : null;
+                if (drvItemMaster != null)
+                {
+                    e.Row.SetParentRow(drvItemMaster.Row, m_dsTrackPoint.Relations[SharedConstants.ITEMMASTERS_TO_STANDARDCOSTING_RELATION]);
+                }
             }
             e.Row[chStandardCost.DataPropertyName] = 0;
             e.Row[chEffectiveDate.DataPropertyName] = DateTime.Today;

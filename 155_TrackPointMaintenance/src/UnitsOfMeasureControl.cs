@@ -172,6 +172,15 @@ namespace TrackPointMaintenance
             {
                 e.Row[chItemMasterID.DataPropertyName] = (((DataRowView)cmCurrencyManager.Current).Row[chItemMasterID.DataPropertyName]);
             }
+            else
+            {
+                BindingSource bsItemMasters = m_bsUnitsOfMeasure.DataSource as BindingSource;
+                DataRowView drvItemMaster = (bsItemMasters != null) ? bsItemMasters.Current as DataRowView : null;
+                if (drvItemMaster != null)
+                {
+                    e.Row.SetParentRow(drvItemMaster.Row, m_dsTrackPoint.Relations[SharedConstants.ITEMMASTERS_TO_UNITSOFMEASURE_RELATION]);
+                }
+            }
             e.Row[chConversionFactor.DataPropertyName] = 1;
             e.Row[chIsStockUoM.DataPropertyName] = false;
             e.Row[chDefaultPurchaseUoM.DataPropertyName] = false;

@@ -597,12 +597,21 @@ namespace TrackPointMaintenance
         {
             // Set the values for the new row that need set
             CurrencyManager cmMasters = (CurrencyManager)m_bsVendorPartLocations.CurrencyManager;
-            // Position is -1 when the current list is empty. In that case no item master ID is
-            // copied onto the new row.
+            // Position is -1 when the current list is empty. In that case the new row is tied to
+            // the current item master through the relation instead.
             if (cmMasters.Position >= 0)
             {
                 // The item master ID is taken from the grid's current row.
                 e.Row[chItemMasterID.DataPropertyName] = ((DataRowView)cmMasters.Current).Row[chItemMasterID.DataPropertyName];
+            }
+            else
+            {
+                BindingSource bsItemMasters = m_bsVendorPartLocations.DataSource as BindingSource;
+                DataRowView drvItemMaster = (bsItemMasters != null) ? bsItemMasters.Current as DataRowView : null;
+                if (drvItemMaster != null)
+                {
+                    e.Row.SetParentRow(drvItemMaster.Row, m_dsTrackPoint.Relations[SharedConstants.ITEMMASTERS_TO_VENDORPARTLOCATIONS_RELATION]);
+                }
             }
 
             // Location defaults to 0 and vendor to -1 when a filter combo has no selection or its
