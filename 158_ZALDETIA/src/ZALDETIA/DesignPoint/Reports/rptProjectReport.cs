@@ -92,9 +92,9 @@ namespace ZALDETIA.DesignPoint.Reports
 		/// </summary>
 		private void Detail_BeforePrint(object sender, System.EventArgs eArgs)
 		{
-			// This tests for null, not empty. An empty string still enters this branch, and
-			// deserializing it as a byte array then fails or yields no usable bitmap.
-			if (txtImgBase64.Text != null)
+			// This tests for null and empty. An empty string goes to the placeholder branch,
+			// since deserializing it as a byte array would yield no usable bitmap.
+			if (!String.IsNullOrEmpty(txtImgBase64.Text))
 			{
 				string strText = txtImgBase64.Text;
 				
