@@ -1095,7 +1095,9 @@ namespace ZALDETIA.UserManagement
           }
         }
 
-        // Appends rather than replaces. Deleted discounts remain in the list with WasDeleted set.
+        // Replaces the discounts tracked by this form; discounts already flagged deleted before
+        // load are kept. Deleted discounts remain in the list with WasDeleted set.
+        oCompany.Discounts.RemoveAll(d => !d.WasDeleted || _companyDiscounts.Contains(d));
         oCompany.Discounts.AddRange(_companyDiscounts);
 
         DialogResult = DialogResult.OK;
