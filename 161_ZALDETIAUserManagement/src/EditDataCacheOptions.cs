@@ -239,6 +239,8 @@ namespace ZALDETIA.UserManagement
 
             if( bRetVal )
             {
+                try
+                {
                 int iIterations = 1;
 
                 if( m_bEditMultiple )
@@ -308,8 +310,17 @@ namespace ZALDETIA.UserManagement
                     }
                 }
 
-                // The lock is released only on the path where it was obtained.
-                m_wsConnect.ReleaseAccessLock( m_oCurrentUser );
+                }
+                catch( Exception ex )
+                {
+                    m_sErrorMessage += Environment.NewLine;
+                    m_sErrorMessage += ex.Message;
+                }
+                finally
+                {
+                    // The lock is released only on the path where it was obtained.
+                    m_wsConnect.ReleaseAccessLock( m_oCurrentUser );
+                }
             }
             else
             {
