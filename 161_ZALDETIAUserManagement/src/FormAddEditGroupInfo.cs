@@ -232,8 +232,9 @@ namespace ZALDETIA.UserManagement
         }
 
         /// <summary>
-        /// Only the first failing rule is reported. The empty checks compare with String.Empty, so
-        /// a value of only spaces passes.
+        /// Only the first failing rule is reported. The name and description checks compare with
+        /// String.Empty, so a value of only spaces passes there. Security level and order must
+        /// parse as Int16.
         /// </summary>
         private bool Validation()
         {
@@ -259,14 +260,14 @@ namespace ZALDETIA.UserManagement
                 return false;
             }
 
-            if (txtGroupSecurityLevel.Text == String.Empty)
+            if (!short.TryParse(txtGroupSecurityLevel.Text, out short _))
             {
                 ZALDETIABox.Show(UserManagementResources.Strings.GroupSecurityLevelIsARequiredField,
                     UserManagementResources.Strings.Warning, MessageBoxButtons.OK);
                 return false;
             }
 
-            if (txtOrderBy.Text == String.Empty)
+            if (!short.TryParse(txtOrderBy.Text, out short _))
             {
                 ZALDETIABox.Show(UserManagementResources.Strings.OrderByIsARequiredField,
                     UserManagementResources.Strings.Warning, MessageBoxButtons.OK);
@@ -300,9 +301,8 @@ namespace ZALDETIA.UserManagement
         }
 
         /// <summary>
-        /// Writes the group, then its application links. Call only after Validation.
-        /// Convert.ToInt16 throws FormatException on empty text and OverflowException above 32767,
-        /// and the KeyPress filter leaves only digits in those boxes.
+        /// Writes the group, then its application links. Call only after Validation, which
+        /// makes sure the security level and order parse as Int16 for Convert.ToInt16 below.
         /// </summary>
         private void SaveInput()
         {
