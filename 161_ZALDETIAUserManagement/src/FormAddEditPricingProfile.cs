@@ -264,6 +264,17 @@ namespace ZALDETIA.UserManagement
                 return false;
             }
 
+            // Checked before the profile is changed. Unchecked dates count as MinValue and
+            // MaxValue, so only two checked dates can fail this. For example, a 10 March start
+            // with a 9 March end is rejected, and the same day for both is accepted.
+            DateTime checkStartDate = dtpStartDate.Checked ? dtpStartDate.Value.Date : DateTime.MinValue;
+            DateTime checkEndDate = dtpEndDate.Checked ? dtpEndDate.Value.Date : DateTime.MaxValue;
+            if (checkEndDate < checkStartDate)
+            {
+                ZALDETIABox.Show(UserManagementResources.Strings.InvalidEndDate, this.Text, MessageBoxButtons.OK, null, false, this);
+                return false;
+            }
+
             // A null result means the groups control rejected its input, and the save stops here.
             PricingProfilePreferenceGroups groups = pricingProfileGroupsControl.GetProfilePreferenceGroups();
             if (groups == null)
@@ -286,15 +297,6 @@ namespace ZALDETIA.UserManagement
             clientAssociation.AssociationID = client.ID;
             clientAssociation.AssociationType = PricingProfile.AssociationTypes.Client;
             m_oPricingProfile.ProfileAssociations.Add(clientAssociation);
-
-            // Unchecked dates are stored as MinValue and MaxValue, so only two checked dates can
-            // fail this. For example, a 10 March start with a 9 March end is rejected, and the
-            // same day for both is accepted.
-            if (m_oPricingProfile.EndDate < m_oPricingProfile.StartDate)
-            {
-                ZALDETIABox.Show(UserManagementResources.Strings.InvalidEndDate, this.Text, MessageBoxButtons.OK, null, false, this);
-                return false;
-            }
 
             var dataAccess = ClassLibrary.CreateDataAccess(m_oConfigObject, m_oUser);
 
@@ -404,6 +406,14 @@ namespace ZALDETIA.UserManagement
             MarkupTypes markup = radioMarkup.Checked ? MarkupTypes.Markup : MarkupTypes.Discount;
             DateTime startDate = dtpStartDate.Checked ? dtpStartDate.Value.Date : DateTime.MinValue;
             DateTime endDate = dtpEndDate.Checked ? dtpEndDate.Value.Date : DateTime.MaxValue;
+            NameGUID selectedClient = cmbClients.SelectedItem as NameGUID;
+            PricingProfileAssociation savedClient = m_oPricingProfile.ProfileAssociations == null ? null :
+                m_oPricingProfile.ProfileAssociations.FirstOrDefault(a => a.AssociationType == PricingProfile.AssociationTypes.Client);
+
+            if (selectedClient != null && (savedClient == null || savedClient.AssociationID != selectedClient.ID))
+            {
+                return true;
+            }
 
             if (m_oPricingProfile.Name != txtProfileName.Text.Trim() ||
                 m_oPricingProfile.StartDate != startDate ||
