@@ -259,10 +259,11 @@ namespace ZALDETIA.UserManagement
                 this.bInitialize = true; //turn event off for now.
 
                 this.lvSecurity.BeginUpdate();
+                this.m_bIsDirty = true;
 
-                string strValue = frmChangeSettings.Value;
                 for (int i = 0; i < this.lvSecurity.SelectedItems.Count; i++)
                 {
+                    string strValue = frmChangeSettings.Value;
                     ListViewItem li = this.lvSecurity.SelectedItems[i];
                     //set checked property to true.
                     if(!li.Checked)
@@ -835,6 +836,7 @@ namespace ZALDETIA.UserManagement
             this.bInitialize = false; //turn event back on.
 
             li.SubItems[2].Text = bChecked ? "1" : "N/A";
+            this.m_bIsDirty = true;
 
             // This relies on Numbering matching the item's index in m_SecuritySettingsList.
             SecuritySettings oSecuritySettingsObj = m_SecuritySettingsList[oSecuritySettings.Numbering];
@@ -958,6 +960,16 @@ namespace ZALDETIA.UserManagement
                 cbochooseGroup.Items.RemoveAt(cbochooseGroup.SelectedIndex);
                 if (cbochooseGroup.Items.Count > 0)
                     cbochooseGroup.SelectedIndex = 0;
+                else
+                {
+                    cmdEditGroup.Enabled = false;
+                    cmdAddSettings.Enabled = false;
+                    cmdSaveSettings.Enabled = false;
+                    cmdCancel.Enabled = false;
+                    cmdDeleteGroup.Enabled = false;
+                    cmdDeleteSettings.Enabled = false;
+                    this.btnShowUsersInGroup.Enabled = false;
+                }
                 AppObj.LocalDataAccess.ClearUserSecurityCache();
             }
         }
