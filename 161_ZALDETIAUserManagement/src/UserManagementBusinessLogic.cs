@@ -154,7 +154,7 @@ namespace ZALDETIA.UserManagement
 
         /// <summary>
         /// Writes one element per setting under a ZALDETIASecurity root, with the value in a "value"
-        /// attribute.
+        /// attribute; configurator entries are written out as their stored element XML.
         /// </summary>
         public static string GetUserSecurityXMLForSecuritySettingsList(ZALDETIA.CommonLibrary.SecuritySettingsList settings)
         {
@@ -163,6 +163,11 @@ namespace ZALDETIA.UserManagement
             xmlWriter.WriteStartElement("ZALDETIASecurity");
             foreach (ZALDETIA.CommonLibrary.SecuritySettings setting in settings)
             {
+                if (UserManagementBusinessLogic.IsConfiguratorSecurity(setting.SecurityName))
+                {
+                    xmlWriter.WriteRaw(setting.Value);
+                    continue;
+                }
                 xmlWriter.WriteStartElement(setting.SecurityName, null);
                 xmlWriter.WriteAttributeString("value", setting.Value);
                 xmlWriter.WriteEndElement();
