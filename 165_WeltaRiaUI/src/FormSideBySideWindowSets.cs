@@ -154,7 +154,8 @@ namespace WeltaRia.UI
 			m_iTokenID = TokenID;
             m_dctDataAccess = new MultiBrandDataAccess((IAppDataAccess)DA);
 			// The token name is derived from the ID here. The other constructor receives the name
-			// and leaves m_iTokenID at 0 until the first drop sets it from the name.
+			// and leaves m_iTokenID at 0 until it is set from the name, on load for an existing
+			// group or on the first drop.
 			m_sToken = DA.GetTokenNodeName(m_iTokenID);
 			Initialize();
 		}
@@ -185,6 +186,8 @@ namespace WeltaRia.UI
 				// m_iBrandID is only set here, for an existing group. For an empty group it stays
 				// 0 until the first drop.
 				this.m_iBrandID = this.oWG.DataAccess.CurrentBrandID;
+				if(this.m_iTokenID == 0)
+					this.m_iTokenID = ((IDataAccess)m_dctDataAccess.All[this.m_iBrandID]).GetTokenNodeID(this.m_sToken);
 				LoadData();
 			}
 		}
