@@ -62,6 +62,8 @@ namespace WeltaRia.UI
 			{
 				//create a new form to show the results
 				GenerateStandardImagesStatus winstatus = new GenerateStandardImagesStatus();
+				// create the dialog's window on this thread so the worker can marshal updates to it
+				IntPtr hStatus = winstatus.Handle;
 				//run the work on a pool thread
 				System.Threading.ThreadPool.QueueUserWorkItem(new WaitCallback(CreateImagesThread), winstatus);
 				// ShowDialog blocks here until the user presses OK, so gcfSuccess is read only
@@ -121,7 +123,7 @@ namespace WeltaRia.UI
 					try
 					{
 						//update the status window
-						winstatus.UpdateRow(i, oStandard.Name + " : Processing...", 1);
+						InvokeOnStatus(winstatus, delegate { winstatus.UpdateRow(i, oStandard.Name + " : Processing...", 1); });
 
 						//create a new window group
 						WeltaRia.AWindowGroup aWndGroup = (WeltaRia.AWindowGroup) oDA.GetWindowGroup();
@@ -253,13 +255,13 @@ namespace WeltaRia.UI
 							imgStandard.Save(strImage, ImageFormat.Png);
 						}
 						//update the status
-						winstatus.UpdateRow(i, oStandard.Name + " : Finished", 1);
+						InvokeOnStatus(winstatus, delegate { winstatus.UpdateRow(i, oStandard.Name + " : Finished", 1); });
 					}
 					//catch exceptions
 					catch(Exception ex)
 					{
 						//update the status
-						winstatus.UpdateRow(i, oStandard.Name + " : Failed " + ex.Message, 2);
+						InvokeOnStatus(winstatus, delegate { winstatus.UpdateRow(i, oStandard.Name + " : Failed " + ex.Message, 2); });
 					}
 				}
 				
@@ -270,11 +272,18 @@ namespace WeltaRia.UI
 				// CreateImages return false.
 				gcfSuccess = false;
 			}
+			catch(Exception)
+			{
+				gcfSuccess = false;
+			}
 			finally
 			{
 				//enable the ok button and disable cancel
-				winstatus.OkButton.Enabled = true;
-				winstatus.cancelButton.Enabled = false;
+				InvokeOnStatus(winstatus, delegate
+				{
+					winstatus.OkButton.Enabled = true;
+					winstatus.cancelButton.Enabled = false;
+				});
 			}
 		}
         
@@ -282,6 +291,25 @@ namespace WeltaRia.UI
 		{
 			// Only sets a flag; the worker checks it before the next standard.
 			gcbCreateImagesCanceled = true;
+		}
+
+		// Runs the action on the status dialog's UI thread; ignored once the dialog is gone.
+		private void InvokeOnStatus(Control status, MethodInvoker action)
+		{
+			if(status == null)
+			{
+				return;
+			}
+			try
+			{
+				status.Invoke(action);
+			}
+			catch(ObjectDisposedException)
+			{
+			}
+			catch(InvalidOperationException)
+			{
+			}
 		}
 	}
 }

@@ -96,10 +96,10 @@ namespace WeltaRia.UI
 		/// </remarks>
 		public void Initialize(StandardList alList)
 		{
+			//show the list of standards to be processed, on the dialog's own thread
+			this.Invoke(new MethodInvoker(delegate { this.LoadListview(alList); }));
 			lock(this)
 			{
-				//show the list of standards to be processed
-				this.LoadListview(alList);
 				// capture the "current" thread so it can be interrupted
 				// if the user cancels or a AbortWork is called.
 				SetTargetThread(Thread.CurrentThread);
