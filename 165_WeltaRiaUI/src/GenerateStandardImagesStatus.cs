@@ -345,6 +345,7 @@ namespace WeltaRia.UI
 		{
 			// Terminate closes the form, then Close runs again; the second call is ignored by
 			// Close once the form is closed.
+			this.SetTargetThread(null);
 			this.Terminate();
 			this.Close();
 		}
