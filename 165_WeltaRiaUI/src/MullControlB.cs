@@ -230,7 +230,8 @@ namespace WeltaRia.UI
 		{
 			MullList oMulls = new MullList(1);
 			
-			oMulls.Add(oM);
+			if (oM != null)
+				oMulls.Add(oM);
 			DisplayMullsPrivate( oMulls );
 		}
 
