@@ -294,7 +294,7 @@ namespace WeltaRia.UI
             }
 
             // Last button is always "Other"
-            IncludeOther = Answers[NumberOfButtonsOnLastRow] != null;
+            IncludeOther = NumberOfButtonsOnLastRow < Answers.Length && Answers[NumberOfButtonsOnLastRow] != null;
             if(IncludeOther)
             {
                 // Once we have experience with lots of models & applications, consider adding a limit on the
