@@ -333,7 +333,7 @@ namespace WeltaRia.UI
 						break;
 					}
 				}
-				EnableButtons(true);
+				EnableButtons(this.SelectedPoint != null);
 			}
 			else
 			{
