@@ -318,6 +318,8 @@ namespace ZALDETIA.CustomUIFramework
             {
                 PostMessageToLogFile(Resources.LoggerWasCreatedSuccessfully);
 
+                RegionBehaviorFactory = ConfigureDefaultRegionBehaviors();
+
                 PostMessageToLogFile(Resources.ConfiguringRegionAdapterMappings);
                 ConfigureRegionAdapterMappings();
 
