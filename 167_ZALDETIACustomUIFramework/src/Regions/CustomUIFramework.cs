@@ -197,7 +197,7 @@ namespace ZALDETIA.CustomUIFramework.Regions.RegionMappingAdapters
                     {
                         // This runs only while at least one view remains. Removing the last view
                         // leaves the current content as it was.
-                        regionTarget.Content = region.Views.FirstOrDefault();
+                        regionTarget.Content = region.Views.First().Item;
                     }
                     else if (e.Action == NotifyCollectionChangedAction.Reset)
                     {
