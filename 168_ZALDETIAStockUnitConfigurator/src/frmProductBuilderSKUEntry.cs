@@ -795,7 +795,8 @@ namespace ZALDETIA.StockUnitConfigurator
 
             // Determine if any other rows in the grid still have errors...nothing
             // can be accepted if any errors exist.
-            btnAccept.Enabled = !ErrorsExist();
+            btnAccept.Enabled = !dgvStockUnits.Rows.Cast<DataGridViewRow>()
+                .Any(r => r != e.Row && !string.IsNullOrEmpty(r.ErrorText));
         }
 
         private void dgvStockUnits_CellContentClick(object sender, DataGridViewCellEventArgs e)
