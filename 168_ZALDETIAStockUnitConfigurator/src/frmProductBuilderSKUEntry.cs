@@ -457,7 +457,7 @@ namespace ZALDETIA.StockUnitConfigurator
                 row.Cells[clmSKUNumber.Index].ReadOnly = true;
                 // A quantity is set only when none was typed. It is stored as a string, like user
                 // input.
-                if (row.Cells[clmQuantity.Index].Value == null)
+                if (string.IsNullOrEmpty(Convert.ToString(row.Cells[clmQuantity.Index].Value)))
                 {
                     row.Cells[clmQuantity.Index].Value = "1";
                 }
@@ -680,7 +680,8 @@ namespace ZALDETIA.StockUnitConfigurator
                     int iValue = 0;
 
                     // Anything that is not a whole number above zero, such as "0", "-2", "2.5" or
-                    // "abc", is reverted to m_iPrevQty. An empty entry is left as it is.
+                    // "abc", is reverted to m_iPrevQty. An empty entry is left as it is on an
+                    // unresolved row and reverted on a resolved one.
                     if (int.TryParse(sInput, out iValue))
                     {
                         if (iValue <= 0)
@@ -700,6 +701,10 @@ namespace ZALDETIA.StockUnitConfigurator
                         this.dgvStockUnits.Rows[e.RowIndex].Cells[e.ColumnIndex].Value = m_iPrevQty;
                         return;
                     }
+                }
+                else if (this.dgvStockUnits.Rows[e.RowIndex].Tag != null)
+                {
+                    this.dgvStockUnits.Rows[e.RowIndex].Cells[e.ColumnIndex].Value = m_iPrevQty;
                 }
             }
             // if search string is not changed,then no need of changing the cellstyle to white and value to null.

@@ -463,7 +463,7 @@ namespace ZALDETIA.StockUnitConfigurator
                 row.Cells[clmSKUNumber.Index].Value = fullStockUnit.SKUNumber;
                 row.Cells[clmSKUNumber.Index].ReadOnly = true;
                 // A quantity the user already typed is kept; only an empty cell gets 1.
-                if (row.Cells[clmQuantity.Index].Value == null)
+                if (string.IsNullOrEmpty(Convert.ToString(row.Cells[clmQuantity.Index].Value)))
                 {
                     row.Cells[clmQuantity.Index].Value = "1";
                 }
@@ -707,8 +707,9 @@ namespace ZALDETIA.StockUnitConfigurator
                 return;
             }
 
-            // An empty quantity is left as it is. A non-number or a value of zero or less is
-            // replaced by the value captured in CellBeginEdit.
+            // An empty quantity is left as it is on an unresolved row and restored on a resolved
+            // one. A non-number or a value of zero or less is replaced by the value captured in
+            // CellBeginEdit.
             if (e.ColumnIndex == this.clmQuantity.Index)
             {
                 string newQty = Convert.ToString(dgvStockUnits[e.ColumnIndex, e.RowIndex].Value);
@@ -729,6 +730,10 @@ namespace ZALDETIA.StockUnitConfigurator
                         ZALDETIABox.Show(Resources.Strings.ValueMustBeAValidIntegerGreaterThanZero, Resources.Strings.InvalidEntry);
                         dgvStockUnits.Rows[e.RowIndex].Cells[e.ColumnIndex].Value = this.m_iPrevQty;
                     }
+                }
+                else if (dgvStockUnits.Rows[e.RowIndex].Tag != null)
+                {
+                    dgvStockUnits.Rows[e.RowIndex].Cells[e.ColumnIndex].Value = this.m_iPrevQty;
                 }
             }
             else if (this.IsColumnSearchable(e.ColumnIndex) == true)
@@ -808,6 +813,7 @@ namespace ZALDETIA.StockUnitConfigurator
                 e.Cancel = true;
                 return;
             }
+            e.Row.ErrorText = string.Empty;
             btnAccept.Enabled = !ErrorsExist();
         }
 
