@@ -16,6 +16,7 @@ namespace WeltaRia
         private static ApplicationLoading m_oApplicationLoading = null;
         private static Thread m_oThread = null;
         private static object s_HandleLockObject = new object();
+        private static ManualResetEvent s_oFormReady = new ManualResetEvent(false);
         private HelpProvider hpHelpProvider;
         private string m_sAppName;
         private DateTime m_dtStartTime;
@@ -86,6 +87,12 @@ namespace WeltaRia
 
         public static void CloseForm()
         {
+            // Waits until the splash thread has created the form and its window handle.
+            if (m_oThread != null)
+            {
+                s_oFormReady.WaitOne();
+            }
+
             lock (s_HandleLockObject)
             {
                 if (m_oApplicationLoading != null && !m_oApplicationLoading.IsDisposed)
@@ -95,8 +102,7 @@ namespace WeltaRia
                     if (m_oApplicationLoading.InvokeRequired)
                     {
                         NoParmDelegate cb = new NoParmDelegate(m_oApplicationLoading.CloseMe);
-						// Invoke needs a window handle. Without one, the close is skipped and the
-						// form stays open.
+						// Invoke needs a window handle. Without one, the form has already closed.
 						if (m_oApplicationLoading.IsHandleCreated)
 						{
 							try
@@ -129,6 +135,7 @@ namespace WeltaRia
                 return;
             }
 
+            s_oFormReady.Reset();
             m_oThread = new Thread(new ParameterizedThreadStart(ApplicationLoading.ShowForm));
             // The new thread takes the caller's UI culture so the resource strings load in the
             // same language.
@@ -163,6 +170,7 @@ namespace WeltaRia
 		{
 			ThreadData thrData = (ThreadData)threadData;
 			m_oApplicationLoading = new ApplicationLoading(thrData.AppIcon, thrData.AppName, thrData.DefaultImage, thrData.CurrentCulture);
+			m_oApplicationLoading.HandleCreated += (s, e) => s_oFormReady.Set();
 			m_oApplicationLoading.Shown += (s, e) =>
 			{
 				// Hack to get form to be in foreground, for some reason TopMost = true isn't working, so its necessary to do this twice and then swap 
