@@ -256,7 +256,7 @@ namespace WeltaRia.SplashScreen {
              * Disable "Forgot Password" links on forms where password expiration is disabled.
              */
             // Dont show the forgot password link if the change password option is hidden, or if the expired password feature is being turned off.
-            authControl1.ShowForgotPasswordLink = !appConfig.HideChangePasswordOption && appConfig.AllowChangeExpiredPassword;
+            authControl1.ShowForgotPasswordLink = appConfig != null && !appConfig.HideChangePasswordOption && appConfig.AllowChangeExpiredPassword;
 
         }
 
