@@ -392,7 +392,7 @@ namespace ResourceSchedulingDataAccess
                                 //If this is a real appointment, then alter the ship date
                                 if (oAppointment.Type != AppointmentType.AdHoc)
                                 {
-                                    UpdatePlannedShipDates(oQuote.QuoteID);
+                                    UpdatePlannedShipDates(oQuote.QuoteID, conn, trans);
                                 }
                             }
 
@@ -638,7 +638,7 @@ namespace ResourceSchedulingDataAccess
                         // stored before the dates are saved so they attach to that ID.
                         oGroup.ResourceGroupID = Convert.ToInt32(oCmd.ExecuteScalar().ToString());
 
-                        this.SaveUnavailableDatesForResourceGroup(oGroup.ResourceGroupID, oGroup.UnavailableDates);
+                        this.SaveUnavailableDatesForResourceGroup(oGroup.ResourceGroupID, oGroup.UnavailableDates, conn, trans);
                     }
                 }
                 );
@@ -1023,6 +1023,30 @@ namespace ResourceSchedulingDataAccess
                 );
         }
 
+        private void SaveUnavailableDatesForResourceGroup(int resourceGroupID, List<DateTime> modifiedDateTimes, SqlConnection conn, SqlTransaction trans)
+        {
+            if (modifiedDateTimes.Count == 0)
+            {
+                return;
+            }
+
+            string strSQL = "CREATE TABLE #DateTimes (ID INT IDENTITY(1,1) NOT NULL PRIMARY KEY, Date SMALLDATETIME NOT NULL) \r\n";
+
+            foreach (DateTime date in modifiedDateTimes)
+            {
+                strSQL += "INSERT INTO #DateTimes (Date) VALUES (CONVERT(DATETIME, '" + date.Date.ToString(System.Globalization.CultureInfo.InvariantCulture) + "', 101)) \r\n";
+            }
+
+            strSQL += "EXEC SaveUnavailableDatesForResourceGroup '" + resourceGroupID.ToString() + "' \r\n";
+            strSQL += "DROP TABLE #DateTimes ";
+
+            using (SqlCommand oCmd = new SqlCommand(strSQL, conn, trans))
+            {
+                oCmd.CommandTimeout = m_oConfig.CommandTimeout;
+                oCmd.ExecuteNonQuery();
+            }
+        }
+
         public List<DateTime> CheckUserAvailability(Guid userID, List<DateTime> dateTimes)
         {
             return m_retry.ExecuteWithRetry(
@@ -1385,7 +1409,7 @@ namespace ResourceSchedulingDataAccess
 
                         if (searchParameters.UserID != null)
                         {
-                            strFrom.AppendLine("LEFT OUTER JOIN dbo.UsersToClients UC ON UC.ClientID = RD.ClientID AND UC.UserID = @UserID ");
+                            strFrom.AppendLine("INNER JOIN dbo.UsersToClients UC ON UC.ClientID = RD.ClientID AND UC.UserID = @UserID ");
                             oCmd.Parameters.AddWithValue("@UserID", searchParameters.UserID.Value);
                         }
 
@@ -2158,6 +2182,72 @@ namespace ResourceSchedulingDataAccess
                     }
                 }
                 );
+        }
+
+        private void UpdatePlannedShipDates(Guid QuoteID, SqlConnection conn, SqlTransaction trans)
+        {
+            object firstAppt;
+            using (SqlCommand oCmd = new SqlCommand("Select FirstAppointment From dbo.FindEarliestAppointmentDateForQuote(@QuoteID)", conn, trans))
+            {
+                oCmd.CommandType = CommandType.Text;
+                oCmd.CommandTimeout = m_oConfig.CommandTimeout;
+                oCmd.Parameters.AddWithValue("@QuoteID", QuoteID);
+                firstAppt = oCmd.ExecuteScalar();
+            }
+
+            if (firstAppt == DBNull.Value)
+            {
+                return;
+            }
+
+            DateTime dtPlannedShipDate = Convert.ToDateTime(firstAppt).Date;
+            bool isCalnovio = ZALDETIA.CommonLibrary.ApplicationDatabaseSchema.IsCalnovioEnvironment(m_oConfig.CenterPointConnectionString, ref m_IsCalnovioEnvironment);
+            StringBuilder strLineItems = new StringBuilder();
+
+            using (SqlCommand oCmd = new SqlCommand("UpdateLIPlannedShipDate", conn, trans))
+            {
+                oCmd.CommandType = CommandType.StoredProcedure;
+                oCmd.CommandTimeout = m_oConfig.CommandTimeout;
+                oCmd.Parameters.AddWithValue("@QuoteID", QuoteID);
+                oCmd.Parameters.Add("@PlannedShipDate", SqlDbType.SmallDateTime).Value = dtPlannedShipDate;
+                if (isCalnovio)
+                {
+                    using (SqlDataReader oReader = oCmd.ExecuteReader())
+                    {
+                        bool first = true;
+                        while (oReader.Read())
+                        {
+                            if (oReader["LineItemID"].ToString() != string.Empty)
+                            {
+                                if (first == true)
+                                {
+                                    strLineItems.Append(oReader["LineItemID"]);
+                                    first = false;
+                                }
+
+                                strLineItems.Append(",");
+                                strLineItems.Append(oReader["LineItemID"]);
+                            }
+                        }
+                    }
+                }
+                else
+                {
+                    oCmd.ExecuteNonQuery();
+                }
+            }
+
+            if (isCalnovio)
+            {
+                using (SqlCommand oCmd2 = new SqlCommand("UpdateWOPlannedShipDate", conn, trans))
+                {
+                    oCmd2.CommandType = CommandType.StoredProcedure;
+                    oCmd2.CommandTimeout = m_oConfig.CommandTimeout;
+                    oCmd2.Parameters.Add("@LineItems", SqlDbType.VarChar).Value = strLineItems.ToString();
+                    oCmd2.Parameters.Add("@PlannedShipDate", SqlDbType.SmallDateTime).Value = dtPlannedShipDate;
+                    oCmd2.ExecuteNonQuery();
+                }
+            }
         }
 
         public DataTable GetClientInformation(Guid UserID, bool manufacturer, int userContext)
