@@ -626,11 +626,11 @@ namespace ZALDETIA.CenterpointUI
                             {
                                 if (payment.PaymentID == refund.RefundedPaymentID)
                                 {
-                                    // The reduction uses the original payment's Amount. For
+                                    // The reduction uses the refund's Amount. For
                                     // example, 500.00 remaining and an Amount of 200.00 leaves
                                     // 300.00. The matching is done against this dialog's list, so
                                     // it only applies when the original belongs to this quote.
-                                    payment.AmountRemainingForRefund = payment.AmountRemainingForRefund - originalPayment.Amount;
+                                    payment.AmountRemainingForRefund = payment.AmountRemainingForRefund - refund.Amount;
                                     payment.HasRefund = true;
                                     SaveQuotePayment(payment);
                                     break;
