@@ -292,9 +292,11 @@ namespace ZALDETIA.CenterpointUI
 			if (bEmptySearch == false)
 			{
 				SearchParameters = listSearchCriteria;
-				// SearchPerformed is raised without a null check, so a host must subscribe before
-				// a non-empty search runs, or this throws.
-				SearchPerformed();
+				// SearchPerformed is raised only when a host has subscribed to it.
+				if (SearchPerformed != null)
+				{
+					SearchPerformed();
+				}
 				Cursor.Current = Cursors.Default;
 			}
 			else
