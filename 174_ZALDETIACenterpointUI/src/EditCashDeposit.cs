@@ -132,6 +132,7 @@ namespace ZALDETIA.CenterpointUI
             this.hpHelpProvider.SetShowHelp(this, true);
 
             m_oWorkingCashDepositInformation = CashDepositInfo;
+            m_oCreditCardInfo = new CreditCardInfo();
             m_gClientID = ClientID;
             this.AppConfig = AppConfig;
             this.User = User;
