@@ -181,7 +181,10 @@ namespace ZALDETIA.CenterpointUI
 		{
 			//Update the Service line item properly
 			m_oServiceLI.Description = rtxtDescription.Text;
-            this.touchTimePricingControl1.SaveData();
+            if (m_bTouchTimesEnabled)
+            {
+                this.touchTimePricingControl1.SaveData();
+            }
             if (m_bShowProductCode && !m_oServiceLI.ProductCodeLocked)
             {
                 m_oServiceLI.ProductCode = txtProductCode.Text;
