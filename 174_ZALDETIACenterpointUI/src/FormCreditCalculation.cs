@@ -592,7 +592,8 @@ namespace ZALDETIA.CenterpointUI
 
                     // In seconds; the statement grows by one OR term per line item.
                     int iCommandTimeout = 90;
-                    SqlConnection oSQLDBConn = new SqlConnection();
+                    using (SqlConnection oSQLDBConn = new SqlConnection())
+                    {
                     oSQLDBConn.ConnectionString = this.m_oAppObject.AppConfig.SQLServerConnectionString;
                     oSQLDBConn.Open();
 
@@ -638,6 +639,7 @@ namespace ZALDETIA.CenterpointUI
 
                     oSQLReader.Close();
                     oSQLDBConn.Close();
+                    }
                 }
                 catch
                 {
