@@ -114,7 +114,9 @@ namespace ZALDETIA.CenterpointUI
 
         private void UpdateListViewItem(ListViewItem lvi, CustomSetupCharge oCustomSetupCharge)
         {
+            string sID = lvi.Text;
             lvi.SubItems.Clear();
+            lvi.SubItems.Add(sID);
             lvi.SubItems.Add(oCustomSetupCharge.Active ? "Yes" : "No");
             lvi.SubItems.Add(oCustomSetupCharge.Name);
             lvi.SubItems.Add(oCustomSetupCharge.Description);
