@@ -98,7 +98,7 @@ namespace ZALDETIA.CenterpointUI
                 DealerVendorPOList CheckPO_POList = GeneratePOList(SkippedDVList);
                 CheckPO_POList = GetDealerVendorPOData(true, m_oQuote.QuotationID, CheckPO_POList);
             }
-            m_alDVPOList = GetDealerVendorPOData(false, m_oQuote.QuotationID, DVPOList);
+            m_alDVPOList = DVPOList = GetDealerVendorPOData(false, m_oQuote.QuotationID, DVPOList);
             foreach (DealerVendorPO DVPO in DVPOList)
             {
                 // this quote has been queried, so find a match in the POs, compare it, and
