@@ -1,6 +1,7 @@
 using System;
 using System.Drawing;
 using System.ComponentModel;
+using System.Globalization;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
@@ -115,7 +116,7 @@ namespace ZALDETIA.CenterpointUI
 			try
 			{
 				// The parsed value is discarded; this only checks that the text parses.
-				double dblValue = double.Parse(txtListPrice.Text.Trim().Replace("$", string.Empty));
+				double dblValue = double.Parse(txtListPrice.Text.Trim().Replace("$", string.Empty), NumberStyles.Any);
 			}
 			catch
 			{
@@ -126,7 +127,7 @@ namespace ZALDETIA.CenterpointUI
 			}
 			try
 			{
-				double dblValue = double.Parse(txtDealerPrice.Text.Trim().Replace("$", string.Empty));
+				double dblValue = double.Parse(txtDealerPrice.Text.Trim().Replace("$", string.Empty), NumberStyles.Any);
 			}
 			catch
 			{
@@ -144,8 +145,8 @@ namespace ZALDETIA.CenterpointUI
 				m_oCustomSetupCharge.Description = txtDescription.Text.Trim();
 				// This must use the same trimming and "$" removal as ValidateData, or a value that
 				// passed validation could still throw here.
-				m_oCustomSetupCharge.ListPrice = double.Parse(txtListPrice.Text.Trim().Replace("$", string.Empty));
-				m_oCustomSetupCharge.DealerPrice = double.Parse(txtDealerPrice.Text.Trim().Replace("$", string.Empty));
+				m_oCustomSetupCharge.ListPrice = double.Parse(txtListPrice.Text.Trim().Replace("$", string.Empty), NumberStyles.Any);
+				m_oCustomSetupCharge.DealerPrice = double.Parse(txtDealerPrice.Text.Trim().Replace("$", string.Empty), NumberStyles.Any);
 				m_oCustomSetupCharge.CustomSetupChargeType = (CustomSetupChargeType)cboChargeType.SelectedItem;
 				m_oCustomSetupCharge.Active = chkActive.Checked;
 				// An unchecked box saves TaxCalculationTypes value 0 and a checked box saves value
