@@ -899,7 +899,7 @@ namespace ZALDETIA.CenterpointUI
         private void butSubmit_Click(object sender, System.EventArgs e)
         {
             // When EmailReportsFromLocalMachine is true, it means that we want to send the PDF to the outlook client instead of interfacing the EMailer. 
-            if (this.oAppObject != null && this.oAppObject.AppConfig != null && this.oAppObject.AppConfig.EmailReportsFromLocalMachine && this.radioEmail.Checked == true)
+            if (this.oAppObject != null && this.oAppObject.AppConfig != null && this.oAppObject.AppConfig.EmailReportsFromLocalMachine && this.radioEmail.Checked == true && !m_bolBatchMode)
             {
                 String LocalizedFileName = System.Reflection.Assembly.GetAssembly(typeof(FormEditFax)).Location;
                 // The PDF is named after the quote in the "fax" folder beside the assembly. For
@@ -1175,7 +1175,7 @@ namespace ZALDETIA.CenterpointUI
                     }
                     oAppObject.RemoteDataAccessSQL.SendReportEmail(
                                     m_oQuote,
-                                    this.textSubject.Text,
+                                    this.m_sSubject,
                                     emailList,
                                     data.EmailAddressFrom,
                                     !String.IsNullOrEmpty(data.EmailBody) ? data.EmailBody : oAppObject.AppConfig.ReportEmailMessage,
@@ -1201,7 +1201,7 @@ namespace ZALDETIA.CenterpointUI
                     }
                     if (oAppObject.RemoteDataAccess.SendReportEmail(
                                     m_oQuote.QuotationID,
-                                    this.textSubject.Text,
+                                    this.m_sSubject,
                                     emailList,
                                     data.EmailAddressFrom,
                                     !String.IsNullOrEmpty(data.EmailBody) ? data.EmailBody : oAppObject.AppConfig.ReportEmailMessage,
