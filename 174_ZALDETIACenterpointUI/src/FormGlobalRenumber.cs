@@ -103,6 +103,8 @@ namespace ZALDETIA.CenterpointUI
             // A missing quote is treated the same as non-positive defaults.
             if (m_iStart <= 0 || m_iSeed <= 0 || m_oQuote == null)
                 returnval = ValueValidity.BadDefaults;
+            else if (IsMaxNumberExceeded())
+                returnval = ValueValidity.MaxViolation;
 
             return returnval;
         }
