@@ -537,6 +537,7 @@ namespace ZALDETIA.CenterpointUI
 							DialogResult = DialogResult.OK;
 							Close();
 						}
+						return;
 					}
 				}
 			}
