@@ -294,7 +294,7 @@ namespace ZALDETIA.CenterpointUI {
         }
 
         /// <summary>
-        /// This signature must match CalcAndUpdate for BeginInvoke to marshal the arguments.
+        /// This signature must match CalcAndUpdate for Invoke to marshal the arguments.
         /// </summary>
         private delegate void CalcAndUpdateDelegate(ZALDETIA.CommonLibrary.Quotation.clsLineItem oLI, int iLIMNumber, Guid gLIMID, double dInvoicedAmt, DateTime dtInvoicedDate);
         private void CalcAndUpdate(ZALDETIA.CommonLibrary.Quotation.clsLineItem oLI, int iLIMNumber, Guid gLIMID, double dInvoicedAmt, DateTime dtInvoicedDate) {
@@ -308,9 +308,9 @@ namespace ZALDETIA.CenterpointUI {
 
             // Make sure we are on the appropriate thread if need to invoke from a different thread
             if (this.InvokeRequired) {
-                // BeginInvoke queues the call on the UI thread and returns at once, so the worker
-                // keeps walking line items. Rows are added in the order the calls were queued.
-                this.BeginInvoke(new CalcAndUpdateDelegate(this.CalcAndUpdate), oLI, iLIMNumber, gLIMID, dInvoicedAmt, dtInvoicedDate);
+                // Invoke runs the call on the UI thread and waits for it, so every row is in the
+                // grid before the worker finishes. Rows are added in the order the calls were made.
+                this.Invoke(new CalcAndUpdateDelegate(this.CalcAndUpdate), oLI, iLIMNumber, gLIMID, dInvoicedAmt, dtInvoicedDate);
             }
             else {
 
@@ -332,7 +332,7 @@ namespace ZALDETIA.CenterpointUI {
                 // if we weren't invoiced, or we are either in an error state or a manual price state
                 // then we don't get anythign for price protection.  Also if the invoice date
                 // is out of the protection period
-                if (dInvoicedAmt == 0 || sProtectedAmt == PROTECTED_ERROR || sProtectedAmt == PROTECTED_MANUAL || (dtInvoicedDate > m_dtLastProtectedDay.AddMonths(PROTECTION_PERIOD) && !m_bSkipDateValidation)) {
+                if (dInvoicedAmt == 0 || sProtectedAmt == PROTECTED_ERROR || sProtectedAmt == PROTECTED_MANUAL || (dtInvoicedDate < m_dtLastProtectedDay.AddMonths(-PROTECTION_PERIOD) && !m_bSkipDateValidation)) {
                     sCredit = CREDIT_NONE;
                 }
                 else {
@@ -701,7 +701,7 @@ namespace ZALDETIA.CenterpointUI {
 
         /// <summary>
         /// This handler is wired to Shown, not Load, so the window handle exists before the worker
-        /// thread calls BeginInvoke and reads this.Handle. CalcTotalCreditPct totals only the rows
+        /// thread calls Invoke and reads this.Handle. CalcTotalCreditPct totals only the rows
         /// already in the grid when it runs.
         /// </summary>
         private void FormPriceProtectionCalculation_Load(object sender, System.EventArgs e) {
