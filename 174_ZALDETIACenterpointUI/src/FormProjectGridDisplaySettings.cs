@@ -166,8 +166,7 @@ namespace ZALDETIA.CenterpointUI
             if (this.comboBoxViews.SelectedItem == null && this.comboBoxViews.Items.Count > 0)
             {
                 // Reached when the current view was neither -1 nor found among the database views.
-                // If the default's ID matches no listed item, nothing is selected and View stays
-                // unset.
+                // If the default's ID matches no listed item, the first listed item is selected.
                 var defView = m_oAppObject.DataAccess.GetDefaultCenterpointView(CenterpointViewTypes.Estimate, -1);
                 foreach (CenterpointView view in this.comboBoxViews.Items)
                 {
@@ -176,6 +175,10 @@ namespace ZALDETIA.CenterpointUI
                         this.comboBoxViews.SelectedItem = view;
                         break;
                     }
+                }
+                if (this.comboBoxViews.SelectedItem == null)
+                {
+                    this.comboBoxViews.SelectedItem = this.comboBoxViews.Items[0];
                 }
             }
 
