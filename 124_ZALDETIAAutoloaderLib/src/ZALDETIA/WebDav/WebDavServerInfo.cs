@@ -351,8 +351,8 @@ namespace ZALDETIA.WebDav
                                     Content += ",";
                                 }
                                 // Each path is built unencoded, without base-path URL encoding,
-                                // then Base64-encoded, and the encoded values are joined with
-                                // commas.
+                                // then Base64-encoded and escaped for the form body, and the
+                                // encoded values are joined with commas.
                                 Content += Uri.EscapeDataString(Convert.ToBase64String(Encoding.UTF8.GetBytes(GetServerURLWithoutServerInfo(State, remoteFilePaths[Index], 0, false))));
                             }
                             State.ContentBytes = Encoding.UTF8.GetBytes(Content);
