@@ -159,8 +159,8 @@ namespace ZALDETIA.AutoloaderLib
                         ProcessDirectory(performanceData, m_oFilesProcessedList, subDirectory);
                     }
 
-                    // Nothing is uploaded when there is no data from an earlier day.
                     m_bSendFailed = false;
+                    // Nothing is uploaded when there is no data from an earlier day.
                     if (performanceData.Count > 0)
                     {
                         // send the data
@@ -170,11 +170,13 @@ namespace ZALDETIA.AutoloaderLib
                     // Deletion is skipped when the upload failed, so the files stay for a later
                     // run. SendPerformanceData catches its own exceptions and records the failure.
                     if (!m_bSendFailed)
-                    foreach (string fileName in m_oFilesProcessedList)
                     {
-                        if (File.Exists(fileName))
+                        foreach (string fileName in m_oFilesProcessedList)
                         {
-                            File.Delete(fileName);
+                            if (File.Exists(fileName))
+                            {
+                                File.Delete(fileName);
+                            }
                         }
                     }
 
