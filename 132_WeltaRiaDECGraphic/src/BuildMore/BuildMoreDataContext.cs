@@ -137,8 +137,6 @@ namespace WeltaRia.DECGraphic.BuildMore
 
                             //Give the row the values for this question
                             completeColumnQuestions.Add(completeColumnQuestions.Count, q);
-
-                            columnCounter++;
                         }
                         else if (q.QuestionDisplayType == BuildMoreQuestionDisplayType.QtyOptions)
                         {
@@ -154,7 +152,6 @@ namespace WeltaRia.DECGraphic.BuildMore
                         {
                             //Give the row the values for this question
                             dynamicColumnQuestions.Add(q);
-                            columnCounter++;
                         }
                         else if (q.QuestionDisplayType == BuildMoreQuestionDisplayType.Qty)
                         {
