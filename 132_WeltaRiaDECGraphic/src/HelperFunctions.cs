@@ -40,7 +40,7 @@ namespace WeltaRia.DECGraphic
 
                             if (oCorrespondingQuestion != null && oCorrespondingQuestion.Visible)
                             {
-                                bAllUnitsSelected = !oCorrespondingQuestion.Visible;
+                                bAllUnitsSelected = false;
 
                                 break;
                             }
