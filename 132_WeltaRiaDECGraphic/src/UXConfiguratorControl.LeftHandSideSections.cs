@@ -458,12 +458,7 @@ namespace WeltaRia.DECGraphic
                 controlToSelect = FindCorrespondingQuestion(oQuestionInfoForReselection);
                 if (controlToSelect != null && oQuestionInfoForReselection.QuestionInformation.IsDiffersBreakoutQuestion)
                 {
-                    string strParentText = oQuestionInfoForReselection.ParentQuestionInformation != null
-                                               ? oQuestionInfoForReselection.ParentQuestionInformation.QuestionText
-                                               : oQuestionInfoForReselection.QuestionInformation.QuestionText;
-                    QuestionControlWPF oParentControl = FindQuestion(oQuestionInfoForReselection.QuestionInformation.UniqueIdentifier, oQuestionInfoForReselection.SectionIsDimensions,
-                                                                     oQuestionInfoForReselection.QuestionInformation.QuestionClass, strParentText,
-                                                                     oQuestionInfoForReselection.SectionHeaderText, oQuestionInfoForReselection.QuestionInformation.Windowset);
+                    QuestionControlWPF oParentControl = FindCorrespondingParentQuestion(oQuestionInfoForReselection);
                     if (oParentControl != null && oParentControl.DiffersBreakoutQuestions != null)
                     {
                         oDiffersBreakouts = oParentControl.DiffersBreakoutQuestions.ToList();
@@ -807,26 +802,36 @@ namespace WeltaRia.DECGraphic
             return oRetVal;
         }
 
+        /// <summary>
+        /// Finds the control of the stored question; for a differs breakout, the control of its
+        /// parent differs question.
+        /// </summary>
+        private QuestionControlWPF FindCorrespondingParentQuestion(QuestionInfoForReselection QuestionInfoForReselection)
+        {
+            string QuestionText = QuestionInfoForReselection.QuestionInformation.QuestionText;
+
+            //For differs breakout questions, the question text of the new control must match the question text of the parent differs control.
+            if (QuestionInfoForReselection.QuestionInformation.IsDiffersBreakoutQuestion && QuestionInfoForReselection.ParentQuestionInformation != null)
+            {
+                QuestionText = QuestionInfoForReselection.ParentQuestionInformation.QuestionText;
+            }
+
+            return FindQuestion(QuestionInfoForReselection.QuestionInformation.UniqueIdentifier, QuestionInfoForReselection.SectionIsDimensions,
+                                QuestionInfoForReselection.QuestionInformation.QuestionClass,
+                                QuestionText,
+                                QuestionInfoForReselection.SectionHeaderText, QuestionInfoForReselection.QuestionInformation.Windowset);
+        }
+
         private QuestionControlWPF FindCorrespondingQuestion(QuestionInfoForReselection QuestionInfoForReselection)
         {
             QuestionControlWPF oRetVal = null;
             if (QuestionInfoForReselection != null)
             {
                 bool blnIsDiffersBreakout = QuestionInfoForReselection.QuestionInformation.IsDiffersBreakoutQuestion;
-                string QuestionText = QuestionInfoForReselection.QuestionInformation.QuestionText;
 
-                //For differs breakout questions, the question text of the new control must match the question text of the parent differs control.
-                if (blnIsDiffersBreakout && QuestionInfoForReselection.ParentQuestionInformation != null)
-                {
-                    // A breakout is found through its parent differs question, and then the
-                    // breakout at the same index is picked below.
-                    QuestionText = QuestionInfoForReselection.ParentQuestionInformation.QuestionText;
-                }
-
-                oRetVal = FindQuestion(QuestionInfoForReselection.QuestionInformation.UniqueIdentifier, QuestionInfoForReselection.SectionIsDimensions,
-                                       QuestionInfoForReselection.QuestionInformation.QuestionClass,
-                                       QuestionText,
-                                       QuestionInfoForReselection.SectionHeaderText, QuestionInfoForReselection.QuestionInformation.Windowset);
+                // A breakout is found through its parent differs question, and then the
+                // breakout at the same index is picked below.
+                oRetVal = FindCorrespondingParentQuestion(QuestionInfoForReselection);
                 
                 if (blnIsDiffersBreakout && oRetVal != null)
                 {
