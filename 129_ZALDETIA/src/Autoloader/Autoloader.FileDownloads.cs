@@ -657,13 +657,7 @@ namespace ZALDETIA.Autoloader
                             oSavedData = new MemoryStream();
 
                             //take apart the file and write it to the file system...
-                            Byte[] unzippedData = Ionic.Zlib.DeflateStream.UncompressBuffer(savedFileData);
-                            using (FileStream fs = modval == 60 ? ExtractedFileInfo.Create() : new FileStream(ExtractedFileInfo.FullName, FileMode.Append))
-                            {
-                                fs.Write(unzippedData, 0, unzippedData.Length);
-                                fs.Flush();
-                                fs.Close();
-                            }
+                            ExtractSingleFileFromCompressedBinaryData(savedFileData, ExtractedFileInfo, modval > 60);
 
                             //on to the next batch...
                             modval = modval + 60;
@@ -690,18 +684,7 @@ namespace ZALDETIA.Autoloader
                                 case ZipTypes.Compression:
                                     savedFileData = new Byte[oSavedData.Length];
                                     oSavedData.Read(savedFileData, 0, (int)oSavedData.Length);
-                                    if (modval > 60)
-                                    {
-                                        Byte[] unzippedData = Ionic.Zlib.DeflateStream.UncompressBuffer(savedFileData);
-                                        using (FileStream fs = new FileStream(ExtractedFileInfo.FullName, FileMode.Append))
-                                        {
-                                            fs.Write(unzippedData, 0, unzippedData.Length);
-                                        }
-                                    }
-                                    else
-                                    {
-                                        ExtractSingleFileFromCompressedBinaryData(savedFileData, ExtractedFileInfo);
-                                    }
+                                    ExtractSingleFileFromCompressedBinaryData(savedFileData, ExtractedFileInfo, modval > 60);
                                     break;
                                 case ZipTypes.GZip:
                                     // GZip reads straight from the buffer stream, which is rewound
@@ -800,11 +783,12 @@ namespace ZALDETIA.Autoloader
 
 
         }
-        private static void ExtractSingleFileFromCompressedBinaryData(Byte[] SourceData, FileInfo ExtractedFileInfo)
+        private static void ExtractSingleFileFromCompressedBinaryData(Byte[] SourceData, FileInfo ExtractedFileInfo, bool bAppend)
         {
             //Take apart the file and write it to the file system...
+            // A later batch is appended to what the earlier batches wrote; the first one creates the file.
             Byte[] unzippedData = Ionic.Zlib.DeflateStream.UncompressBuffer(SourceData);
-            using (FileStream fs = ExtractedFileInfo.Create())
+            using (FileStream fs = bAppend ? new FileStream(ExtractedFileInfo.FullName, FileMode.Append) : ExtractedFileInfo.Create())
             {
                 fs.Write(unzippedData, 0, unzippedData.Length);
                 fs.Flush();
