@@ -237,7 +237,6 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.LineComponent
 
             //Add this objects post-creation statements
             oStatementCollection.AddRange(StartPoint.GeneratePostStatements());
-            // The base part comes from base.GeneratePostStatements.
             oStatementCollection.AddRange(EndPoint.GeneratePostStatements());
 
             return oStatementCollection;
