@@ -77,8 +77,6 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
                 {
                     oEndPoint = value;
                     OnEndPointChanged();
-                    // The event name passed here is "EndPoint", so listeners watching it by name
-                    // get notice.
                     OnPropertyChanged("EndPoint");
                 } // If.
             } // Set.
