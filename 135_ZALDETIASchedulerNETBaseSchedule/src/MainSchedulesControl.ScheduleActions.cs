@@ -730,16 +730,14 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			try
 			{
 				this.Cursor = Cursors.WaitCursor;
-				ScheduleTypes scheduleType = ScheduleTypes.ScheduleNone;
 				// Without a loaded schedule the user is asked to choose one and nothing is released.
-				if (m_oCurrentMasterSchedule != null)
-					scheduleType = m_oCurrentMasterSchedule.ScheduleType;
-				else
+				if (m_oCurrentMasterSchedule == null)
 				{
 					this.Cursor = Cursors.Default;
 					ZALDETIABox.Show("Please choose a schedule.", "Warning", MessageBoxButtons.OK);
 					return;
 				}
+				ScheduleTypes scheduleType = m_oCurrentMasterSchedule.ScheduleType;
 
 				MasterScheduleList mslist = m_oDataAccess.GetRelatedSchedulesCount(m_oCurrentMasterSchedule.ScheduleID, m_clsAppObject.User.UserID.ToString());
 				DialogResult msgresult = DialogResult.No;
