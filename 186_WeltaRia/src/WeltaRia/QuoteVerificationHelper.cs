@@ -696,14 +696,12 @@ namespace WeltaRia
                         }
                     }
                 }
-                else if (m_oAppConfig.RequireQuoteVerificationForExternalUsers)
+                else if (m_oAppConfig.RequireQuoteVerificationForExternalUsers &&
+                    (m_oAppConfig.RequireQuoteVerificationForAllClients || m_oRDASql.IsQuoteVerificationRequiredForClient(Quote.ClientID)))
                 {
-                    // A client that needs no verification leaves the result false; otherwise the
-                    // forced flag or the acting user's bypass right decides it, as for internal users.
-                    if (!m_oAppConfig.RequireQuoteVerificationForAllClients && !m_oRDASql.IsQuoteVerificationRequiredForClient(Quote.ClientID))
-                    {
-                    }
-                    else if (Quote.ForceQuoteVerification)
+                    // Only a client that needs verification gets here; the forced flag or the
+                    // acting user's bypass right decides it, as for internal users.
+                    if (Quote.ForceQuoteVerification)
                     {
                         bResult = true;
                     }
