@@ -537,7 +537,7 @@ namespace WeltaRia
                                     if ((cli.Quantity > m_oAppObject.AppConfig.MaximumLineQty && m_oAppObject.AppConfig.MaximumLineQty > -1) ||
                                         (maxForConfigType > -1 && cli.Quantity > maxForConfigType))
                                     {
-                                        if ((m_oAppObject.AppConfig.MaximumLineQty < maxForConfigType || !(maxForConfigType > -1)) && m_oAppObject.AppConfig.MaximumLineQty > -1)
+                                        if ((m_oAppObject.AppConfig.MaximumLineQty < maxForConfigType || maxForConfigType <= -1) && m_oAppObject.AppConfig.MaximumLineQty > -1)
                                         {
                                             sb.Append(string.Format(Strings.FormMainValidQuoteErrorQuantityExceeded, Strings.Error, clm.NumberForDisplay.ToString(), cli.Number.ToString(), cli.Quantity.ToString()));
                                             sb.Append(Environment.NewLine);
