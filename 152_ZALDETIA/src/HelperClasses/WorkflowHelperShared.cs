@@ -1639,7 +1639,8 @@ namespace ZALDETIA.HelperClasses
         /// <summary>
         /// Sets the special-order flags of one line. With an in-memory quote only that object
         /// changes. Without one, and only on the RDASQL path, the line item master is loaded,
-        /// changed and saved back. On neither path the line is never located.
+        /// changed and saved back. When the line is not found, including when neither path applies,
+        /// nothing changes.
         /// </summary>
         public static void SetSpecialOrderStatus(QuoteWFInfo quoteInfo, Guid lineItemID, bool lineComplete, clsQuotation currentQuote, clsApplicationObject appObject, bool cancelEngineering)
         {
