@@ -2078,75 +2078,80 @@ namespace ResourceSchedulingDataAccess
             m_retry.ExecuteWithRetry(
                 (SqlConnection conn, SqlTransaction trans) =>
                 {
-                    string strSQL = "UpdateLIPlannedShipDate";
-                    string strSQL2 = "UpdateWOPlannedShipDate";
-                    bool isCalnovio = false;
-                    StringBuilder strLineItems = new StringBuilder();
-                    DateTime dtPlannedShipDate = Date;
+                    UpdatePlannedShipDates(QuoteID, Date, conn, trans);
+                }
+                );
+        }
+
+        private void UpdatePlannedShipDates(Guid QuoteID, System.DateTime Date, SqlConnection conn, SqlTransaction trans)
+        {
+            string strSQL = "UpdateLIPlannedShipDate";
+            string strSQL2 = "UpdateWOPlannedShipDate";
+            bool isCalnovio = false;
+            StringBuilder strLineItems = new StringBuilder();
+            DateTime dtPlannedShipDate = Date;
 
 
-                    using (SqlCommand oCmd = new SqlCommand(strSQL, conn, trans))
+            using (SqlCommand oCmd = new SqlCommand(strSQL, conn, trans))
+            {
+                oCmd.CommandType = CommandType.StoredProcedure;
+                oCmd.CommandTimeout = m_oConfig.CommandTimeout;
+                oCmd.Parameters.Add("@QuoteID", SqlDbType.UniqueIdentifier);
+                oCmd.Parameters["@QuoteID"].Value = QuoteID;
+                oCmd.Parameters.Add("@PlannedShipDate", SqlDbType.SmallDateTime);
+                // Only the date part is stored. The time of the earliest appointment is
+                // dropped before it is written as a smalldatetime.
+                oCmd.Parameters["@PlannedShipDate"].Value = dtPlannedShipDate.Date;
+
+                // The Calnovio check is cached in m_IsCalnovioEnvironment through
+                // the ref argument, so the schema lookup happens only once per instance.
+                // In a Calnovio environment the procedure's result rows are read to
+                // collect line item IDs for the work order update; otherwise it runs as a
+                // plain non-query.
+                if (ZALDETIA.CommonLibrary.ApplicationDatabaseSchema.IsCalnovioEnvironment(m_oConfig.CenterPointConnectionString, ref m_IsCalnovioEnvironment))
+                {
+                    isCalnovio = true;
+                    using (SqlDataReader oReader = oCmd.ExecuteReader())
                     {
-                        oCmd.CommandType = CommandType.StoredProcedure;
-                        oCmd.CommandTimeout = m_oConfig.CommandTimeout;
-                        oCmd.Parameters.Add("@QuoteID", SqlDbType.UniqueIdentifier);
-                        oCmd.Parameters["@QuoteID"].Value = QuoteID;
-                        oCmd.Parameters.Add("@PlannedShipDate", SqlDbType.SmallDateTime);
-                        // Only the date part is stored. The time of the earliest appointment is
-                        // dropped before it is written as a smalldatetime.
-                        oCmd.Parameters["@PlannedShipDate"].Value = dtPlannedShipDate.Date;
+                        bool first = true;
 
-                        // The Calnovio check is cached in m_IsCalnovioEnvironment through
-                        // the ref argument, so the schema lookup happens only once per instance.
-                        // In a Calnovio environment the procedure's result rows are read to
-                        // collect line item IDs for the work order update; otherwise it runs as a
-                        // plain non-query.
-                        if (ZALDETIA.CommonLibrary.ApplicationDatabaseSchema.IsCalnovioEnvironment(m_oConfig.CenterPointConnectionString, ref m_IsCalnovioEnvironment))
+                        while (oReader.Read())
                         {
-                            isCalnovio = true;
-                            using (SqlDataReader oReader = oCmd.ExecuteReader())
+                            if (oReader["LineItemID"].ToString() != string.Empty)
                             {
-                                bool first = true;
-
-                                while (oReader.Read())
+                                if (first == true)
                                 {
-                                    if (oReader["LineItemID"].ToString() != string.Empty)
-                                    {
-                                        if (first == true)
-                                        {
-                                            strLineItems.Append(oReader["LineItemID"]);
-                                            first = false;
-                                        }
-
-                                        strLineItems.Append(",");
-                                        strLineItems.Append(oReader["LineItemID"]);
-                                    }
+                                    strLineItems.Append(oReader["LineItemID"]);
+                                    first = false;
                                 }
-                            }
-                        }
-                        else
-                        {
-                            oCmd.ExecuteNonQuery();
-                        }
-                    }
 
-                    // The work order procedure runs only after the line item reader above has been
-                    // disposed, because the same connection and transaction are used for it.
-                    if (isCalnovio == true)
-                    {
-                        using (SqlCommand oCmd2 = new SqlCommand(strSQL2, conn, trans))
-                        {
-                            oCmd2.CommandType = CommandType.StoredProcedure;
-                            oCmd2.CommandTimeout = m_oConfig.CommandTimeout;
-                            oCmd2.Parameters.Add("@LineItems", SqlDbType.VarChar);
-                            oCmd2.Parameters["@LineItems"].Value = strLineItems.ToString();
-                            oCmd2.Parameters.Add("@PlannedShipDate", SqlDbType.SmallDateTime);
-                            oCmd2.Parameters["@PlannedShipDate"].Value = dtPlannedShipDate.Date;
-                            oCmd2.ExecuteNonQuery();
+                                strLineItems.Append(",");
+                                strLineItems.Append(oReader["LineItemID"]);
+                            }
                         }
                     }
                 }
-                );
+                else
+                {
+                    oCmd.ExecuteNonQuery();
+                }
+            }
+
+            // The work order procedure runs only after the line item reader above has been
+            // disposed, because the same connection and transaction are used for it.
+            if (isCalnovio == true)
+            {
+                using (SqlCommand oCmd2 = new SqlCommand(strSQL2, conn, trans))
+                {
+                    oCmd2.CommandType = CommandType.StoredProcedure;
+                    oCmd2.CommandTimeout = m_oConfig.CommandTimeout;
+                    oCmd2.Parameters.Add("@LineItems", SqlDbType.VarChar);
+                    oCmd2.Parameters["@LineItems"].Value = strLineItems.ToString();
+                    oCmd2.Parameters.Add("@PlannedShipDate", SqlDbType.SmallDateTime);
+                    oCmd2.Parameters["@PlannedShipDate"].Value = dtPlannedShipDate.Date;
+                    oCmd2.ExecuteNonQuery();
+                }
+            }
         }
 
         /// <summary>
@@ -2200,54 +2205,7 @@ namespace ResourceSchedulingDataAccess
                 return;
             }
 
-            DateTime dtPlannedShipDate = Convert.ToDateTime(firstAppt).Date;
-            bool isCalnovio = ZALDETIA.CommonLibrary.ApplicationDatabaseSchema.IsCalnovioEnvironment(m_oConfig.CenterPointConnectionString, ref m_IsCalnovioEnvironment);
-            StringBuilder strLineItems = new StringBuilder();
-
-            using (SqlCommand oCmd = new SqlCommand("UpdateLIPlannedShipDate", conn, trans))
-            {
-                oCmd.CommandType = CommandType.StoredProcedure;
-                oCmd.CommandTimeout = m_oConfig.CommandTimeout;
-                oCmd.Parameters.AddWithValue("@QuoteID", QuoteID);
-                oCmd.Parameters.Add("@PlannedShipDate", SqlDbType.SmallDateTime).Value = dtPlannedShipDate;
-                if (isCalnovio)
-                {
-                    using (SqlDataReader oReader = oCmd.ExecuteReader())
-                    {
-                        bool first = true;
-                        while (oReader.Read())
-                        {
-                            if (oReader["LineItemID"].ToString() != string.Empty)
-                            {
-                                if (first == true)
-                                {
-                                    strLineItems.Append(oReader["LineItemID"]);
-                                    first = false;
-                                }
-
-                                strLineItems.Append(",");
-                                strLineItems.Append(oReader["LineItemID"]);
-                            }
-                        }
-                    }
-                }
-                else
-                {
-                    oCmd.ExecuteNonQuery();
-                }
-            }
-
-            if (isCalnovio)
-            {
-                using (SqlCommand oCmd2 = new SqlCommand("UpdateWOPlannedShipDate", conn, trans))
-                {
-                    oCmd2.CommandType = CommandType.StoredProcedure;
-                    oCmd2.CommandTimeout = m_oConfig.CommandTimeout;
-                    oCmd2.Parameters.Add("@LineItems", SqlDbType.VarChar).Value = strLineItems.ToString();
-                    oCmd2.Parameters.Add("@PlannedShipDate", SqlDbType.SmallDateTime).Value = dtPlannedShipDate;
-                    oCmd2.ExecuteNonQuery();
-                }
-            }
+            UpdatePlannedShipDates(QuoteID, Convert.ToDateTime(firstAppt), conn, trans);
         }
 
         public DataTable GetClientInformation(Guid UserID, bool manufacturer, int userContext)
