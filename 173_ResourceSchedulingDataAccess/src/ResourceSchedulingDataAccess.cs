@@ -998,33 +998,15 @@ namespace ResourceSchedulingDataAccess
             m_retry.ExecuteWithRetry(
                 (SqlConnection conn, SqlTransaction trans) =>
                 {
-                    string strSQL = @"CREATE TABLE #DateTimes (ID INT IDENTITY(1,1) NOT NULL PRIMARY KEY, Date SMALLDATETIME NOT NULL) 
- ";
-
-                    foreach (DateTime date in modifiedDateTimes)
-                    {
-                        strSQL += "INSERT INTO #DateTimes (Date) VALUES (CONVERT(DATETIME, '" + date.Date.ToString(System.Globalization.CultureInfo.InvariantCulture) + "', 101)) \r\n";
-                    }
-
-                    strSQL += "EXEC SaveUnavailableDatesForResourceGroup '" + resourceGroupID.ToString() + "' \r\n";
-                    strSQL += "DROP TABLE #DateTimes ";
-
-                    using (SqlCommand oCmd = new SqlCommand(strSQL, conn, trans))
-                    {
-                        // With an empty date list nothing is sent at all, and the group's stored
-                        // unavailable dates stay as they were.
-                        if (modifiedDateTimes.Count > 0)
-                        {
-                            oCmd.CommandTimeout = m_oConfig.CommandTimeout;
-                            oCmd.ExecuteNonQuery();
-                        }
-                    }
+                    this.SaveUnavailableDatesForResourceGroup(resourceGroupID, modifiedDateTimes, conn, trans);
                 }
                 );
         }
 
         private void SaveUnavailableDatesForResourceGroup(int resourceGroupID, List<DateTime> modifiedDateTimes, SqlConnection conn, SqlTransaction trans)
         {
+            // With an empty date list nothing is sent at all, and the group's stored
+            // unavailable dates stay as they were.
             if (modifiedDateTimes.Count == 0)
             {
                 return;
