@@ -267,9 +267,9 @@ namespace ZALDETIA.UserManagement
             // Checked before the profile is changed. Unchecked dates count as MinValue and
             // MaxValue, so only two checked dates can fail this. For example, a 10 March start
             // with a 9 March end is rejected, and the same day for both is accepted.
-            DateTime checkStartDate = dtpStartDate.Checked ? dtpStartDate.Value.Date : DateTime.MinValue;
-            DateTime checkEndDate = dtpEndDate.Checked ? dtpEndDate.Value.Date : DateTime.MaxValue;
-            if (checkEndDate < checkStartDate)
+            DateTime startDate = dtpStartDate.Checked ? dtpStartDate.Value.Date : DateTime.MinValue;
+            DateTime endDate = dtpEndDate.Checked ? dtpEndDate.Value.Date : DateTime.MaxValue;
+            if (endDate < startDate)
             {
                 ZALDETIABox.Show(UserManagementResources.Strings.InvalidEndDate, this.Text, MessageBoxButtons.OK, null, false, this);
                 return false;
@@ -286,8 +286,8 @@ namespace ZALDETIA.UserManagement
             m_oPricingProfile.Name = profileName;
             // MinValue and MaxValue mean "no date". LoadData reads these sentinels back as
             // unchecked pickers.
-            m_oPricingProfile.StartDate = dtpStartDate.Checked ? dtpStartDate.Value.Date : DateTime.MinValue;
-            m_oPricingProfile.EndDate = dtpEndDate.Checked ? dtpEndDate.Value.Date : DateTime.MaxValue;
+            m_oPricingProfile.StartDate = startDate;
+            m_oPricingProfile.EndDate = endDate;
             m_oPricingProfile.MarkupType = radioMarkup.Checked ? MarkupTypes.Markup : MarkupTypes.Discount;
 
             // The profile ends up with exactly one association, the selected client, replacing any
