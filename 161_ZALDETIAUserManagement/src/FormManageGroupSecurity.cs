@@ -814,7 +814,6 @@ namespace ZALDETIA.UserManagement
         {
             if (!this.bInitialize)
             {
-                this.m_bIsDirty = true;
                 UpdateListView(e.Index, e.NewValue.ToString() == "Checked" ? true : false);
             }
         }
