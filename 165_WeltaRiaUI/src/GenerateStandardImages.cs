@@ -48,7 +48,7 @@ namespace WeltaRia.UI
 
 		/// <summary>
 		/// Shows the status dialog modally while a pool thread renders one PNG per standard;
-		/// returns false if the user canceled, the thread was aborted or showing the dialog threw.
+		/// returns false if the user canceled, the thread was aborted or failed, or showing the dialog threw.
 		/// </summary>
 		public bool CreateImages(StandardList Standards, bool WindowSetStandards, int WSID, int WID)
 		{
@@ -71,8 +71,8 @@ namespace WeltaRia.UI
 				winstatus.ShowDialog();
 				winstatus.Dispose();
 				winstatus = null;
-				// A standard whose image failed is still counted as a success; only cancel or
-				// abort clear this flag.
+				// A standard whose image failed is still counted as a success; only cancel, abort
+				// or an error outside the per-standard work clear this flag.
 				retVal = gcfSuccess;
 			}
 			catch
@@ -266,14 +266,10 @@ namespace WeltaRia.UI
 				}
 				
 			}
-			catch(System.Threading.ThreadAbortException)
-			{
-				// Raised when the dialog aborts this thread as it closes; reporting failure lets
-				// CreateImages return false.
-				gcfSuccess = false;
-			}
 			catch(Exception)
 			{
+				// This includes the ThreadAbortException raised when the dialog aborts this thread as
+				// it closes; reporting failure lets CreateImages return false.
 				gcfSuccess = false;
 			}
 			finally
