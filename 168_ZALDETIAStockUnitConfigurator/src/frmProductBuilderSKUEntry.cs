@@ -800,8 +800,9 @@ namespace ZALDETIA.StockUnitConfigurator
 
             // Determine if any other rows in the grid still have errors...nothing
             // can be accepted if any errors exist.
-            btnAccept.Enabled = !dgvStockUnits.Rows.Cast<DataGridViewRow>()
-                .Any(r => r != e.Row && !string.IsNullOrEmpty(r.ErrorText));
+            // The row being deleted is still in the grid, so its own error is cleared first.
+            e.Row.ErrorText = string.Empty;
+            btnAccept.Enabled = !ErrorsExist();
         }
 
         private void dgvStockUnits_CellContentClick(object sender, DataGridViewCellEventArgs e)
