@@ -647,16 +647,13 @@ namespace WeltaRia
 						if (comboSalesTerms.SelectedItem == null || ((PayTerms)comboSalesTerms.SelectedItem).PayTermsCode != childNode.Value)
 						{
 							//we have a term that isn't on the list
-							if (comboSalesTerms.SelectedItem == null || ((PayTerms)comboSalesTerms.SelectedItem).PayTermsCode != childNode.Value)
+							//this should return our term
+							PayTerms terms = this.appObject.DataAccess.GetPayTermByCode(childNode.Value);
+							if (terms != null)
 							{
-								//this should return our term
-								PayTerms terms = this.appObject.DataAccess.GetPayTermByCode(childNode.Value);
-								if (terms != null)
-								{
-									//add and select the term to the combo
-									this.comboSalesTerms.Items.Add(terms);
-									this.comboSalesTerms.SelectedItem = terms;
-								}
+								//add and select the term to the combo
+								this.comboSalesTerms.Items.Add(terms);
+								this.comboSalesTerms.SelectedItem = terms;
 							}
 						}
 					} 
