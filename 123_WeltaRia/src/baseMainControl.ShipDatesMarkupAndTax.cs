@@ -736,13 +736,7 @@ namespace WeltaRia
             {
                 if (item.SalesRepID == SelectSalesRepID)
                 {
-                    // If the index lookup finds nothing, the selection is unchanged and the
-                    // currently selected item is returned.
-                    int index = comboSalesPerson.Items.IndexOf(item);
-                    if (index > -1)
-                    {
-                        this.comboSalesPerson.SelectedIndex = index;
-                    }
+                    this.comboSalesPerson.SelectedIndex = comboSalesPerson.Items.IndexOf(item);
                     return (SalesRep)this.comboSalesPerson.SelectedItem;
                 }
             }
