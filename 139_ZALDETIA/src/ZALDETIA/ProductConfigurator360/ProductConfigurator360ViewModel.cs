@@ -1,5 +1,4 @@
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.WPF;
 using ProductConfigurator360.resources;
@@ -253,8 +252,8 @@ namespace ZALDETIA.ProductConfigurator360
             // -1 marks the line as having no part number.
             childLine.PartNumber = -1;
 
-            // Must run before ManufacturerPrice is copied, because that copy takes the ListPrice
-            // set here.
+            // The entered prices are stored, a blank one as 0. ListPrice must be set before
+            // ManufacturerPrice is copied from it.
             childLine.CustomerPrice = CurrentLine.CustomerPrice ?? 0;
             childLine.DealerPrice = CurrentLine.DealerPrice ?? 0;
             childLine.ListPrice = CurrentLine.ListPrice ?? 0;
@@ -268,33 +267,6 @@ namespace ZALDETIA.ProductConfigurator360
 
             // saving line
             SavedLine = _lineItemMaster;
-        }
-
-        /// <summary>
-        /// ListPrice is the sum of the pricing modifiers, and DealerPrice is that sum minus the sum
-        /// of the discounts. With modifiers 100 and 20 and a discount of 15, ListPrice is 120 and
-        /// DealerPrice is 105. Prices entered on CurrentLine are not used, and with no modifiers
-        /// both prices are 0.
-        /// </summary>
-        private void CalculatePrices(clsLineItem childLine)
-        {
-            float totalListPrice = 0.0f;
-            foreach (clsNameValueVisible pricingModifier in childLine.PricingModifiers)
-            {
-                // Summing in float loses precision on large or many values. A value that is not
-                // numeric throws.
-                totalListPrice += Convert.ToSingle(pricingModifier.Value);
-            }
-            childLine.ListPrice = totalListPrice;
-
-            float discountAmount = 0.0f;
-            foreach (clsNameValueVisible discount in childLine.Discounts)
-            {
-                discountAmount += Convert.ToSingle(discount.Value);
-            }
-
-            // Compute the dealer price by subtracting the Discount total from the ListPrice total.
-            childLine.DealerPrice = childLine.ListPrice - discountAmount;
         }
 
         /// <summary>
