@@ -399,21 +399,9 @@ namespace ZALDETIA.CommonLibrary
 				MultilevelBom oBom = (MultilevelBom)o;
 				iTemp = base.Add(oBom);
 
-				int index = 0;
-				string key = MultilevelBomList.GetKeyForNameAndDescription(oBom.Name, oBom.Description, oBom.ReferenceID, index);
-
-				// Keys repeat when siblings share name, description and reference ID, so a rising
-				// suffix is tried until a free key is found. The first such child gets suffix 0,
-				// the second suffix 1, and so on.
-				while (_indexByIDAndDescription.ContainsKey(key))
-				{
-					index++;
-					key = MultilevelBomList.GetKeyForNameAndDescription(oBom.Name, oBom.Description, oBom.ReferenceID, index);
-				}
-
 				// Stores the position returned by base.Add, so lookups by key return the child at
 				// that index.
-				_indexByIDAndDescription.Add(key, iTemp);
+				AddToIndexByIDAndDescription(oBom, iTemp);
 			}
 			else
 				throw (new System.Exception("Can't add object of type " + (o == null ? "null" : o.GetType().ToString()) +
@@ -570,15 +558,24 @@ namespace ZALDETIA.CommonLibrary
 				if (oBom == null)
 					continue;
 
-				int index = 0;
-				string key = MultilevelBomList.GetKeyForNameAndDescription(oBom.Name, oBom.Description, oBom.ReferenceID, index);
-				while (_indexByIDAndDescription.ContainsKey(key))
-				{
-					index++;
-					key = MultilevelBomList.GetKeyForNameAndDescription(oBom.Name, oBom.Description, oBom.ReferenceID, index);
-				}
-				_indexByIDAndDescription.Add(key, i);
+				AddToIndexByIDAndDescription(oBom, i);
 			}
+		}
+
+		private void AddToIndexByIDAndDescription(MultilevelBom oBom, int position)
+		{
+			int index = 0;
+			string key = MultilevelBomList.GetKeyForNameAndDescription(oBom.Name, oBom.Description, oBom.ReferenceID, index);
+
+			// Keys repeat when siblings share name, description and reference ID, so a rising
+			// suffix is tried until a free key is found. The first such child gets suffix 0,
+			// the second suffix 1, and so on.
+			while (_indexByIDAndDescription.ContainsKey(key))
+			{
+				index++;
+				key = MultilevelBomList.GetKeyForNameAndDescription(oBom.Name, oBom.Description, oBom.ReferenceID, index);
+			}
+			_indexByIDAndDescription.Add(key, position);
 		}
 
 		#endregion Multi Assembly Accessors

@@ -107,17 +107,7 @@ public class MultilevelBomList : ZALDETIAArrayList, IPkScriptHistory
             MultilevelBom o = (MultilevelBom)Value;
             index = base.Add(o);
 
-            int countOfMatch = 0;
-            // The key adds ReferenceID, so equal names and descriptions with different references
-            // do not collide.
-            string key = GetKeyForNameAndDescription(o.Name, o.Description, o.ReferenceID, countOfMatch);
-
-            while (_indexByIDAndDescription.ContainsKey(key))
-            {
-                countOfMatch++;
-                key = GetKeyForNameAndDescription(o.Name, o.Description, o.ReferenceID, countOfMatch);
-            }
-            _indexByIDAndDescription.Add(key, index);
+            AddToIndexByIDAndDescription(o, index);
         }
         else
             throw (new System.Exception("Can't add object of type " + Value.GetType().ToString() + " to a MultilevelBomList."));
@@ -202,15 +192,23 @@ public class MultilevelBomList : ZALDETIAArrayList, IPkScriptHistory
             if (o == null)
                 continue;
 
-            int countOfMatch = 0;
-            string key = GetKeyForNameAndDescription(o.Name, o.Description, o.ReferenceID, countOfMatch);
-            while (_indexByIDAndDescription.ContainsKey(key))
-            {
-                countOfMatch++;
-                key = GetKeyForNameAndDescription(o.Name, o.Description, o.ReferenceID, countOfMatch);
-            }
-            _indexByIDAndDescription.Add(key, i);
+            AddToIndexByIDAndDescription(o, i);
         }
+    }
+
+    private void AddToIndexByIDAndDescription(MultilevelBom o, int index)
+    {
+        int countOfMatch = 0;
+        // The key adds ReferenceID, so equal names and descriptions with different references
+        // do not collide.
+        string key = GetKeyForNameAndDescription(o.Name, o.Description, o.ReferenceID, countOfMatch);
+
+        while (_indexByIDAndDescription.ContainsKey(key))
+        {
+            countOfMatch++;
+            key = GetKeyForNameAndDescription(o.Name, o.Description, o.ReferenceID, countOfMatch);
+        }
+        _indexByIDAndDescription.Add(key, index);
     }
 
     #endregion

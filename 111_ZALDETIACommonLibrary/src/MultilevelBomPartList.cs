@@ -30,15 +30,23 @@ public class MultilevelBomPartList : ZALDETIAArrayList, IPkScriptHistory
             if (o == null)
                 continue;
 
-            int countOfMatch = 0;
-            string key = GetKeyForIDAndDescription(o.ID, o.Description, countOfMatch);
-            while (_indexByIDAndDescription.ContainsKey(key))
-            {
-                countOfMatch++;
-                key = GetKeyForIDAndDescription(o.ID, o.Description, countOfMatch);
-            }
-            _indexByIDAndDescription.Add(key, i);
+            AddToIndexByIDAndDescription(o, i);
         }
+    }
+
+    private void AddToIndexByIDAndDescription(MultilevelBomPart o, int index)
+    {
+        // Duplicates of ID and description get a counter: the first "A|||d", the second
+        // "A|||d|||1", the third "A|||d|||2".
+        int countOfMatch = 0;
+        string key = GetKeyForIDAndDescription(o.ID, o.Description, countOfMatch);
+
+        while (_indexByIDAndDescription.ContainsKey(key))
+        {
+            countOfMatch++;
+            key = GetKeyForIDAndDescription(o.ID, o.Description, countOfMatch);
+        }
+        _indexByIDAndDescription.Add(key, index);
     }
 
     /// <summary>
@@ -55,17 +63,7 @@ public class MultilevelBomPartList : ZALDETIAArrayList, IPkScriptHistory
             MultilevelBomPart o = (MultilevelBomPart)Value;
             index = base.Add(o);
 
-            // Duplicates of ID and description get a counter: the first "A|||d", the second
-            // "A|||d|||1", the third "A|||d|||2".
-            int countOfMatch = 0;
-            string key = GetKeyForIDAndDescription(o.ID, o.Description, countOfMatch);
-
-            while (_indexByIDAndDescription.ContainsKey(key))
-            {
-                countOfMatch++;
-                key = GetKeyForIDAndDescription(o.ID, o.Description, countOfMatch);
-            }
-            _indexByIDAndDescription.Add(key, index);
+            AddToIndexByIDAndDescription(o, index);
         }
         else
             throw (new Exception("Can't add object of type " + Value.GetType().ToString() + " to a BomPartList."));
