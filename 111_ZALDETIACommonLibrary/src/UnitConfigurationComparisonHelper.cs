@@ -436,42 +436,42 @@ namespace ZALDETIA.CommonLibrary
                                 }
                             }
                         }
-                            // Windowgroupings are read from the current group, so in a room each
-                            // window group compares only its own wrappings, even when it has no
-                            // windowsets.
-                            XmlNode nWindowingNode = typeNode.SelectSingleNode("windowgroupings");
-                            XmlNode oWindowingNode = matchingOldTypeNode.SelectSingleNode("windowgroupings");
+                        // Windowgroupings are read from the current group, so in a room each
+                        // window group compares only its own wrappings, even when it has no
+                        // windowsets.
+                        XmlNode nWindowingNode = typeNode.SelectSingleNode("windowgroupings");
+                        XmlNode oWindowingNode = matchingOldTypeNode.SelectSingleNode("windowgroupings");
 
-                            if (nWindowingNode != null && oWindowingNode != null)
+                        if (nWindowingNode != null && oWindowingNode != null)
+                        {
+                            for (int i = 0; i < nWindowingNode.ChildNodes.Count; ++i)
                             {
-                                for (int i = 0; i < nWindowingNode.ChildNodes.Count; ++i)
+                                // processedWindowings is never reset. A repeated pass numbers
+                                // its wrappings after the previous pass.
+                                processedWindowings++;
+                                XmlNode nWrappingNode = nWindowingNode.ChildNodes[i];
+                                XmlNode oWrappingNode = null;
+                                if (matchOnIndex && i < oWindowingNode.ChildNodes.Count)
                                 {
-                                    // processedWindowings is never reset. A repeated pass numbers
-                                    // its wrappings after the previous pass.
-                                    processedWindowings++;
-                                    XmlNode nWrappingNode = nWindowingNode.ChildNodes[i];
-                                    XmlNode oWrappingNode = null;
-                                    if (matchOnIndex && i < oWindowingNode.ChildNodes.Count)
-                                    {
-                                        oWrappingNode = oWindowingNode.ChildNodes[i];
-                                    }
-                                    else
-                                    {
-                                        oWrappingNode = GetCorrespondingXMLNode(nWrappingNode, oWindowingNode, "windowgrouping");
-                                    }
-                                    if (oWrappingNode != null)
-                                    {
-                                        List<AttributeChange> wrapChanges = new List<AttributeChange>();
+                                    oWrappingNode = oWindowingNode.ChildNodes[i];
+                                }
+                                else
+                                {
+                                    oWrappingNode = GetCorrespondingXMLNode(nWrappingNode, oWindowingNode, "windowgrouping");
+                                }
+                                if (oWrappingNode != null)
+                                {
+                                    List<AttributeChange> wrapChanges = new List<AttributeChange>();
 
-                                        ProcessQuestionGroups(nWrappingNode.SelectSingleNode("questiongroups"), oWrappingNode.SelectSingleNode("questiongroups"), wrapChanges);
+                                    ProcessQuestionGroups(nWrappingNode.SelectSingleNode("questiongroups"), oWrappingNode.SelectSingleNode("questiongroups"), wrapChanges);
 
-                                        if (wrapChanges.Count > 0)
-                                        {
-                                            changes.Add("Wrapping #" + processedWindowings.ToString(), wrapChanges);
-                                        }
+                                    if (wrapChanges.Count > 0)
+                                    {
+                                        changes.Add("Wrapping #" + processedWindowings.ToString(), wrapChanges);
                                     }
                                 }
                             }
+                        }
                     }
                 }
             }
