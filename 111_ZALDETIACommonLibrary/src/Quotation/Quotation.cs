@@ -113,6 +113,20 @@ namespace ZALDETIA.CommonLibrary.Quotation
             var writer = XmlWriter.Create(sb, XmlSettingHelper.GetSettings());
             writer.WriteStartElement("DealerVendorBase");
 
+            WriteBaseElements(writer);
+
+            writer.WriteEndElement();
+            writer.Flush();
+            writer.Close();
+
+            return sb.ToString();
+        }
+        /// <summary>
+        /// Writes the elements LoadSerialization(XmlNode) reads back; DealerVendorQuote writes them
+        /// the same way.
+        /// </summary>
+        protected void WriteBaseElements(XmlWriter writer)
+        {
             writer.WriteStartElement("QuoteID");
             writer.WriteString(QuoteID.ToString());
             writer.WriteEndElement();
@@ -122,12 +136,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
             writer.WriteStartElement("VendorQuoteStatus");
             writer.WriteString(VendorQuoteStatus.ToString());
             writer.WriteEndElement();
-
-            writer.WriteEndElement();
-            writer.Flush();
-            writer.Close();
-
-            return sb.ToString();
         }
         public void LoadSerialization(string serialization)
         {
@@ -276,15 +284,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
             var writer = XmlWriter.Create(sb, XmlSettingHelper.GetSettings());
             writer.WriteStartElement("DealerVendorQuote");
 
-            writer.WriteStartElement("QuoteID");
-            writer.WriteString(QuoteID.ToString());
-            writer.WriteEndElement();
-            writer.WriteStartElement("VendorID");
-            writer.WriteString(VendorID.ToString());
-            writer.WriteEndElement();
-            writer.WriteStartElement("VendorQuoteStatus");
-            writer.WriteString(VendorQuoteStatus.ToString());
-            writer.WriteEndElement();
+            WriteBaseElements(writer);
 
             // QuoteNumber is written only when it is non-empty, and LoadSerialization treats a
             // missing element as optional. Every other element here except VendorQuoteStatus is
