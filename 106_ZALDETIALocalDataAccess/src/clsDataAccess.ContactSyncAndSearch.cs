@@ -329,18 +329,12 @@ namespace ZALDETIA.LocalDataAccess
 				if (Paging && !FirstPageForPaging)
 				{
 
-					if (!string.IsNullOrEmpty(orderBy))
-					{
-						sqlDto.Append(" ) subquery ORDER BY " + orderBy);
-						sqlDto.Append(ascending ? " DESC" : " ASC");
-						sqlDto.Append(middleLimit);
-						sqlDto.Append(" ) subquery2 ORDER BY " + orderBy);
-						sqlDto.Append(ascending ? " ASC" : " DESC");
-					}
-					else
-					{
-						sqlDto.Append(" ) subquery ORDER BY ShipLastName" + (ascending ? " DESC" : " ASC") + middleLimit + " ) subquery2 ORDER BY ShipLastName" + (ascending ? " ASC" : " DESC"));
-					}
+					string pagingOrderBy = string.IsNullOrEmpty(orderBy) ? "ShipLastName" : orderBy;
+					sqlDto.Append(" ) subquery ORDER BY " + pagingOrderBy);
+					sqlDto.Append(ascending ? " DESC" : " ASC");
+					sqlDto.Append(middleLimit);
+					sqlDto.Append(" ) subquery2 ORDER BY " + pagingOrderBy);
+					sqlDto.Append(ascending ? " ASC" : " DESC");
 				}
 
 				DbCommand command = DBFactory.GetCommand(m_eCenterpointDBType, sqlDto.ToString(), Connection);
