@@ -241,11 +241,6 @@ namespace ZALDETIA.CommonLibrary
         public virtual void CopyTo(Array array, int arrayIndex) { m_oArrayList.CopyTo(array, arrayIndex); }
         public virtual void CopyTo(int index, Array array, int arrayIndex, int count) { m_oArrayList.CopyTo(index, array, arrayIndex, count); }
 
-        public override bool Equals(object obj)
-        {
-            return base.Equals(obj);
-        }
-
         public virtual IEnumerator GetEnumerator()
         {
             return m_oArrayList.GetEnumerator();
