@@ -588,14 +588,16 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				return ListVersionFilterRestrictedClientProperty;
 			}
 
+			// A rule on a newer PK version that lies on a different publish version takes its
+			// clients away from this version. A newer PK version on the same publish version
+			// does not.
+			List<VersionFilterRuleForAdmin> newerPublishVersionRules = versionFilterRules.Where(r => r.BrandVersion > pkVersion && GetPublishVersion(brandID, r.BrandVersion) != PublishVersion).ToList();
+
 			List<VersionFilterRuleForAdmin> appliedRules = new List<VersionFilterRuleForAdmin>();
 			HashSet<Guid> restrictedClientIDs = new HashSet<Guid>();
 			foreach (VersionFilterRuleForAdmin versionFilter in versionFilterRules)
 			{
-				// A rule on a newer PK version that lies on a different publish version takes its
-				// clients away from this version. A newer PK version on the same publish version
-				// does not.
-				if (versionFilter.BrandVersion > pkVersion && GetPublishVersion(brandID, versionFilter.BrandVersion) != PublishVersion)
+				if (newerPublishVersionRules.Contains(versionFilter))
 				{
 					// A newer all-clients rule takes this version from everyone, so nothing later
 					// in the loop can grant access.
@@ -639,8 +641,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
 						if (versionFilter.AllClients)
 						{
 							// This short cut is taken only if no newer rule on a different publish
-							// version exists anywhere in the list.
-							if (restrictedClientIDs.Count == 0 && !versionFilterRules.Any(r => r.BrandVersion > pkVersion && GetPublishVersion(brandID, r.BrandVersion) != PublishVersion))
+							// version exists anywhere in the list, so no client can be restricted.
+							if (newerPublishVersionRules.Count == 0)
 							{
 								return GetClientsForBrand(brandID);
 							}
