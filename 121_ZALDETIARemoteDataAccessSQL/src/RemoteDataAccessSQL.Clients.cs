@@ -244,23 +244,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
             });
         }
 
-        /// <summary>
-        /// Null means the connection string could not be parsed; callers treat that the same as
-        /// MARS being off.
-        /// </summary>
-        private bool? IsMultipleActiveResultSetsEnabled(string connectionString)
-        {
-            try
-            {
-                SqlConnectionStringBuilder builder = new SqlConnectionStringBuilder(connectionString);
-                return builder.MultipleActiveResultSets;
-            }
-            catch
-            {
-                return null;
-            }
-        }
-
         public async Task<CopyClientResult> CopyClientAsync(CopyClientOptions copyOptions, Guid userId)
         {
             CopyClientResult copyResult;

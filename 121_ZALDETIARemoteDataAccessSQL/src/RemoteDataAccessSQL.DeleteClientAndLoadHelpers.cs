@@ -228,7 +228,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
             //combine the client association tables with the tables that will be deleted
             List<string> allDeletionTables = _clientAssociationTables.Union(deleteTables).ToList();
 
-            bool marsEnabled = IsMultipleActiveResultSetsEnabled(m_oRetry.ConnectionString) ?? false;
             bool syncEnabled = AppConfig?.DataSyncConfiguration?.SyncClientDataToERP == true;
 
             List<DeleteClientTableResult> tableResults = await m_oRetry.ExecuteWithRetryAsync(async (conn, tran) =>
