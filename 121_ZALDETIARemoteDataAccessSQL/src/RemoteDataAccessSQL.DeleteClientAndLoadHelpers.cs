@@ -277,13 +277,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 }
 
                 // allDeletionTables is walked here, so the tables from _clientAssociationTables
-                // are deleted in this loop as well, and this check never skips anything.
+                // are deleted in this loop as well.
                 foreach (string table in allDeletionTables)
                 {
-                    // not needed for this method.
-                    if (!allDeletionTables.Contains(table))
-                        continue;
-
                     DeleteClientTableResult tableResult = new DeleteClientTableResult();
                     tableResult.TableName = table;
 
