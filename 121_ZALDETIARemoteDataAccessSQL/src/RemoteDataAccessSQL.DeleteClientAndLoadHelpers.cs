@@ -244,7 +244,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     sql = @"select ParentClientID, ClientID from ClientsToClients where ParentClientID = @ClientID OR ClientID = @ClientID";
                     cmd = new SqlCommand(sql, conn, tran);
                     CreateParams(cmd, "@ClientID", SqlDbType.UniqueIdentifier, options.ClientID);
-                    var links = new List<bool>();
+                    // A set, because every row on the same side gives the same delete, which
+                    // needs to run only once.
+                    var links = new HashSet<bool>();
                     using (SqlDataReader reader = await cmd.ExecuteReaderAsync())
                     {
                         while (reader.Read())
