@@ -18,7 +18,6 @@ namespace ZALDETIA.AutoloaderLib
         string m_sWebServices;
 
         string m_sErrorInfo;
-        bool m_bSendFailed;
 
         int m_iFilesProcessedCount;
         List <string> m_oFilesProcessedList;
@@ -159,17 +158,17 @@ namespace ZALDETIA.AutoloaderLib
                         ProcessDirectory(performanceData, m_oFilesProcessedList, subDirectory);
                     }
 
-                    m_bSendFailed = false;
+                    bool bSent = true;
                     // Nothing is uploaded when there is no data from an earlier day.
                     if (performanceData.Count > 0)
                     {
                         // send the data
-                        SendPerformanceData(performanceData);
+                        bSent = SendPerformanceData(performanceData);
                     }
 
                     // Deletion is skipped when the upload failed, so the files stay for a later
-                    // run. SendPerformanceData catches its own exceptions and records the failure.
-                    if (!m_bSendFailed)
+                    // run. SendPerformanceData catches its own exceptions and returns false.
+                    if (bSent)
                     {
                         foreach (string fileName in m_oFilesProcessedList)
                         {
@@ -189,7 +188,7 @@ namespace ZALDETIA.AutoloaderLib
             }
         }
 
-        public void SendPerformanceData(PerformanceDataList PDL)
+        public bool SendPerformanceData(PerformanceDataList PDL)
         {
             try
             {
@@ -204,11 +203,12 @@ namespace ZALDETIA.AutoloaderLib
 
                 DataAccessManager DAM = new DataAccessManager();
                 DAM.ProcessPerformanceData(m_sWebServices, sData);
+                return true;
             }
             catch (Exception ex)
             {
-                m_bSendFailed = true;
                 SetErrorInfo(ex);
+                return false;
             }            
         }
 
