@@ -149,12 +149,7 @@ namespace TrackPointMaintenance
             }
             else
             {
-                BindingSource bsItemMasters = this.m_bsItemLocations.DataSource as BindingSource;
-                DataRowView drvItemMaster = (bsItemMasters != null) ? bsItemMasters.Current as DataRowView : null;
-                if (drvItemMaster != null)
-                {
-                    e.Row.SetParentRow(drvItemMaster.Row, m_dsTrackPoint.Relations[SharedConstants.ITEMMASTERS_TO_ITEMLOCATIONS_RELATION]);
-                }
+                SharedFunctions.SetParentToCurrentItemMaster(this.m_bsItemLocations, e.Row, m_dsTrackPoint.Relations[SharedConstants.ITEMMASTERS_TO_ITEMLOCATIONS_RELATION]);
             }
 
             // Every column the grid binds gets a value here, so a new row never starts with nulls

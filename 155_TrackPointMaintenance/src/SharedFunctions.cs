@@ -143,6 +143,20 @@ namespace TrackPointMaintenance
         #endregion
 
 
+        /// <summary>
+        /// Ties a new child row to the item master current in the child binding's parent
+        /// BindingSource, through the given relation. With no current item master nothing is set.
+        /// </summary>
+        public static void SetParentToCurrentItemMaster(BindingSource bsChild, DataRow newRow, DataRelation relation)
+        {
+            BindingSource bsItemMasters = bsChild.DataSource as BindingSource;
+            DataRowView drvItemMaster = (bsItemMasters != null) ? bsItemMasters.Current as DataRowView : null;
+            if (drvItemMaster != null)
+            {
+                newRow.SetParentRow(drvItemMaster.Row, relation);
+            }
+        }
+
         public static void CopyFromDataGrid(DataGridView dgvToCopyFrom)
         {
             // Returns null when nothing is selected. In that case the clipboard is left as it was.

@@ -175,12 +175,7 @@ namespace TrackPointMaintenance
             }
             else
             {
-                BindingSource bsItemMasters = m_bsStandardCosting.DataSource as BindingSource;
-                DataRowView drvItemMaster = (bsItemMasters != null) ? bsItemMasters.Current as DataRowView : null;
-                if (drvItemMaster != null)
-                {
-                    e.Row.SetParentRow(drvItemMaster.Row, m_dsTrackPoint.Relations[SharedConstants.ITEMMASTERS_TO_STANDARDCOSTING_RELATION]);
-                }
+                SharedFunctions.SetParentToCurrentItemMaster(m_bsStandardCosting, e.Row, m_dsTrackPoint.Relations[SharedConstants.ITEMMASTERS_TO_STANDARDCOSTING_RELATION]);
             }
             e.Row[chStandardCost.DataPropertyName] = 0;
             e.Row[chEffectiveDate.DataPropertyName] = DateTime.Today;

@@ -174,12 +174,7 @@ namespace TrackPointMaintenance
             }
             else
             {
-                BindingSource bsItemMasters = m_bsUnitsOfMeasure.DataSource as BindingSource;
-                DataRowView drvItemMaster = (bsItemMasters != null) ? bsItemMasters.Current as DataRowView : null;
-                if (drvItemMaster != null)
-                {
-                    e.Row.SetParentRow(drvItemMaster.Row, m_dsTrackPoint.Relations[SharedConstants.ITEMMASTERS_TO_UNITSOFMEASURE_RELATION]);
-                }
+                SharedFunctions.SetParentToCurrentItemMaster(m_bsUnitsOfMeasure, e.Row, m_dsTrackPoint.Relations[SharedConstants.ITEMMASTERS_TO_UNITSOFMEASURE_RELATION]);
             }
             e.Row[chConversionFactor.DataPropertyName] = 1;
             e.Row[chIsStockUoM.DataPropertyName] = false;

@@ -606,12 +606,7 @@ namespace TrackPointMaintenance
             }
             else
             {
-                BindingSource bsItemMasters = m_bsVendorPartLocations.DataSource as BindingSource;
-                DataRowView drvItemMaster = (bsItemMasters != null) ? bsItemMasters.Current as DataRowView : null;
-                if (drvItemMaster != null)
-                {
-                    e.Row.SetParentRow(drvItemMaster.Row, m_dsTrackPoint.Relations[SharedConstants.ITEMMASTERS_TO_VENDORPARTLOCATIONS_RELATION]);
-                }
+                SharedFunctions.SetParentToCurrentItemMaster(m_bsVendorPartLocations, e.Row, m_dsTrackPoint.Relations[SharedConstants.ITEMMASTERS_TO_VENDORPARTLOCATIONS_RELATION]);
             }
 
             // Location defaults to 0 and vendor to -1 when a filter combo has no selection or its
