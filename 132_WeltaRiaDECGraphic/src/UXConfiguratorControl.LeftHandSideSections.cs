@@ -455,11 +455,11 @@ namespace WeltaRia.DECGraphic
             List<QuestionControlWPF> oDiffersBreakouts = null;
             if (oQuestionInfoForReselection != null)
             {
-                controlToSelect = FindCorrespondingQuestion(oQuestionInfoForReselection);
+                QuestionControlWPF oParentControl = FindCorrespondingParentQuestion(oQuestionInfoForReselection);
+                controlToSelect = PickCorrespondingBreakout(oQuestionInfoForReselection, oParentControl);
                 if (controlToSelect != null && oQuestionInfoForReselection.QuestionInformation.IsDiffersBreakoutQuestion)
                 {
-                    QuestionControlWPF oParentControl = FindCorrespondingParentQuestion(oQuestionInfoForReselection);
-                    if (oParentControl != null && oParentControl.DiffersBreakoutQuestions != null)
+                    if (oParentControl.DiffersBreakoutQuestions != null)
                     {
                         oDiffersBreakouts = oParentControl.DiffersBreakoutQuestions.ToList();
                     }
@@ -827,24 +827,27 @@ namespace WeltaRia.DECGraphic
             QuestionControlWPF oRetVal = null;
             if (QuestionInfoForReselection != null)
             {
-                bool blnIsDiffersBreakout = QuestionInfoForReselection.QuestionInformation.IsDiffersBreakoutQuestion;
-
                 // A breakout is found through its parent differs question, and then the
-                // breakout at the same index is picked below.
-                oRetVal = FindCorrespondingParentQuestion(QuestionInfoForReselection);
-                
-                if (blnIsDiffersBreakout && oRetVal != null)
+                // breakout at the same index is picked.
+                oRetVal = PickCorrespondingBreakout(QuestionInfoForReselection, FindCorrespondingParentQuestion(QuestionInfoForReselection));
+            }
+            return oRetVal;
+        }
+
+        /// <summary>
+        /// For a differs breakout, picks the breakout at the stored index under the parent control
+        /// already found; otherwise returns the found control as it is.
+        /// </summary>
+        private QuestionControlWPF PickCorrespondingBreakout(QuestionInfoForReselection QuestionInfoForReselection, QuestionControlWPF oRetVal)
+        {
+            if (QuestionInfoForReselection.QuestionInformation.IsDiffersBreakoutQuestion && oRetVal != null && oRetVal.DiffersBreakoutQuestions != null)
+            {
+                int lngDiffersBreakoutIndex = QuestionInfoForReselection.QuestionInformation.DiffersBreakoutIndex;
+                // When the new parent has fewer breakouts than the stored index, the
+                // parent question itself is selected.
+                if (oRetVal.DiffersBreakoutQuestions.Count > lngDiffersBreakoutIndex)
                 {
-                    if (oRetVal.DiffersBreakoutQuestions != null)
-                    {
-                        int lngDiffersBreakoutIndex = QuestionInfoForReselection.QuestionInformation.DiffersBreakoutIndex;
-                        // When the new parent has fewer breakouts than the stored index, the
-                        // parent question itself is selected.
-                        if (oRetVal.DiffersBreakoutQuestions.Count > lngDiffersBreakoutIndex)
-                        {
-	                        oRetVal = oRetVal.DiffersBreakoutQuestions[lngDiffersBreakoutIndex];
-                        }
-                    }
+                    oRetVal = oRetVal.DiffersBreakoutQuestions[lngDiffersBreakoutIndex];
                 }
             }
             return oRetVal;
