@@ -463,7 +463,7 @@ namespace WeltaRia
             if( e.KeyChar == 8 )
                 return;
             //check for valid int
-            sTest = oText.Text + e.KeyChar.ToString();
+            sTest = oText.Text.Remove( oText.SelectionStart, oText.SelectionLength ).Insert( oText.SelectionStart, e.KeyChar.ToString() );
             try
             {
                 int iValue = int.Parse( sTest );

@@ -244,9 +244,9 @@ namespace WeltaRia
       if (e.KeyChar != (char)Keys.Back)
       {
         float num;
-        // The key is judged as if it were appended at the end of the text. Backspace always
+        // The key is judged where it is typed, at the caret over any selection. Backspace always
         // passes. Example: "12" + "a" gives "12a", which fails to parse, so the key is dropped.
-        if (!float.TryParse(txtTextBox.Text + e.KeyChar.ToString(), out num))
+        if (!float.TryParse(txtTextBox.Text.Remove(txtTextBox.SelectionStart, txtTextBox.SelectionLength).Insert(txtTextBox.SelectionStart, e.KeyChar.ToString()), out num))
         {
           e.Handled = true;
         }

@@ -1312,11 +1312,11 @@ namespace ZALDETIA.PartsConfigurator.UI
                     return;
                 }
 
-                // The key is appended to the end of the current text before parsing. For example,
+                // The key is typed at the caret over any selection before parsing. For example,
                 // "12" plus '5' gives "125" and is allowed, while "12" plus '.' is rejected.
                 // int.Parse also rejects values above 2147483647, so typed labor charges are whole
                 // numbers only.
-                string s = txt.Text + e.KeyChar.ToString();
+                string s = txt.Text.Remove(txt.SelectionStart, txt.SelectionLength).Insert(txt.SelectionStart, e.KeyChar.ToString());
                 try { int i = int.Parse(s); }
                 catch
                 {

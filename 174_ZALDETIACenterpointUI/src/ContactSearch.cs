@@ -440,10 +440,10 @@ namespace ZALDETIA.CenterpointUI
 					e.Handled = true;
 				break;
 				default:
-					// A key is accepted only if the text with it appended still parses as an int.
+					// A key is accepted only if the text with it typed at the caret still parses as an int.
 					// This keeps the box to digits, but it also allows a leading '-' or '+' and
 					// rejects input that would exceed int.MaxValue.
-					string value = string.Concat(txtBox.Text, e.KeyChar.ToString());
+					string value = txtBox.Text.Remove(txtBox.SelectionStart, txtBox.SelectionLength).Insert(txtBox.SelectionStart, e.KeyChar.ToString());
 					int iTemp = 0;
 					if (!int.TryParse(value, out iTemp))
 					{

@@ -240,9 +240,10 @@ namespace ZALDETIA.CenterpointUI
             }
 
             double dblDecimal;
-            // The key is kept only if the text with it added still parses; "12" followed by "a"
-            // fails, so the key is dropped.
-            if (!double.TryParse(strText + e.KeyChar, out dblDecimal))
+            // The key is kept only if the text with it typed at the caret still parses; "12" followed
+            // by "a" fails, so the key is dropped.
+            var textBox = sender as TextBox;
+            if (!double.TryParse(textBox == null ? strText + e.KeyChar : strText.Remove(textBox.SelectionStart, textBox.SelectionLength).Insert(textBox.SelectionStart, e.KeyChar.ToString()), out dblDecimal))
                 e.Handled = true; //Ignore the key press since the current number isn't a proper number
         }
 

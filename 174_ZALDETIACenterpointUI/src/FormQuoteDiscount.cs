@@ -223,19 +223,23 @@ namespace ZALDETIA.CenterpointUI
                 errorMsg.AppendLine(Strings.Apercentageoramountisrequired);
             }
 
-            if (textBoxAmount.Text.Trim().Length > 0 && decimal.Parse(textBoxAmount.Text.Trim()) == 0)
+            decimal dAmount;
+            if (textBoxAmount.Text.Trim().Length > 0 && (!decimal.TryParse(textBoxAmount.Text.Trim(), out dAmount) || dAmount == 0))
             {
                 errorMsg.AppendLine(Strings.Anamountgreaterthanzeroisrequired);
             }
 
+            decimal dPercentage;
+            bool bPercentageParsed = decimal.TryParse(textBoxPercentage.Text.Trim(), out dPercentage);
+
             // A zero percentage gets the same message as a missing one.
-            if (textBoxPercentage.Text.Trim().Length > 0 && decimal.Parse(textBoxPercentage.Text.Trim()) == 0)
+            if (textBoxPercentage.Text.Trim().Length > 0 && (!bPercentageParsed || dPercentage == 0))
             {
                 errorMsg.AppendLine(Strings.Apercentageoramountisrequired);
             }
 
             // Only the percentage has an upper bound of 100; the amount has none.
-            if (textBoxPercentage.Text.Trim().Length > 0 && decimal.Parse(textBoxPercentage.Text.Trim()) > 100)
+            if (textBoxPercentage.Text.Trim().Length > 0 && bPercentageParsed && dPercentage > 100)
             {
                 errorMsg.AppendLine(Strings.Thepercentagemaynotbegreaterthanonehundred);
             }
@@ -419,10 +423,10 @@ namespace ZALDETIA.CenterpointUI
                 string s;
 
                 // Builds the text the box would hold after this key: with no selection the key is
-                // appended to the end, otherwise it replaces the selected text.
+                // inserted at the caret, otherwise it replaces the selected text.
                 if (textBox.SelectionLength == 0)
                 {
-                    s = textBox.Text + e.KeyChar.ToString();
+                    s = textBox.Text.Insert(textBox.SelectionStart, e.KeyChar.ToString());
                 }
                 else
                 {

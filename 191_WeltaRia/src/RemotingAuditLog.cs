@@ -77,11 +77,11 @@ namespace WeltaRia
 		private void KeyPressedInt(object sender, System.Windows.Forms.KeyPressEventArgs e)
 		{
 			TextBox t = (TextBox)sender;
-            // A key is let through only if the text plus that key still converts to Int32, so a
-            // lone '-' or an overflowing digit is dropped. Backspace is always allowed.
+            // A key is let through only if the text with that key typed at the caret still converts
+            // to Int32, so a lone '-' or an overflowing digit is dropped. Backspace is always allowed.
             if (e.KeyChar != Convert.ToChar(Keys.Back))
             {
-                string x = t.Text + e.KeyChar;
+                string x = t.Text.Remove(t.SelectionStart, t.SelectionLength).Insert(t.SelectionStart, e.KeyChar.ToString());
                 try
                 {
                     Convert.ToInt32(x);

@@ -54,15 +54,15 @@ namespace WeltaRia
 
       /// <summary>
       /// Rejects any key that would leave the box text unparseable as an int, so only digits within
-      /// int range get in. Backspace (char 8) is always let through. A minus sign typed first fails
-      /// to parse, so negative numbers cannot be typed.
+      /// int range get in. Backspace (char 8) is always let through. The key is tested where it is
+      /// typed, at the caret over any selection; a lone minus sign fails to parse.
       /// </summary>
       private void KeyPressedInt( object sender, KeyPressEventArgs e )
       {
          TextBox txt = (TextBox)sender;
          if ( e.KeyChar != (char)8 )
          {
-            string strVal = txt.Text + e.KeyChar.ToString();
+            string strVal = txt.Text.Remove( txt.SelectionStart, txt.SelectionLength ).Insert( txt.SelectionStart, e.KeyChar.ToString() );
             try
             {
                int.Parse( strVal );

@@ -731,9 +731,9 @@ namespace ZALDETIA.ManualLineConfigurator.UI
 				}
 				else
 				{		
-					// The key is tested by appending it to the whole text, not at the caret. A
+					// The key is tested where it is typed, at the caret over any selection. A
 					// lone "-" is let through as the start of a negative number.
-					s = tbTextBox.Text + e.KeyChar;
+					s = tbTextBox.Text.Remove(tbTextBox.SelectionStart, tbTextBox.SelectionLength).Insert(tbTextBox.SelectionStart, e.KeyChar.ToString());
 					if(s != "-")
 					{
 						try
@@ -1426,7 +1426,7 @@ namespace ZALDETIA.ManualLineConfigurator.UI
 				{
 					// Check for int, don't allow
 					string s;
-					s = TheTextBox.Text + e.KeyChar;
+					s = TheTextBox.Text.Remove(TheTextBox.SelectionStart, TheTextBox.SelectionLength).Insert(TheTextBox.SelectionStart, e.KeyChar.ToString());
 					try
 					{
 						// int.Parse also rejects any value beyond the int range. Every rejected

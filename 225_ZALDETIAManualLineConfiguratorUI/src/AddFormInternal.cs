@@ -888,7 +888,7 @@ namespace ZALDETIA.ManualLineConfigurator.UI
                 }
 
                 System.Windows.Forms.TextBox txtBox = (System.Windows.Forms.TextBox)sender;
-                string newval = (txtBox.Text + e.KeyChar.ToString());
+                string newval = txtBox.Text.Remove(txtBox.SelectionStart, txtBox.SelectionLength).Insert(txtBox.SelectionStart, e.KeyChar.ToString());
 
                 try
                 {

@@ -776,9 +776,8 @@ namespace ZALDETIA.LineItemConfigurator.UI
                     return;
                 }
 
-                // The key is appended to the end of the text, not inserted at the caret, and any
-                // selection is ignored.
-                string Tmp = tb.Text + e.KeyChar.ToString();
+                // The key is inserted at the caret and replaces any selection.
+                string Tmp = tb.Text.Remove(tb.SelectionStart, tb.SelectionLength).Insert(tb.SelectionStart, e.KeyChar.ToString());
                 try
                 {
                     int.Parse(Tmp);

@@ -185,12 +185,12 @@ namespace ZALDETIA.PKTesting
 		{
 			TextBox tb = (TextBox) sender;
 
-			// Each keystroke is tested by appending it to the current text and parsing the result
-			// as an int. Backspace is always let through so the user can delete.
+			// Each keystroke is tested by typing it at the caret over any selection and parsing the
+			// result as an int. Backspace is always let through so the user can delete.
 			if (e.KeyChar != (char) System.Windows.Forms.Keys.Back)      //allows backspace 
 			{
                 int val;
-                if (!int.TryParse(tb.Text + e.KeyChar, out val)) // checks to see if the number parses to an Int
+                if (!int.TryParse(tb.Text.Remove(tb.SelectionStart, tb.SelectionLength).Insert(tb.SelectionStart, e.KeyChar.ToString()), out val)) // checks to see if the number parses to an Int
                     e.Handled = true;
 			}
 		}

@@ -266,7 +266,7 @@ namespace ZALDETIA.PKTesting
 		}
 
 		/// <summary>
-		/// Checks the text with the key appended at the end. Any key that would leave it not
+		/// Checks the text with the key typed at the caret over any selection. Any key that would leave it not
 		/// parsable as a float in the current culture is swallowed, including control keys other
 		/// than backspace.
 		/// </summary>
@@ -278,7 +278,7 @@ namespace ZALDETIA.PKTesting
 			if (e.KeyChar != (char)8)
 			{
 				// Determine if new string would be a valid float
-				string testStr = textBox.Text + e.KeyChar;
+				string testStr = textBox.Text.Remove(textBox.SelectionStart, textBox.SelectionLength).Insert(textBox.SelectionStart, e.KeyChar.ToString());
 
 				try
 				{

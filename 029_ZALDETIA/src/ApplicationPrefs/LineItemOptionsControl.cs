@@ -294,7 +294,7 @@ namespace ZALDETIA.ApplicationPrefs
     }
 
     /// <summary>
-    /// Rejects a keystroke when the current text with the key appended at the end would not parse
+    /// Rejects a keystroke when the current text with the key typed at the caret would not parse
     /// as an Int32, so letters, a lone minus sign and values past 2147483647 are refused. Pasted
     /// text does not raise KeyPress.
     /// </summary>
@@ -304,7 +304,7 @@ namespace ZALDETIA.ApplicationPrefs
       // Backspace (character 8) is always let through so digits can be removed.
       if (e.KeyChar != 8)
       {
-        String str = txt.Text + e.KeyChar.ToString();
+        String str = txt.Text.Remove(txt.SelectionStart, txt.SelectionLength).Insert(txt.SelectionStart, e.KeyChar.ToString());
         int i = 0;
         if (!Int32.TryParse(str, out i))
         {
