@@ -108,7 +108,7 @@ namespace ZALDETIA.CenterpointUI{
 
 					// When nothing is shown, the options are built here from the defaults and
 					// saved, so AvailableReportOptions is filled without the user pressing Next.
-					if(!pnlCheckboxes.Visible && !pnlDimensions.Visible && !pnlDateSelection.Visible)
+					if(!m_bShowOptionCheckboxes && !m_bShowDimensions && !m_bShowDateSelection)
 					{
 						UpdateReportOptions();
 						this.DialogResult = DialogResult.OK;
