@@ -480,10 +480,11 @@ namespace ZALDETIA.CenterpointUI
                         manufacturingBranchID = (int)row.Cells[MFR_BRANCH_COL].Value;
                     }
 
-                    // Pasted date cells must hold DateTime values.
-                    var compDate = (DateTime)row.Cells[COMPLETION_DATE_COL].Value;
-                    var loadDate = (DateTime)row.Cells[LOAD_DATE_COL].Value;
-                    var shipDate = (DateTime)row.Cells[SHIP_DATE_COL].Value;
+                    // An empty date cell becomes DateTime.MinValue, the blank marker. Other pasted
+                    // date cells must hold DateTime values.
+                    var compDate = row.Cells[COMPLETION_DATE_COL].Value == null ? DateTime.MinValue : (DateTime)row.Cells[COMPLETION_DATE_COL].Value;
+                    var loadDate = row.Cells[LOAD_DATE_COL].Value == null ? DateTime.MinValue : (DateTime)row.Cells[LOAD_DATE_COL].Value;
+                    var shipDate = row.Cells[SHIP_DATE_COL].Value == null ? DateTime.MinValue : (DateTime)row.Cells[SHIP_DATE_COL].Value;
 
                     var newRow = new ShippingCalendarRow(guid, manufacturingBranchID, compDate, loadDate, shipDate);
                     newRow.IsNew = true;
