@@ -282,7 +282,6 @@ namespace ZALDETIA.CenterpointUI
             this.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle;
             this.MaximizeBox = false;
             this.Name = "MissingPKPrompt";
-            this.Click += new System.EventHandler(this.buttonOpenQuote_Click);
             this.panelDownloadPK.ResumeLayout(false);
             this.panelDownloadPK.PerformLayout();
             this.panelOpenQuote.ResumeLayout(false);
