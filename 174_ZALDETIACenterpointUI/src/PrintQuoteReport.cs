@@ -148,7 +148,7 @@ namespace ZALDETIA.CenterpointUI
                 else
                 {
                     // Quote is passed as null, so the viewer gets an empty ID and quote number.
-                    // Signatures are also null, so PrintOrDisplayReport must not reach
+                    // Signatures are also null, so PrintOrDisplayReport skips
                     // Signatures.AddRange on this path.
                     this.PrintOrDisplayReport(PrintOption, null, ProgrammingPoints, sPrintQuoteFilePath, ReportName, ReportDefinition, RecordSetPattern, allActiveReports, LayoutType, ScriptReferences,
                         ShowPrintDialog, out bool ReportPrinted, out bool ReportExported, null, ParentHandle, out bool ReportViewed, out int PageCount);
@@ -300,7 +300,7 @@ namespace ZALDETIA.CenterpointUI
 
                     // Signatures gathered in the viewer are appended to the caller's list. This
                     // list is null on the multi-quote path.
-                    if (this.TabletModeAction == TabletReportViewerAction.EmailSignature)
+                    if (this.TabletModeAction == TabletReportViewerAction.EmailSignature && Signatures != null)
                     {
                         Signatures.AddRange(Invoice.Signatures);
                     }
