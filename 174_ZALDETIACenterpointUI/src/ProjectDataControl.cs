@@ -40,6 +40,7 @@ namespace ZALDETIA.CenterpointUI
         /// Extra slots taken by notes, two per note.
         /// </summary>
         private int m_iCompensator;                 // Account for additional labels not counted
+        private bool m_bRightColumnStarted;         // has layout moved to the right column?
 
         private bool m_bUpdating;                   // In updates, we do not want to fire changed events.
 
@@ -145,6 +146,7 @@ namespace ZALDETIA.CenterpointUI
             m_iCurLblY = m_iInitial_Y;
             m_iCurBoxY = m_iInitial_Y;
             m_iCompensator = 0;
+            m_bRightColumnStarted = false;
             int iTabIndex = 0;//this will control the tabIndex of the dynamically created UIs.
 
             // foreach Quesstion found in the Project Config
@@ -241,12 +243,17 @@ namespace ZALDETIA.CenterpointUI
             Label curLabel = new Label();
             Point p = new Point();
 
-            // Y goes back to the top only when the running slot count equals NEW_COLUMN exactly.
+            // Y goes back to the top for the first label whose running slot count reaches
+            // NEW_COLUMN, even when a note makes the count jump past it.
             // The X test uses >=, so every later label stays in the right column. With no notes,
             // questions 1 to 22 fill the left column and question 23 starts the right one at the
             // top.
-            if (m_dictLabels.Count + m_iCompensator + 1 == NEW_COLUMN)
+            if (isNewlyAdded && !m_bRightColumnStarted)
+            {
                 m_iCurLblY = m_iInitial_Y;
+                m_iCurBoxY = m_iInitial_Y;
+                m_bRightColumnStarted = true;
+            }
 
             p.Y = m_iCurLblY;
             p.X = m_iLeftColLabel_X;
@@ -325,10 +332,6 @@ namespace ZALDETIA.CenterpointUI
                     break;
             }
 
-            // Start requires special handling - starting x position, etc
-            if (m_dictControlBoxes.Count + m_iCompensator + 1 == NEW_COLUMN)
-                m_iCurBoxY = m_iInitial_Y;
-
             p.Y = m_iCurBoxY;
             p.X = m_iLeftColTextbox_X;
 
@@ -339,7 +342,8 @@ namespace ZALDETIA.CenterpointUI
             curControl.Size = controlBoxSize;
             curControl.TabIndex = m_dictControlBoxes.Count;
             
-            // BuildLabel never moves Y, so a question's label must be built before its control.
+            // BuildLabel moves Y only back to the top of the right column, so a question's label
+            // must be built before its control.
             // Advancing both counters here keeps them in step.
             m_iCurBoxY += vSpacing;
             m_iCurLblY += vSpacing;
@@ -355,10 +359,10 @@ namespace ZALDETIA.CenterpointUI
         private void SetUpDatePickerControlAnswer(DatePicker picker, ProjectAnswer curProjQ)
         {
             // TryParseExact leaves DateTime.MinValue when the text does not match MM/dd/yyyy, so
-            // an unparseable answer shows as "None" like an empty one. curProjQ must not be null
-            // here.
+            // an unparseable answer shows as "None" like an empty one. A null curProjQ also shows
+            // as "None".
             DateTime pickerDate = DateTime.MinValue;
-            if (!String.IsNullOrEmpty(curProjQ.Answer))
+            if (curProjQ != null && !String.IsNullOrEmpty(curProjQ.Answer))
             {
                 DateTime.TryParseExact(curProjQ.Answer, "MM/dd/yyyy", CultureInfo.InvariantCulture, DateTimeStyles.None, out pickerDate);
             }
