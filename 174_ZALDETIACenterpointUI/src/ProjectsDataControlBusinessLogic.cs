@@ -266,6 +266,9 @@ namespace ZALDETIA.CenterpointUI
           }
         }
 
+        if (!saveWasSuccessful)
+          failMsg += CenterpointUIResources.Strings.ProjectNotSaved;
+
         // The project is unlocked again only when the lock was free before this save. A lock the
         // caller already held (reason is not NotLocked) stays in place.
         if (reason == LockReason.NotLocked && getLockResult == LockReason.NotLocked)
@@ -382,6 +385,9 @@ namespace ZALDETIA.CenterpointUI
                   failMsg = CenterpointUIResources.Strings.ThereWasAnErrorWhileAttemptingToRenameTheProject + " " +
                     CenterpointUIResources.Strings.TheProjectNameWasUnableToBeUpdatedOnTheServer;
               }
+              else
+                failMsg = CenterpointUIResources.Strings.ThereWasAnErrorWhileAttemptingToRenameTheProject + " " +
+                  CenterpointUIResources.Strings.TheProjectNameWasUnableToBeUpdatedOnTheServer;
             }
             else
             {
@@ -407,6 +413,9 @@ namespace ZALDETIA.CenterpointUI
           {
             project.ProjectName = newName;
             added = AddProject(appObject, ref project);
+            if (!added)
+              failMsg = CenterpointUIResources.Strings.ThereWasAnErrorWhileAttemptingToRenameTheProject + " " +
+                CenterpointUIResources.Strings.TheProjectIDWasUnableToBeRetrieved;
           }
         }
 
@@ -430,7 +439,7 @@ namespace ZALDETIA.CenterpointUI
         retVal = false;
         ZALDETIABox.Show(failMsg, CenterpointUIResources.Strings.RenameProject);
       }
-      else if (!added && reason == LockReason.NotLocked)
+      if (!added && reason == LockReason.NotLocked && getLockResult == LockReason.NotLocked)
       {
         if (!appObject.User.Manufacturer)
         {
