@@ -215,8 +215,6 @@ namespace ZALDETIA.CenterpointUI
                 this.listReports.SelectedItem = listReports.Items[0];
                 this.AutoloadReport();
 
-                this.DialogResult = DialogResult.OK;
-
 
             }
 
@@ -253,7 +251,7 @@ namespace ZALDETIA.CenterpointUI
             // first call to read it with its final value.
             if (m_oAppObject.User.Manufacturer)
             {
-                if (m_oAppObject.User.ValidateSecurity("CanOnlyEmailReportsToUser "))
+                if (m_oAppObject.User.ValidateSecurity("CanOnlyEmailReportsToUser"))
                 {
                     m_hidePrintButton = true;
                 }
@@ -918,6 +916,7 @@ namespace ZALDETIA.CenterpointUI
                         {
                             //Show the same form again,if the user cancels the dialog
                             this.DialogResult = System.Windows.Forms.DialogResult.None;
+                            return;
                         }
                         else if (oRepOp.DialogResult == System.Windows.Forms.DialogResult.OK)
                         {
