@@ -896,6 +896,8 @@ namespace ZALDETIA.CenterpointUI
                     {
                         var uploadErrorMessages = new List<string>();
                         mbRetVal = m_oUploadQuoteToServer.UploadQuoteToServer(quotation.QuotationID, false, ref uploadErrorMessages, m_oAppObject.AppConfig, true);
+                        if (!mbRetVal)
+                            message = string.Join(Environment.NewLine, uploadErrorMessages);
                         DateTime lastServerUpdated = DateTime.MinValue;
                         // The server's last-update time and the local quote number are read back
                         // into the object after the upload attempt, so the cached copy saved below
@@ -1241,6 +1243,8 @@ namespace ZALDETIA.CenterpointUI
             if (listView1.SelectedItems.Count == 1)
             {
                 var tag = ((ListViewItemTag)listView1.SelectedItems[0].Tag);
+                if (tag == null)
+                    return;
                 var formToDisplayMessage = new FormViewMessage(tag.ErrorMessage);
                 formToDisplayMessage.ShowDialog(this);
             }
