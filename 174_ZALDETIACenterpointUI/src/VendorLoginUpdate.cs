@@ -217,6 +217,7 @@ namespace ZALDETIA.CenterpointUI
         private void AbortWork()
         {
             m_bAborting = true;
+            Cancel = true;
         }
 
         /// <summary>
@@ -1016,7 +1017,14 @@ namespace ZALDETIA.CenterpointUI
                         RunDelegateOnThreadedUI(VLU, oVL_Fin, null, true);
                         if (VLU.IsDisposed == false)
                         {
-                            VLU.Dispose();
+                            if (VLU.IsHandleCreated)
+                            {
+                                VLU.Invoke(new MethodInvoker(VLU.Dispose));
+                            }
+                            else
+                            {
+                                VLU.Dispose();
+                            }
                         }
                         VLU = null;
                     }
