@@ -101,7 +101,8 @@ namespace WeltaRia
             if (ParentTab != null)
             {
                 // Subscribers are notified while the tab is still attached to its parent.
-                this.OnCloseParentTab(this);
+                if (this.OnCloseParentTab != null)
+                    this.OnCloseParentTab(this);
                 
                 // A tab not yet placed in a TabControl has no parent, so there is nothing to
                 // remove.
