@@ -76,10 +76,12 @@ namespace WeltaRia
             ret.TranslationCulture = this.TranslationCulture;
             ret.ParentConfiguratorType = this.ParentConfiguratorType;
 
-            // Passing false leaves LineItemMaster null in the clone. Passing true needs a non-null
+            // Passing false shares the same LineItemMaster reference with the clone. Passing true needs a non-null
             // LineItemMaster.
             if (cloneLineItemMaster)
                 ret.LineItemMaster = this.LineItemMaster.SmartClone(this.LineItemMaster.Number);
+            else
+                ret.LineItemMaster = this.LineItemMaster;
 
             return ret;
         }
