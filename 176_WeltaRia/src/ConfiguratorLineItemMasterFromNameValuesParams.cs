@@ -60,12 +60,15 @@ namespace WeltaRia
             newNode.InnerText = Convert.ToInt32(this.ShowConfiguratorUI).ToString();
             doc.DocumentElement.AppendChild(newNode);
 
-            newNode = doc.CreateElement("LineData");
-            // This call's result is discarded and the next line calls it again. LineData must be
-            // non-null here or both lines throw.
-            this.LineData.GetSerialization();
-            newNode.InnerXml = this.LineData.GetSerialization();
-            doc.DocumentElement.AppendChild(newNode);
+            if (this.LineData != null)
+            {
+                newNode = doc.CreateElement("LineData");
+                // This call's result is discarded and the next line calls it again. The element
+                // is written only when LineData is set.
+                this.LineData.GetSerialization();
+                newNode.InnerXml = this.LineData.GetSerialization();
+                doc.DocumentElement.AppendChild(newNode);
+            }
 
             return doc.DocumentElement.OuterXml;
 
