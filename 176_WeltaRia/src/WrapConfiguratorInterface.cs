@@ -830,14 +830,13 @@ namespace WeltaRia
 		}
 
 		/// <summary>
-		/// The getter reads PerformanceInfo, while the setter writes
-		/// UserConfigurationChangesSerialized.
+		/// The getter reads and the setter writes UserConfigurationChangesSerialized.
 		/// </summary>
 		public UserConfigurationChangeManager UserConfigurationChanges
 		{
 			get
 			{
-				var retVal = _c.PerformanceInfo;
+				var retVal = _c.UserConfigurationChangesSerialized;
 				if (string.IsNullOrEmpty(retVal)) return null;
 				UserConfigurationChangeManager lim = new UserConfigurationChangeManager();
 				lim.LoadSerialization(retVal);
