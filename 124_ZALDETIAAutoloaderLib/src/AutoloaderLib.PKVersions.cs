@@ -33,6 +33,10 @@ namespace ZALDETIA.AutoloaderLib
 			// failure returns quietly without writing reporting.dat.
 			if(string.IsNullOrEmpty(m_sReportingDBPwd))
 			{
+				if (m_oDataAccessModule == null)
+				{
+					InitDataAccessModule();
+				}
 				if (m_oDataAccessModule.GetReportingDBPassword(out m_sReportingDBPwd, UpdateServer, SessionID) != AutoloaderReturnCode.Success)
 				{
 					//not bad enough to mess up the whole update.
@@ -94,7 +98,7 @@ namespace ZALDETIA.AutoloaderLib
                                 oAdapter.Fill(dataSetData);
 
                                 //parse the table, should only be 1 row, ID=1. 
-                                if (dataSetData.Tables[0].Rows.Count == 1 && dataSetData.Tables[0].Rows[0][1] != DBNull.Value)
+                                if (dataSetData.Tables[0].Rows.Count == 1)
                                 {
                                     dataSetData.Tables[0].Rows[0][1] = newVersion;
                                 }

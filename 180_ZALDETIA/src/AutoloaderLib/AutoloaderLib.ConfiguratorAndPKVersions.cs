@@ -321,6 +321,9 @@ namespace ZALDETIA.AutoloaderLib
         {
             // Caches the fetched password in m_sReportingDBPwd, which CreateReportingDatFile then
             // reuses. A return value of -1 means the password could not be obtained.
+            if (m_oDataAccessModule == null)
+                InitDataAccessModule();
+
             if (this.m_oDataAccessModule.GetReportingDBPassword(out this.m_sReportingDBPwd, UpdateServer, SessionID) == AutoloaderReturnCode.Success)
             {
                 string sModuleLocation = REPORTING_SQLITE_DB;
@@ -358,6 +361,9 @@ namespace ZALDETIA.AutoloaderLib
             // fetch fails, no file is written.
             if (String.IsNullOrEmpty(this.m_sReportingDBPwd))
             {
+                if (m_oDataAccessModule == null)
+                    InitDataAccessModule();
+
                 if (this.m_oDataAccessModule.GetReportingDBPassword(out this.m_sReportingDBPwd, UpdateServer, SessionID) != AutoloaderReturnCode.Success)
                     return;
             }
@@ -389,10 +395,9 @@ namespace ZALDETIA.AutoloaderLib
                                 DataSet ds = new DataSet();
                                 adapter.Fill(ds);
 
-                                // The version is written only when exactly one row exists and its
-                                // current value is non-null. Otherwise Update sends no changes.
-                                if (ds.Tables[0].Rows.Count == 1
-                                    && ds.Tables[0].Rows[0][1] != System.DBNull.Value)
+                                // The version is written only when exactly one row exists.
+                                // Otherwise Update sends no changes.
+                                if (ds.Tables[0].Rows.Count == 1)
                                 {
                                     ds.Tables[0].Rows[0][1] = newVersion;
                                 }
