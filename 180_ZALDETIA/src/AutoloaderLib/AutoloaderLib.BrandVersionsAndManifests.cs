@@ -222,7 +222,7 @@ namespace ZALDETIA.AutoloaderLib
                         entry.PKVersion.ToString() + "," +
                         entry.BrandID.ToString() + "," +
                         (entry.IsTransformationRelease ? "1" : "0") + ",'" +
-                        entry.DateReleased.ToString() + "')";
+                        entry.DateReleased.ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) + "')";
                     Command = DBFactory.GetCommand(m_eDataProviderType, query, conn);
                     Command.CommandType = CommandType.Text;
                     Command.ExecuteNonQuery();
@@ -522,9 +522,8 @@ namespace ZALDETIA.AutoloaderLib
         /// <returns></returns>
         public string CompareAllManifests(string localManifest, string xmlApplications, string RootDirectory, bool skipAuoloaderUpdater)
         {
-            // The skipAuoloaderUpdater argument is ignored. The SkipAutoloader member is passed
-            // instead, and PK files are never skipped.
-            return CompareAllManifests(localManifest, xmlApplications, RootDirectory, SkipAutoloader, false);
+            // The skipAuoloaderUpdater argument is passed on, and PK files are never skipped.
+            return CompareAllManifests(localManifest, xmlApplications, RootDirectory, skipAuoloaderUpdater, false);
         }
 
         /// <summary>
