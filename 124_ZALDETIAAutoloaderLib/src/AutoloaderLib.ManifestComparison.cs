@@ -618,8 +618,14 @@ namespace ZALDETIA.AutoloaderLib
                         if (remoteReader.MoveToAttribute("version"))
                             hashversion = remoteReader.Value;
 
-                        // filesize, filechunk and zip are declared outside the loop, so a file
-                        // that lacks one of these attributes inherits the previous file's value.
+                        // filesize, filechunk, the chunk size and zip are reset for each file, so
+                        // a file that lacks one of these attributes gets the default, not the
+                        // previous file's value.
+                        filesize = 0;
+                        filechunk = 0;
+                        filecsize = null;
+                        ztype = ZipTypes.Zip;
+
                         if (remoteReader.MoveToAttribute("filesize"))
                             filesize = long.Parse(remoteReader.Value);
 
@@ -627,7 +633,7 @@ namespace ZALDETIA.AutoloaderLib
                             filechunk = int.Parse(remoteReader.Value);
 
                         // The chunk size is read only when total cache size validation is on;
-                        // otherwise it stays null, or keeps a value read for an earlier file.
+                        // otherwise it stays null.
                         if (remoteReader.MoveToAttribute("filechunksize") && DoValidateCacheTotalFileSize())
                             filecsize = long.Parse(remoteReader.Value);
 

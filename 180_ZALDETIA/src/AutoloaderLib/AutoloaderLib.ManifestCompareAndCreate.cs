@@ -80,6 +80,11 @@ namespace ZALDETIA.AutoloaderLib
                         if (remoteTextReader.MoveToAttribute("version"))
                             fileVersion = remoteTextReader.Value;
 
+                        filesize = 0;
+                        chunkNumber = 0;
+                        chunkSize = null;
+                        zipType = ZipTypes.Zip;
+
                         if (remoteTextReader.MoveToAttribute("filesize"))
                             filesize = int.Parse(remoteTextReader.Value);
 
