@@ -910,7 +910,7 @@ namespace ZALDETIA.AutoloaderLib
 
                     #region Retrieve from VersionsTable
                     //Now handle the PK Version Insert(If it's not currently in there)
-                    strQuery = @"SELECT * FROM Versions WHERE VersionID = '" + Guid.Empty + "'";
+                    strQuery = @"SELECT * FROM Versions WHERE VersionID = '" + new Guid(newConfiguratorData[6]).ToString() + "'";
                     CommandConfig = DBFactory.GetCommand(this.m_eDataProviderType, strQuery, conn);
                     CommandConfig.CommandType = CommandType.Text;
                     ConfiguratorsAdapter = DBFactory.GetDataAdapter(this.m_eDataProviderType, CommandConfig);
@@ -919,7 +919,7 @@ namespace ZALDETIA.AutoloaderLib
                     ConfiguratorsAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey;
                     ConfiguratorsAdapter.Fill(ConfiguratorsDataSet, "Versions");
 
-                    // A Versions row is inserted only when the empty-GUID row is missing. The new
+                    // A Versions row is inserted only when the row for that VersionID is missing. The new
                     // row takes its VersionID from index 6, the same value stored as
                     // CurrentVersion.
                     if (ConfiguratorsDataSet.Tables[0].Rows.Count == 0)
