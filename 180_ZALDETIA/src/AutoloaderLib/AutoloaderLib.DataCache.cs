@@ -790,7 +790,7 @@ namespace ZALDETIA.AutoloaderLib
 				{
 					if (oTable.GUID != Guid.Empty)
 					{
-						string sPK = DbDatabase.DBPath + @"\" + oTable.TableName + "_" + oTable.GUID.ToString() + ".mdb";
+						string sPK = @"\Centerpoint\" + DbDatabase.DBPath + @"\" + oTable.TableName + "_" + oTable.GUID.ToString() + ".mdb";
 						// Each table with a GUID must also be valid at its new version. The loop
 						// stops at the first invalid entry.
 						cacheValidForBasePk &= CheckCacheForVersionedFile(sPK, oTable.NewVersion.ToString(), ref validationErrorMsgs);
