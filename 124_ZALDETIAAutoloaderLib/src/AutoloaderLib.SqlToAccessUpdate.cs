@@ -879,6 +879,8 @@ namespace ZALDETIA.AutoloaderLib
         public static VersionsSetList GetCenterpointDatabaseSchemaUpdateInformation(out bool SuccessfullyReadDBSchemaUpdaterXML, string CenterpointDBLocation, string DBSchemaUpdaterXMLFilePath, LogUtility oLogUtil)
         {
             VersionsSetList newLocalCenterpointDBSchemaInfo = ReadHighestVersionFromDBSchemaUpdaterXML(out SuccessfullyReadDBSchemaUpdaterXML, DBSchemaUpdaterXMLFilePath);
+            if (newLocalCenterpointDBSchemaInfo == null)
+                return null;
             VersionsSetList existingLocalCenterpointDBSchemaInfo = GetLocalCenterpointDatabaseSchemaVersions(newLocalCenterpointDBSchemaInfo, CenterpointDBLocation, oLogUtil, string.Empty);
 
             return existingLocalCenterpointDBSchemaInfo;

@@ -104,9 +104,11 @@ namespace ZALDETIA.AutoloaderLib
         //</summary>
         public static VersionsSetList GetCenterpointDatabaseSchemaUpdateInformation(out bool SuccessfullyReadDBSchemaUpdaterXML, string CenterpointDBLocation, string DBSchemaUpdaterXMLFilePath, LogUtility oLogUtil)
         {
-            // A null list from an unreadable XML file is passed on to
-            // GetLocalCenterpointDatabaseSchemaVersions as it stands.
+            // A null list from an unreadable XML file is returned as null without reading the
+            // local database.
             VersionsSetList XMLVersions = ReadHighestVersionFromDBSchemaUpdaterXML(out SuccessfullyReadDBSchemaUpdaterXML, DBSchemaUpdaterXMLFilePath);
+            if (XMLVersions == null)
+                return null;
             return GetLocalCenterpointDatabaseSchemaVersions(XMLVersions, CenterpointDBLocation, oLogUtil);
         }
 
