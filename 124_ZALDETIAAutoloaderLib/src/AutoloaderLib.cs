@@ -793,10 +793,18 @@ namespace ZALDETIA.AutoloaderLib
 
         public bool CopyFilesFromCache(string SourcePath, string DestPath, List<string> FoldersToSkip)
         {
+            if (m_oDataAccessModule == null)
+            {
+                InitDataAccessModule();
+            }
             return m_oDataAccessModule.CopyFilesFromCache(SourcePath, DestPath, FoldersToSkip);
         }
         public bool CopyFilesToCache(string SourcePath, string DestPath, List<string> FoldersToSkip)
         {
+            if (m_oDataAccessModule == null)
+            {
+                InitDataAccessModule();
+            }
             return m_oDataAccessModule.CopyFilesToCache(SourcePath, DestPath, FoldersToSkip);
         }
 
