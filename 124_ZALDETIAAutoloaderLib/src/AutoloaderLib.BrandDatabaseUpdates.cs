@@ -424,9 +424,9 @@ namespace ZALDETIA.AutoloaderLib
             }
             catch (System.IO.IOException e) //a directory that is not empty is ignored
             {
-                // Only this exact message text is swallowed; any other IOException propagates to
-                // the caller rather than returning false.
-                if (e.Message != "The directory is not empty.\r\n")
+                // Only the "directory is not empty" error code is swallowed, whatever the message
+                // language; any other IOException propagates to the caller rather than returning false.
+                if ((System.Runtime.InteropServices.Marshal.GetHRForException(e) & 0xFFFF) != 145)
                     throw;
             }
             catch

@@ -775,10 +775,10 @@ namespace ZALDETIA.AutoloaderLib
             {
                 // Only the "directory is not empty" IOException is swallowed. That case arises
                 // when a skipped subdirectory was kept, so the parent cannot be removed. The check
-                // compares the message text, so it depends on the English system message with its
-                // trailing CRLF. Any other IOException is rethrown to the caller rather than
-                // turned into a false result.
-                if (ioex.Message != "The directory is not empty.\r\n")
+                // compares the Win32 error code carried by the exception, so it does not depend on
+                // the message language or wording. Any other IOException is rethrown to the caller
+                // rather than turned into a false result.
+                if ((System.Runtime.InteropServices.Marshal.GetHRForException(ioex) & 0xFFFF) != 145)
                 {
                     throw;
                 }
