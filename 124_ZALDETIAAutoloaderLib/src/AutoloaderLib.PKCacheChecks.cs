@@ -195,7 +195,7 @@ namespace ZALDETIA.AutoloaderLib
                     // In this method the sense is reversed. A PK already on the machine, or a
                     // forced check, marks this version out of date and goes no further. Here,
                     // "true" from the validators means the cache was found valid.
-                    if (IsPKExist(ConfiguratorPath, PKVersion, brandVersions, out missingBrands, pkBrandsAvailable) || CheckCacheEvenIfPresentOnLocalMachine)
+                    if (IsPKExist(ConfiguratorPath, iCurrentPK, brandVersions, out missingBrands, pkBrandsAvailable) || CheckCacheEvenIfPresentOnLocalMachine)
                     {
                         cacheOutOfDate = true;
                     }

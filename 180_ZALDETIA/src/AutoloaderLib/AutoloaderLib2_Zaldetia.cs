@@ -208,7 +208,7 @@ namespace ZALDETIA.AutoloaderLib
                         // The cache is validated only when the PK is not found locally and the
                         // caller did not set the flag. Otherwise this PK is passed over with
                         // bRetVal still true.
-                        if (!IsPKExist(ConfiguratorPath, PKVersion, lstBrandVersions, out isTSPresentOnLocal, lstDependentBrands)
+                        if (!IsPKExist(ConfiguratorPath, tmpPKVersion, lstBrandVersions, out isTSPresentOnLocal, lstDependentBrands)
                              && !CheckCacheEvenIfPresentOnLocalMachine)
                         {
                             int iFileChunkCount = 0;
@@ -262,7 +262,7 @@ namespace ZALDETIA.AutoloaderLib
                                         if (oFileChunks != null)
                                         {
                                             iFileChunkCount = oFileChunks.Count;
-                                            System.Xml.XmlNode oFileChunkNameNode = oFileChunks[0].Attributes.GetNamedItem("name");
+                                            System.Xml.XmlNode oFileChunkNameNode = oFileChunks.Count > 0 ? oFileChunks[0].Attributes.GetNamedItem("name") : null;
                                             if (oFileChunkNameNode != null)
                                                 sFileChunkName = oFileChunkNameNode.Value;
                                         }
@@ -291,7 +291,7 @@ namespace ZALDETIA.AutoloaderLib
 
                                         System.Collections.Generic.List<string> invalidCacheReasons = new System.Collections.Generic.List<string>();
                                         //Validate the cache directory. (check the file count, total file chunk size, and make sure the file names are correct)
-                                        bInvalidCache = (m_oDataAccessModule.IsCacheDataValid(sLocalCachePath, sFileChunkName, iFileChunkCount, sFileName, new Int64?(), ref invalidCacheReasons) == ZALDETIA.Autoloader.AutoloaderCacheCode.eSuccess) ? false : true;
+                                        bInvalidCache |= (m_oDataAccessModule.IsCacheDataValid(sLocalCachePath, sFileChunkName, iFileChunkCount, sFileName, new Int64?(), ref invalidCacheReasons) == ZALDETIA.Autoloader.AutoloaderCacheCode.eSuccess) ? false : true;
                                     }
                                 }
                             }
@@ -366,7 +366,7 @@ namespace ZALDETIA.AutoloaderLib
 
                         // A PK that is present locally, or any PK when the flag is set, counts as
                         // satisfied and is not validated.
-                        if (IsPKExist(ConfiguratorPath, PKVersion, lstBrandVersions, out isTSPresentOnLocal, lstDependentBrands)
+                        if (IsPKExist(ConfiguratorPath, tmpPKVersion, lstBrandVersions, out isTSPresentOnLocal, lstDependentBrands)
                              || CheckCacheEvenIfPresentOnLocalMachine)
                         {
                             //if the PK is present on local, then do not validate the cache
@@ -759,7 +759,7 @@ namespace ZALDETIA.AutoloaderLib
                     if (oFileChunks != null)
                     {
                         iFileChunkCount = oFileChunks.Count;
-                        System.Xml.XmlNode oFileChunkNameNode = oFileChunks[0].Attributes.GetNamedItem("name");
+                        System.Xml.XmlNode oFileChunkNameNode = oFileChunks.Count > 0 ? oFileChunks[0].Attributes.GetNamedItem("name") : null;
                         if (oFileChunkNameNode != null)
                             CacheFileFormat = oFileChunkNameNode.Value;
 
