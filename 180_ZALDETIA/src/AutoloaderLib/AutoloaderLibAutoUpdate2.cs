@@ -953,7 +953,7 @@ namespace ZALDETIA.AutoloaderLib
             AutoloaderReturnCode rc = m_oDataAccessModule.GetPKVersion2(ref strVersionsXML, versionID, this.UpdateServer, this.SessionID);
             if (rc == AutoloaderReturnCode.Success)
             {
-                ParseVersionsXML(strVersionsXML, ref versionID, ref workingPath, ref nLocalDataAccessType, ref nPKType, ref nIncrementalPKType,  ref this.ConfiguratorID, ref configuratorVersion, ref pkVersion, ref nCompiledDLLType);
+                ParseVersionsXML(strVersionsXML, ref versionID, ref workingPath, ref nLocalDataAccessType, ref nPKType, ref nIncrementalPKType,  ref configuratorID, ref configuratorVersion, ref pkVersion, ref nCompiledDLLType);
             }
             else
             {
