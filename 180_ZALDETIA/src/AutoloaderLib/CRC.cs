@@ -117,16 +117,16 @@ namespace ZALDETIA.AutoloaderLib
                 // try to read "ChunkSize" bytes from the starting position "i"
                 b = new byte[ChunkSize];
                 fs.Read(b, 0, ChunkSize); //Returns bytes actually read
-                s = Encoding.ASCII.GetString(b, 0, b.Length);
+                s = Encoding.GetEncoding(28591).GetString(b, 0, b.Length);
 
-                _crcDefault = long.Parse(this.CRCString(s, _crcDefault));
+                _crcDefault = long.Parse(this.CRCString(s, _crcDefault)) ^ crc_xorot;
 
                 fs.Close();
                 fs = null;
                 i += ChunkSize;
             }
 
-            return _crcDefault.ToString();
+            return (_crcDefault ^ crc_xorot).ToString();
         }
 
         /// <summary>
@@ -140,12 +140,12 @@ namespace ZALDETIA.AutoloaderLib
             FileInfo FI = new FileInfo(file);
             FileStream fs = FI.OpenRead();
 
-            StreamReader r = new StreamReader(fs);
+            StreamReader r = new StreamReader(fs, Encoding.GetEncoding(28591), false);
             char[] chars = new char[fs.Length];
 
-            r.ReadBlock(chars, 0, (int)fs.Length);
+            int n = r.ReadBlock(chars, 0, (int)fs.Length);
             fs.Close();
-            return new string(chars);
+            return new string(chars, 0, n);
 
         }
 
