@@ -196,7 +196,7 @@ namespace ZALDETIA.AutoloaderLib
         {
             byte[] byteArray = null;
 
-            FileStream fs = new FileStream(FileAndPath, FileMode.Open);
+            FileStream fs = new FileStream(FileAndPath, FileMode.Open, FileAccess.Read);
 
             BinaryReader br = new BinaryReader(fs);
 

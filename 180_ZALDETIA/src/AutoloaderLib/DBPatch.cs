@@ -54,6 +54,8 @@ namespace ZALDETIA.AutoloaderLib
         {
             IDbConnection conn = DBFactory.GetConnection(m_ProviderType, DBFactory.GetConnectionString(m_ProviderType, m_sFileName, GetLocalDBPassword(m_sFileName)));
             conn.Open();
+            try
+            {
 
             foreach (string sFile in m_sFiles)
             {
@@ -129,7 +131,11 @@ namespace ZALDETIA.AutoloaderLib
                     }
                 }
             }
-            conn.Close();
+            }
+            finally
+            {
+                conn.Close();
+            }
 
             return true;
         }
@@ -142,7 +148,7 @@ namespace ZALDETIA.AutoloaderLib
 
             // Reads the whole patch file into memory. FileMode.Open throws if the file does not
             // exist.
-            FileStream oFile = new FileStream(FileAndPath, FileMode.Open);
+            FileStream oFile = new FileStream(FileAndPath, FileMode.Open, FileAccess.Read);
             BinaryReader oReader = new BinaryReader(oFile);
 
             oFileContents = new byte[oFile.Length];
