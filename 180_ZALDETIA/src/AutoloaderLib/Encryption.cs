@@ -17,10 +17,8 @@ namespace ZALDETIA.AutoloaderLib
             char[] cArray = Data.ToCharArray();
             MemoryStream oMemStream = new MemoryStream();
             CryptoStream oCryptStream = new CryptoStream(oMemStream, tdProvider.CreateEncryptor(m_EncryptionKey, m_EncryptionIV), CryptoStreamMode.Write);
-            for (int i = 0; i < Data.Length; i++)
-            {
-                oCryptStream.WriteByte(Convert.ToByte(cArray[i]));
-            }
+            byte[] dataBytes = Encoding.UTF8.GetBytes(Data);
+            oCryptStream.Write(dataBytes, 0, dataBytes.Length);
 
             oCryptStream.FlushFinalBlock();
             oMemStream.Flush();
