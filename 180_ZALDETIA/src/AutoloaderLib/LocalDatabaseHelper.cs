@@ -178,8 +178,8 @@ namespace ZALDETIA.AutoloaderLib
         }
 
         /// <summary>
-        /// With a key, the value is first decrypted with the SQLToAccess key, and that text is then
-        /// decrypted again with the caller's key.
+        /// With a key, the value is first decrypted with the caller's key, and that text is then
+        /// decrypted again with the SQLToAccess key.
         /// </summary>
         public static string DecryptSQLToAccessPassword(string Password, string Key)
         {
@@ -187,7 +187,7 @@ namespace ZALDETIA.AutoloaderLib
             {
                 return LocalDatabaseHelper.DecryptToString(Password, DBPwdTypes.SQLToAccess);
             }
-            else return LocalDatabaseHelper.DecryptToString(LocalDatabaseHelper.DecryptToString(Password, DBPwdTypes.SQLToAccess), Key);
+            else return LocalDatabaseHelper.DecryptToString(LocalDatabaseHelper.DecryptToString(Password, Key), DBPwdTypes.SQLToAccess);
         }
 
         public static string EncryptSQLToAccessPassword(string Password)
@@ -197,7 +197,7 @@ namespace ZALDETIA.AutoloaderLib
 
         /// <summary>
         /// With a key, the password is encrypted with the SQLToAccess key first and then with the
-        /// caller's key; DecryptSQLToAccessPassword(string, string) reverses the layers in its own
+        /// caller's key; DecryptSQLToAccessPassword(string, string) peels them off in the opposite
         /// order.
         /// </summary>
         public static string EncryptSQLToAccessPassword(string Password, string Key)
