@@ -36,11 +36,11 @@ namespace ZALDETIA.Autoloader
                 if (sTimeStamp == null || sTimeStamp.Length == 0)
                     return;
 
-                // The first line must start with "[" and hold a "]"; without a "]" IndexOf gives
-                // -1 and Substring throws outside the try, so the constructor fails.
-                string sError = sTimeStamp.Substring(1, sTimeStamp.IndexOf("]") - 1);
                 try
                 {
+                    // The first line must start with "[" and hold a "]"; without a "]" IndexOf
+                    // gives -1, Substring throws and the age check is skipped.
+                    string sError = sTimeStamp.Substring(1, sTimeStamp.IndexOf("]") - 1);
                     DateTime dtLog = DateTime.Parse(sError);
                     DateTime dtLogPlusWeek = dtLog.AddDays(7);
 

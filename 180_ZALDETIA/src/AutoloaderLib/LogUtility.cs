@@ -60,12 +60,11 @@ namespace ZALDETIA.AutoloaderLib
                     return;
                 }
 
-                // Takes the text between the leading "[" and the first "]", which is the format
-                // PostMessage writes.
-                string sDateTime = sLog.Substring(1, sLog.IndexOf("]") - 1);
-
                 try
                 {
+                    // Takes the text between the leading "[" and the first "]", which is the format
+                    // PostMessage writes.
+                    string sDateTime = sLog.Substring(1, sLog.IndexOf("]") - 1);
                     DateTime dLogDateTime = DateTime.Parse(sDateTime);
                     DateTime dLogAgeDateTime = dLogDateTime.AddDays(7);
 
@@ -74,7 +73,7 @@ namespace ZALDETIA.AutoloaderLib
                         FileInfo oFileInfo = new FileInfo(sFullLogFilePath);
                         // Every "log" in the full path is replaced, including any in folder names,
                         // not only in the extension.
-                        string sNewName = sFullLogFilePath.Replace("log", "bak");
+                        string sNewName = sFullLogFilePath.Contains("log") ? sFullLogFilePath.Replace("log", "bak") : sFullLogFilePath + ".bak";
 
                         if (File.Exists(sNewName))
                         {
