@@ -205,7 +205,7 @@ namespace ZALDETIA.AutoloaderLib
 			if (m_nTotalFileKB < 0)	//protect against negative total file size
 				m_nTotalFileKB = m_nTotalFileKB * (-1);
 
-			m_nEstTimeLeft = (int)(m_nTotalFileKB / transferRate);
+			m_nEstTimeLeft = (transferRate > 0) ? (int)(m_nTotalFileKB / transferRate) : 0;
 			UpdateEstTimeLeft();
 		}
 
@@ -364,6 +364,7 @@ namespace ZALDETIA.AutoloaderLib
 			//begin the xml serialization 
 			xmlOut.WriteStartElement("MachineManagement");
 			xmlOut.WriteAttributeString("Version", SerializationVersion.ToString());
+			xmlOut.WriteAttributeString("CultureInfo", System.Globalization.CultureInfo.CurrentCulture.Name);
 
 			xmlOut.WriteStartElement("machines", null);
 			for (int i=0; i < alMachines.Count; i++){
