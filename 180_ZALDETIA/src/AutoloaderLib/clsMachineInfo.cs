@@ -197,7 +197,7 @@ namespace ZALDETIA.AutoloaderLib
                 m_sOSName = m_sOSName.Substring(0, m_sOSName.IndexOf("|"));
                 m_sOSBuild = enumerator.Current.Properties["BuildNumber"].Value.ToString();
                 m_sOSVersion = enumerator.Current.Properties["Version"].Value.ToString();
-                m_sOSServicePackVersion = enumerator.Current.Properties["CSDVersion"].Value.ToString();
+                m_sOSServicePackVersion = Convert.ToString(enumerator.Current.Properties["CSDVersion"].Value);
                 m_sOSManufacturer = enumerator.Current.Properties["Manufacturer"].Value.ToString();
                 m_sOSLocale = enumerator.Current.Properties["Locale"].Value.ToString();
                 Enum OSLanguage = OSLanguageType.English;
@@ -468,7 +468,7 @@ namespace ZALDETIA.AutoloaderLib
                     DotNetFramework dotNetVersion = (DotNetFramework)(m_alDotNetVersions[i]);
                     xmlWriter.WriteStartElement("dotnetversion");
                     xmlWriter.WriteStartElement("version");
-                    xmlWriter.WriteAttributeString("Value", ((int)dotNetVersion.DotNetVersion).ToString());
+                    xmlWriter.WriteAttributeString("Value", dotNetVersion.DotNetVersion.ToString(CultureInfo.InvariantCulture));
                     xmlWriter.WriteEndElement();
                     xmlWriter.WriteStartElement("name");
                     xmlWriter.WriteAttributeString("Value", dotNetVersion.Name);
