@@ -71,14 +71,14 @@ namespace ZALDETIA.AutoloaderLib
                             bool autoloaderFileToProcess = false;
                             bool paradigmFileToProcess = false;
                             bool configuratorFileToProcess = false;
+                            List<string> loadedFiles = new List<string>();
 
                             //autoloader
                             if (File.Exists(subDirectory.FullName + "\\AutoloaderPerformanceData_" + suffix))
                             {
                                 autoloaderPerformanceData.LoadFromFile(subDirectory.FullName + "\\AutoloaderPerformanceData_" + suffix);
                                 autoloaderFileToProcess = true;
-                                filesProcessed.Add(subDirectory.FullName + "\\AutoloaderPerformanceData_" + suffix);
-                                m_iFilesProcessedCount++;
+                                loadedFiles.Add(subDirectory.FullName + "\\AutoloaderPerformanceData_" + suffix);
                             }
 
                             //paradigm
@@ -86,8 +86,7 @@ namespace ZALDETIA.AutoloaderLib
                             {
                                 paradigmPerformanceData.LoadFromFile(subDirectory.FullName + "\\ParadigmPlusPerformanceData_" + suffix);
                                 paradigmFileToProcess = true;
-                                filesProcessed.Add(subDirectory.FullName + "\\ParadigmPlusPerformanceData_" + suffix);
-                                m_iFilesProcessedCount++;
+                                loadedFiles.Add(subDirectory.FullName + "\\ParadigmPlusPerformanceData_" + suffix);
                             }
 
 
@@ -96,8 +95,7 @@ namespace ZALDETIA.AutoloaderLib
                             {
                                 configuratorPerformanceData.LoadFromFile(subDirectory.FullName + "\\ConfiguratorPerformanceData_" + suffix);
                                 configuratorFileToProcess = true;
-                                filesProcessed.Add(subDirectory.FullName + "\\ConfiguratorPerformanceData_" + suffix);
-                                m_iFilesProcessedCount++;
+                                loadedFiles.Add(subDirectory.FullName + "\\ConfiguratorPerformanceData_" + suffix);
                             }
 
 
@@ -112,10 +110,12 @@ namespace ZALDETIA.AutoloaderLib
                                 performanceDataItem.ParadigmPerformanceData = paradigmPerformanceData;
                                 performanceDataItem.ConfiguratorPerformanceData = configuratorPerformanceData;
                                 // The folder name must be a GUID. If it is not, the exception is
-                                // caught and no item is added, but its files are already in the
-                                // processed list and will be deleted.
+                                // caught and no item is added, and its files stay out of the
+                                // processed list, so they are not deleted.
                                 performanceDataItem.UserID = new Guid(subDirectory.Name);
                                 performanceData.Add(performanceDataItem);
+                                filesProcessed.AddRange(loadedFiles);
+                                m_iFilesProcessedCount += loadedFiles.Count;
                             }                            
                         }
                     }                

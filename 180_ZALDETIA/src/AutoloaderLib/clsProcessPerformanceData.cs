@@ -20,6 +20,7 @@ namespace ZALDETIA.AutoloaderLib
         private string m_sErrorInfo;
         private int m_iFilesProcessedCount;
         private List<string> m_oFilesProcessedList;
+        private bool m_bSendFailed = false;
 
         private Guid m_gParadigmGuid;
         private string m_sApplicationName;
@@ -56,29 +57,27 @@ namespace ZALDETIA.AutoloaderLib
                         bool bLoaded_APD = false;
                         bool bLoaded_PPD = false;
                         bool bLoaded_CPD = false;
+                        List<string> loadedFiles = new List<string>();
 
                         if (File.Exists(subDirectory.FullName + "\\AutoloaderPerformanceData_" + dateString))
                         {
                             apd.LoadFromFile(subDirectory.FullName + "\\AutoloaderPerformanceData_" + dateString);
                             bLoaded_APD = true;
-                            filesProcessed.Add(subDirectory.FullName + "\\AutoloaderPerformanceData_" + dateString);
-                            m_iFilesProcessedCount++;
+                            loadedFiles.Add(subDirectory.FullName + "\\AutoloaderPerformanceData_" + dateString);
                         }
 
                         if (File.Exists(subDirectory.FullName + "\\ParadigmPlusPerformanceData_" + dateString))
                         {
                             ppd.LoadFromFile(subDirectory.FullName + "\\ParadigmPlusPerformanceData_" + dateString);
                             bLoaded_PPD = true;
-                            filesProcessed.Add(subDirectory.FullName + "\\ParadigmPlusPerformanceData_" + dateString);
-                            m_iFilesProcessedCount++;
+                            loadedFiles.Add(subDirectory.FullName + "\\ParadigmPlusPerformanceData_" + dateString);
                         }
 
                         if (File.Exists(subDirectory.FullName + "\\ConfiguratorPerformanceData_" + dateString))
                         {
                             cpd.LoadFromFile(subDirectory.FullName + "\\ConfiguratorPerformanceData_" + dateString);
                             bLoaded_CPD = true;
-                            filesProcessed.Add(subDirectory.FullName + "\\ConfiguratorPerformanceData_" + dateString);
-                            m_iFilesProcessedCount++;
+                            loadedFiles.Add(subDirectory.FullName + "\\ConfiguratorPerformanceData_" + dateString);
                         }
 
                         if (bLoaded_APD || bLoaded_PPD || bLoaded_CPD)
@@ -93,6 +92,8 @@ namespace ZALDETIA.AutoloaderLib
                             data.ConfiguratorPerformanceData = cpd;
                             data.UserID = new Guid(subDirectory.Name);
                             performanceData.Add(data);
+                            filesProcessed.AddRange(loadedFiles);
+                            m_iFilesProcessedCount += loadedFiles.Count;
                         }
                     }
                 }
@@ -138,6 +139,11 @@ namespace ZALDETIA.AutoloaderLib
                     if (performanceData.Count > 0)
                     {
                         SendPerformanceData(performanceData);
+                        if (m_bSendFailed)
+                        {
+                            m_oFilesProcessedList.Clear();
+                            return;
+                        }
                     }
 
                     //Delete the files that we've processed
@@ -164,6 +170,7 @@ namespace ZALDETIA.AutoloaderLib
 
             try
             {
+                m_bSendFailed = false;
                 serialized = PDL.GetSerialization();
 
                 BaseCampEncryption oEncryptor = new BaseCampEncryption();
@@ -179,6 +186,7 @@ namespace ZALDETIA.AutoloaderLib
             }
             catch (Exception ex)
             {
+                m_bSendFailed = true;
                 SetErrorInfo(ex);
             }
         }
