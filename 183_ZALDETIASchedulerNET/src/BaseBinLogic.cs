@@ -21,6 +21,7 @@ namespace ZALDETIA.SchedulerNET
 		private int m_nBinCounter;
 		private int m_nCartCounter;
 		private int m_nMaxBinNumber;
+		private int m_nStartingBinNumber;
         private string m_sCalnovioConnection;
 
         private SchedulerConfiguration m_oConfig;
@@ -55,13 +56,14 @@ namespace ZALDETIA.SchedulerNET
 		}
 
         /// <summary>
-        /// This overload leaves m_oConfig unset, so when a cart fills, ResetBinNumber in
-        /// CreateBinsPMS reads a null configuration.
+        /// This overload leaves m_oConfig unset, so ResetBinNumber in CreateBinsPMS falls back
+        /// to the starting bin number given here.
         /// </summary>
         public void Initialize(string calnovioConnection, int binsPerCart, int startingBinNumber, int startingCartNumber, BaseDataAccess oDataAccess)
         {
             m_nMaxBinNumber = binsPerCart;
             m_nBinCounter = startingBinNumber;
+            m_nStartingBinNumber = startingBinNumber;
             m_nCartCounter = startingCartNumber;
 
             m_sCalnovioConnection = calnovioConnection;
@@ -90,6 +92,7 @@ namespace ZALDETIA.SchedulerNET
 				// Claims a cart number before any item is binned, so the counter advances once per
 				// call even if the loop ends early.
 				string currentCartNumber = GetNextCart();
+				ResetBinNumber();
 				string currentBinNumber = "";
 				for (int i=0; i < viewItems.Count; i++)
 				{	
@@ -264,9 +267,9 @@ namespace ZALDETIA.SchedulerNET
 
 		private void ResetBinNumber()
 		{
-			// Bins restart at the configured starting number for each new cart, not at the number
-			// passed to the second Initialize overload.
-			m_nBinCounter = m_oConfig.StartingBinNumber;
+			// Bins restart at the configured starting number for each new cart, or at the number
+			// passed to the second Initialize overload when no configuration is set.
+			m_nBinCounter = m_oConfig != null ? m_oConfig.StartingBinNumber : m_nStartingBinNumber;
 		}
 		#endregion
 	}
