@@ -1,5 +1,6 @@
 using System;
 using System.Text;
+using System.Net;
 using System.Windows.Forms;
 using System.Collections.Generic;
 using WeltaRiaEditor.PKScriptGenerator;
@@ -97,7 +98,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                     sb.Append("<H4>" + "Description" + "</H4>");
                     sb.Append("</td>");
                     sb.Append("<td valign=\"top\">");
-                    sb.Append("<text>" + oRule.Description + "</text>");
+                    sb.Append("<text>" + WebUtility.HtmlEncode(oRule.Description) + "</text>");
                     sb.Append("</td>");
                     sb.Append("</tr>");
 

@@ -553,9 +553,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                 sb.Append("<tr style='display:NONE' id='tbl" + sTempID + "rule" + oCurrentRule.ID.ToString() + "id' bgcolor=" + sCurrentColor + " valign=top cellspacing=2><td class=\"ID\">");
                 sb.Append(oCurrentRule.ID.ToString());
                 sb.Append("</td><td class=\"Description\">");
-                // The description is inserted as raw HTML, so markup in a description renders as
-                // markup.
-                sb.Append(oCurrentRule.Description);
+                // The description is HTML-encoded, so markup in a description shows as text.
+                sb.Append(System.Net.WebUtility.HtmlEncode(oCurrentRule.Description));
                 sb.Append("</td><td class=\"Errors\">");
                 if (BadCurrentRules.ContainsKey(oCurrentRule.ID))
                 {
