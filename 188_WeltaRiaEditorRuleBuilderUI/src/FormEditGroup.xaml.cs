@@ -23,6 +23,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             // an ImageSource, not a System.Drawing image.
             Stream StrIcon = new MemoryStream();
             Properties.Resources.PPIcon.Save(StrIcon, System.Drawing.Imaging.ImageFormat.Png);
+            StrIcon.Position = 0;
             PngBitmapDecoder PngIconDec = new PngBitmapDecoder(StrIcon, BitmapCreateOptions.PreservePixelFormat, BitmapCacheOption.Default);
             Icon = PngIconDec.Frames[0];
         }
