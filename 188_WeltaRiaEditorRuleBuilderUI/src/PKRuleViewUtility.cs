@@ -132,6 +132,10 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             __QuestionList.LoadFromDB(ConnectionString, Type, false);
             
             SqlConnection __SQLConn = new SqlConnection(ConnectionString);
+            SqlCommand __SQLCommand = null;
+            SqlDataReader __Reader = null;
+            try
+            {
             __SQLConn.Open();
 
             // TOP 4 with descending RuleOrder means the requested rule comes first (its order is
@@ -189,8 +193,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             // for rejecting non-BOM types.
             __SQLOrder = "ORDER BY SimpleRules.RuleOrder DESC ";
             string __SQLQuery = __SQLSelect + __SQLFrom + __SQLWhere + __SQLOrder;
-            SqlCommand __SQLCommand = new SqlCommand(__SQLQuery, __SQLConn);
-            SqlDataReader __Reader = __SQLCommand.ExecuteReader();
+            __SQLCommand = new SqlCommand(__SQLQuery, __SQLConn);
+            __Reader = __SQLCommand.ExecuteReader();
             BOMRule __PrimaryRule = null;
                                     
             // With no matching row, the primary rule stays null and is returned as such.
@@ -218,12 +222,21 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                 __PrimaryRule.AndedRules = __AndedRules;
             }
 
-            // The reader has to be closed before its connection. Both are closed only on the
-            // normal path, so an exception above leaves them open.
+            // The reader has to be closed before its connection. On any exception above, the
+            // finally block below disposes them.
             __Reader.Close();
             __SQLConn.Close();
             
             return __PrimaryRule;
+            }
+            finally
+            {
+                if (__Reader != null)
+                    __Reader.Dispose();
+                if (__SQLCommand != null)
+                    __SQLCommand.Dispose();
+                __SQLConn.Dispose();
+            }
         }
         #endregion
 
