@@ -94,10 +94,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI
         private System.Collections.IEnumerator oIE;
         public override System.Collections.IEnumerator GetEnumerator()
         {
-			// The enumerator is made once over m_lGroupedRules and then reused, so later calls get
-			// it already advanced.
-			if(this.oIE == null)
-				oIE = this.m_lGroupedRules.GetEnumerator();
+			// A fresh enumerator is made over m_lGroupedRules on every call, so each enumeration
+			// starts at the beginning.
+			oIE = this.m_lGroupedRules.GetEnumerator();
 			return oIE;
         }
 
@@ -601,7 +600,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                 sql = sql.Substring(0, sql.Length - 1);
             sql += " WHERE ID = @GroupID ";
             SqlCommand C = new SqlCommand(sql, conn);
-            C.Parameters.AddWithValue("GroupName", e.NewName);
+            C.Parameters.AddWithValue("GroupName", (object)e.NewName ?? DBNull.Value);
             C.Parameters.AddWithValue("ParentGroupID", e.NewParentGroupID);
             C.Parameters.AddWithValue("GroupID", e.GroupID);
             C.ExecuteNonQuery();
