@@ -192,7 +192,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                         // there are none, so we just insert
                         if (r.ChildRules.Count == 0)
                         {
-                            r.Order = n.Order;
+                            r.Order = Math.Min(r.Order, n.Order);
                             r.ChildRules.Add(n);
                         }
                         else
@@ -203,7 +203,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                                 // we have at least one, compare
                                 if (r.ChildRules[i].Order > n.Order)
                                 {
-                                    r.Order = n.Order;
+                                    r.Order = Math.Min(r.Order, n.Order);
                                     r.ChildRules.Insert(i, n);
                                     bNeedToInsert = true;
                                     break;

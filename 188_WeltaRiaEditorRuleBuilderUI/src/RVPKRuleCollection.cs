@@ -230,7 +230,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             
             SqlCommand UpdateGroup = new SqlCommand(UpdateQuery, DbConnection);
             // Both parameters are always added, even when the SQL does not use them.
-            UpdateGroup.Parameters.AddWithValue("GroupName", e.NewName);
+            UpdateGroup.Parameters.AddWithValue("GroupName", (object)e.NewName ?? DBNull.Value);
             UpdateGroup.Parameters.AddWithValue("ParentGroupID", e.NewParentGroupID);
             UpdateGroup.Parameters.AddWithValue("GroupID", e.GroupID);
             UpdateGroup.ExecuteNonQuery();
@@ -414,7 +414,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                         // existing child.
                         if (group.ChildRules.Count == 0)
                         {
-                            group.Order = grp.Order;
+                            group.Order = Math.Min(group.Order, grp.Order);
                             group.ChildRules.Add(grp);
                         }
                         else
@@ -424,7 +424,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                             {
                                 if (group.ChildRules[i].Order > grp.Order)
                                 {
-                                    group.Order = grp.Order;
+                                    group.Order = Math.Min(group.Order, grp.Order);
                                     group.ChildRules.Insert(i, grp);
                                     bAdded = true;
                                     break;
