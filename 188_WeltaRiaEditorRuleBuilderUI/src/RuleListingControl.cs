@@ -504,7 +504,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
 
                 // A new guid is taken whenever the previous group key does not equal this rule's
                 // ID with the current guid.
-                if (sCurrentTargetName != sTempID + " : " + sTableGuid.ToString())
+                if (sCurrentTableID != sTempID + " : " + sTableGuid.ToString())
                 {
                     System.Guid oGuid = System.Guid.NewGuid();
                     sTableGuid = oGuid.ToString();
@@ -513,7 +513,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                 // From here on, sTempID is the full group key "<targetID> : <guid>", and it is
                 // used in every element ID.
                 sTempID = sTempID + " : " + sTableGuid.ToString();
-                if (sCurrentTargetName != sTempID)
+                if (sCurrentTableID != sTempID)
                 {
                     iVisibleTableCount++;
 
@@ -1322,6 +1322,15 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             switch (ProcessName)
             {
                 case "Reload Current Rules":
+                    if (m_lPendingRules != null)
+                    {
+                        CurrentRules.Clear();
+                        BadCurrentRules.Clear();
+                        foreach (SimpleRule oRule in m_lPendingRules) CurrentRules.Add(oRule);
+                        foreach (KeyValuePair<int, String> oPair in m_dPendingBadRules) BadCurrentRules.Add(oPair.Key, oPair.Value);
+                        m_lPendingRules = null;
+                        m_dPendingBadRules = null;
+                    }
                     UpdateRuleListing();
 
                     cbxRuleType.Enabled = true;
@@ -1396,6 +1405,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI
         }
 
         private int m_iScrollPosition = 0;
+        private List<SimpleRule> m_lPendingRules;
+        private Dictionary<int, String> m_dPendingBadRules;
         #endregion
         private void cbxRuleType_SelectedIndexChanged(object sender, EventArgs e)
         {
@@ -1564,6 +1575,15 @@ namespace WeltaRiaEditor.RuleBuilder.UI
 
                 ProcessDelegate.BeginInvoke(UserData, result =>
                 {
+                    try
+                    {
+                        ProcessDelegate.EndInvoke(result);
+                    }
+                    catch (Exception ex)
+                    {
+                        if (Created)
+                            BeginInvoke(new Action(() => MessageBox.Show(this, ex.Message + "\r\n\r\n" + ex.StackTrace, ProcessName + " Error")));
+                    }
                     if (Created)
                         BeginInvoke(new AsyncVoidMethodCall<String>(OnAsyncProcessCompleted), new Object[] { ProcessName });
                 }, null);
@@ -1573,8 +1593,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI
         }
 
         /// <summary>
-        /// Runs on the worker thread. It clears and refills CurrentRules and BadCurrentRules, which
-        /// the UI reads only after completion. A rule type of 0 leaves both lists empty.
+        /// Runs on the worker thread. It fills new lists that completion copies into CurrentRules
+        /// and BadCurrentRules on the UI thread. A rule type of 0 leaves both lists empty.
         /// </summary>
         private void AsyncReloadCurrentRulesFromCurrentType(Object[] SourceParams)
         {
@@ -1582,8 +1602,10 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             int iCurrentPriceBookID = (int)SourceParams[1];
             int iCurrentParametricID = (int)SourceParams[2];
 
-            CurrentRules.Clear();
-            BadCurrentRules.Clear();
+            List<SimpleRule> oLoadedRules = new List<SimpleRule>();
+            Dictionary<int, String> oLoadedBadRules = new Dictionary<int, String>();
+            m_lPendingRules = oLoadedRules;
+            m_dPendingBadRules = oLoadedBadRules;
             this.OnAsyncProgressUpdated(new Object[] { ProgressBarStyle.Marquee, 0 });
             if (oCurrentType != 0)
             {
@@ -1630,7 +1652,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                 foreach (SimpleRule oRule in oRuleList)
                 {
                     CoreRoutines.ValidateRule(oRule);
-                    CurrentRules.Add(oRule);
+                    oLoadedRules.Add(oRule);
                     string[] sErrors;
                     if (!CoreRoutines.IsRuleValid(oRule, out sErrors))
                     {
@@ -1642,7 +1664,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                             sErrorStatement += sErrors[iError];
                         }
                         // Keyed by rule ID. A second rule with the same ID would make Add throw.
-                        BadCurrentRules.Add(oRule.ID, sErrorStatement);
+                        oLoadedBadRules.Add(oRule.ID, sErrorStatement);
                     }
                 }
             }
