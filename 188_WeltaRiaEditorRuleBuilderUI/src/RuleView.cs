@@ -441,6 +441,16 @@ namespace WeltaRiaEditor.RuleBuilder.UI
         {
             RuleView oRV = d as RuleView;
 
+            ARuleCollection oOldCollection = e.OldValue as ARuleCollection;
+            if (oOldCollection != null)
+            {
+                oRV.ItemsMoved -= new ItemsMovedHandler(oOldCollection.RuleView_ItemsMoved);
+                oRV.ContextMenuCheck -= new ContextMenuCheckHandler(oOldCollection.RuleView_ContextMenuCheck);
+                oRV.NewGroup -= new NewGroupHandler(oOldCollection.Ruleview_NewGroup);
+                oRV.DeleteGroup -= new DeleteGroupHandler(oOldCollection.Ruleview_DeleteGroup);
+                oRV.EditGroup -= new EditGroupHandler(oOldCollection.Ruleview_EditGroup);
+            }
+
             if (e.NewValue != null)
             {
                 ARuleCollection oRuleCollection = e.NewValue as ARuleCollection;
@@ -504,8 +514,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                 // find them when the rows are generated.
                 oRV.SetValue(RuleView.GVRPProperty, oColumns);
                 oRV.ItemsSource = oRuleCollection.GroupedRules;
-                // Handlers are added each time a new collection is assigned and never removed, so
-                // reassigning the source leaves the earlier collection still subscribed.
+                // Handlers are added each time a new collection is assigned; those of the
+                // previous collection are removed above.
                 oRV.ItemsMoved += new ItemsMovedHandler(oRuleCollection.RuleView_ItemsMoved);
                 oRV.ContextMenuCheck += new ContextMenuCheckHandler(oRuleCollection.RuleView_ContextMenuCheck);
                 oRV.NewGroup += new NewGroupHandler(oRuleCollection.Ruleview_NewGroup);
