@@ -336,9 +336,10 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                         //Hide the "Increase" and "Multiply" options
                         this.radIncreaseValue.Visible = false;
                         // Hiding a radio does not uncheck it, so an Increase or Multiply choice
-                        // made for a float parameter survives a switch to a string one and is
-                        // still saved.
+                        // made for a float parameter is cleared when switching to a string one.
                         this.radMultiplyValue.Visible = false;
+                        this.radIncreaseValue.Checked = false;
+                        this.radMultiplyValue.Checked = false;
 
                         //Hide the rounding options
                         this.pnlRoundingOptions.Visible = false;
