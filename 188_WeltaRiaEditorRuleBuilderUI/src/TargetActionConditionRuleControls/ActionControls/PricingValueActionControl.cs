@@ -673,11 +673,12 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             Rule.ValueStandardPricingVariable = PricingStandardVariables.NotSet;
             Rule.CustomValueFunction = null;
             Rule.Adder = 0;
+            Rule.MultiplierExists = false;
 
             if (radStandardValue.Checked == true)
             {
                 // In standard mode the value is stored in Adder; LoadRuleDetails reads it back
-                // from there. MultiplierExists is left untouched in this branch.
+                // from there. MultiplierExists stays false from the reset above.
                 Rule.Adder = Double.Parse(this.tbxStandardValue.Text);
             }
             else if (radPricingValueLookup.Checked == true)
