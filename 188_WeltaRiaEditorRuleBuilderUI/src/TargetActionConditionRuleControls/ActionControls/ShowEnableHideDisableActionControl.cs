@@ -275,8 +275,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
         {
 
             bool bSuccess = true;
-            // When the visibility options are hidden, nothing is written to the rule, yet the save
-            // still reports success.
+            // When the visibility options are hidden, the state options alone decide the action
+            // written to the rule.
             if (radStandardFilterFunctions.Checked)
             {
                 if (ShowVisibilityOptions)
@@ -313,6 +313,22 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                     {
                         bSuccess = false;
                         SaveErrors.AddMessage("No visibility options are selected.");
+                    }
+                }
+                else
+                {
+                    if (chkEnable.Checked)
+                    {
+                        SourceRule.Action = SRActions.Enable;
+                    }
+                    else if (chkDisable.Checked)
+                    {
+                        SourceRule.Action = SRActions.Disable;
+                    }
+                    else
+                    {
+                        bSuccess = false;
+                        SaveErrors.AddMessage("No state options are selected.");
                     }
                 }
             }
