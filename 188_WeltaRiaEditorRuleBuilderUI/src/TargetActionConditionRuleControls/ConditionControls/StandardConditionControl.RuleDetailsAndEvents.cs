@@ -343,7 +343,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                                             oTagVal = oTagVal + "^" + tag[i];
                                         }
                                         oRow.Tag = oTagVal;
-                                        oRow.Cells["clmField"].Value = "Custom function '" + sName + "' return value";
+                                        oRow.Cells["Field"].Value = "Custom function '" + sName + "' return value";
                                     }
                                     break;
                                 }
