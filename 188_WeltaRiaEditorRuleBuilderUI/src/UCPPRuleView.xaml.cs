@@ -1006,8 +1006,13 @@ namespace WeltaRiaEditor.RuleBuilder.UI
         private void CommandBinding_Executed(object sender, System.Windows.Input.ExecutedRoutedEventArgs e)
         {
             ErrorCmdObject ecm = e.Parameter as ErrorCmdObject;
-            // e.Parameter must be an ErrorCmdObject. The pricing path in
-            // cbxRuleType_SelectionChanged passes a plain string, so ecm is null there.
+            // e.Parameter is usually an ErrorCmdObject. The pricing path in
+            // cbxRuleType_SelectionChanged passes a plain string, which is shown as it is.
+            if (ecm == null)
+            {
+                this.DisplayHostMessage(Convert.ToString(e.Parameter), false);
+                return;
+            }
             this.DisplayHostMessage(ecm.Message, ecm.CloseWindow);
         }
 
