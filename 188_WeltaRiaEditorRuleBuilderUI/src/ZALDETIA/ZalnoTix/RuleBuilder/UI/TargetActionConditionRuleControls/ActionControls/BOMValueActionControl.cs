@@ -296,6 +296,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             if (this.cbxFunctionLookups.SelectedValue != null &&
                 this.dgvLookupFunctionArguments[e.ColumnIndex, e.RowIndex].Value != null &&
                 e.RowIndex == 0 &&
+                this.dgvLookupFunctionArguments[e.ColumnIndex, e.RowIndex] is DataGridViewComboBoxCell &&
                 ((DataGridViewComboBoxCell)this.dgvLookupFunctionArguments[e.ColumnIndex, e.RowIndex]).Items.Contains(this.dgvLookupFunctionArguments[e.ColumnIndex, e.RowIndex].Value))
             {
                 // The first argument is treated as the window and the second as the question, so
