@@ -91,10 +91,11 @@ namespace WeltaRia.Log
                         this.PostMessage(string.Format("Backing up log file. Log file creation date is {0}. Log limit days is {1}.", dtLogFile, this.m_iLogFileAgeLimit));
                         FileInfo logFile = new FileInfo(this.sFullLogFilePath);
                         // Replace changes every ".log" in the path, including any in folder names.
-                        // If the path has no ".log", the backup path equals the log path, the
-                        // existing-file check deletes the log itself, and the move then fails
-                        // silently.
+                        // If the path has no ".log", ".bak" is appended to the log path instead.
                         string sBackupFilePath = this.sFullLogFilePath.Replace(".log", ".bak");
+                        if (sBackupFilePath == this.sFullLogFilePath) {
+                            sBackupFilePath = this.sFullLogFilePath + ".bak";
+                        }
 
                         if (File.Exists(sBackupFilePath)) {
                             FileInfo bakLogFile = new FileInfo(sBackupFilePath);

@@ -282,6 +282,10 @@ namespace WeltaRia.WarmStart.Logging
 
                         // Store the old file
                         string movedOld = m_sLogFileLocation.Replace(".log", ".bak");
+                        if (movedOld == m_sLogFileLocation)
+                        {
+                            movedOld = m_sLogFileLocation + ".bak";
+                        }
                         if (File.Exists(movedOld))
                         {
                             new FileInfo(movedOld).Delete();
