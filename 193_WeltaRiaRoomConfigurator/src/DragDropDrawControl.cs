@@ -868,7 +868,9 @@ namespace WeltaRia.RoomConfigurator
         foreach (Cell c in info.Cells)
         {
           // Stored cells may belong to a grid since resized; cells at the same row and column are
-          // looked up in the current grid, which fails if the grid has become smaller.
+          // looked up in the current grid, and cells outside a smaller grid are skipped.
+          if (c.Row >= this.zaldetiaGrid1.Rows || c.Col >= this.zaldetiaGrid1.Cols)
+          { continue; }
           Cell newCell = this.zaldetiaGrid1.Cells[c.Row, c.Col];
           newCell.Tag = info;
           cells.Add(newCell);
