@@ -577,7 +577,7 @@ namespace WeltaRia.RoomConfigurator
 					string sFormTitle = BusinessLogicDEC.GetDECFormTitle(oAWG.ParadigmPlusAppConfig, m_oQuoteClient);
 					// The combined WPF editor is used when the configuration forces it or the user
 					// holds the matching right. Otherwise a WinForms editor is built.
-					if (this.m_oAppConfig.AlwaysUseUXConfigurator || m_oIDA.UserObject.ValidateSecurity("UseCombinedProductSelectionAndDEC"))
+					if (this.m_oAppConfig.AlwaysUseUXConfigurator || (m_oIDA.UserObject != null && m_oIDA.UserObject.ValidateSecurity("UseCombinedProductSelectionAndDEC")))
 					{
 						oDECForm = CreateUXConfigurator(oAWG, sFormTitle, Limitation);
 						this.m_oDECForms.Add(oAWG.ID, oDECForm);
@@ -822,12 +822,24 @@ namespace WeltaRia.RoomConfigurator
 			{
 				Cursor.Current = Cursors.WaitCursor;
 				// The file is an archive protected with m_cPassword, the same one export uses.
-				string roomXML = Zip.UnZipData(GetFile(oOpenFile.FileName), m_cPassword);
-				// The current and file PK versions are shown before the content is checked.
-				string sPKVersion = Strings.CurrentPKVersion + this.m_iPKVersion.ToString() + Environment.NewLine;
-				sPKVersion = sPKVersion + Strings.UnitPKVersion + Room.GetUnitPKVersion(roomXML).ToString() + Environment.NewLine;
-				MessageBox.Show(this, sPKVersion);
-				if (IsValidRoomXML(roomXML))
+				string roomXML;
+				bool bValidRoomXML;
+				try
+				{
+					roomXML = Zip.UnZipData(GetFile(oOpenFile.FileName), m_cPassword);
+					// The current and file PK versions are shown before the content is checked.
+					string sPKVersion = Strings.CurrentPKVersion + this.m_iPKVersion.ToString() + Environment.NewLine;
+					sPKVersion = sPKVersion + Strings.UnitPKVersion + Room.GetUnitPKVersion(roomXML).ToString() + Environment.NewLine;
+					MessageBox.Show(this, sPKVersion);
+					bValidRoomXML = IsValidRoomXML(roomXML);
+				}
+				catch (Exception ex)
+				{
+					Cursor.Current = Cursors.Default;
+					MessageBox.Show(this, ex.Message, Strings.ImportFailed, MessageBoxButtons.OK, MessageBoxIcon.Error);
+					return;
+				}
+				if (bValidRoomXML)
 				{
 					try
 					{
@@ -1148,7 +1160,7 @@ namespace WeltaRia.RoomConfigurator
 						// next open starts fresh.
 						ShowDECForm(oWG.ID);
 						Cursor.Current = Cursors.WaitCursor;
-						DoCalcLimitations(m_oARoom, null, true, false);
+						DoCalcLimitations(m_oARoom, null, false, false);
 						SetLimitationsAndWallTreeIcons();
 						Cursor.Current = Cursors.Default;
 						DisposeDEC(oWG.ID);
