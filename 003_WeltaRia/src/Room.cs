@@ -423,9 +423,8 @@ namespace WeltaRia
                         {
                             foreach (Limitations oLimit in owg.CalcAllLimitations(false, false, false, RunPKLogic))
                             {
-                                // Looks up the name by wall index, so this throws if WallNames has
-                                // no entry for that index.
-                                WallSourceInfo wsi = new WallSourceInfo(owg, WallNames[w], w);
+                                // A wall with no stored name gets an empty one.
+                                WallSourceInfo wsi = new WallSourceInfo(owg, WallNames.ContainsKey(w) ? WallNames[w] : "", w);
 
                                 oLimit.SourceInfo = wsi;
 

@@ -537,7 +537,7 @@ namespace WeltaRia.RoomConfigurator
 				{
 					// bDimensionHardStop picks between the dimension message and the general
 					// hard-stop message for the named wall.
-					ErrorMessage = string.Format(bDimensionHardStop ? Strings.WindowGroupDimensionHardStop : Strings.OtherHardStop, m_oARoom.WallNames[i]);
+					ErrorMessage = string.Format(bDimensionHardStop ? Strings.WindowGroupDimensionHardStop : Strings.OtherHardStop, m_oARoom.WallNames.ContainsKey(i) ? m_oARoom.WallNames[i] : "");
 					return false;
 				}
 				i++;

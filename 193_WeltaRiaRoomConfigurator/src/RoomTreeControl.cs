@@ -108,7 +108,10 @@ namespace WeltaRia.RoomConfigurator
             for (int i = 0; i < m_oARoom.Walls.Count; i++)
             {
                 RoomTreeNode oChildNode = new RoomTreeNode(RoomTreeNodeType.Wall, Guid.Empty, (AWindowGroup)m_oARoom.Walls[i], i);
-                oChildNode.Text = m_oARoom.WallNames[i];
+                if (m_oARoom.WallNames.ContainsKey(i))
+                {
+                    oChildNode.Text = m_oARoom.WallNames[i];
+                }
                 m_oWallsTreeNode.Nodes.Add(oChildNode);
             }
 
