@@ -220,11 +220,16 @@ namespace ResourceScheduling
             // Check that current Resource Group users are not already scheduled for an Appt. on a date being marked unavailable
             List<DateTime> dates = null;
             StringBuilder sb = new StringBuilder();
-            // Members come from m_oGroup.Contacts, which still holds the membership as loaded;
-            // grid ticks are copied into it only after validation passes. Only days marked in this
+            // Members are the users ticked in the grid, because grid ticks are copied into
+            // m_oGroup.Contacts only after validation passes. Only days marked in this
             // dialog are checked, not days already stored.
-            foreach (ContactObject user in m_oGroup.Contacts)
+            foreach (DataGridViewRow row in dgvContacts.Rows)
             {
+                if (row.Cells["chCheck"].Value == null || !(bool)row.Cells["chCheck"].Value)
+                {
+                    continue;
+                }
+                ContactObject user = (ContactObject)row.Tag;
                 // user.Id must parse as a GUID, or the Guid constructor throws FormatException.
                 dates = m_oDataAccess.CheckUserAvailability(new Guid(user.Id), m_alCurrentUnavailableDates);
                 if (dates.Count > 0)
@@ -534,7 +539,11 @@ namespace ResourceScheduling
                         {
                             // Contains compares whole DateTime values, so a day only matches when
                             // its time part matches too.
-                            if (!m_alCurrentUnavailableDates.Contains(current))
+                            if (m_alModifiedDates.Contains(current))
+                            {
+                                m_alModifiedDates.Remove(current);
+                            }
+                            else if (!m_alCurrentUnavailableDates.Contains(current))
                             {
                                 m_alCurrentUnavailableDates.Add(current);
                             }
