@@ -887,8 +887,8 @@ namespace ResourceScheduling
             LineItemInformation oLine = new LineItemInformation();
             if (appointment.Tag != null)
             {
-                oQuote = (((ServiceInformation)appointment.Tag).Quote as QuoteInformation);
-                if (oQuote.LineItems != null && oQuote.LineItems.Count > 0)
+                oQuote = (appointment.Tag as QuoteInformation) ?? ((appointment.Tag as ServiceInformation)?.Quote as QuoteInformation);
+                if (oQuote != null && oQuote.LineItems != null && oQuote.LineItems.Count > 0)
                     oLine = oQuote.LineItems[0];
             }
 
@@ -1599,6 +1599,8 @@ namespace ResourceScheduling
             mfTimeTable.EndInit();
             // Set after EndInit so the new cell size is in effect before the row index applies.
             mfTimeTable.VScrollPos = vScrollPosition;
+            if (!mfMonthRange.Selection.IsEmpty)
+                this.CalculateAvailableRoom();
             advancedServiceQuoteSearchControl.ClearSelectedServiceQuote();
         }
 
