@@ -251,7 +251,9 @@ namespace ResourceScheduling
                     {
                         for (DateTime d = mfMonth.Selection.Ranges[i]; d.Date < mfMonth.Selection.Ranges[i + 1].Date; d = d.AddDays(1))
                         {
-                            if (!m_alCurrentUnavailableDates.Contains(d))
+                            if (m_alModifiedDates.Contains(d.Date))
+                                m_alModifiedDates.Remove(d.Date);
+                            else if (!m_alCurrentUnavailableDates.Contains(d))
                                 m_alCurrentUnavailableDates.Add(d);
                         }
                     }
