@@ -1248,6 +1248,7 @@ namespace ResourceScheduling
 						// equal to false. The first such row disables it and ends the scan. A null
 						// value counts as needing confirmation.
 						if (dgvSearchResults.SelectedRows[i].Cells["NeedsConfirmation"].Value != null &&
+							dgvSearchResults.SelectedRows[i].Cells["NeedsConfirmation"].Value != DBNull.Value &&
 							(bool)dgvSearchResults.SelectedRows[i].Cells["NeedsConfirmation"].Value == false)
 						{
 							tsbtnConfirm.Enabled = false;

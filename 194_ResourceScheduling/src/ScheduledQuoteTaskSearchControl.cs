@@ -390,7 +390,7 @@ namespace ResourceScheduling
                     // false. A row whose value is null does not disable it.
                     for (int ii = 0; ii < dgvSearchResults.SelectedRows.Count; ii++)
                     {
-                        if (dgvSearchResults.SelectedRows[ii].Cells["NeedsConfirmation"].Value != null && !(bool)dgvSearchResults.SelectedRows[ii].Cells["NeedsConfirmation"].Value)
+                        if (dgvSearchResults.SelectedRows[ii].Cells["NeedsConfirmation"].Value != null && dgvSearchResults.SelectedRows[ii].Cells["NeedsConfirmation"].Value != DBNull.Value && !(bool)dgvSearchResults.SelectedRows[ii].Cells["NeedsConfirmation"].Value)
                         {
                             tsbtnConfirm.Enabled = false;
                             tsmnuConfirm.Enabled = false;
