@@ -1486,8 +1486,9 @@ namespace ResourceScheduling
         }
 
         /// <summary>
-        /// The description and product code are copied to every quote line that shares the selected
-        /// LineItemID, and then to the selected object itself, so all copies hold the same text.
+        /// The description, and the product code when product codes are shown, are copied to every
+        /// quote line that shares the selected LineItemID, and then to the selected object itself,
+        /// so all copies hold the same text.
         /// Nothing is saved here; UpdateLineItemDescriptions persists the text when Accept is
         /// clicked.
         /// </summary>
@@ -1500,11 +1501,13 @@ namespace ResourceScheduling
                 foreach (LineItemInformation line in lines)
                 {
                     line.Description = tbDescription.Text;
-                    line.ProductCode = tbProductCode.Text;
+                    if (m_oConfig.ShowProductCodes)
+                        line.ProductCode = tbProductCode.Text;
                 }
 
                 m_oLastSelected.Description = tbDescription.Text;
-                m_oLastSelected.ProductCode = tbProductCode.Text;
+                if (m_oConfig.ShowProductCodes)
+                    m_oLastSelected.ProductCode = tbProductCode.Text;
             }
         }
 
