@@ -167,10 +167,9 @@ namespace ZALDETIA.StockUnitDataAccess
                 string sQuoteCM = @"SELECT su.SKUNumber,su.OverrideDescription,su.IntegrationID,suv.Version,su.BrandID,br.DisplayName,lim.ClientSKUID,lim.LineItemMasterID FROM StockUnits su INNER JOIN StockUnitVersions suv ON su.ID = suv.SKUID LEFT JOIN Brands br ON su.BrandID = br.BrandID INNER JOIN LineItemMaster LIM ON LIM.ClientSKUID = su.ID WHERE LIM.QuoteID = @QuoteID";
                 if (m_lsAllowedBrandIDs != null && m_lsAllowedBrandIDs.Count > 0)
                 {
-                    // The whitelist is joined as plain integers. br.BrandID comes from the LEFT
-                    // JOIN, so units with no matching Brands row fail this filter even though 0 is
-                    // in the list.
-                    sQuoteCM += " AND br.BrandID IN (" + string.Join(",", m_lsAllowedBrandIDs.Select(x => x.ToString()).ToArray()) + ")";
+                    // The whitelist is joined as plain integers. A NULL su.BrandID counts as
+                    // brand 0, so units with no brand pass when 0 is in the list.
+                    sQuoteCM += " AND ISNULL(su.BrandID, 0) IN (" + string.Join(",", m_lsAllowedBrandIDs.Select(x => x.ToString()).ToArray()) + ")";
                 }
                 cmdLIM.CommandText = sQuoteCM;
                 cmdLIM.Parameters.AddWithValue("@QuoteID", QuoteID);
@@ -201,7 +200,7 @@ namespace ZALDETIA.StockUnitDataAccess
                 string sQuoteLineItemSQL = @"SELECT su.SKUNumber,su.OverrideDescription,su.IntegrationID,suv.Version,su.BrandID,br.DisplayName,li.ClientSKUID,li.LineItemID FROM StockUnits su INNER JOIN StockUnitVersions suv ON su.ID = suv.SKUID LEFT JOIN Brands br ON su.BrandID = br.BrandID INNER JOIN LineItems LI ON LI.ClientSKUID = su.ID INNER JOIN LineItemMaster LIM ON LI.LineItemMasterID = LIM.LineItemMasterID WHERE LIM.QuoteID = @QuoteID";
                 if (m_lsAllowedBrandIDs != null && m_lsAllowedBrandIDs.Count > 0)
                 {
-                    sQuoteLineItemSQL += " AND br.BrandID IN (" + string.Join(",", m_lsAllowedBrandIDs.Select(x => x.ToString()).ToArray()) + ")";
+                    sQuoteLineItemSQL += " AND ISNULL(su.BrandID, 0) IN (" + string.Join(",", m_lsAllowedBrandIDs.Select(x => x.ToString()).ToArray()) + ")";
                 }
                 cmdSKU.CommandText = sQuoteLineItemSQL;
                 cmdSKU.Parameters.AddWithValue("@QuoteID", QuoteID);
@@ -390,7 +389,7 @@ namespace ZALDETIA.StockUnitDataAccess
                         {
                             oItems.Add(new StockUnitDescription(Convert.ToInt32(reader["ID"]), reader["SKUNumber"].ToString())
                             {
-                                BrandID = Convert.ToInt32(reader["BrandID"]),
+                                BrandID = (reader["BrandID"] == DBNull.Value) ? 0 : Convert.ToInt32(reader["BrandID"]),
                                 BrandName = (HasBrands() && reader["DisplayName"] != DBNull.Value) ? reader["DisplayName"].ToString() : string.Empty
                             });
                         }
@@ -1079,11 +1078,10 @@ namespace ZALDETIA.StockUnitDataAccess
                 string sKey = SKUID.ToString() + "::" + BrandID.ToString();
                 if (!m_dicSKUPKVendors.ContainsKey(sKey))
                 {
-                    // A null placeholder is stored before querying. If the unit row is missing or
-                    // its vendor is NULL, null stays cached and the unit is never queried again.
-                    // If the query throws, the key is already present, so a retried attempt
-                    // returns null without querying.
-                    m_dicSKUPKVendors.Add(sKey, null);
+                    // The result is stored only after the query succeeds. If the unit row is
+                    // missing or its vendor is NULL, null is cached and the unit is never queried
+                    // again.
+                    int? iPKVendorID = null;
                     using (SqlCommand command = new SqlCommand(cmdString, conn))
                     {
                         command.Parameters.AddWithValue("@ID", SKUID);
@@ -1094,11 +1092,12 @@ namespace ZALDETIA.StockUnitDataAccess
                             {
                                 if (reader["PKVendorID"] != DBNull.Value)
                                 {
-                                    m_dicSKUPKVendors[sKey] = int.Parse(reader["PKVendorID"].ToString());
+                                    iPKVendorID = int.Parse(reader["PKVendorID"].ToString());
                                 }
                             }
                         }
                     }
+                    m_dicSKUPKVendors[sKey] = iPKVendorID;
                 }
                 return m_dicSKUPKVendors[sKey];
             });
