@@ -65,8 +65,9 @@ namespace WeltaRia.DoorModels
             SortOrder = original.SortOrder;
             IsCommonQuestion = original.IsCommonQuestion;
             // The array reference is shared, not copied, so changing an element of SubUnitPath on
-            // the copy also changes the original; ID is not copied and stays 0.
+            // the copy also changes the original.
             SubUnitPath = original.SubUnitPath;
+            ID = original.ID;
         }
 
         /// <summary>
