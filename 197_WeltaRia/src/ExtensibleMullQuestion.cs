@@ -194,10 +194,10 @@ namespace WeltaRia
 				switch (QuestionType)
 				{
 					case QuestionTypes.FreeNumeric:
-						// This parse uses the current culture, while the MultiChoiceNumeric branch
-						// uses the invariant culture. A default of "1.5" can therefore fail here
-						// under a culture whose decimal separator is a comma.
-						if (float.TryParse(DefaultAnswer, out Item1))
+						// This parse uses the invariant culture, as the MultiChoiceNumeric branch
+						// does, so a default of "1.5" reads the same under any current culture.
+						if (float.TryParse(DefaultAnswer, System.Globalization.NumberStyles.Float,
+							System.Globalization.CultureInfo.InvariantCulture, out Item1))
 						{
 							SetCurrentFloatValueAndAnsweredBy(Item1, ParadigmPlus.AnsweredBy.Initialization);
 							return true;
