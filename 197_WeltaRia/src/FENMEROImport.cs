@@ -153,13 +153,17 @@ namespace WeltaRia
         //--------------------------------------------------------------------------------
         public void LoadSerialization(System.Xml.XmlNode node)
         {
-            // Unlike the match loader, this loop does not filter on node type, so whitespace,
-            // comment or text nodes under Inputs each become an empty FENMEROImportInput.
+            // As in the match loader, only element children produce an input entry; whitespace,
+            // comment and text nodes are skipped.
             var myCultureInfo = System.Globalization.CultureInfo.InvariantCulture;
 
             //loop through the nodes to read the attributes from
             foreach (XmlNode curNode in node.ChildNodes)
             {
+                if (curNode.NodeType != XmlNodeType.Element)
+                {
+                    continue;
+                }
                 var curwtsImportInput2 = new FENMEROImportInput();
                 curwtsImportInput2.LoadSerialization(curNode);
                 // Entries are kept in document order, so the serialized order of inputs is
@@ -285,8 +289,12 @@ namespace WeltaRia
             //loop through the nodes to read the attributes from
             foreach (XmlNode curNode in node.ChildNodes)
             {
-                // As with inputs, every child node, including whitespace text nodes, produces an
-                // output entry, because node type is not checked here.
+                // As with inputs, only element children produce an output entry; whitespace,
+                // comment and text nodes are skipped.
+                if (curNode.NodeType != XmlNodeType.Element)
+                {
+                    continue;
+                }
                 var curwtsImportOutput2 = new FENMEROImportOutput();
                 curwtsImportOutput2.LoadSerialization(curNode);
                 this.Add(curwtsImportOutput2);
