@@ -68,8 +68,8 @@ namespace WeltaRia
 			return(blnItemHasPositionInRowZero);
 		}
 		/// <summary>
-		/// row stays -1 and is never updated, so every position with a row other than -1 counts.
-		/// The result is true whenever more than one such position exists, whatever rows they hold.
+		/// row holds the row of the previous position, so each change of row is counted.
+		/// The result is true only when the positions all share one row.
 		/// </summary>
 		public bool InOneRow()
 		{
@@ -81,9 +81,10 @@ namespace WeltaRia
 				if(gridPosition.Row != row)
 				{
 					changedRows++;
+					row = gridPosition.Row;
 				}
 			}
-			if(changedRows > 1)
+			if(changedRows == 1)
 				blnItemInOneRow = true;
 			return(blnItemInOneRow);
 		}
