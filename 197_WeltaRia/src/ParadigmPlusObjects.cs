@@ -255,6 +255,7 @@ namespace WeltaRia
             gQG.m_eExpandedState = m_eExpandedState;
             gQG.m_iGQGID = m_iGQGID;
             gQG.m_iGroupOrder = m_iGroupOrder;
+            gQG.m_bVisible = m_bVisible;
             // Each question is cloned, so a change to a question in the clone leaves the original
             // untouched.
             gQG.m_lGrilleQuestions = new List<GrilleQuestion>();
@@ -1651,7 +1652,9 @@ namespace WeltaRia
                     Name = this.name,
                     Visible = this.visible,
                     width = this.width,
-                    GroupID = this.groupid
+                    GroupID = this.groupid,
+                    NumberWide = this.numberWide,
+                    standardType = this.type
                 };
             return target;
         }
