@@ -193,6 +193,7 @@ namespace WeltaRia
                 return 0;
             }
             );
+            OnListChanged(new ListChangedEventArgs(ListChangedType.Reset, -1));
         }
 
         /// <summary>
