@@ -504,6 +504,12 @@ namespace WeltaRia
 
             newQuestion.CommonLogicValue = commonlogicvalue;
             newQuestion.questionid = questionid;
+            newQuestion.leadtime = leadtime;
+            newQuestion.m_sPreferredAnswer = m_sPreferredAnswer;
+            newQuestion.m_sPreferredAnswerValue = m_sPreferredAnswerValue;
+            if (alIDs != null)
+                newQuestion.alIDs = new WindowAndStandardList(alIDs);
+            newQuestion.bSerialized = bSerialized;
             newQuestion.CommonLocked = commonLocked;
             newQuestion.ShowInDEC = ShowInDEC;
 
@@ -718,7 +724,7 @@ namespace WeltaRia
                 if (QuestionType == QuestionTypes.MultiChoiceText)
                     DefaultAnswer = answerToSet.StringValue;
                 else if (QuestionType == QuestionTypes.MultiChoiceNumeric)
-                    DefaultAnswer = answerToSet.FloatValue.ToString();
+                    DefaultAnswer = answerToSet.FloatValue.ToString(System.Globalization.CultureInfo.InvariantCulture);
                 if (!isDefaultAnsweredUnasnwered)
                 {
                     SetCurrentAnswerAndAnsweredBy(answerToSet, AnsweredBy.Initialization);
