@@ -416,15 +416,18 @@ namespace WeltaRia
                          (m_iShape == o.Shape);
             ret = ret && (m_iBasePType == o.BaseProductType) &&
                          (m_iPConf == o.ProductConfiguration);
-            // A count check plus a membership test in one direction, so [A, A, B] equals [A, B,
-            // B]. Order never matters.
+            // The split lists are compared as sorted copies, entry by entry. Order never matters.
             ret = ret && (m_lSplitList.Count == o.SplitList.Length);
 
             if (ret)
             {
-                foreach (SubUnitTypes type in o.SplitList)
+                SubUnitTypes[] mine = m_lSplitList.ToArray();
+                SubUnitTypes[] theirs = o.SplitList;
+                Array.Sort(mine);
+                Array.Sort(theirs);
+                for (int i = 0; i < mine.Length; i++)
                 {
-                    if (!m_lSplitList.Contains(type))
+                    if (mine[i] != theirs[i])
                         ret = false;
                 }
             }
@@ -434,10 +437,11 @@ namespace WeltaRia
 
         public override int GetHashCode()
         {
-            // The split entries are hashed in stored order while Equals ignores order, so two
-            // equal combos whose lists are in different orders can produce different hashes.
+            // The split entries are hashed in sorted order, matching Equals, which ignores order.
             string hashBase = this.m_iSeriesID + "|" + this.m_iPType + "|" + this.m_iShape + "|" + this.m_iSubUnitType + "|" + this.m_iBasePType + "|" + this.m_iPConf + "|";
-            foreach (SubUnitTypes split in this.m_lSplitList)
+            List<SubUnitTypes> sortedSplits = new List<SubUnitTypes>(this.m_lSplitList);
+            sortedSplits.Sort();
+            foreach (SubUnitTypes split in sortedSplits)
             {
                 hashBase += (int)split + ",";
             }
