@@ -2044,7 +2044,7 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
                 }
 
                 m_sSearchedLocation = string.Empty;
-                if(cbxLocation.SelectedIndex > 0)
+                if(!m_bContainer && cbxLocation.SelectedIndex > 0)
                 {
                     m_sSearchedLocation = ((Branch)cbxLocation.SelectedItem).BranchName;
                 }
