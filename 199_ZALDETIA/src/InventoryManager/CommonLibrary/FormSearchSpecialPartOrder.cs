@@ -975,7 +975,7 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
             if (SQLHelper.MakeSQLStatementSafeQuotesAllowed(textCustPO.Text).Length > 0)
             {
                 bAddedWhere=AddWhereOrAnd(sb,bAddedWhere);
-                sb.Append("WorkOrders_PONumber_PONumber LIKE '" + SQLHelper.MakeSQLStatementSafeQuotesAllowed(textCustPO.Text) + "' ");
+                sb.Append("Quotes_PONumber_PONumber LIKE '" + SQLHelper.MakeSQLStatementSafeQuotesAllowed(textCustPO.Text) + "' ");
             }
             if (SQLHelper.MakeSQLStatementSafeQuotesAllowed(textPKVer.Text).Length > 0)
             {
