@@ -85,6 +85,12 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
                 q.ShipDate = planCompletionDate;
             }
 
+            // Every quantity is checked before anything is written, so a list with a zero or
+            // negative quantity returns Guid.Empty without saving a partial quote.
+            if (oArrayList.Any(i => GetQtyForIntReqItem(i) <= 0)) {
+                return Guid.Empty;
+            }
+
             oAppObject.RemoteDataAccessSQL.AddQuote(q);
 
             int x = 1;
@@ -94,8 +100,8 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
 
                     double qty = GetQtyForIntReqItem(item);
                     // A line with zero or negative quantity stops the whole loop and returns
-                    // Guid.Empty. The quote header and any lines already handled in earlier
-                    // iterations have been written by then and are left as they are.
+                    // Guid.Empty. All quantities were checked before the quote was added, so
+                    // nothing has been written when such a list reaches this point.
                     if (qty <= 0) {
                         return Guid.Empty;
                     }
