@@ -1492,7 +1492,7 @@ public class LineItemOptionsConfig
 		{
 			string addValue;
 			// An empty delimiter gives no separators, so the whole string becomes a single entry.
-			foreach (string value in configValue.Split(delimiter.ToCharArray()))
+			foreach (string value in (String.IsNullOrEmpty(delimiter) ? new string[] { configValue } : configValue.Split(delimiter.ToCharArray())))
 			{
 				addValue = value.Trim();
 				if (convertToUpper)
