@@ -596,8 +596,7 @@ namespace ZALDETIA.SchedulerNET
                     uint end = start + (uint)(replacement.Length);
 
                     // Pads or cuts the text built so far to the start column. When the line is
-                    // still empty, nothing is padded, so the first field is written at column 0
-                    // whatever its position.
+                    // still empty, it is filled with spaces up to the start column.
                     string pre = this.MakeField(start, ' ', source);
                     string post = string.Empty;
                     if (source.Length > end)
@@ -613,7 +612,7 @@ namespace ZALDETIA.SchedulerNET
                 {
                     if (input.Length == 0)
                     {
-                        return string.Empty;
+                        return new string(pad, (int)length);
                     }
                     else
                     {
