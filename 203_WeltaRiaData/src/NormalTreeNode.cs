@@ -82,9 +82,20 @@ namespace WeltaRia.Data
                 clone.children = new System.Collections.ArrayList();
                 foreach (Object child in this.children)
                 {
-                    // Every child is cast to NormalTreeNode, so a WindowSetTreeNode or other
-                    // subclass in Children throws InvalidCastException.
-                    NormalTreeNode cloneChild = ((NormalTreeNode) child).Clone(filteredTreeNodes);
+                    // Children of other tree node types cannot be cloned here, so an in-scope
+                    // one is kept as a shared reference.
+                    NormalTreeNode normalChild = child as NormalTreeNode;
+                    if (normalChild == null)
+                    {
+                        TreeNode otherChild = child as TreeNode;
+                        if (otherChild != null
+                            && (filteredTreeNodes == null || filteredTreeNodes.Contains(otherChild.ID)))
+                        {
+                            clone.children.Add(otherChild);
+                        }
+                        continue;
+                    }
+                    NormalTreeNode cloneChild = normalChild.Clone(filteredTreeNodes);
 
                     // Only add clone children that are in scope. That is, those that
                     // weren't filtered out. We must add the child if it has children because
