@@ -2401,9 +2401,17 @@ namespace ZALDETIA.Authenticate
                     {
                         // Only processes started from the same full path count, so another program
                         // with the same short name does not block the login.
-                        if (proc.MainModule.FileName == sExecutingFilePath)
+                        try
                         {
-                            iSessionCount = iSessionCount + 1;
+                            if (proc.MainModule.FileName == sExecutingFilePath)
+                            {
+                                iSessionCount = iSessionCount + 1;
+                            }
+                        }
+                        catch (System.ComponentModel.Win32Exception)
+                        {
+                            // A process whose main module cannot be read (other owner or other
+                            // bitness) is not counted.
                         }
                     }
                     if (iSessionCount > 1)	//the check triggered due to that session
