@@ -96,6 +96,8 @@ namespace WeltaRia
             // Quote_Wizard is the default context when none is given.
             m_Context = WindowGroupContexts.Quote_Wizard;
             m_ParentConfiguratorType = null;
+            m_StrPKUpdateMessages = null;
+            m_ForCopy = false;
         }
 
     }
