@@ -222,6 +222,7 @@ namespace WeltaRia
             double overridePricingDollars = 0;
             // Cleared before the loop so a repeat call does not add the same modifiers, discounts,
             // cost mods and promotions twice.
+            oLI.PricingModifiers.Clear();
             oLI.PricingModifiersCustomer.Clear();
             oLI.Discounts.Clear();
             oLI.CostMods.Clear();
