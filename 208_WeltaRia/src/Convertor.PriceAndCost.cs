@@ -149,7 +149,7 @@ namespace WeltaRia
 							// This second call overwrites every price field from the first call,
 							// so the values passed here are what the line ends up with.
 							SetLineItemPrice(oLI, listPrice, fManufacturerPrice, dealerPriceToAssign, customerListPrice, listPrice,
-								discountedPrice, fManufacturerPrice, customerListPrice, dealerQuoteToAssign, customerListToAssign,
+								fManufacturerPrice, discountedPrice, customerListPrice, dealerQuoteToAssign, customerListToAssign,
 								Cost);
 						}
 					}
