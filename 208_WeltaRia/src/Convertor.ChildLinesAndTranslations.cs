@@ -590,10 +590,10 @@ namespace WeltaRia
 
                 // A level 0 sub-line is translated as a parent line, so its own extra lines are
                 // not pulled.
-                isParentLine = subLine.LineLevel == 0;
+                bool subLineIsParent = subLine.LineLevel == 0;
                 if (mwg != null)
                 {
-                    GetLineItemTranslation(subLine, mwg, isParentLine);
+                    GetLineItemTranslation(subLine, mwg, subLineIsParent);
                 }
 
                 i = i + 1;
