@@ -316,8 +316,7 @@ namespace WeltaRia.BusinessLogic
                     // The final pricing pass, with true, runs after all children exist, and then
                     // the parent is priced from them.
                     ProcessWindowGroupingPricing(mwgGroups, oWG, retLIM, true, worker, forConfiguratorPricing);
-                    // KeepOverRidePricing is passed in both override positions here.
-                    GetPricingForParent(mwgGroups, oFabricLine, oOldLIM, KeepOverRidePricing, respectLockSetting, KeepOverRidePricing);
+                    GetPricingForParent(mwgGroups, oFabricLine, oOldLIM, KeepOverRidePricing, respectLockSetting, KeepOverriddenCustomerPricing);
                 }
             }
 

@@ -336,7 +336,7 @@ namespace WeltaRia
                     oOldLIM,
                     KeepOverRidePricing,
                     respectLockSetting,
-                    KeepOverRidePricing);
+                    KeepOverriddenCustomerPricing);
             }
 
             //Configurator FDC/gop copy rest-of-wg sequences issue fix, 2.7.8 Hotfix5
