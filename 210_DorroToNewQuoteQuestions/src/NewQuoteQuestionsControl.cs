@@ -132,6 +132,9 @@ namespace DorroTo.NewQuoteQuestions
             if (AppConfig != null)
                 m_oAppConfig = AppConfig;
 
+            this.Controls.Clear();
+            m_lstQuestionsToControls.Clear();
+
             //clear max value
             m_iMaxLabelWidth = MIN_LABEL_WIDTH;
 

@@ -140,6 +140,9 @@ namespace DorroTo.NewQuoteQuestions
             if (appConfig != null)
                 m_oAppConfig = appConfig;
 
+            m_lstQuestionsToControls.Clear();
+            m_lstControls.Clear();
+
             //Build our font
             Font font = new Font(FONT_NAME, FONT_SIZE);
 
