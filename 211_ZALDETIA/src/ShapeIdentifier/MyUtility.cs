@@ -40,7 +40,7 @@ namespace ZALDETIA.ShapeIdentifier
             // rule cannot hold there: 0 times -1000000000 is 0, not -1.
             if ((slopeLine0 == 0.0f && slopeLine1 == -1000000000.0f) ||
                 (slopeLine0 == -1000000000.0f && slopeLine1 == 0.0f) ||
-                slopeLine0 * slopeLine1 == -1.0f)
+                Geometry.CompareFloat(slopeLine0 * slopeLine1, -1.0f) == 0)
             {
                 return true;
             }
