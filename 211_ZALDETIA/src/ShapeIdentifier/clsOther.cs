@@ -518,15 +518,14 @@ namespace ZALDETIA.ShapeIdentifier
 				LineB = (RegionLine)((RegionItem)m_alRegions[1]).oItem;
 				LineC = (RegionLine)((RegionItem)m_alRegions[2]).oItem;
 
-				// Half of C's signed x-extent, used as the x of the measuring point. With C from x
-				// 10 to 30 this gives 10, not the midpoint 20.
-				float fX = (LineC.X2 - LineC.X1) / 2.0F;
+				// The midpoint of C's x-extent, used as the x of the measuring point. With C from x
+				// 10 to 30 this gives the midpoint 20.
+				float fX = (LineC.X1 + LineC.X2) / 2.0F;
 				float fY = LineC.Y1;
 
 				m_fBase = MyUtility.Length(LineC);
-				// The second point is built from A's X2 and X1 only, so A's y coordinates are not
-				// used here.
-				m_fHeight = Geometry.Distance(new PointF(fX, fY), new PointF(LineA.X2, LineA.X1));
+				// The second point is the end of A, built from A's X2 and Y2.
+				m_fHeight = Geometry.Distance(new PointF(fX, fY), new PointF(LineA.X2, LineA.Y2));
 			}
 		}
 		#endregion
