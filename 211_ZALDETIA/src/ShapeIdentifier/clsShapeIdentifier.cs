@@ -35,13 +35,14 @@ namespace ZALDETIA.ShapeIdentifier
 			{
 				DrawRegion region = (DrawRegion)alPrimes[i];
 
-				// Each pass replaces the list, so the validators below see only the item list of
-				// the last region visited, while the counts cover every region.
-				alRegions = region.RegionItems;
+				// Each pass appends to the list, so the validators below see the items of every
+				// region visited, as the counts do.
+				ArrayList alItems = region.RegionItems;
+				alRegions.AddRange(alItems);
 
-				for(int j = 0; j < alRegions.Count; j++)
+				for(int j = 0; j < alItems.Count; j++)
 				{
-					DrawRegion.RegionItem regionItem = (DrawRegion.RegionItem)alRegions[j];
+					DrawRegion.RegionItem regionItem = (DrawRegion.RegionItem)alItems[j];
 					if(regionItem.eType == DrawRegion.RegionType.Line)
 					{
 						iLines++;
@@ -333,7 +334,7 @@ namespace ZALDETIA.ShapeIdentifier
 
 			//Then Make Sure That It Is Not a Rectangle or Parallelogram
 			bValid &= (MyUtility.IsParallel(line1, line3) && !MyUtility.IsParallel(line2, line4))
-				|| (!MyUtility.IsParallel(line1, line3) || !MyUtility.IsParallel(line2, line4));
+				|| (!MyUtility.IsParallel(line1, line3) && MyUtility.IsParallel(line2, line4));
 
 			// Line1 and line3 are treated as the two parallel sides, and their relative length
 			// sets the facing; equal lengths reject the shape.
