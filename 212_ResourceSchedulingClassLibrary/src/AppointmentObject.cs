@@ -339,7 +339,7 @@ namespace ResourceSchedulingClassLibrary
 
             temp = node.SelectSingleNode("Status");
             // Status and type go to the fields directly, so Style is not rebuilt here; the
-            // ConfirmationDate setter further down does rebuild it, but only when that element
+            // ConfirmationDate block further down rebuilds it, whether or not that element
             // exists.
             if (temp != null)
                 this.m_eStatus = (AppointmentStatus)Convert.ToInt32(temp.InnerText);
@@ -393,6 +393,8 @@ namespace ResourceSchedulingClassLibrary
             temp = node.SelectSingleNode("ConfirmationDate");
             if (temp != null)
                 this.ConfirmationDate = Convert.ToDateTime(temp.InnerText, System.Globalization.CultureInfo.InvariantCulture);
+            else
+                Style = AppointmentStyle.GetStyle(this);
 
             temp = node.SelectSingleNode("CreationDate");
             if (temp != null)
