@@ -291,8 +291,8 @@ namespace ResourceSchedulingClassLibrary
       // null ServiceType prints nothing.
       if (ServiceType == AppointmentType.HeldItems)
         sb.Append("Held Items");
-      else
-        sb.Append(Enum.GetName(typeof(AppointmentType), ServiceType));
+      else if (ServiceType.HasValue)
+        sb.Append(Enum.GetName(typeof(AppointmentType), ServiceType.Value));
 
       sb.Append(" For Quote: ");
       sb.Append(Quote.QuoteNumber);
