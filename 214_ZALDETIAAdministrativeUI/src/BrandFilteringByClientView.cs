@@ -208,6 +208,16 @@ namespace ZALDETIA.AdministrativeUI
                         List<int> iBrandsAllowedByClient = this.m_oAppObject.RemoteDataAccessSQL.GetBrandsAllowed(BrandFilterType.ClientAssigned, clientUserID, selectedClient.ClientID, true);
                         List<int> iBrandsAssociatedToClient = this.m_oAppObject.RemoteDataAccessSQL.GetBrandsAllowed(BrandFilterType.ClientAssociated, clientUserID, selectedClient.ClientID, true);
 
+                        // A null assigned list means no restriction, so every listed brand is checked.
+                        if (iBrandsAllowedByClient == null)
+                        {
+                            iBrandsAllowedByClient = new List<int>();
+                            foreach (CommonLibrary.Brands.CPBrand oCPB in this.clbBrands.Items)
+                            {
+                                iBrandsAllowedByClient.Add(oCPB.BrandID);
+                            }
+                        }
+
                         foreach (int i in iBrandsAllowedByClient)
                         {
                             brandStates.Add(new KeyValuePair<int, CheckState>(i, CheckState.Checked));
