@@ -987,6 +987,23 @@ namespace ZALDETIA.AdministrativeUI
 				// A file matches the selected brand by BackendName, ignoring case. The ID
 				// attribute is not compared.
 				if (oSelectedBrand.PKVendorBackendName.Equals(oRoot.Attributes[m_sBackendName].Value, StringComparison.InvariantCultureIgnoreCase)) {
+					//check every rule node before any existing rule is deleted
+					foreach (XmlNode oCheckNode in oRoot.SelectSingleNode(m_sRules).ChildNodes) {
+						CentralizedProductFilterRule oCheckRule = new CentralizedProductFilterRule();
+						oCheckRule.LoadSerialization(oCheckNode);
+						if (oCheckRule.ActionType == CentralizedProductFilteringActions.none) {
+							throw new InvalidImportDataException(m_sActionType);
+						}
+						if (oCheckRule.TargetType == LinkedObjectsForProductGroups.None) {
+							throw new InvalidImportDataException(m_sTargetType);
+						}
+						if (oCheckNode.SelectSingleNode(m_sTargetActionDescription) == null) {
+							throw new InvalidImportDataException(m_sTargetActionDescription);
+						}
+						if (oCheckNode.SelectSingleNode(m_sConditionDescription) == null) {
+							throw new InvalidImportDataException(m_sConditionDescription);
+						}
+					}
 					//prompt user 
 					if (grdRules.Rows.Count > 0) {
 						// Choosing No returns before any rule is deleted. With an empty grid there
@@ -1033,9 +1050,8 @@ namespace ZALDETIA.AdministrativeUI
 
 					//check for import issues.
 					if (oImportRule.ActionType == CentralizedProductFilteringActions.none) {
-						// An InvalidImportDataException here stops the loop. By then the existing
-						// rules were already deleted and the rules earlier in the file already
-						// saved.
+						// An InvalidImportDataException here stops the loop. Every rule node was
+						// already checked before the existing rules were deleted.
 						throw new InvalidImportDataException(m_sActionType);
 					}
 
@@ -1149,13 +1165,18 @@ namespace ZALDETIA.AdministrativeUI
 			//get the lists for this brand
 			NameGuidValueList oLevel1List = null;
 			Guid? oQuestionGroupID = null;
+			Guid? oWindowQuestionGroupID = null;
+			Guid? oWrappingQuestionGroupID = null;
+			Guid? oAnswersQuestionGuid = null;
+			int? oAnswersQuestionInt = null;
 
 			//Cache all question and answer values
 			Dictionary<LinkedObjectsForProductGroups, NameGuidValueList> dictGuidsByLinkType = new Dictionary<LinkedObjectsForProductGroups, NameGuidValueList>();
 			// Lists are cached per link type for this run only. The key is the link type alone, so
-			// the list fetched for the first rule of a type serves every later rule of that type,
-			// even one whose question group differs. Null or empty results are not cached and are
-			// fetched again for the next rule.
+			// the list fetched for one rule of a type serves the later rules of that type;
+			// the window and wrapping question lists are dropped when the question group changes,
+			// and the answer lists when the rule's question changes.
+			// Null or empty results are not cached and are fetched again for the next rule.
 			Dictionary<LinkedObjectsForProductGroups, NameIDList> dictIntsById = new Dictionary<LinkedObjectsForProductGroups, NameIDList>();
 
 			foreach (CentralizedProductFilterRule oRule in oRuleList) {
@@ -1167,6 +1188,17 @@ namespace ZALDETIA.AdministrativeUI
 				
 				bool bIsValidRule = false;
 				
+				// Answer lists are fetched for one question, so they are cached for that question only
+				if (oRule.ObjectIDGuid1 != oAnswersQuestionGuid || oRule.ObjectIDInt1 != oAnswersQuestionInt) {
+					foreach (LinkedObjectsForProductGroups eAnswerType in new[] { LinkedObjectsForProductGroups.WindowAnswer, LinkedObjectsForProductGroups.WrappingAnswer,
+						LinkedObjectsForProductGroups.WindowSetAnswer, LinkedObjectsForProductGroups.GrilleAppAnswer, LinkedObjectsForProductGroups.DimensionWidth, LinkedObjectsForProductGroups.WindowSetDimensionWidth }) {
+						dictGuidsByLinkType.Remove(eAnswerType);
+					}
+					dictIntsById.Remove(LinkedObjectsForProductGroups.MuntinAnswer);
+					oAnswersQuestionGuid = oRule.ObjectIDGuid1;
+					oAnswersQuestionInt = oRule.ObjectIDInt1;
+				}
+
 				//Scope the ID (rather than call it each time for each case
 				switch (oRule.TargetType) {
 					case LinkedObjectsForProductGroups.WindowQuestion:
@@ -1174,14 +1206,20 @@ namespace ZALDETIA.AdministrativeUI
 						oQuestionGroupID = m_oCNP.GetQuestionGroupForWindowQuestion(oRule.ObjectIDGuid1.Value, iBrandID);
 						
 						if (oQuestionGroupID != null) {
+							// The window lists are cached for one question group at a time
+							if (oQuestionGroupID != oWindowQuestionGroupID) {
+								dictGuidsByLinkType.Remove(LinkedObjectsForProductGroups.WindowQuestion);
+								dictGuidsByLinkType.Remove(LinkedObjectsForProductGroups.WindowAnswer);
+								oWindowQuestionGroupID = oQuestionGroupID;
+							}
 							// Find associated Question or AnswerGroup list (cache it if too)
 							oLevel1List = m_oCNP.GetWindowQuestionGroupsForBrand(iBrandID);
 
 							bIsAnswerLevel = oRule.TargetType == LinkedObjectsForProductGroups.WindowAnswer;
 
-							// Single requires exactly one group with this ID. No match, or more
-							// than one, throws InvalidOperationException.
-							if (oLevel1List is IEnumerable && oLevel1List.Cast<NameGuidValue>().Single(x => x.ID == oQuestionGroupID) != null) {
+							// The rule is checked only when the brand's group list holds this
+							// group ID.
+							if (oLevel1List is IEnumerable && oLevel1List.Cast<NameGuidValue>().Any(x => x.ID == oQuestionGroupID)) {
 
 								// Find associated Questions list (cache it if there is one)
 								if (!dictGuidsByLinkType.ContainsKey(LinkedObjectsForProductGroups.WindowQuestion)) {
@@ -1200,7 +1238,7 @@ namespace ZALDETIA.AdministrativeUI
 								if (bIsAnswerLevel) {
 
 									if (!dictGuidsByLinkType.ContainsKey(LinkedObjectsForProductGroups.WindowAnswer)) {
-										oAnswerList = m_oCNP.GetWindowAnswersForBrand(oQuestionGroupID.Value, iBrandID);
+										oAnswerList = m_oCNP.GetWindowAnswersForBrand(oRule.ObjectIDGuid1.Value, iBrandID);
 										if (oAnswerList != null && oAnswerList.Count > 0) {
 											dictGuidsByLinkType.Add(LinkedObjectsForProductGroups.WindowAnswer, oAnswerList);
 										}
@@ -1226,7 +1264,12 @@ namespace ZALDETIA.AdministrativeUI
 
 						bool bIsWrappingAnswerLevel = oRule.TargetType == LinkedObjectsForProductGroups.WrappingAnswer;
 
-						if (oLevel1List is IEnumerable && oLevel1List.Cast<NameGuidValue>().Single(x => x.ID == oQuestionGroupID) != null) {
+						if (oQuestionGroupID != null && oLevel1List is IEnumerable && oLevel1List.Cast<NameGuidValue>().Any(x => x.ID == oQuestionGroupID)) {
+							// The wrapping question list is cached for one question group at a time
+							if (oQuestionGroupID != oWrappingQuestionGroupID) {
+								dictGuidsByLinkType.Remove(LinkedObjectsForProductGroups.WrappingQuestion);
+								oWrappingQuestionGroupID = oQuestionGroupID;
+							}
 							// Find associated Questions list (cache it if there is one)
 							if (!dictGuidsByLinkType.ContainsKey(LinkedObjectsForProductGroups.WrappingQuestion)) {
 								oQuestionList = m_oCNP.GetWrappingQuestionsForBrand(oQuestionGroupID.Value, iBrandID);
@@ -1508,9 +1551,9 @@ namespace ZALDETIA.AdministrativeUI
 										dictIntsById.Add(LinkedObjectsForProductGroups.WindowSet, oNids);
 									}
 								}
-								oAnswerListInt = dictIntsById.ContainsKey(LinkedObjectsForProductGroups.WindowSet) ? dictIntsById[LinkedObjectsForProductGroups.WindowSet] : null;
 							}
 						}
+						oAnswerListInt = dictIntsById.ContainsKey(LinkedObjectsForProductGroups.WindowSet) ? dictIntsById[LinkedObjectsForProductGroups.WindowSet] : null;
 						oQuestionListInt = dictIntsById.ContainsKey(LinkedObjectsForProductGroups.Series) ? dictIntsById[LinkedObjectsForProductGroups.Series] : null;
 						bIsValidRule = ValidateIntRule(oRule, oQuestionListInt, oAnswerListInt, bIsAnswerLevel, iBrandID);
 						break;
@@ -1540,8 +1583,9 @@ namespace ZALDETIA.AdministrativeUI
 		{
 			bool bReturn = false;
 
-			if (oLevel1List != null && oLevel1List.Count > 0 && oLevel1List.Cast<NameGuidValue>().Select(x => x.ID == oRule.ObjectIDGuid1).Count() != 0) {
-				if (bIsAnswerLevel  && oLeve2List != null && oLeve2List.Count > 0 && oLeve2List.Cast<NameGuidValue>().Select(x => x.ID == oRule.ObjectIDGuid2).Count() != 0) {
+			if (oLevel1List != null && oLevel1List.Count > 0 && oLevel1List.Cast<NameGuidValue>().Any(x => x.ID == oRule.ObjectIDGuid1)
+				&& (!bIsAnswerLevel || (oLeve2List != null && oLeve2List.Count > 0 && oLeve2List.Cast<NameGuidValue>().Any(x => x.ID == oRule.ObjectIDGuid2)))) {
+				if (bIsAnswerLevel  && oLeve2List != null && oLeve2List.Count > 0 && oLeve2List.Cast<NameGuidValue>().Any(x => x.ID == oRule.ObjectIDGuid2)) {
 					bReturn = true;
 				} 
 				
@@ -1562,7 +1606,8 @@ namespace ZALDETIA.AdministrativeUI
 		{
 			bool bReturn = false;
 
-			if (oQuestionLevelList != null && oQuestionLevelList.Count > 0 && oQuestionLevelList.Exists(x => x.ID == oRule.ObjectIDInt1)) {
+			if (oQuestionLevelList != null && oQuestionLevelList.Count > 0 && oQuestionLevelList.Exists(x => x.ID == oRule.ObjectIDInt1)
+				&& (!bIsAnswerLevel || (oAnswerLevelList != null && oAnswerLevelList.Count > 0 && oAnswerLevelList.Exists(x => x.ID == oRule.ObjectIDInt2)))) {
 				if (bIsAnswerLevel && oAnswerLevelList != null && oAnswerLevelList.Count > 0 && oAnswerLevelList.Exists(x => x.ID == oRule.ObjectIDInt2)) {
 					bReturn = true;
 				} 
