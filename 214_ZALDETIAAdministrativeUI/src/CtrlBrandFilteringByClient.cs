@@ -279,7 +279,7 @@ namespace ZALDETIA.AdministrativeUI
                     foreach (TenTec.Windows.iGridLib.iGRow row in ctrlCGHierarchy.GetIGridRows())
                     {
                         // Rows already ticked are left as they are.
-                        if (row.Cells["AS"].Value == null || !(bool)row.Cells["AS"].Value)
+                        if (row.Cells["AS"].Value == null || !row.Cells["AS"].Value.Equals(true))
                         {
                             if (row.Tag is Clients)
                             {

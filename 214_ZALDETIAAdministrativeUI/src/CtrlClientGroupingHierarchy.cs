@@ -1048,7 +1048,7 @@ namespace ZALDETIA.AdministrativeUI
                 for (int rowIndex = 0; rowIndex < iGridMembership.Rows.Count; rowIndex++)
                 {
                     iGRow currRow = iGridMembership.Rows[rowIndex];
-                    if (currRow.Cells[COLKEY_ASSIGNED].Value != null && (bool)currRow.Cells[COLKEY_ASSIGNED].Value)
+                    if (currRow.Cells[COLKEY_ASSIGNED].Value != null && currRow.Cells[COLKEY_ASSIGNED].Value.Equals(true))
                     {
                         if (currRow.Level <= topSelectedLevel)
                         {
@@ -1058,7 +1058,7 @@ namespace ZALDETIA.AdministrativeUI
                                 oRule.ClientIds.Add(clientId);
                                 if (sFirstItemName == null)
                                 {
-                                    sFirstItemName = currRow.Cells[COLKEY_ID].Value.ToString() + " - " + currRow.Cells[COLKEY_NAME].Value.ToString();
+                                    sFirstItemName = Convert.ToString(currRow.Cells[COLKEY_ID].Value) + " - " + Convert.ToString(currRow.Cells[COLKEY_NAME].Value);
                                 }
                             }
                             else if (currRow.Tag is ClientGroupingForAdmin)
@@ -1130,7 +1130,7 @@ namespace ZALDETIA.AdministrativeUI
                 for (int rowIndex = 0; rowIndex < iGridMembership.Rows.Count; rowIndex++)
                 {
                     iGRow currRow = iGridMembership.Rows[rowIndex];
-                    if (currRow.Cells[COLKEY_ASSIGNED].Value != null && (bool)currRow.Cells[COLKEY_ASSIGNED].Value)
+                    if (currRow.Cells[COLKEY_ASSIGNED].Value != null && currRow.Cells[COLKEY_ASSIGNED].Value.Equals(true))
                     {
                         if (currRow.Level <= topSelectedLevel)
                         {
@@ -1140,7 +1140,7 @@ namespace ZALDETIA.AdministrativeUI
                                 ClientIds.Add(clientId);
                                 if (firstItemName == null)
                                 {
-                                    firstItemName = currRow.Cells[COLKEY_ID].Value.ToString() + " - " + currRow.Cells[COLKEY_NAME].Value.ToString();
+                                    firstItemName = Convert.ToString(currRow.Cells[COLKEY_ID].Value) + " - " + Convert.ToString(currRow.Cells[COLKEY_NAME].Value);
                                 }
                             }
                             else if (currRow.Tag is ClientGroupingForAdmin)
@@ -1553,7 +1553,7 @@ namespace ZALDETIA.AdministrativeUI
             {
                 iGCell SelectedCell = this.iGridMembership.SelectedCells[0];
 
-                bool CheckSelected = SelectedCell.Value == null || !(bool)SelectedCell.Value;
+                bool CheckSelected = SelectedCell.Value == null || !SelectedCell.Value.Equals(true);
 
                 SelectAllChildCells(SelectedCell, false);
 
@@ -1802,7 +1802,7 @@ namespace ZALDETIA.AdministrativeUI
                     {
                         curCell.Value = null;
                     }
-                    bool CheckSelected = (curCell.Value == null || !curCell.Value.Equals(false));
+                    bool CheckSelected = (curCell.Value == null || curCell.Value.Equals(false));
                     CellSelectionModeSelectedID = Guid.Empty;
                     // On the box itself, CheckChanged fires for a client row and descendants
                     // follow; an unticked result also unticks ancestors and clears select-all
