@@ -4,6 +4,7 @@ using System.Linq;
 using System.Windows.Forms;
 using System.Xml;
 using System.Collections.Generic;
+using System.Text.RegularExpressions;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
@@ -641,14 +642,14 @@ namespace ZALDETIA.AdministrativeUI
                         }
                     }
                 }
-                // Refuses the file when its "V{app} - CV{custom}" string sorts after the running
-                // one under a lowercase string comparison. This is checked before anything is
+                // Refuses the file when its "V{app} - CV{custom}" version is higher than the running
+                // one, comparing the numeric parts in order. This is checked before anything is
                 // written. An FTP file must carry ApplicationandCustomVersion, because the value
                 // is lowercased without a null check.
                 if (isImportFromFTP)
                 {
                     string cVersion = string.Format("V{0} - CV{1}", m_oAppObject.ApplicationVersions[0].Version.ToString(), m_oAppObject.ApplicationVersions[1].Version.ToString());
-                    if (string.Compare(appAndCusVersion.ToLower(), cVersion.ToLower()) > 0)
+                    if (CompareVersionText(appAndCusVersion, cVersion) > 0)
                     {
                         MessageBox.Show(this, AdministrativeUIresources.Strings.Thisfilecannotbeimportedbecauseitwasbuiltforanapplicationversionhigherthantheapplicationversionyouarecurrentlyrunning, Text, MessageBoxButtons.OK);
                         return;
@@ -905,6 +906,26 @@ namespace ZALDETIA.AdministrativeUI
             }
         }
 
+        private static int CompareVersionText(string left, string right)
+        {
+            string[] l = left.ToLower().Split(new string[] { " - cv" }, StringSplitOptions.None);
+            string[] r = right.ToLower().Split(new string[] { " - cv" }, StringSplitOptions.None);
+            for (int p = 0; p < Math.Min(l.Length, r.Length); p++)
+            {
+                string[] ln = Regex.Split(l[p], @"\D+").Where(s => s.Length > 0).ToArray();
+                string[] rn = Regex.Split(r[p], @"\D+").Where(s => s.Length > 0).ToArray();
+                for (int i = 0; i < Math.Max(ln.Length, rn.Length); i++)
+                {
+                    string a = i < ln.Length ? ln[i].TrimStart('0') : "";
+                    string b = i < rn.Length ? rn[i].TrimStart('0') : "";
+                    int c = a.Length != b.Length ? a.Length.CompareTo(b.Length) : string.CompareOrdinal(a, b);
+                    if (c != 0)
+                        return c;
+                }
+            }
+            return 0;
+        }
+
         private void DoImport(bool fromDistributor)
         {
             string fileName = null;
@@ -1099,7 +1120,7 @@ namespace ZALDETIA.AdministrativeUI
         /// <summary>
         /// Runs on a worker thread while the FTP dialog is shown modally on the UI thread. IsCancel
         /// is checked between steps. UploadFile is reached whenever the connection succeeded and no
-        /// cancel was seen before SetPathAndVersion.
+        /// cancel was seen before SetPathAndVersion. The export itself runs on the UI thread.
         /// </summary>
         private void UploadFileThread()
         {
@@ -1110,7 +1131,7 @@ namespace ZALDETIA.AdministrativeUI
                     m_FTPProcessForm.SetPathAndVersion();
                     if (!m_FTPProcessForm.IsCancel)
                     {
-                        ExportHierarchyXMLFile(m_FTPProcessForm.LocalFilePath, true, m_FTPProcessForm.Version);
+                        Invoke(new MethodInvoker(() => ExportHierarchyXMLFile(m_FTPProcessForm.LocalFilePath, true, m_FTPProcessForm.Version)));
                     }
                     m_FTPProcessForm.UploadFile();
                 }
@@ -1161,7 +1182,7 @@ namespace ZALDETIA.AdministrativeUI
         }
 
         /// <summary>
-        /// The import runs as a distributor import from FTP. SetDefaultSetting runs after every
+        /// The import runs on the UI thread as a distributor import from FTP. SetDefaultSetting runs after every
         /// attempt, and the local file is deleted only when not cancelled.
         /// </summary>
         private void DownloadFileThread()
@@ -1171,7 +1192,7 @@ namespace ZALDETIA.AdministrativeUI
                 m_FTPProcessForm.DownlaodProcess();
                 if (!m_FTPProcessForm.IsCancel)
                 {
-                    ImportHierarchyXMLFile(true, m_FTPProcessForm.LocalFilePath, true);
+                    Invoke(new MethodInvoker(() => ImportHierarchyXMLFile(true, m_FTPProcessForm.LocalFilePath, true)));
                 }
                 m_FTPProcessForm.SetDefaultSetting();
                 if (!m_FTPProcessForm.IsCancel)
