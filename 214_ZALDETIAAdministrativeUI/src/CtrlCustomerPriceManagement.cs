@@ -139,6 +139,7 @@ namespace ZALDETIA.AdministrativeUI
 			{
                 LoadCustomerPriceItemInGrid(oPromo, false);
 			}
+            iGridItems.GroupObject.Clear();
             iGridItems.GroupObject.Add("Brand");
             iGridItems.Group();
 		}
