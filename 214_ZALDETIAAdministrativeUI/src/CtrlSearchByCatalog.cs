@@ -99,7 +99,7 @@ namespace ZALDETIA.AdministrativeUI
         
         private bool EnableSearchButton()
         {
-            return cbCatalog.Items.Cast<CPBrand>().Any(brand => brand.DisplayName.Equals(cbCatalog.Text.Trim())) && cbVersion.Items.Cast<int>().Any(id => id.Equals(cbVersion.Text.Trim()));
+            return cbCatalog.Items.Cast<CPBrand>().Any(brand => brand.DisplayName.Equals(cbCatalog.Text.Trim())) && cbVersion.Items.Cast<int>().Any(id => id.ToString().Equals(cbVersion.Text.Trim()));
         }
  
         private bool EnableExportButton()
@@ -119,6 +119,7 @@ namespace ZALDETIA.AdministrativeUI
             lblDatePublished.Text = string.Empty;
             dgvClients.Rows.Clear();
             dgvClients.Columns.Clear();
+            m_SelectedClients = null;
             btnSearch.Enabled = EnableSearchButton();
             btnExport.Enabled = EnableExportButton();
         }
@@ -137,7 +138,7 @@ namespace ZALDETIA.AdministrativeUI
             m_SelectedBrandID = currentCatalog.BrandID;
             m_SelectedPublishVersion = (int)cbVersion.SelectedItem;
             
-            if (m_SelectedBrandID < 0 || m_SelectedPKVersion < 0)
+            if (m_SelectedBrandID < 0 || m_SelectedPublishVersion < 0)
                 return;
             
             btnSearch.Enabled = false;
@@ -159,6 +160,8 @@ namespace ZALDETIA.AdministrativeUI
                     m_SelectedPKVersion = pkVersion;
                     
                     // set the dates
+                    // The call's third out parameter is the download date and its fourth the
+                    // publish date, so datePublished holds the download date here.
                     if (datePublished == DateTime.MinValue)
                     {
                         lblDateDownloaded.Text = AdministrativeUIresources.Strings.DateNotAvailable;
@@ -177,6 +180,10 @@ namespace ZALDETIA.AdministrativeUI
                         lblDatePublished.Text = string.Format("{0} {1}", dateDownloaded.ToShortDateString(), dateDownloaded.ToShortTimeString(), CultureInfo.CurrentCulture);
                     }
                     
+                }
+                else
+                {
+                    m_SelectedPKVersion = -1;
                 }
             }
             finally
