@@ -84,7 +84,7 @@ namespace ZALDETIA.AdministrativeUI
 
             if (m_eType != null)
                 cboVersionType.SelectedItem = oVersionTypeCollection.Find(x => x.ID == (int)m_eType);
-            else
+            else if (cboVersionType.Items.Count > 0)
                 cboVersionType.SelectedIndex = 0;   
         }
 
@@ -107,7 +107,8 @@ namespace ZALDETIA.AdministrativeUI
                 // handler is left attached, so selecting the matching brand loads its history at
                 // once.
                 cboBrand.SelectedIndexChanged -= cboBrand_SelectedIndexChanged;
-                cboBrand.SelectedItem = cboBrand.Items[0];
+                if (cboBrand.Items.Count > 0)
+                    cboBrand.SelectedItem = cboBrand.Items[0];
                 cboBrand.SelectedIndexChanged += cboBrand_SelectedIndexChanged;
             }
             else
