@@ -149,12 +149,14 @@ namespace ZALDETIA.AdministrativeUI
             // Group by Brand
             if (this.m_bShowCatalogItems)
             {
-                iCatalogVersionGridItems.GroupObject.Add( AdministrativeUIresources.Strings.Brand);
+                iCatalogVersionGridItems.GroupObject.Clear();
+                iCatalogVersionGridItems.GroupObject.Add(COLKEY_BRAND);
                 iCatalogVersionGridItems.Group();
             }
             if (this.m_bShowProductFilterItems)
             {
-                iProductFilterVersionGridItems.GroupObject.Add(AdministrativeUIresources.Strings.Brand);
+                iProductFilterVersionGridItems.GroupObject.Clear();
+                iProductFilterVersionGridItems.GroupObject.Add(COLKEY_BRAND);
                 iProductFilterVersionGridItems.Group();
             }
         }
