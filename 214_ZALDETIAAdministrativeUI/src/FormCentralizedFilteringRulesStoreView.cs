@@ -153,7 +153,8 @@ namespace ZALDETIA.AdministrativeUI
             }
 
             //Group on brand name
-            iGridItems.GroupObject.Add(AdministrativeUIresources.Strings.Brand);
+            iGridItems.GroupObject.Clear();
+            iGridItems.GroupObject.Add(COLKEY_BRAND);
             iGridItems.Group();
         }
 
