@@ -171,7 +171,7 @@ namespace ZALDETIA.AdministrativeUI
                             // fills cboWindowSet. The window set loop below can only find its item
                             // after that.
                             SelectSeriesFromDropDown(oRuleToUse);
-                            if (lSeriesWindowSetInfo.Any(oItem => oItem.iWindowSetID.Equals(oRuleToUse.ObjectIDInt2)))
+                            if (lSeriesWindowSetInfo.ActiveSeries.Any(oItem => oItem.iWindowSetID.Equals(oRuleToUse.ObjectIDInt2)))
                             {
                                 SeriesWindowSetInfo oSeriesWindowsetInfo = lSeriesWindowSetInfo.ActiveSeries
                                     .Where(oItem => oItem.iWindowSetID.Equals(oRuleToUse.ObjectIDInt2)).Select(oItem => oItem).First();
