@@ -158,6 +158,8 @@ namespace ZALDETIA.AdministrativeUI
         {
             // iStart is the 1-based position of the next record. With 20 loaded, iStart is 21 and
             // the second argument is 20 + 19 + 1 = 40.
+            if (m_oAppObject == null)
+                return;
             int iStart = lCustomLogs.Count() + 1;
 
             foreach (ClientGroupingChangeLog cgl in m_oAppObject.RemoteDataAccessSQL.GetClientGroupingHistoryData(iStart, lCustomLogs.Count() + NumberOfRecordsPerFetch + 1))
@@ -208,6 +210,8 @@ namespace ZALDETIA.AdministrativeUI
         private void lvChangeLog_ColumnClick(object sender, ColumnClickEventArgs e)
         {
             // e.Column indexes m_oTypes, which has six entries for the six columns.
+            if (m_oTypes == null)
+                return;
             Type Type = m_oTypes[e.Column];
 
             // A new column always starts ascending; clicking the same column again flips the
