@@ -166,7 +166,7 @@ namespace ZALDETIA.AdministrativeUI
             #endregion
 
             // Placing this here so it only get executed once
-            if (m_DefaultPriceBook != null)
+            if (m_DefaultPriceBook != null && this.cboDefaultPriceBook.Items.Contains(m_DefaultPriceBook))
             {
                 // Setting the selection raises cboDefaultPriceBook_SelectedIndexChanged. That
                 // handler clears IsDefault on the client books and marks the chosen one; selecting
@@ -419,12 +419,16 @@ namespace ZALDETIA.AdministrativeUI
 
             if (m_oClientAssociatedPriceBooks.Count > 0)
             {
-                // Only client books lose the flag here; books open to every client keep their
-                // IsDefault value.
+                // Client books lose the flag here; books open to every client are cleared below.
                 foreach (clsPriceBook oClientAssociatedPriceBook in m_oClientAssociatedPriceBooks)
                 {
                     oClientAssociatedPriceBook.IsDefault = false;
                 }
+            }
+
+            foreach (clsPriceBook oAllClientsPriceBook in m_oPriceBooksAssociatedWithAllClients)
+            {
+                oAllClientsPriceBook.IsDefault = false;
             }
 
             // Index 0 holds the blank string, which cannot be cast to clsPriceBook. Choosing it
