@@ -250,7 +250,7 @@ namespace ZALDETIA.AdministrativeUI
                     {
                         iVersionNumber = null;
                     }
-                    else
+                    else if (cboVersion.SelectedItem != null)
                     {
                         iVersionNumber = ((ClientGroupingVersion)cboVersion.SelectedItem).VersionID;
                     }
@@ -374,7 +374,7 @@ namespace ZALDETIA.AdministrativeUI
                         if (false == currentClientGrouping.ClientIDs.Contains(deletedClient.ClientID))
                         {
                             string integrationIDPair = deletedClient.IntegrationID + '#' + deletedClient.IntegrationID2;
-                            if (!ClientsExists(deletedClient.ClientID, integrationIDPair, deletedClient.IntegrationID, clientIDList, integrationIDPairList, integrationID1List) && deletedClient != null)
+                            if (ClientsExists(deletedClient.ClientID, integrationIDPair, deletedClient.IntegrationID, clientIDList, integrationIDPairList, integrationID1List) && deletedClient != null)
                             {
                                 deletedClients.Add(deletedClient);
                             }
