@@ -193,6 +193,7 @@ namespace ZALDETIA.AdministrativeUI
             else
             {
                 MessageBox.Show(Strings.ErrorSavingToDatabase, Strings.ShippingCalendar, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                _clientShippingCalendarAssociations.AddRange(csForRemoval);
             }
         }
 
