@@ -574,7 +574,13 @@ namespace ZALDETIA.AdministrativeUI
             StringBuilder rowBuilder = new StringBuilder();
 
             // SET BASE COLUMNS
-            fileBuilder.Append("\"TABLE\",\"ID\",\"FIELD\",\"PK VALUE\",");
+            fileBuilder.Append("\"TABLE\",\"ID\",");
+            int iKeyCount = Translator.GetKeyColumnForTranslationTable((TranslationTables)chklstTables.CheckedListBox.CheckedItems[0]).Count;
+            for (int iKey = 2; iKey <= iKeyCount; iKey++)
+            {
+                fileBuilder.Append("\"ID").Append(iKey).Append("\",");
+            }
+            fileBuilder.Append("\"FIELD\",\"PK VALUE\",");
 
             // LANGUAGE COLUMNS
             foreach (CultureInfo language in chklstLanguages.CheckedListBox.CheckedItems)
@@ -986,6 +992,14 @@ namespace ZALDETIA.AdministrativeUI
 
             this.pbImportExport.Value = 0;
             Cursor = Cursors.Default;
+
+            if (e.Error != null)
+            {
+                ZALDETIABox.Show(e.Error.Message,
+                    AdministrativeUIresources.Strings.TranslationsImport,
+                    MessageBoxButtons.OK,
+                    SystemIcons.Error);
+            }
         }
 
         /// <summary>
