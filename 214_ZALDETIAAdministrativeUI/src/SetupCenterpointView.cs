@@ -50,8 +50,7 @@ namespace ZALDETIA.AdministrativeUI
 
             if(view != null)
             {
-                // LoadView fills only the name, description, check boxes and grid. The view type
-                // combo keeps the first entry chosen by Initialize.
+                // LoadView fills the view type, name, description, check boxes and grid.
                 LoadView(view.ConvertToCenterpointView());
             }
             else
@@ -296,6 +295,7 @@ namespace ZALDETIA.AdministrativeUI
         private void LoadView(CenterpointView view)
         {
             m_iViewID = view.ViewID;
+            comboBoxViewType.SelectedItem = view.CenterpointViewType;
             textBoxDescription.Text = view.Description;
             textBoxName.Text = view.Name;
             checkBoxIsDefault.Checked = view.IsDefault;
