@@ -66,6 +66,7 @@ namespace ZALDETIA.AdministrativeUI.ViewModels
 			}
 			else
 			{
+				m_gClientID = clientID;
 				m_gClientShipID = clientShippingAddrID;
 				m_bForShipAddr = true;
 			}
