@@ -412,7 +412,7 @@ namespace ZALDETIA.AdministrativeUI
             }
 
             //22187
-            m_bShowPKVendors = ConfigObject.VendorPKUsesVendorClients && m_RDA.ActivePKVendorsExist(true);
+            m_bShowPKVendors = ConfigObject.VendorPKUsesVendorClients && m_RDA.ActivePKVendorsExist(true) && !m_User.ValidateSecurity("HideClientPKVendorsTab");
 
             if (m_bShowPKVendors)
             {
