@@ -538,20 +538,20 @@ namespace WeltaRia.BaseCampDealerIntegration
                                                                                             );
                             }
                         }
+                    }
 
-                        if (brandID == 0)
-                        {
-                            brandBackendName = "MainPK";
-                            brandDisplayName = "Main PK";
-                        }
-                        else
-                        {
-                            brandBackendName = brandInfoOutput[1];
-                            brandDisplayName = brandInfoOutput[2];
+                    if (brandID == 0)
+                    {
+                        brandBackendName = "MainPK";
+                        brandDisplayName = "Main PK";
+                    }
+                    else
+                    {
+                        brandBackendName = brandInfoOutput[1];
+                        brandDisplayName = brandInfoOutput[2];
 
-                            if (string.IsNullOrEmpty(brandBackendName)) brandBackendName = "Unknown";
-                            if (string.IsNullOrEmpty(brandDisplayName)) brandDisplayName = "Unknown";
-                        }
+                        if (string.IsNullOrEmpty(brandBackendName)) brandBackendName = "Unknown";
+                        if (string.IsNullOrEmpty(brandDisplayName)) brandDisplayName = "Unknown";
                     }
                 }
 
