@@ -562,9 +562,9 @@ namespace ZALDETIA.SchedulerNET
             // exactly one non-rejected sequence is selected.
             bool bReject = true;
             this.menuItemEdit.Visible = false;
-            // Edit is offered only when the list holds more than one item, independent of what is
+            // Edit is offered whenever the list holds at least one item, independent of what is
             // selected.
-            if (this.listView1.Items.Count > 1)
+            if (this.listView1.Items.Count > 0)
                 this.menuItemEdit.Visible = true;
             if (listView1.SelectedItems.Count == 1)
             {
