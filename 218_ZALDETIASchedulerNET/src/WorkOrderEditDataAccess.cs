@@ -1150,8 +1150,6 @@ namespace ZALDETIA.SchedulerNET
                         asmSeq.Status = 999;
                     if (oSqlReader["ScheduleStatus"] != System.DBNull.Value)
                         asmSeq.MaximumStatusOnSchedules = System.Convert.ToInt32(oSqlReader["ScheduleStatus"]);
-                    else
-                        asmSeq.Status = 999;
                     if (oSqlReader["ReusePart"] != System.DBNull.Value)
                         asmSeq.ReusePart = System.Convert.ToBoolean(oSqlReader["ReusePart"]);
                     if (oSqlReader["Name"] != System.DBNull.Value)
@@ -1234,8 +1232,6 @@ namespace ZALDETIA.SchedulerNET
 					asmSeq.Status = 999;
 				if (oSqlReader["ScheduleStatus"] != System.DBNull.Value)
 					asmSeq.MaximumStatusOnSchedules = (int)oSqlReader["ScheduleStatus"];
-				else
-					asmSeq.Status = 999;
 				if (oSqlReader["ReusePart"] != System.DBNull.Value)
 					asmSeq.ReusePart = Convert.ToBoolean (oSqlReader["ReusePart"]);
 				if (oSqlReader["Name"] != System.DBNull.Value)
@@ -1786,6 +1782,8 @@ namespace ZALDETIA.SchedulerNET
 			// work outside it.
 			SqlTransaction trans = conn.BeginTransaction();
 
+			try
+			{
 			ReworkAssemblyDataList alOrigAssemblySeqID = new ReworkAssemblyDataList();
 			// With child processing on, the list holds every descendant assembly's run in this
 			// work order, followed by the selected run itself as the last entry.
@@ -1833,12 +1831,18 @@ namespace ZALDETIA.SchedulerNET
 				AddAssemblyToMasterSchedule(rd, conn, trans);
 			}
 			// bSuccess never changes in this method, so the commit always runs. An exception
-			// escapes before reaching it and leaves the transaction and connection uncommitted and
-			// open.
+			// rolls back the transaction and closes the connection before it escapes.
 			if (bSuccess)
 			{
 				trans.Commit();
 				conn.Close();
+			}
+			}
+			catch
+			{
+				TransactionRollback(ref trans);
+				CloseConnection(ref conn);
+				throw;
 			}
 			return bSuccess;
 		}
@@ -2482,11 +2486,11 @@ namespace ZALDETIA.SchedulerNET
                 SqlConnection oSqlConnection = null;
                 SqlCommand oSqlCommand = null;
 
-                oSqlConnection = GetFENMEROConn();
+                oSqlConnection = conn;
 
                 foreach (ReworkAssemblyData oASD in alOrigAssemblySeqID)
                 {
-                    oSqlCommand = new SqlCommand("UpdateAssemblyInstanceRejectFlag", oSqlConnection);
+                    oSqlCommand = new SqlCommand("UpdateAssemblyInstanceRejectFlag", oSqlConnection, trans);
                     oSqlCommand.CommandType = CommandType.StoredProcedure;
                     CreateParams(ref oSqlCommand, "@AssemblyInstanceID", SqlDbType.Int, System.Convert.ToInt32(oASD.OldAssemblySeqID));
                     CreateParams(ref oSqlCommand, "@Reject", SqlDbType.Bit, Reject);
