@@ -518,7 +518,10 @@ namespace ZALDETIA.SchedulerNET
 
 			// This is to ensure that an item gets selected in the list
 			if(this.comboWorkOrder.SelectedIndex == -1)
+			{
 				this.comboWorkOrder.SelectedIndex = 0;
+				this.gWorkOrderID = oDA.SchedulerConfiguration.UseFENMEROSchema ? "0" : Guid.Empty.ToString();
+			}
 
 			this.comboWorkOrder.EndUpdate();
 		}
