@@ -74,17 +74,19 @@ namespace ZALDETIA.SchedulerNET
 			// The starting column is 0, so the first click on Part Code sorts it descending.
 			m_iColumn = 0;
 			m_eSortOrder = SortOrder.Ascending;
-			m_oTypes = new Type[10];
+			m_oTypes = new Type[12];
 			m_oTypes[0] = typeof(string);
 			m_oTypes[1] = typeof(int);
 			m_oTypes[2] = typeof(string);
-			m_oTypes[3] = typeof(int);
+			m_oTypes[3] = typeof(string);
 			m_oTypes[4] = typeof(string);
 			m_oTypes[5] = typeof(DateTime);
 			m_oTypes[6] = typeof(DateTime);
 			m_oTypes[7] = typeof(string);
 			m_oTypes[8] = typeof(string);
 			m_oTypes[9] = typeof(double);
+			m_oTypes[10] = typeof(DateTime);
+			m_oTypes[11] = typeof(DateTime);
 
 			this.listView1.ColumnClick += new ColumnClickEventHandler(this.listView1_ColumnClick);
 		}
