@@ -434,11 +434,11 @@ namespace ZALDETIA.WorkflowProject
 		private bool SaveData()
 		{
 			bool retVal = true;
-			// Read-only mode reports success without validating and without copying the checkbox
+			// Read-only mode reports failure without validating and without copying the checkbox
 			// into the workflow.
 			if(m_bReadOnly)
 			{
-				return true;
+				return false;
 			}
 			//First make sure that all tasks are connected to the Start or End Nodes
 			//by checking each parent and children of the tasks
