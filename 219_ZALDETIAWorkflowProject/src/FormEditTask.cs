@@ -214,7 +214,9 @@ namespace ZALDETIA.WorkflowProject
                 }
 
                 m_oTask.Name = txtName.Text;
-                if ((TaskTypes)cmbxType.SelectedItem == TaskTypes.Email)
+                // A type that is not offered in the list leaves nothing selected; the stored type is kept.
+                TaskTypes eType = cmbxType.SelectedItem != null ? (TaskTypes)cmbxType.SelectedItem : m_oTask.Type;
+                if (eType == TaskTypes.Email)
                 {
                     m_oTask.Message = txtMessage.Text;
                     if (m_oTask.Message.Length == 0)
@@ -223,7 +225,7 @@ namespace ZALDETIA.WorkflowProject
                         return;
                     }
                 }
-                m_oTask.Type = (TaskTypes)cmbxType.SelectedItem;
+                m_oTask.Type = eType;
 
                 m_oTask.JustForOneQuote = chbxJustForThisQuote.Checked;
                 m_oTask.Description = txtDescription.Text;
