@@ -544,8 +544,10 @@ namespace ZALDETIA.WorkflowProject
             if (oWorkflow != null)
             {
                 // Cloned so edits here do not change the workflow picked in the management form.
-                // m_oWorkflow is replaced, so its ID and name now come from the clone.
+                // m_oWorkflow is replaced, so its name now comes from the clone while the ID of
+                // the workflow being edited is kept.
                 Workflow oNewWorkflow = (Workflow)oWorkflow.Clone();
+                oNewWorkflow.WorkflowID = m_oWorkflow.WorkflowID;
                 m_oWorkflow = oNewWorkflow;
                 SetAssociationsFromWorkflow();
                 SetWorkflowControl();
