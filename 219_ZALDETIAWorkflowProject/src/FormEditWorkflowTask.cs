@@ -219,8 +219,8 @@ namespace ZALDETIA.WorkflowProject
             if (m_bFromQuote)
             {
                 QuoteTask st = (QuoteTask)m_oWorkflowTask;
-                dtpDeadline.Value = st.DeadlineDate;
                 dtpStartDate.Value = st.StartDate;
+                dtpDeadline.Value = st.DeadlineDate;
                 cmbxPriority.SelectedItem = st.Priority;
                 
 
@@ -542,9 +542,10 @@ namespace ZALDETIA.WorkflowProject
                         {
                             // Without the flag, cmbxStep_SelectedIndexChanged would move the start
                             // date back to the chosen step's start.
+                            bool bWasLoading = m_bLoading;
                             m_bLoading = true;
                             cmbxStep.SelectedItem = row;
-                            m_bLoading = false;
+                            m_bLoading = bWasLoading;
                             break;
                         }
                     }
