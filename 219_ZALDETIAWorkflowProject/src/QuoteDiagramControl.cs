@@ -1080,7 +1080,8 @@ namespace ZALDETIA.WorkflowProject
                 }
 
                 oLink.SameDayAllowed = oForm.SameDayAllowed;
-
+                SetDirty();
+                DisplayQuote();
             }
         }
 
@@ -1165,10 +1166,10 @@ namespace ZALDETIA.WorkflowProject
         {
             /* for adding tasks to diagram */
 
-            m_dtSelectedDate = GetDateAtPoint(new PointF(e.X, e.Y));
+            m_dtSelectedDate = GetDateAtPoint(new PointF(e.X + dgrmvWorkflow.ScrollX, e.Y + dgrmvWorkflow.ScrollY));
             // Remembers where the right-click happened, so that the context-menu add places the
             // task on that date and row.
-            m_iSelectedRow = e.Y / GRID_SIZE;
+            m_iSelectedRow = (int)((e.Y + dgrmvWorkflow.ScrollY) / GRID_SIZE);
         }
 
         #endregion
