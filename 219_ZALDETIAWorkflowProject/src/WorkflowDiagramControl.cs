@@ -1584,11 +1584,6 @@ namespace ZALDETIA.WorkflowProject
                     //redraw
                     dgrmWorkflow.LaneGrid.FindColumn(m_sSelectedStep).Title = oStep.Name;
 
-                    foreach (WorkflowTask task in m_oWorkflow.Tasks)
-                    {
-                        task.Step = oStep.Order;
-                    }
-
                     m_sSelectedStep = oStep.Name;
                     dgrmvWorfklowView.Invalidate();
 
