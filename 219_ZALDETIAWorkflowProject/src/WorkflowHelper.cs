@@ -168,10 +168,11 @@ namespace ZALDETIA.WorkflowProject
         {
             this.CurrentQuote = quote;
             QuoteWFInfo info = WorkflowHelperShared.GetOrCreateWFInfo(m_oAppObject, quote);
-            // A non-empty workflowError skips the engineering loop, but the workflow is still
-            // updated, saved and reported as started, and the method returns null rather than the
-            // setup error.
+            // A non-empty workflowError from setup is returned to the caller before the workflow
+            // is updated, saved or reported as started.
             string workflowError = WorkflowHelperShared.SetupQuoteWorkflow(info, m_oAppObject, quote, programmingPoint);
+            if (!string.IsNullOrEmpty(workflowError))
+                return workflowError;
 
             //no error, start engineering tasks on new workflow
             if (string.IsNullOrEmpty(workflowError))
