@@ -155,6 +155,8 @@ namespace DorroTo.VirtualListView
                 {
                     int ret = base.Add(value);
                     SetVirtualItemCount();
+                    if (_colType == CollectionType.Blank)
+                        _colType = CollectionType.ListViewItemCollection;
                     return ret;
                 }
                 else
@@ -177,9 +179,15 @@ namespace DorroTo.VirtualListView
                     // make it as ListViewItem
                     ListViewItem lvi = new ListViewItem();
                     ListViewItem.ListViewSubItemCollection subitems = lvi.SubItems;
+                    bool first = true;
                     foreach (object obj in value)
                     {
-                        if (obj != null)
+                        if (first)
+                        {
+                            first = false;
+                            lvi.Text = obj != null ? obj.ToString() : string.Empty;
+                        }
+                        else if (obj != null)
                             subitems.Add(obj.ToString());
                         else
                             subitems.Add(string.Empty);
@@ -429,9 +437,9 @@ namespace DorroTo.VirtualListView
                                     pInfo = t.GetProperty(mapNames[0]);
                                     if (pInfo != null && pInfo.CanRead)
                                     {
-                                        // The cast only works for string properties; a property of
-                                        // any other type throws here.
-                                        temp.Text = (string)pInfo.GetValue(O, null);
+                                        // The value is converted to its string form, so a property
+                                        // of any type can be shown.
+                                        temp.Text = Convert.ToString(pInfo.GetValue(O, null));
                                     }
                                 }
 
@@ -441,7 +449,7 @@ namespace DorroTo.VirtualListView
                                     pInfo = t.GetProperty(itemProperty);
                                     if (pInfo != null && pInfo.CanRead)
                                     {
-                                        temp.SubItems.Add((string)pInfo.GetValue(O, null));
+                                        temp.SubItems.Add(Convert.ToString(pInfo.GetValue(O, null)));
                                     }
                                 }
                                 break;
@@ -477,8 +485,8 @@ namespace DorroTo.VirtualListView
             public new void Clear()
             {
                 base.Clear();
-                SetVirtualItemCount();
                 _colType = CollectionType.Blank;
+                SetVirtualItemCount();
                 _checkedStates.Clear();
 
                 if (owner.InvokeRequired)
@@ -530,8 +538,8 @@ namespace DorroTo.VirtualListView
             {
                 try
                 {
-                    base.Remove(item);
-                    SetVirtualItemCount();
+                    // Through RemoveAt, so the check entries of the rows after it move down too.
+                    RemoveAt(IndexOf(item));
                 }
                 catch
                 {
@@ -539,9 +547,9 @@ namespace DorroTo.VirtualListView
             }
 
             /// <summary>
-            /// Removes the check entry only for the removed index; entries for the rows after it
-            /// keep their old indices, so they now refer to the next row down. Any failure,
-            /// including an index out of range, is swallowed.
+            /// Removes the check entry for the removed index; entries for the rows after it move
+            /// down one index with their rows. Any failure, including an index out of range, is
+            /// swallowed.
             /// </summary>
             public new void RemoveAt(int index)
             {
@@ -552,6 +560,16 @@ namespace DorroTo.VirtualListView
                     {
                         _checkedStates.Remove(index);
                     }
+                    ArrayList moved = new ArrayList();
+                    foreach (DictionaryEntry de in _checkedStates)
+                    {
+                        if ((int)de.Key > index)
+                            moved.Add(de);
+                    }
+                    foreach (DictionaryEntry de in moved)
+                        _checkedStates.Remove(de.Key);
+                    foreach (DictionaryEntry de in moved)
+                        _checkedStates.Add((int)de.Key - 1, de.Value);
                     SetVirtualItemCount();
                 }
                 catch
@@ -912,12 +930,13 @@ namespace DorroTo.VirtualListView
 
 
         /// <summary>
-        /// Destroying the handle clears all items, the storage mode and the check states, so data
-        /// is not kept across handle recreation.
+        /// Destroying the handle clears all items, the storage mode and the check states, except
+        /// when the handle is only being recreated, so data is kept across handle recreation.
         /// </summary>
         protected override void OnHandleDestroyed(EventArgs e)
         {
-            myItems.Clear();
+            if (myItems != null && !RecreatingHandle)
+                myItems.Clear();
             base.OnHandleDestroyed(e);
         }
 
@@ -1190,6 +1209,7 @@ namespace DorroTo.VirtualListView
                 // coordinates. Setting the origin this way only moves the origin for brush
                 // patterns, not where shapes are drawn.
                 g.RenderingOrigin = new Point(-(r.Left), -(r.Top));
+                g.TranslateTransform(-(r.Left), -(r.Top));
 
                 if (itemCount > 0)
                 {
@@ -1207,9 +1227,8 @@ namespace DorroTo.VirtualListView
 
                 g.RenderingOrigin = new Point(0, 0);
                 Graphics gx = Graphics.FromHdc(p.hdc);
-                // The bitmap is drawn at the top-left of the client area, not at the top-left of
-                // the update rectangle.
-                gx.DrawImage(bmp, 0, 0);
+                // The bitmap is drawn at the top-left of the update rectangle.
+                gx.DrawImage(bmp, r.Left, r.Top);
                 gx.Dispose();
 
                 // clean all the stuff
