@@ -795,11 +795,14 @@ namespace ZALDETIA.ManualLineConfigurator.UI
 			
 			try
 			{
-				// Only the upper bound is tested here. The lower bound is enforced in
-				// txtQuantity_Validated.
+				// Both bounds are tested here. txtQuantity_Validated only shows a message.
 				if (int.Parse(txtQuantity.Text) > m_dMaximumQuantity)
 				{
 					strErrMsg = ManualLineUI.resources.Strings.MaxQuantityExceeded;
+				}
+				else if (int.Parse(txtQuantity.Text) < 1)
+				{
+					strErrMsg = ManualLineUI.resources.Strings.InvalidQuantity;
 				}
 			}
 			catch
@@ -1536,9 +1539,9 @@ namespace ZALDETIA.ManualLineConfigurator.UI
 			txtNetPrice.Text = m_dNetPrice.ToString("C");
 
 			// With an empty quantity the extended price keeps its last value.
-			if(txtQuantity.Text.Length > 0)
+			int iExt;
+			if(txtQuantity.Text.Length > 0 && int.TryParse(txtQuantity.Text, out iExt))
 			{
-				int iExt = int.Parse(txtQuantity.Text);
 				m_dExtNetPrice = m_dNetPrice * iExt;
 				txtExtNetPrice.Text = m_dExtNetPrice.ToString("C");
 			}
@@ -1861,9 +1864,10 @@ namespace ZALDETIA.ManualLineConfigurator.UI
 						bReturn = true;
 						break;
 					}
-					else
+					else if(LineItemWasBooked(cli))
 					{
-						bReturn = LineItemWasBooked(cli);
+						bReturn = true;
+						break;
 					}
 				}
 			}
