@@ -574,6 +574,10 @@ namespace ZALDETIA.ManualLineConfigurator.UI
                 {
                     sMessage = ManualLineUI.resources.Strings.MaxQuantityExceeded;
                 }
+                else if (int.Parse(txtQuantity.Text) < 1)
+                {
+                    sMessage = ManualLineUI.resources.Strings.InvalidQuantity;
+                }
             }
             catch
             {
