@@ -487,6 +487,7 @@ namespace ZALDETIA.Autoloader
             // AddWithKey loads primary key information with the schema. Fill then adds the
             // matching rows to the table named tableName.
             mySqlDataAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey;
+            dsData.Tables.Clear();
             mySqlDataAdapter.Fill(dsData, tableName);
 
             //If a row with same key exists, update that row otherwise 
