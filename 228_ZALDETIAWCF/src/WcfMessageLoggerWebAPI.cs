@@ -91,7 +91,7 @@ namespace ZALDETIA.WCF
                         }
                         else
                         {
-                            m_oLog.Debug(string.Empty);
+                            m_oLog.Debug(logEntry.ToString());
                         }
                     }
                     else if (m_oLog.IsInfoEnabled && request != null && request.Properties.ContainsKey("HttpOperationName"))
