@@ -140,6 +140,7 @@ namespace ZALDETIA.AutoloaderLib
 		private void AbortWork()
 		{
 			this.aborting = true;
+			this.Canceled = true;
 		}
 
 		private bool requiresClose = true;

@@ -80,6 +80,7 @@ namespace ZALDETIA.AutoloaderLib
 		private void AbortWork()
 		{
 			this.aborting = true;
+			Canceled = true;
 		}
 
 		/// <summary>
