@@ -7,7 +7,7 @@ namespace ZALDETIA.AutoloaderLib {
     public class AsymmetricKeyContainer {
         #region private fields
 
-        private const int KEY_SIZE = 512;
+        private const int KEY_SIZE = 2048;
 
         #endregion
         #region public fields
