@@ -81,7 +81,7 @@ namespace ZALDETIA.AutoloaderLib
 			// null.
 			if (this.TimeStamp != null)
 			{
-				Writer.WriteAttributeString("time", ((DateTime)this.TimeStamp).ToString("yyyy-MM-dd HH:mm:ssZ", CultureInfo.InvariantCulture));
+				Writer.WriteAttributeString("time", ((DateTime)this.TimeStamp).ToUniversalTime().ToString("yyyy-MM-dd HH:mm:ssZ", CultureInfo.InvariantCulture));
 			}
 			Writer.WriteEndElement();
 		}
