@@ -2260,7 +2260,7 @@ namespace ZALDETIA.AutoloaderLib
                 //Check for new call capability
                 if (this.m_eAutoloaderServicesVersion >= AutoloaderServicesVersion.UpdateLoggingChanges)
                 {
-                    returnValue = AutoloaderReturnCode.Success;
+                    sProxy.SaveAutoLoaderUpdateLogging(RecordXml);
                 }
                 else
                 {

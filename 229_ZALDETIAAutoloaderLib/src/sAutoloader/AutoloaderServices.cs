@@ -632,5 +632,12 @@ namespace ZALDETIA.AutoloaderLib.sAutoloader {
                         ManifestXML,
                         IsCachePopulator}, this.CheckSqlToAccessUpdate2OperationCompleted, userState);
         }
+        
+        [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
+        [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/SaveAutoLoaderUpdateLogging", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        public void SaveAutoLoaderUpdateLogging(string RecordXml) {
+            this.Invoke("SaveAutoLoaderUpdateLogging", new object[] {
+                        RecordXml});
+        }
     }
 }
