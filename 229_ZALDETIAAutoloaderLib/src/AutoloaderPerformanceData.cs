@@ -85,7 +85,7 @@ namespace ZALDETIA.AutoloaderLib
             if (System.IO.File.Exists(Path))
             {
                 BinaryReader oBR =
-                    new BinaryReader(System.IO.File.Open(Path, FileMode.Open));
+                    new BinaryReader(System.IO.File.Open(Path, FileMode.Open, FileAccess.Read, FileShare.Read));
                 // The whole file is read in one call, so its length must fit in an int.
                 byte[] cryptInfo = oBR.ReadBytes((int)oBR.BaseStream.Length);
                 oBR.Close();
@@ -388,7 +388,7 @@ namespace ZALDETIA.AutoloaderLib
             if (System.IO.File.Exists(Path))
             {
                 BinaryReader oBR =
-                    new BinaryReader(System.IO.File.Open(Path, FileMode.Open));
+                    new BinaryReader(System.IO.File.Open(Path, FileMode.Open, FileAccess.Read, FileShare.Read));
                 byte[] cryptInfo = oBR.ReadBytes((int)oBR.BaseStream.Length);
                 oBR.Close();
 

@@ -106,7 +106,7 @@ namespace ZALDETIA.AutoloaderLib
 		{
 			if(System.IO.File.Exists(Path) == true)
 			{
-				System.IO.BinaryReader br = new System.IO.BinaryReader(System.IO.File.Open(Path, System.IO.FileMode.Open));
+				System.IO.BinaryReader br = new System.IO.BinaryReader(System.IO.File.Open(Path, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read));
 				byte[] buffer = br.ReadBytes((int)br.BaseStream.Length);
 				br.Close();
 				BaseCampEncryption bEncrypt = new BaseCampEncryption();

@@ -63,7 +63,7 @@ namespace ZALDETIA.AutoloaderLib
         {
             if (File.Exists(Path))
             {
-                BinaryReader oReader = new BinaryReader(File.Open(Path, FileMode.Open));
+                BinaryReader oReader = new BinaryReader(File.Open(Path, FileMode.Open, FileAccess.Read, FileShare.Read));
                 // Reads the whole file in one call, which assumes it is smaller than int.MaxValue
                 // bytes.
                 var encryptedBytes = oReader.ReadBytes((int)oReader.BaseStream.Length);

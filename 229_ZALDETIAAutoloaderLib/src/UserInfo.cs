@@ -302,7 +302,7 @@ namespace ZALDETIA.AutoloaderLib
 			if (File.Exists(Path))
 			{
 				//Load the entire UserInfoList object from a file.
-				BinaryReader br = new BinaryReader(File.Open(Path, FileMode.Open));
+				BinaryReader br = new BinaryReader(File.Open(Path, FileMode.Open, FileAccess.Read, FileShare.Read));
 				byte[] data = br.ReadBytes((int)br.BaseStream.Length);
 				br.Close();
 

@@ -83,7 +83,7 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 			//File may not be there
 			if (System.IO.File.Exists(Path))
 			{
-				BinaryReader oReader = new BinaryReader(File.Open(Path, FileMode.Open));
+				BinaryReader oReader = new BinaryReader(File.Open(Path, FileMode.Open, FileAccess.Read, FileShare.Read));
 				byte[] bytes = oReader.ReadBytes((int)oReader.BaseStream.Length);
 				oReader.Close();
 				BaseCampEncryption oEncr = new BaseCampEncryption();

@@ -106,7 +106,7 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
             //File may not be there
             if (File.Exists(Path))
             {
-                System.IO.BinaryReader oReader = new System.IO.BinaryReader(File.Open(Path, FileMode.Open));
+                System.IO.BinaryReader oReader = new System.IO.BinaryReader(File.Open(Path, FileMode.Open, FileAccess.Read, FileShare.Read));
                 // The whole file is read in one call, which limits its size to int.MaxValue bytes.
                 byte[] bytes = oReader.ReadBytes((int)oReader.BaseStream.Length);
                 oReader.Close();

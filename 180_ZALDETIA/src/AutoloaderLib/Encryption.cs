@@ -167,7 +167,7 @@ namespace ZALDETIA.AutoloaderLib
         {
             if (System.IO.File.Exists(Path))
             {
-                BinaryReader file = new BinaryReader(File.Open(Path, FileMode.Open));
+                BinaryReader file = new BinaryReader(File.Open(Path, FileMode.Open, FileAccess.Read, FileShare.Read));
                 byte[] EncryptedBits = file.ReadBytes((int)file.BaseStream.Length);
                 file.Close();
 

@@ -92,7 +92,7 @@ namespace ZALDETIA.AutoloaderLib
         {
             if (File.Exists(Path))
             {
-                BinaryReader brReader = new BinaryReader(File.Open(Path, FileMode.Open));
+                BinaryReader brReader = new BinaryReader(File.Open(Path, FileMode.Open, FileAccess.Read, FileShare.Read));
                 byte[] encrypted = brReader.ReadBytes((int)brReader.BaseStream.Length);
                 brReader.Close();
                 BaseCampEncryption oBaseCampEncryption = new BaseCampEncryption();
