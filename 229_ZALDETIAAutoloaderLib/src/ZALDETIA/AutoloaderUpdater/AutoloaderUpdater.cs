@@ -422,7 +422,7 @@ namespace ZALDETIA.AutoloaderUpdater
                                 if (File.Exists(cacheManagerPath))
                                 {
                                     ProcessStartInfo p = new ProcessStartInfo(cacheManagerPath);
-                                    p.Arguments = "/UserName:" + strWindowsUser + " /Password:" + strWindowsPassword + " /ArchiveType:" + archiveType + " /PKVersionsToKeep:" + pkVersionsToKeep + " /SkipAutoloaderUpdater:true";
+                                    p.Arguments = "/UserName:\"" + strWindowsUser + "\" /Password:\"" + strWindowsPassword + "\" /ArchiveType:\"" + archiveType + "\" /PKVersionsToKeep:\"" + pkVersionsToKeep + "\" /SkipAutoloaderUpdater:true";
                                     Process.Start(p);
                                 }
                                 else
@@ -1122,6 +1122,7 @@ namespace ZALDETIA.AutoloaderUpdater
         private bool GetChunkedNCompressed(ref byte[] FileChunkNCompress, string Filename, int Index, string FileZipType, bool UseDataCache,
             ref bool FileInCache, string CachePath)
         {
+            FileChunkNCompress = null;
             try
             {
                 if (UseDataCache)
@@ -1313,7 +1314,7 @@ namespace ZALDETIA.AutoloaderUpdater
 
             string sPath = CachePath;
 
-            nCacheCode = this.CacheDirectoryExists(sPath, false);
+            nCacheCode = this.CacheDirectoryExists(sPath, true);
             if (nCacheCode == AutoloaderCacheCode.NeedWriteLock)
             {
                 return nCacheCode;
