@@ -467,6 +467,7 @@ namespace ZALDETIA.WCF {
         [System.ServiceModel.OperationContractAttribute(Action="http://FENMERO/IAutoloaderServicesWCF/GetListOfAutoloaderFilesWithVersions", ReplyAction="http://FENMERO/IAutoloaderServicesWCF/GetListOfAutoloaderFilesWithVersionsResponse")]
         AutoloaderLib.AutoloaderReturnCode GetListOfAutoloaderFilesWithVersions(ref string[] AutoloaderFiles, ref string[] Versions);
         
+        [System.ServiceModel.OperationContractAttribute(Action="http://FENMERO/IAutoloaderServicesWCF/GetAutoloaderFilesInfo", ReplyAction="http://FENMERO/IAutoloaderServicesWCF/GetAutoloaderFilesInfoResponse")]
         AutoloaderLib.AutoloaderReturnCode GetAutoloaderFilesInfo(string serializedInputs, out string SerializedOutputs);
         
         [System.ServiceModel.OperationContractAttribute(Action="http://FENMERO/IAutoloaderServicesWCF/GetAutoloaderFileSize", ReplyAction="http://FENMERO/IAutoloaderServicesWCF/GetAutoloaderFileSizeResponse")]
