@@ -113,6 +113,10 @@ namespace ZALDETIA.StockUnitManagement
 
         private void btnRun_Click(Object sender, EventArgs e)
         {
+            if (cboPKVersion.SelectedItem == null || cboPKVersion2.SelectedItem == null)
+            {
+                return;
+            }
             // The three radio buttons share the form, so exactly one is checked. The final else is
             // the two-version compare.
             if (optUpdateSavedValues.Checked)
