@@ -346,7 +346,8 @@ namespace ZALDETIA.Errorhandler
             // Assemblies
             oNode = oDocument.DocumentElement.SelectSingleNode("AssemblyErrorInformation");
 			m_alAssemblyErrorInformationList = new AssemblyErrorInformationList();
-			AssemblyErrorInformations.LoadSerialization(oNode.InnerXml);
+			if (oNode != null)
+				AssemblyErrorInformations.LoadSerialization(oNode.InnerXml);
 
             // Environment
             oNode = oDocument.DocumentElement.SelectSingleNode("EnvironmentErrorInformation");
