@@ -1855,9 +1855,7 @@ namespace DorroTo.LineItemControl
 
 							// Look for the promotion in the "Unique" list - if the values are the same add the savings to the exisitng promotion
 							// NOTE:  THIS REQUIRES THAT THE START AND ENDDATEs BE THE SAME FOR THE PROMOTION TO BE COMBINED!!!
-							// If the VARIOUS dates feature is in place - this will cause an error and if this point is to be used -
-							// we would need to find a way to compare the StartDates and EndDates and NOT combine the promotions
-							// (i.e. make the entries seperately (individually)
+							// A promotion of the same description with another ID or other dates gets its own entry below.
 							if (uniquePromotions[aCPCopy.DefaultDescription].PromotionID.Equals(aCPCopy.PromotionID))
 							{
 								if (uniquePromotions[aCPCopy.DefaultDescription].StartDate.Equals(aCPCopy.StartDate))
@@ -1869,7 +1867,11 @@ namespace DorroTo.LineItemControl
 									}
 								}
 							}
-							uniquePromotions.Add(aCPCopy.DefaultDescription, aCPCopy);
+							string separateKey = aCPCopy.DefaultDescription + "|" + aCPCopy.PromotionID + "|" + aCPCopy.StartDate + "|" + aCPCopy.EndDate;
+							if (uniquePromotions.ContainsKey(separateKey))
+								uniquePromotions[separateKey].Savings += aCPCopy.Savings;
+							else
+								uniquePromotions.Add(separateKey, aCPCopy);
 						}
 					}
 					AppliedCustomerPromotionList promotions = new AppliedCustomerPromotionList();
