@@ -19,6 +19,9 @@ namespace DorroTo.LineItemControl
     public partial class LineItemMasterContainer : UserControl
     {
 
+        // Set when a new selection arrives while the subtotal worker is still running.
+        private bool m_bSubTotalsRecalcPending = false;
+
         #region Public Methods
         public void UpdateQuotePricingPreferences()
         {
@@ -637,7 +640,14 @@ namespace DorroTo.LineItemControl
 
                 if (selectedIDs.Count > 1)
                 {
-                    m_oSubTotalsWorker.RunWorkerAsync(selectedIDs);
+                    if (m_oSubTotalsWorker.IsBusy)
+                    {
+                        m_bSubTotalsRecalcPending = true;
+                    }
+                    else
+                    {
+                        m_oSubTotalsWorker.RunWorkerAsync(selectedIDs);
+                    }
                 }
                 else
                 {
@@ -753,6 +763,13 @@ namespace DorroTo.LineItemControl
         /// </summary>
         private void m_oSubTotalsWorker_RunWorkerCompleted(object sender, RunWorkerCompletedEventArgs e)
         {
+            if (m_bSubTotalsRecalcPending)
+            {
+                m_bSubTotalsRecalcPending = false;
+                CalculateAndDisplaySubTotals();
+                return;
+            }
+
             if (e.Cancelled == false)
             {
                 this.txtSubQty.Text = m_fSubtotalExtendedQty.ToString();
