@@ -190,9 +190,9 @@ namespace DorroTo.LineItemControl
 
             //if margins are not valid and first parse was successful, don't duplicate warning message.
             bool changesSaved = false;
-            // This runs even if parsing failed, as long as margins are valid, so the preferences
-            // may be updated with whatever BuildPriceChanges produced.
-            if (marginValid)
+            // This runs only when parsing succeeded and margins are valid, so the preferences
+            // are updated only with a successfully built set of price changes.
+            if (parseSuccess && marginValid)
             {
                 if (pricingWorksheetControl.ApplyToAll)
                 {
@@ -317,8 +317,8 @@ namespace DorroTo.LineItemControl
                 Cursor = Cursors.WaitCursor;
                 m_oQuote.SetChildLineItemVisible(wpfLineItemControl1.LineItemContainer.Settings.ShowLineItemChildren);
                 wpfLineItemControl1.LineItemContainer.ClearAllItems(true);
-                // This redraws using currView, the value read from the Tag before the toggle, not
-                // the new setting.
+                // currView is the view before the toggle: the header stores the column widths
+                // under it and then builds the columns of the new setting.
                 wpfLineItemControl1.LineItemContainer.ReDrawColumns(currView);
 
                 if (DisplayQuote != null)
