@@ -220,7 +220,7 @@ namespace DorroTo.LineItemControl
          this.Display.CtrPrice = (this.Calculated.CtrPrice + this.Calculated.ValueAddCustomerPrice).ToString("C");        
 
          // Use the "normal" customer list price
-         if (this.Settings.AppObject != null && this.Settings.AppObject.AppConfig.UseCustomerListPrice)
+         if (this.Settings.AppObject != null && this.Settings.AppObject.AppConfig != null && this.Settings.AppObject.AppConfig.UseCustomerListPrice)
          {
             // Only this branch adds value adds to the customer list price; every other branch
             // shows the base sum alone.
@@ -231,6 +231,7 @@ namespace DorroTo.LineItemControl
             this.Display.CtrListPrice = this.Calculated.CtrListPrice.ToString("C");
          }
          else if (this.Settings.AppObject != null &&
+         this.Settings.AppObject.AppConfig != null &&
          this.Settings.AppObject.AppConfig.AllowSKUFileLookup &&
          this.LineItemMaster.ClientSKU != null)
          {
