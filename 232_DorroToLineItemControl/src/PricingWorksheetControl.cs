@@ -1027,6 +1027,7 @@ namespace DorroTo.LineItemControl
             }
             else
             {
+                m_dMarkupPct = Math.Round((bContract || bAccount) ? fCPCMarkupPct : fMarginPct, 4);
                 UpdateMultiplier();
             }
         }
@@ -1164,7 +1165,7 @@ namespace DorroTo.LineItemControl
                 float fRetentionPct;
                 oLineItem.GetRetentionPercentage(out fRetentionPct);
 
-                for (int i = 1; i < iNumLineItems; i++)
+                for (int i = (iNumLineItems == 1) ? 0 : 1; i < iNumLineItems; i++)
                 {
                     clsLineItem oTempLineItem = (clsLineItem)alLineItems[i];
                     float fTempMarkupAmt = (float)oTempLineItem.MarkupAmt;
