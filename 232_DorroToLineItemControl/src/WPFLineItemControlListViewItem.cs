@@ -281,9 +281,17 @@ namespace DorroTo.LineItemControl
 
                     if (liData.Parent != null)
                     {
-                        // The template must be applied and contain an element named Border,
-                        // because bd is used without a null test in every branch below.
+                        // When the template has not been applied, bd is null and only the
+                        // parent's IsUserHighlight is updated; no brush is painted.
                         Border bd = (Border)listViewItem.GetTemplateChild("Border");
+                        if (bd == null)
+                        {
+                            if (e.NewValue != null)
+                            {
+                                ((WPFLineItemDisplayControl)liData.Parent).IsUserHighlight = ((bool)e.NewValue);
+                            }
+                            return;
+                        }
                         // The comparisons with Color.White below use System.Drawing equality,
                         // which also compares the known-colour name. A white made with
                         // Color.FromArgb(255, 255, 255, 255) is not equal and takes the coloured
