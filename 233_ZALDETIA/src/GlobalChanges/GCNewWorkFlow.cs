@@ -179,7 +179,7 @@ namespace ZALDETIA.GlobalChanges
                 else
                 {
                     // Touches with an assessment unit configuration of the same assessment brand but no native unit configuration are included
-                    if ((candidateLIM.TouchQuote.HasAssessmentUnitConfiguration()) && ((candidateLIM.UnitConfigurationNative == null || candidateLIM.UnitConfigurationNative.Length == 0)) && (candidateLIM.TouchQuote.AssessmentBrandID == lineItemMaster.TouchQuote.AssessmentBrandID))
+                    if ((candidateLIM.TouchQuote != null) && (candidateLIM.TouchQuote.HasAssessmentUnitConfiguration()) && ((candidateLIM.UnitConfigurationNative == null || candidateLIM.UnitConfigurationNative.Length == 0)) && (candidateLIM.TouchQuote.AssessmentBrandID == lineItemMaster.TouchQuote.AssessmentBrandID))
                     {
                         brandDoesntMatch = false;
                     }
