@@ -428,7 +428,10 @@ namespace ZALDETIA.GlobalChanges
                 oStatus.Add(PrefsGlobalChangesResources.Strings.GlobalChangesWaitingToCancel);
                 // The waiting message is written into the row last updated. In deferred mode this
                 // is the last added row, which may not be the line being processed.
-                UpdateRowByDelegateOnly(iCurrentRow, "", oStatus, string.Empty, string.Empty, null, false, false, false);
+                if (iCurrentRow < this.stackPanelLines.Children.Count)
+                {
+                    UpdateRowByDelegateOnly(iCurrentRow, "", oStatus, string.Empty, string.Empty, null, false, false, false);
+                }
             }
         }
 
