@@ -251,7 +251,7 @@ namespace ZALDETIA.GlobalChanges
                             else if(!bHasValue)
                             {
                                 clsPreferences oP = new clsPreferences();
-                                oP.Name = oPQ.ToString();
+                                oP.Name = oPQ.Name;
                                 oP.OverrideName = oPQ.ToString();
                                 oP.AnswerName = control_value;
                                 oP.OverrideQuestionAnswerName = control_value;
