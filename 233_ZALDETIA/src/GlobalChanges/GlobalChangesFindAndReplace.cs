@@ -380,9 +380,9 @@ namespace ZALDETIA.GlobalChanges
                 }
             }
 
-            // The buttons are enabled only while a real question is chosen, and choosing one sets
-            // the current group to that question's group, so Group is not null here.
-            oGlobalChange.GroupBackendName = m_oCurrentGroupOption.Group.BackendName;
+            // The buttons are enabled only while a real question is chosen, and every real question
+            // carries its own group, so Group is not null here even when the group combo is blank.
+            oGlobalChange.GroupBackendName = m_oCurrentQuestionOption.GroupOption.Group.BackendName;
             oGlobalChange.Name = m_oCurrentQuestionOption.ToString();
 
             if (!DoReplace)
@@ -405,7 +405,7 @@ namespace ZALDETIA.GlobalChanges
 
             // Keyed by the group's BrandID. Changes is rebuilt on every run, so it always holds
             // exactly this one change.
-            Changes[m_oCurrentGroupOption.Group.BrandID] = oGlobalChangeList;
+            Changes[m_oCurrentQuestionOption.GroupOption.Group.BrandID] = oGlobalChangeList;
 
             // The dialog closes with OK only when this succeeds; otherwise it stays open with its
             // inputs intact.
