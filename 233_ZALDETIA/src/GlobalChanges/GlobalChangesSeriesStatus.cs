@@ -278,7 +278,7 @@ namespace ZALDETIA.GlobalChanges
             // InvalidOperationException, so the error flag is only read for a completed run.
             if (!e.Cancelled)
             {
-                hasError = ((BackgroundGlobalChangeResult)e.Result).bError;
+                hasError = e.Error != null || ((BackgroundGlobalChangeResult)e.Result).bError;
             }
             // If the user already closed the form, setting DialogResult or touching buttons would
             // act on a closed window, so all of that is skipped.
@@ -335,10 +335,10 @@ namespace ZALDETIA.GlobalChanges
                     }
                     else
                     {
-                        // Success is OR-accumulated, so it turns true as soon as any one line
-                        // returns true and a single success is enough to keep it true. Only
-                        // cancellation or a thread abort resets it to false.
-                        Success |= this.ApplyGlobalChangeSeriesToLIM(i, this.ChangeOptions.NewSeries, this.ChangeOptions.NewWindowSetID, ref allHasError, e, this.DoUpdateLinesLogic);
+                        // Success stays true only while every line returns true, so a single
+                        // failed line keeps it false. Cancellation or a thread abort also
+                        // resets it to false.
+                        Success = this.ApplyGlobalChangeSeriesToLIM(i, this.ChangeOptions.NewSeries, this.ChangeOptions.NewWindowSetID, ref allHasError, e, this.DoUpdateLinesLogic) && (i == 0 || Success);
                     }
                 }
             }
