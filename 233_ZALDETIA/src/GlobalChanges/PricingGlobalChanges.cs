@@ -479,14 +479,15 @@ namespace ZALDETIA.GlobalChanges
             // prompt leaves DialogResult unset, so the dialog stays open.
             if (comboBoxLockPricing.SelectedIndex == 2)
             {
-                if (SelectionHasRepricedLockedLine()
-                    && ZALDETIABox.Show(PrefsGlobalChangesResources.Strings.ThisWillRemoveThePriceLockAndRePriceTheLineItemSDoYouWantToUnlockTheLineItem, this.Text, MessageBoxButtons.OKCancel) == DialogResult.OK)
+                if (SelectionHasRepricedLockedLine())
                 {
-                    DialogResult = DialogResult.OK;
+                    if (ZALDETIABox.Show(PrefsGlobalChangesResources.Strings.ThisWillRemoveThePriceLockAndRePriceTheLineItemSDoYouWantToUnlockTheLineItem, this.Text, MessageBoxButtons.OKCancel) == DialogResult.OK)
+                    {
+                        DialogResult = DialogResult.OK;
+                    }
                     return;
                 }
-                // This is reached both when no selected line would be repriced and when the
-                // repricing prompt is cancelled.
+                // This is reached only when no selected line would be repriced.
                 if (ZALDETIABox.Show(PrefsGlobalChangesResources.Strings.ThisWillRemoveThePriceLockDoYouWantToUnlockTheLineItemS, this.Text, MessageBoxButtons.OKCancel) == DialogResult.OK)
                 {
                     DialogResult = DialogResult.OK;
