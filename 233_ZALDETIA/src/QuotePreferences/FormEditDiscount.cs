@@ -163,8 +163,8 @@ namespace ZALDETIA.QuotePreferences
             // Backspace is always let through, so deleting never gets blocked.
             if(e.KeyChar != (char) (int) Keys.Back)
             {
-                // Tests the text as it would read with the key added at the end.
-                string stringTest = textbox.Text + Convert.ToString(e.KeyChar);
+                // Tests the text as it would read with the key typed over the selection at the caret.
+                string stringTest = textbox.Text.Remove(textbox.SelectionStart, textbox.SelectionLength).Insert(textbox.SelectionStart, Convert.ToString(e.KeyChar));
                 try
                 {
                     Single.Parse(stringTest);
@@ -181,6 +181,13 @@ namespace ZALDETIA.QuotePreferences
         private void butOK_Click(object sender, System.EventArgs e)
         {
             // Closes the modal dialog with OK; Cancel closes through its own DialogResult.
+            // Text that is not a number keeps the dialog open for editing.
+            double value;
+            if (this.textName.Text.Length > 0 && !double.TryParse(this.textName.Text, out value))
+            {
+                this.textName.Focus();
+                return;
+            }
             this.DialogResult = DialogResult.OK;
         }
 	}
