@@ -963,7 +963,7 @@ namespace ZALDETIA.QuotePreferences
                 txtMarkupAmt.Text = m_fMarginAmt.ToString();
             }
 
-            if (m_bCPCUser || (m_bCorporateAccountUser && (m_oQuote == null || m_ePrefType != PreferenceTypes.Global || m_oQuote.QuoteType != QuoteTypes.Contractor)))
+            if ((m_bCPCUser || m_bCorporateAccountUser) && (m_oQuote == null || m_ePrefType != PreferenceTypes.Global || m_oQuote.QuoteType != QuoteTypes.Contractor))
             {
                 if (m_oUser.MarkupDisplayType == MarkupDisplayTypes.GrossMargin)
                 {
@@ -1065,7 +1065,7 @@ namespace ZALDETIA.QuotePreferences
             txtTwoStepPct.Enabled = status;
             comboFreightTaxable.Enabled = status;
             comboLaborTaxable.Enabled = status;
-            comboPricingType.Enabled = status;
+            comboPricingType.Enabled = status && comboPricingType.Enabled;
             txtMultiplier.Enabled = status;
         }
 
