@@ -535,7 +535,7 @@ namespace ZALDETIA.QuotePreferences
       // You can't save if the current profile is not set
       if (bCanEditProfile)
       {
-        if (m_bCanAssignPricingProfiles && (m_oCurrentPricingProfile == null))
+        if (m_oCurrentPricingProfile == null)
         {
           errorMessage = PrefsGlobalChangesResources.Strings.YouMustChooseAPricingProfile;
           return false;
@@ -556,8 +556,8 @@ namespace ZALDETIA.QuotePreferences
         }
       }
 
-      //Set the preferences from the profile general or the preferences object
-      updatedPreferences = pricingProfile.ProfilePreferenceGroups.GeneralPreferences;
+      //Keep the caller's preferences object, or take the new profile's general preferences
+      updatedPreferences = updatedPreferences ?? pricingProfile.ProfilePreferenceGroups.GeneralPreferences;
 
       //Get the updated preferences
       if (!this.GetUpdatedPreferences(ref updatedPreferences, ref errorMessage))
