@@ -890,8 +890,8 @@ namespace WeltaRia
             }
 
             // With CheckLineLocked on, the order is refused when AllLinesLockedForProduction
-            // returns false.
-            if (m_oAppObject.AppConfig.CheckLineLocked && SubmitOrderHelper.AllLinesLockedForProduction(oQuote) == false)
+            // returns true.
+            if (m_oAppObject.AppConfig.CheckLineLocked && SubmitOrderHelper.AllLinesLockedForProduction(oQuote) == true)
             {
                 ZALDETIABox.Show(Strings.AllLinesAreLockedForProductionThisOrderCannotBeReordered, Strings.Error);
                 return false;
