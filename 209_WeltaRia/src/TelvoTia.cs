@@ -1257,6 +1257,7 @@ namespace WeltaRia
         {
             CodeProvider codeProvider = GetCodeProvider();
             Microsoft.Vsa.Hosting.Runtime engine = new Microsoft.Vsa.Hosting.Runtime(codeProvider.GetPKVersion(Moniker), codeProvider.GetMoniker(Moniker));
+            engine.SetCodeProviderLocal(codeProvider);
       
             engine.Load(null);
             engine.ClientDebug = mbDebug;
