@@ -48,8 +48,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI
 
         /// <summary>
         /// Column texts ID, Order, Target/Action and Condition. The description is split at the "
-        /// for " that begins the condition. A " for " followed by " units " before the next " for "
-        /// is taken as part of a quantity, so the search moves on to that next " for ".
+        /// for " that begins the condition: the first " for " whose next " units " comes before any
+        /// later " for ", as the description generators put " units" after the condition's " for ".
         /// </summary>
         public override List<string> Values
         {
