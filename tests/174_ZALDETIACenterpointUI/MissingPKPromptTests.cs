@@ -1,0 +1,47 @@
+using System;
+using System.IO;
+using System.Reflection;
+using System.Windows.Forms;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.CenterpointUI;
+using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.Security;
+using ZALDETIA.User;
+
+namespace Suite.Tests
+{
+    public class MissingPKPromptTests
+    {
+        // A click on the prompt's background, away from its buttons, chooses nothing: the quote is not opened.
+        [Fact]
+        public void AClickBesideTheButtonsDoesNotOpenTheQuote()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "mpk-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            try
+            {
+                new Encryption().Encrypt("<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:1/\"/></CONFIGURATION>", Path.Combine(dir, "Paradigm.config.enc"));
+                File.WriteAllText(Path.Combine(dir, "paradigmIP.config"), "<CONFIGURATION/>");
+                var app = new clsApplicationObject(new ApplicationObjectCreationParams
+                {
+                    AppPath = dir, AppConfig = new clsApplicationConfiguration(dir), SkipLocalDataAccessInitialization = true,
+                    User = new clsUser { UserID = Guid.NewGuid(), UserName = "ann" }
+                });
+                app.TranslationConfig = new TranslationConfiguration(Application.CurrentCulture.Name);   // as the start sets it
+                using (var prompt = new MissingPKPrompt(null, 2, false, true, true, app))
+                {
+                    typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(prompt, new object[] { EventArgs.Empty });
+
+                    Assert.Equal(MissingPKPrompts.Cancel, prompt.Action);
+                    Assert.Equal(DialogResult.None, prompt.DialogResult);
+                }
+            }
+            finally
+            {
+                Directory.Delete(dir, true);
+            }
+        }
+    }
+}
