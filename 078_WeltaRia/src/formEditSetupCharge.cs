@@ -245,7 +245,7 @@ namespace WeltaRia
       {
         float num;
         // The key is judged where it is typed, at the caret over any selection. Backspace always
-        // passes. Example: "12" + "a" gives "12a", which fails to parse, so the key is dropped.
+        // passes. Example: "a" typed after "12" gives "12a", which fails to parse, so the key is dropped.
         if (!float.TryParse(txtTextBox.Text.Remove(txtTextBox.SelectionStart, txtTextBox.SelectionLength).Insert(txtTextBox.SelectionStart, e.KeyChar.ToString()), out num))
         {
           e.Handled = true;

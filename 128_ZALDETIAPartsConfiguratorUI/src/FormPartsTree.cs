@@ -1313,7 +1313,7 @@ namespace ZALDETIA.PartsConfigurator.UI
                 }
 
                 // The key is typed at the caret over any selection before parsing. For example,
-                // "12" plus '5' gives "125" and is allowed, while "12" plus '.' is rejected.
+                // '5' typed after "12" gives "125" and is allowed, while '.' typed there is rejected.
                 // int.Parse also rejects values above 2147483647, so typed labor charges are whole
                 // numbers only.
                 string s = txt.Text.Remove(txt.SelectionStart, txt.SelectionLength).Insert(txt.SelectionStart, e.KeyChar.ToString());

@@ -422,19 +422,9 @@ namespace ZALDETIA.CenterpointUI
             {
                 string s;
 
-                // Builds the text the box would hold after this key: with no selection the key is
-                // inserted at the caret, otherwise it replaces the selected text.
-                if (textBox.SelectionLength == 0)
-                {
-                    s = textBox.Text.Insert(textBox.SelectionStart, e.KeyChar.ToString());
-                }
-                else
-                {
-                    s = textBox.Text;
-                    int iPos = textBox.SelectionStart;
-                    s = s.Remove(textBox.SelectionStart, textBox.SelectionLength);
-                    s = s.Insert(iPos, e.KeyChar.ToString());
-                }
+                // Builds the text the box would hold after this key: the key is inserted at the
+                // caret and replaces any selected text.
+                s = textBox.Text.Remove(textBox.SelectionStart, textBox.SelectionLength).Insert(textBox.SelectionStart, e.KeyChar.ToString());
 
                 decimal dTemp;
                 // Keys that leave text that does not parse as a decimal, such as letters, are
