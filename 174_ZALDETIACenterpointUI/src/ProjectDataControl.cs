@@ -243,8 +243,8 @@ namespace ZALDETIA.CenterpointUI
             Label curLabel = new Label();
             Point p = new Point();
 
-            // Y goes back to the top for the first label whose running slot count reaches
-            // NEW_COLUMN, even when a note makes the count jump past it.
+            // The label and box Y go back to the top for the first label whose running slot count
+            // reaches NEW_COLUMN, even when a note makes the count jump past it.
             // The X test uses >=, so every later label stays in the right column. With no notes,
             // questions 1 to 22 fill the left column and question 23 starts the right one at the
             // top.
