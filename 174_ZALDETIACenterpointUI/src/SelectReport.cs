@@ -214,8 +214,6 @@ namespace ZALDETIA.CenterpointUI
                 //Automatically load our report
                 this.listReports.SelectedItem = listReports.Items[0];
                 this.AutoloadReport();
-
-
             }
 
             //Only show language options if the Generate Reports in Alternate Languages check box is checked and there is more than one selection box in the application
