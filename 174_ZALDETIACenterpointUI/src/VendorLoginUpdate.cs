@@ -124,8 +124,8 @@ namespace ZALDETIA.CenterpointUI
         }
 
         /// <summary>
-        /// Set from the Cancel button on the UI thread and polled by the worker's wait loops. Once
-        /// set, it is never cleared for this instance.
+        /// Set on the UI thread from the Cancel button or when the form closes, and polled by the
+        /// worker's wait loops. Once set, it is never cleared for this instance.
         /// </summary>
         public bool Cancel
         {
