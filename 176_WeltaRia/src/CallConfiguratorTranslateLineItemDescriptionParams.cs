@@ -76,8 +76,8 @@ namespace WeltaRia
             ret.TranslationCulture = this.TranslationCulture;
             ret.ParentConfiguratorType = this.ParentConfiguratorType;
 
-            // Passing false shares the same LineItemMaster reference with the clone. Passing true needs a non-null
-            // LineItemMaster.
+            // Passing false gives the clone this same LineItemMaster reference. Passing true needs a
+            // non-null LineItemMaster.
             if (cloneLineItemMaster)
                 ret.LineItemMaster = this.LineItemMaster.SmartClone(this.LineItemMaster.Number);
             else
