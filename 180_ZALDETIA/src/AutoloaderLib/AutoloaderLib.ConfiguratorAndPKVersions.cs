@@ -319,11 +319,11 @@ namespace ZALDETIA.AutoloaderLib
 
         private int GetCurrentReportingSQLiteDBVersion()
         {
-            // Caches the fetched password in m_sReportingDBPwd, which CreateReportingDatFile then
-            // reuses. A return value of -1 means the password could not be obtained.
             if (m_oDataAccessModule == null)
                 InitDataAccessModule();
 
+            // Caches the fetched password in m_sReportingDBPwd, which CreateReportingDatFile then
+            // reuses. A return value of -1 means the password could not be obtained.
             if (this.m_oDataAccessModule.GetReportingDBPassword(out this.m_sReportingDBPwd, UpdateServer, SessionID) == AutoloaderReturnCode.Success)
             {
                 string sModuleLocation = REPORTING_SQLITE_DB;
