@@ -919,8 +919,8 @@ namespace ZALDETIA.AutoloaderLib
                     ConfiguratorsAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey;
                     ConfiguratorsAdapter.Fill(ConfiguratorsDataSet, "Versions");
 
-                    // A Versions row is inserted only when the row for that VersionID is missing. The new
-                    // row takes its VersionID from index 6, the same value stored as
+                    // A Versions row is inserted only when the row for that VersionID is missing.
+                    // The new row takes its VersionID from index 6, the same value stored as
                     // CurrentVersion.
                     if (ConfiguratorsDataSet.Tables[0].Rows.Count == 0)
                     {
