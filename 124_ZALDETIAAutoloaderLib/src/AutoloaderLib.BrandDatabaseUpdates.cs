@@ -425,7 +425,8 @@ namespace ZALDETIA.AutoloaderLib
             catch (System.IO.IOException e) //a directory that is not empty is ignored
             {
                 // Only the "directory is not empty" error code is swallowed, whatever the message
-                // language; any other IOException propagates to the caller rather than returning false.
+                // language; any other IOException propagates to the caller rather than returning
+                // false.
                 if ((System.Runtime.InteropServices.Marshal.GetHRForException(e) & 0xFFFF) != 145)
                     throw;
             }
