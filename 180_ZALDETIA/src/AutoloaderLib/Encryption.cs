@@ -13,20 +13,7 @@ namespace ZALDETIA.AutoloaderLib
         private byte[] m_EncryptionIV = new byte[] { 24, 23, 22, 21, 20, 19, 18, 17, 16, 15, 14, 13, 12, 11, 10, 9, 8, 7, 6, 5, 4, 3, 2, 1 };
         public byte[] Encrypt(string Data)
         {
-            TripleDESCryptoServiceProvider tdProvider = new TripleDESCryptoServiceProvider();
-            char[] cArray = Data.ToCharArray();
-            MemoryStream oMemStream = new MemoryStream();
-            CryptoStream oCryptStream = new CryptoStream(oMemStream, tdProvider.CreateEncryptor(m_EncryptionKey, m_EncryptionIV), CryptoStreamMode.Write);
-            byte[] dataBytes = Encoding.UTF8.GetBytes(Data);
-            oCryptStream.Write(dataBytes, 0, dataBytes.Length);
-
-            oCryptStream.FlushFinalBlock();
-            oMemStream.Flush();
-
-            byte[] byteArray = oMemStream.ToArray();
-            oCryptStream.Close();
-
-            return byteArray;
+            return UnicodeEncrypt(Data);
         }//Encrypt
 
         public byte[] UnicodeEncrypt(string Data)
