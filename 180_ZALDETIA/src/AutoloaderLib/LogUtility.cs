@@ -72,7 +72,8 @@ namespace ZALDETIA.AutoloaderLib
                     {
                         FileInfo oFileInfo = new FileInfo(sFullLogFilePath);
                         // Every "log" in the full path is replaced, including any in folder names,
-                        // not only in the extension.
+                        // not only in the extension. A path without "log" gets ".bak" appended, so
+                        // the backup name never equals the log path.
                         string sNewName = sFullLogFilePath.Contains("log") ? sFullLogFilePath.Replace("log", "bak") : sFullLogFilePath + ".bak";
 
                         if (File.Exists(sNewName))
