@@ -392,9 +392,9 @@ namespace ZALDETIA.AutoloaderLib
 
 				//last updated
 				xmlOut.WriteStartElement("lastupdated", null);
-				// Dates and the float are written with the current culture. LoadSerialization
-				// parses them with the invariant culture unless the root carries a CultureInfo
-				// attribute.
+				// Dates and the float are written with the current culture, whose name the root's
+				// CultureInfo attribute carries, so LoadSerialization parses them with that same
+				// culture.
 				xmlOut.WriteAttributeString("Value", oMachine.LastUpdated.ToString());
 				xmlOut.WriteEndElement();
 
