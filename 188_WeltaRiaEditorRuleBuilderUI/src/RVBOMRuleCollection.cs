@@ -91,13 +91,11 @@ namespace WeltaRiaEditor.RuleBuilder.UI
         private List<ARuleNode> m_lGroups;
         public List<ARuleNode> Groups { get { return m_lGroups; } set { m_lGroups = value; } }
 
-        private System.Collections.IEnumerator oIE;
         public override System.Collections.IEnumerator GetEnumerator()
         {
 			// A fresh enumerator is made over m_lGroupedRules on every call, so each enumeration
 			// starts at the beginning.
-			oIE = this.m_lGroupedRules.GetEnumerator();
-			return oIE;
+			return this.m_lGroupedRules.GetEnumerator();
         }
 
         public void FireCollectionChanged()
