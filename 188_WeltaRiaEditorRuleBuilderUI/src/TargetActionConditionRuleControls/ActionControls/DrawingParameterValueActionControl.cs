@@ -335,9 +335,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
 
                         //Hide the "Increase" and "Multiply" options
                         this.radIncreaseValue.Visible = false;
-                        // Hiding a radio does not uncheck it, so an Increase or Multiply choice
-                        // made for a float parameter is cleared when switching to a string one.
                         this.radMultiplyValue.Visible = false;
+                        // Hiding a radio does not uncheck it, so an Increase or Multiply choice
+                        // made for a float parameter is unchecked here as well.
                         this.radIncreaseValue.Checked = false;
                         this.radMultiplyValue.Checked = false;
 
