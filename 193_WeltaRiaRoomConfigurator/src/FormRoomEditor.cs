@@ -821,11 +821,11 @@ namespace WeltaRia.RoomConfigurator
 			if (oOpenFile.ShowDialog() == DialogResult.OK)
 			{
 				Cursor.Current = Cursors.WaitCursor;
-				// The file is an archive protected with m_cPassword, the same one export uses.
 				string roomXML;
 				bool bValidRoomXML;
 				try
 				{
+					// The file is an archive protected with m_cPassword, the same one export uses.
 					roomXML = Zip.UnZipData(GetFile(oOpenFile.FileName), m_cPassword);
 					// The current and file PK versions are shown before the content is checked.
 					string sPKVersion = Strings.CurrentPKVersion + this.m_iPKVersion.ToString() + Environment.NewLine;
