@@ -1246,7 +1246,7 @@ namespace ResourceScheduling
 					{
 						// Confirm stays enabled only while no selected row has NeedsConfirmation
 						// equal to false. The first such row disables it and ends the scan. A null
-						// value counts as needing confirmation.
+						// or DBNull value counts as needing confirmation.
 						if (dgvSearchResults.SelectedRows[i].Cells["NeedsConfirmation"].Value != null &&
 							dgvSearchResults.SelectedRows[i].Cells["NeedsConfirmation"].Value != DBNull.Value &&
 							(bool)dgvSearchResults.SelectedRows[i].Cells["NeedsConfirmation"].Value == false)

@@ -387,7 +387,7 @@ namespace ResourceScheduling
                 if (dgvSearchResults.Columns.Contains("NeedsConfirmation"))
                 {
                     // Confirm stays enabled only if no selected row has NeedsConfirmation set to
-                    // false. A row whose value is null does not disable it.
+                    // false. A row whose value is null or DBNull does not disable it.
                     for (int ii = 0; ii < dgvSearchResults.SelectedRows.Count; ii++)
                     {
                         if (dgvSearchResults.SelectedRows[ii].Cells["NeedsConfirmation"].Value != null && dgvSearchResults.SelectedRows[ii].Cells["NeedsConfirmation"].Value != DBNull.Value && !(bool)dgvSearchResults.SelectedRows[ii].Cells["NeedsConfirmation"].Value)
