@@ -99,12 +99,6 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
                     InventoryItem item = oArrayList[a];
 
                     double qty = GetQtyForIntReqItem(item);
-                    // A line with zero or negative quantity stops the whole loop and returns
-                    // Guid.Empty. All quantities were checked before the quote was added, so
-                    // nothing has been written when such a list reaches this point.
-                    if (qty <= 0) {
-                        return Guid.Empty;
-                    }
 
                     clsLineItemMaster l = new clsLineItemMaster();
                     // Line masters are numbered 100, 200, 300 and so on in list order. x only
