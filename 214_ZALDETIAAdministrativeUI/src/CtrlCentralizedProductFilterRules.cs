@@ -1048,19 +1048,8 @@ namespace ZALDETIA.AdministrativeUI
 					// The exported RuleID is discarded; both rule objects carry -1 into the save.
 					oImportRule.RuleID = -1;
 
-					//check for import issues.
-					if (oImportRule.ActionType == CentralizedProductFilteringActions.none) {
-						// An InvalidImportDataException here stops the loop. Every rule node was
-						// already checked before the existing rules were deleted.
-						throw new InvalidImportDataException(m_sActionType);
-					}
-
-					if (oImportRule.TargetType == LinkedObjectsForProductGroups.None) {
-						throw new InvalidImportDataException(m_sTargetType);
-					}
-
-					// TargetActionDescription and ConditionDescription must be present on every
-					// rule node. Only InvalidImportDataException is caught below.
+					// Every rule node was checked above, before the existing rules were deleted,
+					// for its action, target and both descriptions.
 					CentralizedProductFilterRuleForAdmin oImportAttrRule = new CentralizedProductFilterRuleForAdmin() {
 						RuleID = -1,
 						RuleOrder = iRuleOrder,
@@ -1342,7 +1331,7 @@ namespace ZALDETIA.AdministrativeUI
 						if (bIsAnswerLevel) {
 							if (!dictGuidsByLinkType.ContainsKey(LinkedObjectsForProductGroups.GrilleAppAnswer)) {
 								// Unlike the other cases, this caches the result even when it is
-								// null or empty, so it is fetched only once per run.
+								// null or empty, so it is fetched again only when the rule's question changes.
 								dictGuidsByLinkType.Add(LinkedObjectsForProductGroups.GrilleAppAnswer,
 								                        m_oCNP.GetGrilleAppAnswersForBrand(oRule.ObjectIDGuid1.Value, iBrandID));
 							}
@@ -1585,10 +1574,6 @@ namespace ZALDETIA.AdministrativeUI
 
 			if (oLevel1List != null && oLevel1List.Count > 0 && oLevel1List.Cast<NameGuidValue>().Any(x => x.ID == oRule.ObjectIDGuid1)
 				&& (!bIsAnswerLevel || (oLeve2List != null && oLeve2List.Count > 0 && oLeve2List.Cast<NameGuidValue>().Any(x => x.ID == oRule.ObjectIDGuid2)))) {
-				if (bIsAnswerLevel  && oLeve2List != null && oLeve2List.Count > 0 && oLeve2List.Cast<NameGuidValue>().Any(x => x.ID == oRule.ObjectIDGuid2)) {
-					bReturn = true;
-				} 
-				
 				bReturn = true;
 			}
 
@@ -1608,10 +1593,6 @@ namespace ZALDETIA.AdministrativeUI
 
 			if (oQuestionLevelList != null && oQuestionLevelList.Count > 0 && oQuestionLevelList.Exists(x => x.ID == oRule.ObjectIDInt1)
 				&& (!bIsAnswerLevel || (oAnswerLevelList != null && oAnswerLevelList.Count > 0 && oAnswerLevelList.Exists(x => x.ID == oRule.ObjectIDInt2)))) {
-				if (bIsAnswerLevel && oAnswerLevelList != null && oAnswerLevelList.Count > 0 && oAnswerLevelList.Exists(x => x.ID == oRule.ObjectIDInt2)) {
-					bReturn = true;
-				} 
-				
 				bReturn = true;
 			}
 			
