@@ -361,8 +361,8 @@ namespace ZALDETIA.AdministrativeUI
         
         /// <summary>
         /// Rebuilds the grid from the stored list, so the column count and widths fit the new size.
-        /// The data source is not queried again. Nothing is drawn before the first search, while
-        /// the list is null.
+        /// The data source is not queried again. Nothing is drawn until a search is run for the
+        /// current selection, while the list is null.
         /// </summary>
         private void dgvClients_Resize(object sender, EventArgs e)
         {
