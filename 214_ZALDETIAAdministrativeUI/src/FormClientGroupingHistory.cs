@@ -156,10 +156,10 @@ namespace ZALDETIA.AdministrativeUI
 
         private void butNext_Click(object sender, EventArgs e)
         {
-            // iStart is the 1-based position of the next record. With 20 loaded, iStart is 21 and
-            // the second argument is 20 + 19 + 1 = 40.
             if (m_oAppObject == null)
                 return;
+            // iStart is the 1-based position of the next record. With 20 loaded, iStart is 21 and
+            // the second argument is 20 + 19 + 1 = 40.
             int iStart = lCustomLogs.Count() + 1;
 
             foreach (ClientGroupingChangeLog cgl in m_oAppObject.RemoteDataAccessSQL.GetClientGroupingHistoryData(iStart, lCustomLogs.Count() + NumberOfRecordsPerFetch + 1))
