@@ -209,9 +209,9 @@ namespace ZALDETIA.AdministrativeUI
         ///<param name="e"><see cref="ColumnClickEventArgs"/> Provids data about the event.</param>
         private void lvChangeLog_ColumnClick(object sender, ColumnClickEventArgs e)
         {
-            // e.Column indexes m_oTypes, which has six entries for the six columns.
             if (m_oTypes == null)
                 return;
+            // e.Column indexes m_oTypes, which has six entries for the six columns.
             Type Type = m_oTypes[e.Column];
 
             // A new column always starts ascending; clicking the same column again flips the
