@@ -169,10 +169,10 @@ namespace ZALDETIA.AdministrativeUI
             if (m_DefaultPriceBook != null && this.cboDefaultPriceBook.Items.Contains(m_DefaultPriceBook))
             {
                 // Setting the selection raises cboDefaultPriceBook_SelectedIndexChanged. That
-                // handler clears IsDefault on the client books and marks the chosen one; selecting
-                // index 0 instead sets m_DefaultPriceBook to null. m_DefaultPriceBook is not reset
-                // at the top of this method, so an earlier choice is kept when no book in the
-                // lists is flagged.
+                // handler clears IsDefault on the client books and on those open to every client,
+                // and marks the chosen one; selecting index 0 instead sets m_DefaultPriceBook to
+                // null. m_DefaultPriceBook is not reset at the top of this method, so an earlier
+                // choice that is still listed is kept when no book in the lists is flagged.
                 this.cboDefaultPriceBook.SelectedItem = m_DefaultPriceBook;
             }
             else
