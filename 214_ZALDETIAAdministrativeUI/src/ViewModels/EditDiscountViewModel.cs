@@ -59,14 +59,13 @@ namespace ZALDETIA.AdministrativeUI.ViewModels
 			// so loading the stored discount does not count as an unsaved change.
 			m_bIsLoading = true;
 			m_RDA = RDA;
+			m_gClientID = clientID;
 			if (clientShippingAddrID == Guid.Empty)
 			{
-				m_gClientID = clientID;
 				m_bForShipAddr = false;
 			}
 			else
 			{
-				m_gClientID = clientID;
 				m_gClientShipID = clientShippingAddrID;
 				m_bForShipAddr = true;
 			}
