@@ -423,7 +423,7 @@ namespace ZALDETIA.AdministrativeUI
                     ctlPKVendors.LoadClientData(m_gClientID);
                 }
             }
-            else if ( tabsClient.TabPages.Contains( tabPKVendors ) || m_User.ValidateSecurity( "HideClientPKVendorsTab" ) )
+            else if ( tabsClient.TabPages.Contains( tabPKVendors ) )
             {
                 tabsClient.TabPages.Remove(tabPKVendors);
             }
