@@ -2483,14 +2483,11 @@ namespace ZALDETIA.SchedulerNET
         {
             if (alOrigAssemblySeqID.Count > 0)
             {
-                SqlConnection oSqlConnection = null;
                 SqlCommand oSqlCommand = null;
-
-                oSqlConnection = conn;
 
                 foreach (ReworkAssemblyData oASD in alOrigAssemblySeqID)
                 {
-                    oSqlCommand = new SqlCommand("UpdateAssemblyInstanceRejectFlag", oSqlConnection, trans);
+                    oSqlCommand = new SqlCommand("UpdateAssemblyInstanceRejectFlag", conn, trans);
                     oSqlCommand.CommandType = CommandType.StoredProcedure;
                     CreateParams(ref oSqlCommand, "@AssemblyInstanceID", SqlDbType.Int, System.Convert.ToInt32(oASD.OldAssemblySeqID));
                     CreateParams(ref oSqlCommand, "@Reject", SqlDbType.Bit, Reject);
