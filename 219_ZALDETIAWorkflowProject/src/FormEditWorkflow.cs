@@ -544,8 +544,8 @@ namespace ZALDETIA.WorkflowProject
             if (oWorkflow != null)
             {
                 // Cloned so edits here do not change the workflow picked in the management form.
-                // m_oWorkflow is replaced, so its name now comes from the clone while the ID of
-                // the workflow being edited is kept.
+                // m_oWorkflow is replaced by the clone, which takes its name and contents from the
+                // copied workflow but keeps the ID of the workflow being edited.
                 Workflow oNewWorkflow = (Workflow)oWorkflow.Clone();
                 oNewWorkflow.WorkflowID = m_oWorkflow.WorkflowID;
                 m_oWorkflow = oNewWorkflow;
