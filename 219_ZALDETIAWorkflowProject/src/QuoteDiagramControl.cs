@@ -1075,8 +1075,6 @@ namespace ZALDETIA.WorkflowProject
                     alNotifications.Add(oNote);
 
                     m_oWFHelper.CompleteTaskChanges(m_oQuoteWFInfo, alNotifications, false);
-
-                    DisplayQuote();
                 }
 
                 oLink.SameDayAllowed = oForm.SameDayAllowed;
