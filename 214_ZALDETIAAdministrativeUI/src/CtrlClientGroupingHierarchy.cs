@@ -1792,7 +1792,7 @@ namespace ZALDETIA.AdministrativeUI
         public void HandleCellSelection(int rowIndex, int colIndex, iGElemControl overControl)
         {
             // In checkbox mode only enabled assign cells react. An Indeterminate value is first
-            // cleared to null, which then counts as ticked.
+            // cleared to null, which counts as unticked, so the click ticks the cell.
             iGCell curCell = this.iGridMembership.Cells[rowIndex, colIndex];
             if (m_bShowAssignmentColumn)
             {
