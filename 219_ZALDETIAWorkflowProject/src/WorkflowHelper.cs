@@ -175,21 +175,20 @@ namespace ZALDETIA.WorkflowProject
                 return workflowError;
 
             //no error, start engineering tasks on new workflow
-            if (string.IsNullOrEmpty(workflowError))
-                foreach (QuoteTask task in info.Tasks)
+            foreach (QuoteTask task in info.Tasks)
+            {
+                // Tasks are checked in the order of info.Tasks, so an error on one task leaves
+                // the tasks after it unstarted.
+                if (task.Status == QuoteTaskStatuses.NotStartedActive && task.Type == TaskTypes.StartEngineering)
                 {
-                    // Tasks are checked in the order of info.Tasks, so an error on one task leaves
-                    // the tasks after it unstarted.
-                    if (task.Status == QuoteTaskStatuses.NotStartedActive && task.Type == TaskTypes.StartEngineering)
+                    if (!WorkflowHelperShared.StartEngineeringTask(info, task,out workflowError, m_oCurrentQuote, m_oAppObject))
                     {
-                        if (!WorkflowHelperShared.StartEngineeringTask(info, task,out workflowError, m_oCurrentQuote, m_oAppObject))
-                        {
-                            CompleteTask(info, task, false);
-                        }
-                        else if (!string.IsNullOrEmpty(workflowError))
-                            return workflowError;
+                        CompleteTask(info, task, false);
                     }
+                    else if (!string.IsNullOrEmpty(workflowError))
+                        return workflowError;
                 }
+            }
 
             // The workflow is recalculated before the history entry is added and before the save,
             // so the saved info holds the recalculated schedule together with the "Workflow
