@@ -1206,8 +1206,8 @@ namespace DorroTo.VirtualListView
                 g.FillRectangle(SystemBrushes.Window, 0, 0, bmp.Width, bmp.Height);
 
                 // The rectangle's top-left is the bitmap's origin, while row bounds are in client
-                // coordinates. Setting the origin this way only moves the origin for brush
-                // patterns, not where shapes are drawn.
+                // coordinates, so drawing is translated by the rectangle's offset. The rendering
+                // origin only moves the origin for brush patterns.
                 g.RenderingOrigin = new Point(-(r.Left), -(r.Top));
                 g.TranslateTransform(-(r.Left), -(r.Top));
 
