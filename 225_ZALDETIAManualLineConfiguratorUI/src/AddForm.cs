@@ -1538,9 +1538,9 @@ namespace ZALDETIA.ManualLineConfigurator.UI
 			m_dNetPrice = Math.Round(m_dNetPrice, 2);
 			txtNetPrice.Text = m_dNetPrice.ToString("C");
 
-			// With an empty quantity the extended price keeps its last value.
+			// With an empty or unparsable quantity the extended price keeps its last value.
 			int iExt;
-			if(txtQuantity.Text.Length > 0 && int.TryParse(txtQuantity.Text, out iExt))
+			if(int.TryParse(txtQuantity.Text, out iExt))
 			{
 				m_dExtNetPrice = m_dNetPrice * iExt;
 				txtExtNetPrice.Text = m_dExtNetPrice.ToString("C");
