@@ -484,8 +484,9 @@ namespace ZALDETIA.Autoloader
             mySqlDataAdapter.InsertCommand = mySqlCommandBuilder.GetInsertCommand();
             mySqlDataAdapter.UpdateCommand = mySqlCommandBuilder.GetUpdateCommand();
             mySqlDataAdapter.DeleteCommand = mySqlCommandBuilder.GetDeleteCommand();
-            // AddWithKey loads primary key information with the schema. Fill then adds the
-            // matching rows to the table named tableName.
+            // AddWithKey loads primary key information with the schema. The tables of an earlier
+            // row are dropped first, so Fill makes the table named tableName as Tables[0] and adds
+            // the matching rows to it.
             mySqlDataAdapter.MissingSchemaAction = MissingSchemaAction.AddWithKey;
             dsData.Tables.Clear();
             mySqlDataAdapter.Fill(dsData, tableName);
