@@ -186,9 +186,8 @@ namespace ZALDETIA.AutoloaderLib
 
 		private void btnCancel_Click(object sender, EventArgs e)
 		{
-			// Canceled stops further delegate runs, and DialogResult Cancel closes the modal
-			// dialog.
-			this.Canceled = true;
+			// AbortWork sets Canceled, which stops further delegate runs, and DialogResult Cancel
+			// closes the modal dialog.
 			this.AbortWork();
 			DialogResult = DialogResult.Cancel;
 		}

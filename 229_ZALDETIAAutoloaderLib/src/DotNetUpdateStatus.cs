@@ -75,7 +75,8 @@ namespace ZALDETIA.AutoloaderLib
 		}
 
 		/// <summary>
-		/// Sets a flag to indicate this dialog is aborting.
+		/// Sets a flag to indicate this dialog is aborting, and marks it canceled so no further
+		/// delegate is run on it.
 		/// </summary>
 		private void AbortWork()
 		{
@@ -228,7 +229,6 @@ namespace ZALDETIA.AutoloaderLib
 		/// <param name="e"></param>
 		private void buttonCancel_Click(object sender, System.EventArgs e)
 		{
-			Canceled = true;
 			AbortWork();
 			DialogResult = DialogResult.Cancel;
 		}
