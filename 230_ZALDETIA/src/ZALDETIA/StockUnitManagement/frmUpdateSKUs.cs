@@ -104,8 +104,8 @@ namespace ZALDETIA.StockUnitManagement
             }
             if (cboPKVersion.Items.Count > 0)
             {
-                // The (Int32)SelectedItem casts in btnRun_Click need a selected item, and only
-                // this line provides one.
+                // btnRun_Click does nothing until both lists have a selected item, and only this
+                // line provides one.
                 cboPKVersion.SelectedIndex = 0;
                 cboPKVersion2.SelectedIndex = 0;
             }
