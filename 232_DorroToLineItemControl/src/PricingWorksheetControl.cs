@@ -1165,6 +1165,7 @@ namespace DorroTo.LineItemControl
                 float fRetentionPct;
                 oLineItem.GetRetentionPercentage(out fRetentionPct);
 
+                // A single line is compared with itself, so the loop still fills every box.
                 for (int i = (iNumLineItems == 1) ? 0 : 1; i < iNumLineItems; i++)
                 {
                     clsLineItem oTempLineItem = (clsLineItem)alLineItems[i];
