@@ -275,7 +275,8 @@ namespace ZALDETIA.GlobalChanges
             this.BackgroundThreadFinished = true;
             bool hasError = false;
             // When the worker ended with e.Cancel set, reading e.Result throws
-            // InvalidOperationException, so the error flag is only read for a completed run.
+            // InvalidOperationException, so the error flag is only read for a completed run. A
+            // run that threw counts as an error without reading e.Result, which throws too.
             if (!e.Cancelled)
             {
                 hasError = e.Error != null || ((BackgroundGlobalChangeResult)e.Result).bError;
@@ -335,9 +336,9 @@ namespace ZALDETIA.GlobalChanges
                     }
                     else
                     {
-                        // Success stays true only while every line returns true, so a single
-                        // failed line keeps it false. Cancellation or a thread abort also
-                        // resets it to false.
+                        // Success is true only while every line so far returned true, so a
+                        // single failed line leaves it false for the rest of the run.
+                        // Cancellation or a thread abort also sets it to false.
                         Success = this.ApplyGlobalChangeSeriesToLIM(i, this.ChangeOptions.NewSeries, this.ChangeOptions.NewWindowSetID, ref allHasError, e, this.DoUpdateLinesLogic) && (i == 0 || Success);
                     }
                 }
