@@ -51,7 +51,8 @@ namespace ZALDETIA.ApplicationConfiguration
         }
         private void ProcessNode(System.Xml.XmlNode node)
         {
-            // Elements without a non-blank value attribute are skipped; duplicates are kept.
+            // Non-element nodes, which have no attributes, and elements without a non-blank value
+            // attribute are skipped; duplicates are kept.
             if ((node.Attributes != null) && (node.Attributes["value"] != null) && (node.Attributes["value"].Value.Trim().Length > 0))
             {
                 if (node.Name == "ConvertMeasurement")
