@@ -48,8 +48,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI
 
         /// <summary>
         /// Column texts ID, Order, Target/Action and Condition. The description is split at the "
-        /// for " that begins the condition: the first " for " whose next " units " comes before any
-        /// later " for ", as the description generators put " units" after the condition's " for ".
+        /// for " that begins the condition: the first " for " that has no " units " after it, or
+        /// whose next " units " comes before any later " for ", as the description generators put
+        /// " units" after the condition's " for ".
         /// </summary>
         public override List<string> Values
         {
@@ -65,7 +66,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                     {
                         int iConditionBeginIsActuallyAUnit = this.FullDescription.IndexOf(" units ", iConditionBegin + 3);
                         if (iConditionBeginIsActuallyAUnit == -1)
-                            break; // we break because this else indicates it is not a condition
+                            break; // no " units " follows, so this " for " begins the condition
 
                         int iPossibleConditionBegin = this.FullDescription.IndexOf(" for ", iConditionBegin + 3);
                         if ((iPossibleConditionBegin == -1) ||
