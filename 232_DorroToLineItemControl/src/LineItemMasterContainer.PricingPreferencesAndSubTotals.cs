@@ -759,7 +759,9 @@ namespace DorroTo.LineItemControl
         }
 
         /// <summary>
-        /// Runs on the UI thread. A cancelled run leaves the previous display unchanged.
+        /// Runs on the UI thread. When a newer selection arrived during the run, the subtotals are
+        /// calculated again for it and this run's results are not shown. A cancelled run leaves
+        /// the previous display unchanged.
         /// </summary>
         private void m_oSubTotalsWorker_RunWorkerCompleted(object sender, RunWorkerCompletedEventArgs e)
         {
