@@ -796,11 +796,12 @@ namespace ZALDETIA.ManualLineConfigurator.UI
 			try
 			{
 				// Both bounds are tested here. txtQuantity_Validated only shows a message.
-				if (int.Parse(txtQuantity.Text) > m_dMaximumQuantity)
+				int iQuantity = int.Parse(txtQuantity.Text);
+				if (iQuantity > m_dMaximumQuantity)
 				{
 					strErrMsg = ManualLineUI.resources.Strings.MaxQuantityExceeded;
 				}
-				else if (int.Parse(txtQuantity.Text) < 1)
+				else if (iQuantity < 1)
 				{
 					strErrMsg = ManualLineUI.resources.Strings.InvalidQuantity;
 				}

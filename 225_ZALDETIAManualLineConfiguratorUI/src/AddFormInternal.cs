@@ -570,11 +570,12 @@ namespace ZALDETIA.ManualLineConfigurator.UI
                 // An empty or non-integer quantity makes int.Parse throw, which is reported as an
                 // invalid quantity. SaveData relies on this check to parse the text again without
                 // guarding.
-                if (int.Parse(txtQuantity.Text) > m_dMaximumQuantity)
+                int iQuantity = int.Parse(txtQuantity.Text);
+                if (iQuantity > m_dMaximumQuantity)
                 {
                     sMessage = ManualLineUI.resources.Strings.MaxQuantityExceeded;
                 }
-                else if (int.Parse(txtQuantity.Text) < 1)
+                else if (iQuantity < 1)
                 {
                     sMessage = ManualLineUI.resources.Strings.InvalidQuantity;
                 }
