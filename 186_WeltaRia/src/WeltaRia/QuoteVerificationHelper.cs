@@ -665,56 +665,42 @@ namespace WeltaRia
             {
                 // Whether the acting user is internal is read from the database for ActionUserID,
                 // not taken from the current application user.
+                bool bUserNeedsVerification;
                 if (m_oRDASql.GetUserManufacturerFlag(ActionUserID))
                 {
                     // An internal user only triggers a hold on a quote whose owner is also
                     // internal, unless the setting lets internal users create holds for external
                     // quotes.
-                    if (m_oAppConfig.RequireQuoteVerificationForInternalUsers && (m_oAppConfig.AllowVerificationCreationByInternalUsersForExternalQuotes || m_oRDASql.GetUserManufacturerFlag(Quote.PIT.gUserID)))
-                    {
-                        if (Quote.ForceQuoteVerification)
-                        {
-                            bResult = true;
-                        }
-                        else
-                        {
-                            // The data access UserID is swapped to read the acting user's security
-                            // and restored at once; if GetUserSecurity throws, the swapped ID
-                            // stays in place.
-                            Guid SaveUserID = m_oRDASql.UserID;
-
-                            m_oRDASql.UserID = ActionUserID;
-                            string UserSecurity = m_oRDASql.GetUserSecurity();
-                            m_oRDASql.UserID = SaveUserID;
-
-                            // In client mode this is always true, so the DoesNotNeedToVerifyQuotes
-                            // right only exempts a user when the check runs on the server.
-                            if (!UserSecurityParser.ValidateSecurity(UserSecurity, "DoesNotNeedToVerifyQuotes") || m_eMode == QuoteVerificationMode.ClientApplication)
-                            {
-                                bResult = true;
-                            }
-                        }
-                    }
+                    bUserNeedsVerification = m_oAppConfig.RequireQuoteVerificationForInternalUsers && (m_oAppConfig.AllowVerificationCreationByInternalUsersForExternalQuotes || m_oRDASql.GetUserManufacturerFlag(Quote.PIT.gUserID));
                 }
-                else if (m_oAppConfig.RequireQuoteVerificationForExternalUsers &&
-                    (m_oAppConfig.RequireQuoteVerificationForAllClients || m_oRDASql.IsQuoteVerificationRequiredForClient(Quote.ClientID)))
+                else
                 {
-                    // Only a client that needs verification gets here; the forced flag or the
-                    // acting user's bypass right decides it, as for internal users.
+                    // An external user only triggers a hold for a client that needs verification.
+                    bUserNeedsVerification = m_oAppConfig.RequireQuoteVerificationForExternalUsers &&
+                        (m_oAppConfig.RequireQuoteVerificationForAllClients || m_oRDASql.IsQuoteVerificationRequiredForClient(Quote.ClientID));
+                }
+
+                // For internal and external users alike, the forced flag or the acting user's
+                // bypass right decides it.
+                if (bUserNeedsVerification)
+                {
                     if (Quote.ForceQuoteVerification)
                     {
                         bResult = true;
                     }
                     else
                     {
+                        // The data access UserID is swapped to read the acting user's security
+                        // and restored at once; if GetUserSecurity throws, the swapped ID
+                        // stays in place.
                         Guid SaveUserID = m_oRDASql.UserID;
 
                         m_oRDASql.UserID = ActionUserID;
                         string UserSecurity = m_oRDASql.GetUserSecurity();
                         m_oRDASql.UserID = SaveUserID;
 
-                        // As above, the exemption right is honoured only in server mode; in client
-                        // mode an external user always needs a verification here.
+                        // In client mode this is always true, so the DoesNotNeedToVerifyQuotes
+                        // right only exempts a user when the check runs on the server.
                         if (!UserSecurityParser.ValidateSecurity(UserSecurity, "DoesNotNeedToVerifyQuotes") || m_eMode == QuoteVerificationMode.ClientApplication)
                         {
                             bResult = true;
