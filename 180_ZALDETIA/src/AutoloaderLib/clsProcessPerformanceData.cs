@@ -20,7 +20,6 @@ namespace ZALDETIA.AutoloaderLib
         private string m_sErrorInfo;
         private int m_iFilesProcessedCount;
         private List<string> m_oFilesProcessedList;
-        private bool m_bSendFailed = false;
 
         private Guid m_gParadigmGuid;
         private string m_sApplicationName;
@@ -138,8 +137,7 @@ namespace ZALDETIA.AutoloaderLib
 
                     if (performanceData.Count > 0)
                     {
-                        SendPerformanceData(performanceData);
-                        if (m_bSendFailed)
+                        if (!SendPerformanceData(performanceData))
                         {
                             m_oFilesProcessedList.Clear();
                             return;
@@ -162,7 +160,7 @@ namespace ZALDETIA.AutoloaderLib
             }
         }
 
-        public void SendPerformanceData(PerformanceDataList PDL)
+        public bool SendPerformanceData(PerformanceDataList PDL)
         {
             string serialized;
             byte[] encrypted;
@@ -170,7 +168,6 @@ namespace ZALDETIA.AutoloaderLib
 
             try
             {
-                m_bSendFailed = false;
                 serialized = PDL.GetSerialization();
 
                 BaseCampEncryption oEncryptor = new BaseCampEncryption();
@@ -183,11 +180,12 @@ namespace ZALDETIA.AutoloaderLib
 
                 DataAccessManager oManager = new DataAccessManager();
                 oManager.ProcessPerformanceData(m_sWebServices, serialized);
+                return true;
             }
             catch (Exception ex)
             {
-                m_bSendFailed = true;
                 SetErrorInfo(ex);
+                return false;
             }
         }
 
