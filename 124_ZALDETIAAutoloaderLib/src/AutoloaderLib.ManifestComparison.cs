@@ -554,10 +554,6 @@ namespace ZALDETIA.AutoloaderLib
 			ArrayList returnList = new ArrayList();
 
 			String filename = "unassigned";
-			long filesize = 0;
-	        int filechunk = 0;
-            long? filecsize = null;
-			ZipTypes ztype = ZipTypes.Zip;
 
 			XmlTextReader remoteReader = new XmlTextReader(remoteManifest.ManifestFile, System.Xml.XmlNodeType.Document, null);
             remoteReader.XmlResolver = null;
@@ -618,13 +614,13 @@ namespace ZALDETIA.AutoloaderLib
                         if (remoteReader.MoveToAttribute("version"))
                             hashversion = remoteReader.Value;
 
-                        // filesize, filechunk, the chunk size and zip are reset for each file, so
+                        // filesize, filechunk, the chunk size and zip are declared for each file, so
                         // a file that lacks one of these attributes gets the default, not the
                         // previous file's value.
-                        filesize = 0;
-                        filechunk = 0;
-                        filecsize = null;
-                        ztype = ZipTypes.Zip;
+                        long filesize = 0;
+                        int filechunk = 0;
+                        long? filecsize = null;
+                        ZipTypes ztype = ZipTypes.Zip;
 
                         if (remoteReader.MoveToAttribute("filesize"))
                             filesize = long.Parse(remoteReader.Value);
