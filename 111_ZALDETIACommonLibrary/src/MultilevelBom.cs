@@ -401,7 +401,7 @@ namespace ZALDETIA.CommonLibrary
 
 				// Stores the position returned by base.Add, so lookups by key return the child at
 				// that index.
-				AddToIndexByIDAndDescription(oBom, iTemp);
+				MultilevelBomList.AddToIndexByIDAndDescription(_indexByIDAndDescription, oBom, iTemp);
 			}
 			else
 				throw (new System.Exception("Can't add object of type " + (o == null ? "null" : o.GetType().ToString()) +
@@ -558,24 +558,8 @@ namespace ZALDETIA.CommonLibrary
 				if (oBom == null)
 					continue;
 
-				AddToIndexByIDAndDescription(oBom, i);
+				MultilevelBomList.AddToIndexByIDAndDescription(_indexByIDAndDescription, oBom, i);
 			}
-		}
-
-		private void AddToIndexByIDAndDescription(MultilevelBom oBom, int position)
-		{
-			int index = 0;
-			string key = MultilevelBomList.GetKeyForNameAndDescription(oBom.Name, oBom.Description, oBom.ReferenceID, index);
-
-			// Keys repeat when siblings share name, description and reference ID, so a rising
-			// suffix is tried until a free key is found. The first such child gets suffix 0,
-			// the second suffix 1, and so on.
-			while (_indexByIDAndDescription.ContainsKey(key))
-			{
-				index++;
-				key = MultilevelBomList.GetKeyForNameAndDescription(oBom.Name, oBom.Description, oBom.ReferenceID, index);
-			}
-			_indexByIDAndDescription.Add(key, position);
 		}
 
 		#endregion Multi Assembly Accessors

@@ -107,7 +107,7 @@ public class MultilevelBomList : ZALDETIAArrayList, IPkScriptHistory
             MultilevelBom o = (MultilevelBom)Value;
             index = base.Add(o);
 
-            AddToIndexByIDAndDescription(o, index);
+            AddToIndexByIDAndDescription(_indexByIDAndDescription, o, index);
         }
         else
             throw (new System.Exception("Can't add object of type " + Value.GetType().ToString() + " to a MultilevelBomList."));
@@ -192,23 +192,29 @@ public class MultilevelBomList : ZALDETIAArrayList, IPkScriptHistory
             if (o == null)
                 continue;
 
-            AddToIndexByIDAndDescription(o, i);
+            AddToIndexByIDAndDescription(_indexByIDAndDescription, o, i);
         }
     }
 
-    private void AddToIndexByIDAndDescription(MultilevelBom o, int index)
+    /// <summary>
+    /// Also used by MultilevelBom for its children's index.
+    /// </summary>
+    internal static void AddToIndexByIDAndDescription(Dictionary<string, int> indexByIDAndDescription, MultilevelBom o, int index)
     {
         int countOfMatch = 0;
         // The key adds ReferenceID, so equal names and descriptions with different references
         // do not collide.
         string key = GetKeyForNameAndDescription(o.Name, o.Description, o.ReferenceID, countOfMatch);
 
-        while (_indexByIDAndDescription.ContainsKey(key))
+        // Keys repeat when siblings share name, description and reference ID, so a rising
+        // suffix is tried until a free key is found. The first such child gets suffix 0,
+        // the second suffix 1, and so on.
+        while (indexByIDAndDescription.ContainsKey(key))
         {
             countOfMatch++;
             key = GetKeyForNameAndDescription(o.Name, o.Description, o.ReferenceID, countOfMatch);
         }
-        _indexByIDAndDescription.Add(key, index);
+        indexByIDAndDescription.Add(key, index);
     }
 
     #endregion
