@@ -316,24 +316,17 @@ namespace ZALDETIA.LocalDataAccess
 					sqlDto.Append(" Contacts ");
 				}
 				sqlDto.Append(sqlWc);
-				if (!string.IsNullOrEmpty(orderBy))
-				{
-					sqlDto.Append(" ORDER BY " + orderBy);
-				}
-				else
-				{
-					sqlDto.Append(" ORDER BY ShipLastName");
-				}
+				string effectiveOrderBy = string.IsNullOrEmpty(orderBy) ? "ShipLastName" : orderBy;
+				sqlDto.Append(" ORDER BY " + effectiveOrderBy);
 				sqlDto.Append(ascending ? " ASC" : " DESC");
 				sqlDto.Append(innerLimit);
 				if (Paging && !FirstPageForPaging)
 				{
 
-					string pagingOrderBy = string.IsNullOrEmpty(orderBy) ? "ShipLastName" : orderBy;
-					sqlDto.Append(" ) subquery ORDER BY " + pagingOrderBy);
+					sqlDto.Append(" ) subquery ORDER BY " + effectiveOrderBy);
 					sqlDto.Append(ascending ? " DESC" : " ASC");
 					sqlDto.Append(middleLimit);
-					sqlDto.Append(" ) subquery2 ORDER BY " + pagingOrderBy);
+					sqlDto.Append(" ) subquery2 ORDER BY " + effectiveOrderBy);
 					sqlDto.Append(ascending ? " ASC" : " DESC");
 				}
 
