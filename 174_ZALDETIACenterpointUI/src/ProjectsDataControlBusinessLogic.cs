@@ -375,15 +375,9 @@ namespace ZALDETIA.CenterpointUI
             {
               bool success = false;
               if (appObject.RemoteDataAccess.UpdateProjectName(project.ProjectID,
-                  newName, ref success) == ReturnCodes.Success)
+                  newName, ref success) == ReturnCodes.Success && success)
               {
-                if (success)
-                {
-                  appObject.LocalDataAccess.UpdateProjectName(project, newName);
-                }
-                else
-                  failMsg = CenterpointUIResources.Strings.ThereWasAnErrorWhileAttemptingToRenameTheProject + " " +
-                    CenterpointUIResources.Strings.TheProjectNameWasUnableToBeUpdatedOnTheServer;
+                appObject.LocalDataAccess.UpdateProjectName(project, newName);
               }
               else
                 failMsg = CenterpointUIResources.Strings.ThereWasAnErrorWhileAttemptingToRenameTheProject + " " +
