@@ -451,10 +451,12 @@ namespace WeltaRia.DECGraphic
             QuickCodeList quickCodes = null;
             bool bDoingNormalNewLineLogic = Context == ConfigurationSessionContexts.NewLine && bIsNewLineWithStartingConfiguration == false &&
                 Configuration.ProductListSelections == null;
+            bool bQuickCodesSetUpPerBrandNode = bDoingNormalNewLineLogic
+                && Configuration.ConfiguratorAppConfig.EachBrandUsesSeparateNodeInProductTree == true
+                && Configuration.ConfiguratorAppConfig.FilterQuickCodesByBrand == true;
             if (bDoingNormalNewLineLogic)
             {
-                if (Configuration.ConfiguratorAppConfig.EachBrandUsesSeparateNodeInProductTree == true
-                    && Configuration.ConfiguratorAppConfig.FilterQuickCodesByBrand == true)
+                if (bQuickCodesSetUpPerBrandNode)
                 {
                     // When codes are filtered by brand, no list is passed here. The filtered setup
                     // is left to SetupQuickCodeUILogic, and the later quick code block is skipped
@@ -516,9 +518,7 @@ namespace WeltaRia.DECGraphic
             // CurrentProductTree is used here without a null check. It was assigned in the product
             // selection block, which always runs when bDoingNormalNewLineLogic is true, since that
             // flag requires NewLine without a starting configuration.
-            if (bDoingNormalNewLineLogic
-                && !(Configuration.ConfiguratorAppConfig.EachBrandUsesSeparateNodeInProductTree == true
-                    && Configuration.ConfiguratorAppConfig.FilterQuickCodesByBrand == true))
+            if (bDoingNormalNewLineLogic && !bQuickCodesSetUpPerBrandNode)
             {
                 if (Configuration.ConfiguratorAppConfig.FilterQuickCodesByProductTree)
                 {
