@@ -139,14 +139,20 @@ namespace ZALDETIA.HelperClasses
             if (lineItemsWithoutShipDates != null && lineItemsWithoutShipDates.Count() > 0)
             {
                 var defaultDate = defaultShipDate.HasValue ? defaultShipDate.Value : GetDefaultShipDateForLines(quote);
+                // Looked up at the first screen child only, then reused for the others.
+                bool? clientMustReleaseScreens = null;
                 foreach (var lineItem in lineItemsWithoutShipDates)
                 {
                     // A screen child is visited here on its own as well, so it is held back when
                     // the client must release screens, as its parent's recursive setter does.
                     if (lineItem.IsScreen && !lineItemMaster.LineItems.Contains(lineItem))
                     {
-                        var info = appObject.DataAccess.GetConfiguratorClientInfo(quote.ClientID);
-                        if (info != null && info.ReleaseScreensOption != ReleaseScreensOption.ImmediateRelease)
+                        if (!clientMustReleaseScreens.HasValue)
+                        {
+                            var info = appObject.DataAccess.GetConfiguratorClientInfo(quote.ClientID);
+                            clientMustReleaseScreens = info != null && info.ReleaseScreensOption != ReleaseScreensOption.ImmediateRelease;
+                        }
+                        if (clientMustReleaseScreens.Value)
                             continue;
                     }
                     SetDefaultLineItemShipDate(quote, lineItem, appObject, defaultDate);
