@@ -113,6 +113,9 @@ namespace ZALDETIA.ApplicationConfiguration
 
             foreach (System.Xml.XmlNode elNode in XML.ChildNodes)
             {
+                if (elNode.NodeType != XmlNodeType.Element)
+                    continue;
+
                 // This is now used in ConfigValues (instead of breaking things out using Key/Value pairs)
                 string sName = elNode.Name;
 
@@ -207,9 +210,8 @@ namespace ZALDETIA.ApplicationConfiguration
             }
         }
         /// <summary>
-        /// Builds field name to maximum length. sField and nMaxLength are not reset per entry, so
-        /// an entry missing a part reuses the previous entry's value, and a repeated name then
-        /// throws.
+        /// Builds field name to maximum length. sField and nMaxLength are reset per entry, so
+        /// an entry missing a part is skipped; a repeated name throws.
         /// </summary>
         private void GetShippingTabConfiguration(System.Xml.XmlNode node)
         {
@@ -221,6 +223,9 @@ namespace ZALDETIA.ApplicationConfiguration
 
             foreach (System.Xml.XmlNode elNode in node.ChildNodes)
             {
+                sField = "";
+                nMaxLength = 0;
+
                 nodeFind = elNode.SelectSingleNode("Field");
                 if (nodeFind != null)
                 {
