@@ -628,11 +628,11 @@ namespace ZALDETIA.ApplicationConfiguration.CustomProcess
 		{
 			get 
 			{
-				return (CustomProcessUser)(base[name.GetHashCode()]); 
+				return (CustomProcessUser)(base[name.ToLower().GetHashCode()]); 
 			}
 			set 
 			{
-				base[name.GetHashCode()] = value; 
+				base[name.ToLower().GetHashCode()] = value; 
 			}
 		}
 		#endregion
