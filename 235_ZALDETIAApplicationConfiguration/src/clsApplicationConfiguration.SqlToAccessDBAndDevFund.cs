@@ -313,8 +313,12 @@ namespace ZALDETIA.ApplicationConfiguration
             var sLocalFolder = Path.GetDirectoryName(LocalCenterPointDatabase);
             var filePath = GetSqlToAccessDBFullPath(sqlToAccessDbRelativePath);
 
+            // The file name may have been updated when the full path was built, so use the resolved name with the original relative folder
+            var relativePath = sqlToAccessDbRelativePath.Trim().TrimStart('\\');
+            relativePath = relativePath.Substring(0, relativePath.Length - Path.GetFileName(relativePath).Length) + Path.GetFileName(filePath);
+
             // Get the last index in the path where the relative path started (e.g. Data\CenterPoint_Local.db3)
-            var relativePathStartIdx = filePath.LastIndexOf(sqlToAccessDbRelativePath);
+            var relativePathStartIdx = filePath.LastIndexOf(relativePath);
 
             // Full path to the folder in which the accdb file is located
             var accessFileFolder = filePath.Substring(0, relativePathStartIdx);
