@@ -25,6 +25,8 @@ namespace ZALDETIA.Autoloader
 
         private ZALDETIA.WCF.IAutoloaderServicesWCF oMTOMWCF = null;
         private ZALDETIA.WCF.IAutoloaderServicesWCF oTextWCF = null;
+        private string m_sMTOMWCFKey = null;
+        private string m_sTextWCFKey = null;
 
 
         /// <summary>
@@ -1856,19 +1858,20 @@ namespace ZALDETIA.Autoloader
         }
 
         /// <summary>
-        /// Returns one channel per encoding and keeps it in oMTOMWCF or oTextWCF. After the first
-        /// call for an encoding, later calls return that same channel whatever UpdateServer or
-        /// SessionID they pass. So the server, the session header and the binding settings in force
-        /// at the first call stay in effect for the life of this object.
+        /// Returns one channel per encoding and keeps it in oMTOMWCF or oTextWCF. A later call for
+        /// that encoding returns the same channel only when it passes the same UpdateServer and
+        /// SessionID and the channel has not faulted or closed; otherwise a new channel is built.
+        /// The binding settings in force when a channel is built stay in effect for that channel.
         /// </summary>
         private ZALDETIA.WCF.IAutoloaderServicesWCF CreateAutoloaderServicesWCF(string UpdateServer, string SessionID, bool UseMTOM)
         {
             //if we have already created the object, then don't create it again
-            if (UseMTOM && oMTOMWCF != null)
+            string sKey = UpdateServer + "|" + SessionID;
+            if (UseMTOM && oMTOMWCF != null && sKey == m_sMTOMWCFKey && IsChannelUsable(oMTOMWCF))
             {
                 return oMTOMWCF;
             }
-            if (!UseMTOM && oTextWCF != null)
+            if (!UseMTOM && oTextWCF != null && sKey == m_sTextWCFKey && IsChannelUsable(oTextWCF))
             {
                 return oTextWCF;
             }
@@ -1937,14 +1940,24 @@ namespace ZALDETIA.Autoloader
             if (UseMTOM)
             {
                 oMTOMWCF = client.Channel;
+                m_sMTOMWCFKey = sKey;
             }
             else
             {
                 oTextWCF = client.Channel;
+                m_sTextWCFKey = sKey;
             }
 
 
             return client.Channel;
+        }
+
+        private static bool IsChannelUsable(ZALDETIA.WCF.IAutoloaderServicesWCF channel)
+        {
+            System.ServiceModel.ICommunicationObject co = channel as System.ServiceModel.ICommunicationObject;
+            return co == null || (co.State != System.ServiceModel.CommunicationState.Faulted
+                && co.State != System.ServiceModel.CommunicationState.Closing
+                && co.State != System.ServiceModel.CommunicationState.Closed);
         }
 
         public string GetClientsForUser(string sUpdateServer, string sSessionID, Guid gUserID)
