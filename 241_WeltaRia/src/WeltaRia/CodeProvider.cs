@@ -500,17 +500,20 @@ namespace WeltaRia
                 
                 // Check the version list
                 string sListKey;
+                string sKeyName = GetFileName(moniker);
+                if (!sKeyName.ToUpper().Contains(".DLL"))
+                    sKeyName += ".dll";
 
                 if (DLLPrefix != null)
                 {
-                    // Here the moniker carries no ".dll", so the extension is added to the key.
+                    // The extension is added to the key when the moniker does not carry ".dll".
                     // This key must keep the same format as the one built in
                     // GetPKVersionFromMoniker.
-                    sListKey = DLLPrefix + GetFileName(moniker) + ".dll:" + Convert.ToInt32(type);
+                    sListKey = DLLPrefix + sKeyName + ":" + Convert.ToInt32(type);
                 }
                 else
                 {
-                    sListKey = GetFileName(moniker) + ".dll:" + Convert.ToInt32(type);
+                    sListKey = sKeyName + ":" + Convert.ToInt32(type);
                 }
 
                 // the mapping isn't case-sensitive
