@@ -1154,6 +1154,8 @@ namespace WeltaRia
                 }
             }
 
+            connection.Close();
+
             // find parents of attached GPIs
             List<int> lstParentGPIs = GetParentGPI(lstGPIs);
             // Parent IDs may repeat IDs already present; the list is only used for Contains
@@ -1194,14 +1196,18 @@ namespace WeltaRia
                             lstGPIs.Add(parentGPI);
                     }
                 }
+                connection.Close();
                 if (lstGPIs.Count > 0)
                 {
-                    // Recurses on the newly found parents only, one generation per call, until a
-                    // level finds none.
-                    lstGPIs.AddRange(GetParentGPI(lstGPIs));
+                    // Recurses on the searched IDs together with the parents found so far, until a
+                    // level finds none that are new.
+                    List<int> lstSearched = new List<int>(FindGPIs);
+                    lstSearched.AddRange(lstGPIs);
+                    lstGPIs.AddRange(GetParentGPI(lstSearched));
                 }
             }
 
+            connection.Close();
             return lstGPIs;
         }
 
@@ -3039,7 +3045,9 @@ namespace WeltaRia
                 oCommand.Parameters.AddWithValue("@OBJECTID", info.ID);
                 // The first check-in of an object also records the old project and script, so
                 // history starts with the pre-change state.
-                if ((int)oCommand.ExecuteScalar() == 0)
+                int iBackupCount = (int)oCommand.ExecuteScalar();
+                oConnection.Close();
+                if (iBackupCount == 0)
                 {
                     // if the project and/or script doesn't have a backup for this object,
                     // back up the old one, as the values with the algorithm below will never have it backed up
