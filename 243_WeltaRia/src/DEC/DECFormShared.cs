@@ -167,6 +167,8 @@ namespace WeltaRia.DEC
             // The clipboard holds the plain serialization, so unlike the file import there is no
             // unzip step.
             string UnitConfiguration = (string)Clipboard.GetDataObject().GetData(typeof(string));
+            if (UnitConfiguration == null)
+                return;
             
             PerformImport(WindowGroup, PKVersion, UnitConfiguration);
         }
