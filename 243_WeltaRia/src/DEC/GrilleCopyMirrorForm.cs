@@ -538,7 +538,7 @@ namespace WeltaRia.DEC
         public static void ShowCopyMirrorGrilleForm(AWindowGroup WindowGroup, ParadigmPlusAppConfig AppConfig, Guid SourceWindowID, bool FromUXConfigurator, out string ErrorMessage)
         {
             // Stays null when there is no grille engine, when the dialog is cancelled, or when
-            // every copy or mirror call succeeds.
+            // every target can be and is copied or mirrored.
             ErrorMessage = null;
 
             // Without a grille engine the dialog is never shown.
@@ -582,6 +582,7 @@ namespace WeltaRia.DEC
                                 else
                                 {
                                     vErrors.Add(Strings.CannotCopyGrille);
+                                    bSuccess = false;
                                 }
                             }
                             break;
@@ -600,6 +601,7 @@ namespace WeltaRia.DEC
                                 else
                                 {
                                     vErrors.Add(Strings.CannotMirrorGrille);
+                                    bSuccess = false;
                                 }
                             }
                             break;
