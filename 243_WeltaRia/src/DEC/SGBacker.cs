@@ -324,11 +324,9 @@ namespace WeltaRia.DEC
 
                     ArrayList backers = this.oDA.GetSGBackerList();
 
-                    // The stored part number is used as a regular expression, not a literal, so
-                    // characters such as '.' or '*' in it act as pattern symbols, and a partial
-                    // match anywhere in a catalogue number counts. The first catalogue entry that
-                    // matches wins.
-                    System.Text.RegularExpressions.Regex pattern = new System.Text.RegularExpressions.Regex(this.oSG.Backer.PartNumber, System.Text.RegularExpressions.RegexOptions.IgnoreCase);
+                    // The stored part number is matched literally against the whole catalogue
+                    // number, ignoring case. The first catalogue entry that matches wins.
+                    System.Text.RegularExpressions.Regex pattern = new System.Text.RegularExpressions.Regex("^" + System.Text.RegularExpressions.Regex.Escape(this.oSG.Backer.PartNumber) + "$", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
 
                     foreach (Backer oBacker in backers)
                     {
@@ -336,7 +334,7 @@ namespace WeltaRia.DEC
                         {
                             isPartNumberValid = true;
                             // On a match the backer's fields are overwritten from the catalogue
-                            // entry, so its part number becomes the full catalogue number.
+                            // entry, so its part number takes the catalogue's casing.
                             this.oSG.Backer.PartName = oBacker.PartName;
                             this.oSG.Backer.PartNumber = oBacker.PartNumber;
                             this.oSG.Backer.Description = oBacker.Description;
@@ -346,11 +344,13 @@ namespace WeltaRia.DEC
                         }
                     }
 
-                    if (this.oSG.Backer2 != null)
+                    bool isPrimaryValid = isPartNumberValid;
+
+                    if (this.oSG.Backer2 != null && !string.IsNullOrEmpty(this.oSG.Backer2.PartNumber))
                     {
                         // Backer2 is checked against the same list; a match here also sets
                         // isPartNumberValid, so one matching backer is enough to reload.
-                        pattern = new System.Text.RegularExpressions.Regex(this.oSG.Backer2.PartNumber, System.Text.RegularExpressions.RegexOptions.IgnoreCase);
+                        pattern = new System.Text.RegularExpressions.Regex("^" + System.Text.RegularExpressions.Regex.Escape(this.oSG.Backer2.PartNumber) + "$", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
 
                         foreach (Backer oBacker in backers)
                         {
@@ -367,13 +367,14 @@ namespace WeltaRia.DEC
                         }
                     }
 
-                    // A reload on success does not clear bIsInvalid; only a failed check sets it,
-                    // and only choosing a matching part in the dialog resets it.
+                    // A reload on success does not clear bIsInvalid; only a failed check of the
+                    // primary backer sets it, and only choosing a matching part in the dialog
+                    // resets it.
                     if (isPartNumberValid)
                     {
                         Reload();
                     }
-                    else
+                    if (!isPrimaryValid)
                     {
                         this.bIsInvalid = true;
                     }
