@@ -239,11 +239,10 @@ namespace WeltaRia.DEC
             bool bPartFound = false;
             if (oSG.Box != null && oSG.Box.PartNumber != null && oSG.Box.PartNumber.Length > 0)
             {
-                // The stored part number is used as a regular expression pattern, not a literal,
-                // so characters such as '.', '+' or '(' are pattern syntax and an unbalanced one
-                // throws here; the first catalog entry whose number contains a match wins, so a
-                // short number can pick a longer catalog part.
-                System.Text.RegularExpressions.Regex rgPartNo = new System.Text.RegularExpressions.Regex(oSG.Box.PartNumber, System.Text.RegularExpressions.RegexOptions.IgnoreCase);
+                // The stored part number is matched literally and in full, ignoring case, so
+                // characters such as '.', '+' or '(' are plain text; the first catalog entry whose
+                // whole number equals it wins.
+                System.Text.RegularExpressions.Regex rgPartNo = new System.Text.RegularExpressions.Regex("^" + System.Text.RegularExpressions.Regex.Escape(oSG.Box.PartNumber) + "\\z", System.Text.RegularExpressions.RegexOptions.IgnoreCase);
                 UpdateStatus("Checking " + SGHelper.sBoxChannel + " types ...");
                 foreach (Box boxPart in oDA.GetSGBoxList("", ""))
                 {
