@@ -188,7 +188,7 @@ namespace WeltaRia.DEC {
 				m_oSG.Caming.PartNumber != null &&
 				m_oSG.Caming.PartNumber.Length > 0) {
 				// create a regular expression object
-				Regex oRegEx = new Regex(m_oSG.Caming.PartNumber, RegexOptions.IgnoreCase);
+				Regex oRegEx = new Regex("^" + Regex.Escape(m_oSG.Caming.PartNumber) + "$", RegexOptions.IgnoreCase);
 				UpdateStatus("Checking caming types ...");
 				
 				// loop through the list of caming types without a box material requirement
