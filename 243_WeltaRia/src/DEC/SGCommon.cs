@@ -492,10 +492,14 @@ namespace WeltaRia.DEC
                         {
                             bFound = true;
                         }
+                        else if(bFound && !pai.Label.StartsWith(" "))
+                        {
+                            break;
+                        }
 
                         // Labels are trimmed because the child rows are indented with four leading
                         // spaces. Once the layer's own row is seen, the Part Number and Grain
-                        // Direction rows after it in the same category are updated.
+                        // Direction rows after it are updated, up to the next unindented row.
                         if(bFound && pai.Label.Trim() == "Part Number")
                         {
                             pai.Attribute = PartNumber;
