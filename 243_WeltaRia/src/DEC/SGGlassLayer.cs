@@ -834,7 +834,7 @@ namespace WeltaRia.DEC
 
          // Remove and put these layers in a temporary collection
          SGLayer oSGCurrentLayer = (SGLayer)tcGlassLayers.TabPages[tcGlassLayers.SelectedIndex].Tag;
-         PrimeContainer pcCurrentLayer = oSGCurrentLayer.PC;
+         PrimeContainer pcCurrentLayer = oSGCurrentLayer != null ? oSGCurrentLayer.PC : null;
          if (pcCurrentLayer != null)
          {
             ArrayList alDraggedPrimes = new ArrayList();
@@ -1356,7 +1356,10 @@ namespace WeltaRia.DEC
                      {
                         PropCategoryItem oPropCategory = (PropCategoryItem)oPropCtrl.Categories[i];
                         oPropCategory.Label = ((SGPiece)oPropCategory.Tag).Name;
-                        ((PropAttributeItem)oPropCategory.AttributePropItems[1]).Attribute = ((SGPiece)oPropCategory.Tag).Name;
+                        if (oPropCategory.AttributePropItems.Count > 1)
+                        {
+                           ((PropAttributeItem)oPropCategory.AttributePropItems[1]).Attribute = ((SGPiece)oPropCategory.Tag).Name;
+                        }
                      }
                   }
 
