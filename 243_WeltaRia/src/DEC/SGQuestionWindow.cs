@@ -1037,10 +1037,13 @@ namespace WeltaRia.DEC {
             bool RemoveHangingPairs, float RemoveHangingTolerance, bool RemovePairsCrossingOrigin, float MinimumPairLength) {
              
             if (!SGHelper.oSG.CamingExcluded) {
-                // For TDU units only the outer caming primes are checked, and Caming is
-                // dereferenced without a null check. Other units need a caming, a positive cached
-                // width and primes.
+                // For TDU units a caming is required and only its outer caming primes are
+                // checked. Other units need a caming, a positive cached width and primes.
                 if (SGHelper.oSG.UnitType == SGUnitType.TDU) {
+                    if (SGHelper.oSG.Caming == null) {
+                        MessageBox.Show(DECResources.Strings.PleaseSelectCamingType);
+                        return;
+                    }
                     if (SGHelper.oSG.Caming.OuterCaming.Primes.Count <= 0) {
                         MessageBox.Show(DECResources.Strings.TheOuterCamingIsCurrentlyEmpty);
                         return;
