@@ -631,11 +631,12 @@ namespace WeltaRia.DEC
 		/// </summary>
 		public int Compare(Object x, Object y)
 		{
-			// When both strings are all digits they compare as integers: "9" comes before "10",
-			// where plain text order puts "10" first.
-			if (x is string && IsWholeNumber((string)x) &&
-				y is string && IsWholeNumber((string)y))
-				return base.Compare(Convert.ToInt32(x), Convert.ToInt32(y));
+			// When both strings are all digits and fit in a long they compare as integers: "9"
+			// comes before "10", where plain text order puts "10" first.
+			long lX, lY;
+			if (x is string && IsWholeNumber((string)x) && long.TryParse((string)x, out lX) &&
+				y is string && IsWholeNumber((string)y) && long.TryParse((string)y, out lY))
+				return base.Compare(lX, lY);
 			else
 				return base.Compare(x, y);
 		}
