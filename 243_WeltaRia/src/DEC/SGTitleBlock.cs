@@ -261,10 +261,12 @@ namespace WeltaRia.DEC
 
 			// Read Current Values
 			string sEntity = "TitleBlock";
-			string sData = oDA.GetSGDimension(ref sEntity).ToString();
+			double dData = oDA.GetSGDimension(ref sEntity);
+			string sData = dData == 0 ? "" : dData.ToString().PadLeft(6, '0');
 			// Flags are read in the order backer, spacer, channel, caming, glass, components, one
-			// character each. Only a value of exactly six characters is applied; any other value
-			// leaves the checkboxes at their designer defaults.
+			// character each. Shorter values are padded with leading zeros to six characters; zero
+			// (also what a missing row gives) or a longer value leaves the checkboxes at their
+			// designer defaults.
 			if (sData.Length==6)
 			{
 				int iIndex=0;
@@ -455,7 +457,7 @@ namespace WeltaRia.DEC
 				}
 			}
 
-			if (cbBacker.Checked && this.oSG.Spacer!=null)
+			if (cbSpacer.Checked && this.oSG.Spacer!=null)
 				sText += "SPACER: " + this.oSG.Spacer.WidthInch + " " + this.oSG.Spacer.PartName + "\r\n";
 
 			if (cbChannel.Checked && this.oSG.Box!=null)
