@@ -930,15 +930,17 @@ namespace WeltaRia.DEC
                 
 				m_oSG = new StainedGlass(alPrimeContainers, renderControl1);
 				m_oSG.UnitTypeOption = ytoSelectedOption;
-				DorroTo.RenderControl.Primes.PrimeContainer oPrimeContainer = new DorroTo.RenderControl.Primes.PrimeContainer();
 				// The unit type is stored in the drawing as a layer named after the option,
-				// holding a tiny 0.01 by 0.01 line so the layer is not empty. This line calls
-				// GetLayerIdentifierString on ytoSelectedOption and fails if no unit type was
-				// chosen.
-				DorroTo.RenderControl.Primes.LayerContainer oContainerLayer = new DorroTo.RenderControl.Primes.LayerContainer("(UTYPE) Type of Unit - " + ytoSelectedOption.GetLayerIdentifierString());
-				oContainerLayer.AddPrime(new DorroTo.RenderControl.Primes.DrawLine(0,0, 0.01f, 0.01f, 0, Color.White, 0));
-				oPrimeContainer.AddLayer(oContainerLayer);
-				alPrimeContainers.Add(oPrimeContainer);
+				// holding a tiny 0.01 by 0.01 line so the layer is not empty. The layer is
+				// added only when a unit type was chosen.
+				if (ytoSelectedOption != null)
+				{
+					DorroTo.RenderControl.Primes.PrimeContainer oPrimeContainer = new DorroTo.RenderControl.Primes.PrimeContainer();
+					DorroTo.RenderControl.Primes.LayerContainer oContainerLayer = new DorroTo.RenderControl.Primes.LayerContainer("(UTYPE) Type of Unit - " + ytoSelectedOption.GetLayerIdentifierString());
+					oContainerLayer.AddPrime(new DorroTo.RenderControl.Primes.DrawLine(0,0, 0.01f, 0.01f, 0, Color.White, 0));
+					oPrimeContainer.AddLayer(oContainerLayer);
+					alPrimeContainers.Add(oPrimeContainer);
+				}
 				LoadStainedGlass();
 				// WindowShape is set after LoadStainedGlass, so the question window initialisation
 				// inside that call does not see the new shape.
