@@ -107,8 +107,8 @@ namespace WeltaRia.DEC
 
             // Permissions are read once. A later change to the user's rights does not affect an
             // open form.
-            this.m_bViewAllMods = this.m_oUser.ValidateSecurity("viewallmodifiers");
-            this.m_bHideDealerPrice = this.m_oUser.ValidateSecurity("HideDealerPricing");
+            this.m_bViewAllMods = this.m_oUser != null && this.m_oUser.ValidateSecurity("viewallmodifiers");
+            this.m_bHideDealerPrice = this.m_oUser != null && this.m_oUser.ValidateSecurity("HideDealerPricing");
 
 			// Dealer lists and totals are still computed after the tab is removed. Their controls
 			// are just no longer displayed.
