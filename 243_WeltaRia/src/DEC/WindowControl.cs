@@ -86,7 +86,7 @@ namespace WeltaRia.DEC
 			m_oWindowControl = new WindowQuestionControlA();
 			m_oWindowControl.Initialize(oWG, oIDA,
 																	NumericDisplayParameters,
-																	AppIcon, bDebug, appConfig, HideTabs, m_oConfigApp);
+																	AppIcon, bDebug, appConfig, HideTabs, oConfigApp);
 			m_oWindowControl.PropertyChanged += new WindowQuestionControlA.OnPropertyChangeHandler(OnPropertyChanged);
 			m_oWindowControl.TabChanged += new WindowQuestionControlA.OnTabChangeHandler(OnTabChanged);
 
@@ -94,8 +94,8 @@ namespace WeltaRia.DEC
 			tab.NeedsRefreshing = false;
 			tabOrLabelControl1.AddTab(tab);
 
-			// Assigned after the unit control is initialized but before the wrap control, so only
-			// the wrap control receives the host's object.
+			// Assigned after the unit control is initialized, which receives the parameter directly,
+			// and before the wrap control, so both receive the host's object.
 			m_oConfigApp = oConfigApp;
 			if (oWG.WSMullsInWindowGroup)
 			{
