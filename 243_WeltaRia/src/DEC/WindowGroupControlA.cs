@@ -66,13 +66,9 @@ namespace WeltaRia.DEC
 			WindowGroupControlB ctl = new WindowGroupControlB();
 			ctl.PropertyChanged += new WindowGroupControlB.OnPropertyChangeHandler(OnPropertyChanged);
 			ctl.Initialize(ref oWG, oIDA, m_oNumericDisplayParameters, AppConfig, m_oConfigApp);
-			// The child is placed below the tab control's height and anchored on all sides so it
+			// The child is docked to fill its tab page so it lies in the page's visible area and
 			// resizes with this control.
-			int h = tabControl1.Height;
-			ctl.Location = new System.Drawing.Point(0, h);
-			ctl.Size = new System.Drawing.Size(this.Width, this.Height - h);
-			ctl.Anchor = (AnchorStyles.Top | AnchorStyles.Bottom)
-									| AnchorStyles.Left | AnchorStyles.Right;
+			ctl.Dock = DockStyle.Fill;
 			ctl.Update();
 			ctl.Visible = true;
 
@@ -176,7 +172,8 @@ namespace WeltaRia.DEC
 
 		private void OnPropertyChanged()
 		{
-			PropertyChanged();
+			if (PropertyChanged != null)
+				PropertyChanged();
 		}
 	}
 }
