@@ -782,9 +782,9 @@ namespace WeltaRia.DEC
 
             AddQuestions(oW, null, iMinValue, iMaxValue);
 
-            // When both orders are equal, iMinValue and iMaxValue are the same, so the dimensions
-            // are added a second time here and the grilles are never added.
-            if (iDimensionOrder == iMaxValue)
+            // When both orders are equal, iMinValue and iMaxValue are the same, so the grilles
+            // are added here, after the dimensions.
+            if (iDimensionOrder == iMaxValue && iGrillesOrder != iMaxValue)
             {
                 AddDimensions(oW, m_oPCIDimension);
                 if (m_oPCIDimension != null && m_oPCIDimension.AttributePropItems.Count != 0)
