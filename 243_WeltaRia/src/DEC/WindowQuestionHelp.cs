@@ -55,6 +55,13 @@ namespace WeltaRia.DEC
 			m_sRootDir = System.IO.Path.GetDirectoryName(sDir);
 			m_sRootDir += @"\..\Images\";
 			
+			this.Shown += new System.EventHandler(this.WindowQuestionHelp_Shown);
+		}
+
+		private void WindowQuestionHelp_Shown(object sender, System.EventArgs e)
+		{
+			// The grid may reset its selection when it is first displayed, so select again.
+			SelectTheCurrentlySelectedAnswer();
 		}
 
 		/// <summary>
