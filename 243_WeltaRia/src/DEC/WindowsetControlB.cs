@@ -458,6 +458,7 @@ namespace WeltaRia.DEC
             // single window set, the measurement type is visible and nothing is aligned with
             // mulls. These are the same conditions UpdateTipToTip uses to show its selector.
             if ((oWS.TipToTipType != TipToTipTypes.Unknown) 
+                     && AppConfig.TipToTip
                      && (oWG.WindowSets.Count == 1) 
                      && (oWS.TipToTipVisible) 
                      && !oWS.HasAlignedWithMulls())
