@@ -216,9 +216,15 @@ namespace WeltaRia.DEC
 		#region Event Handlers
 		/// <summary>
 		/// btnNext has DialogResult OK, so the form closes after this handler builds the outline.
+		/// With no unit type chosen the handler clears the result and the form stays open.
 		/// </summary>
 		private void btnNext_Click(object sender, System.EventArgs e)
 		{
+			if (SelectedUnitType == null)
+			{
+				this.DialogResult = System.Windows.Forms.DialogResult.None;
+				return;
+			}
 			alPrimeContainers = new ArrayList();
 			ArrayList alPrimes = DorroTo.RenderControl.Primes.PrimeHelper.GetOuterPrimes(oWG.GetPrimeContainers(), true, false, 0.01F);			
 			LayerContainer newLC = new LayerContainer();
