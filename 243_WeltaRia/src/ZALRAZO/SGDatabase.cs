@@ -65,6 +65,7 @@ namespace WeltaRia.DEC
 		{
 			if( disposing )
 			{
+				Application.RemoveMessageFilter(this);
 				DisposeDbDataAdapter();
 				if(components != null)
 				{
@@ -281,7 +282,7 @@ namespace WeltaRia.DEC
 			{
 				// The Groove Type and Metal Material tables are offered only when the schema
 				// version is at least 26.
-				if ((int)SGHelper.oLocalDA.CurrentSchemaVersion < 26)
+				if (SGHelper.oLocalDA != null && (int)SGHelper.oLocalDA.CurrentSchemaVersion < 26)
 				{
 					cbTables.Items.Remove("Groove Type");
 					cbTables.Items.Remove("Metal Material");
@@ -289,7 +290,7 @@ namespace WeltaRia.DEC
 			}
 			else
 			{
-				if ((int)SGHelper.oSaveDA.CurrentSchemaVersion < 26)
+				if (SGHelper.oSaveDA != null && (int)SGHelper.oSaveDA.CurrentSchemaVersion < 26)
 				{
 					cbTables.Items.Remove("Groove Type");
 					cbTables.Items.Remove("Metal Material");
@@ -300,7 +301,8 @@ namespace WeltaRia.DEC
 		private void SGDatabase_Load(object sender, System.EventArgs e)
 		{
 			bRowHeaderClicked = false;
-			// The Delete-key filter applies to the whole application from load onward.
+			// The Delete-key filter applies to the whole application from load until the form is
+			// disposed.
 			Application.AddMessageFilter(this);
 			btnEdit.Enabled = false;
 
@@ -449,6 +451,7 @@ namespace WeltaRia.DEC
 					Byte[] b = Zip.UnZipDataByte((Byte[])(row[sImage]));
 					System.IO.MemoryStream memory_stream = new System.IO.MemoryStream(b, true);
 					memory_stream.Write(b, 0, (Int32)b.Length);
+					memory_stream.Position = 0;
 					Bitmap bitm = new Bitmap(memory_stream);
 					
 					if (listView1.SmallImageList == null)
@@ -536,7 +539,7 @@ namespace WeltaRia.DEC
 		{
 			DataGrid.HitTestInfo hti = ((DataGrid)sender).HitTest(e.X, e.Y);
 			// Clicks at or beyond the last data row, such as the new-row line, are ignored.
-			if(hti.Row >= oDataTable.Rows.Count)
+			if(hti.Row >= oDataView.Count)
 				return;
 
 			bRowHeaderClicked = false;
@@ -593,7 +596,7 @@ namespace WeltaRia.DEC
 									fs.Close();
 									// The file is stored compressed, in the same form LoadListView
 									// decompresses.
-									oDataTable.Rows[hti.Row][hti.Column] = Zip.ZipData(b);
+									oDataView[hti.Row].Row[hti.Column] = Zip.ZipData(b);
 
 									// For components, a 60x60 bitmap preview is also rendered from
 									// the DXF and stored compressed in DXFImage.
@@ -606,7 +609,7 @@ namespace WeltaRia.DEC
 
 										System.IO.MemoryStream ms = new System.IO.MemoryStream();
 										image.Save(ms, System.Drawing.Imaging.ImageFormat.Bmp);
-										oDataTable.Rows[hti.Row]["DXFImage"] = Zip.ZipData(ms.ToArray());
+										oDataView[hti.Row].Row["DXFImage"] = Zip.ZipData(ms.ToArray());
 									}
 								}
 								else
