@@ -651,8 +651,8 @@ namespace WeltaRia.DEC
 			{
 				if (oLayer.Name.Equals(LayerName))
 				{
-					// Unlike the glass check, an empty cluster layer throws here because Pieces[0]
-					// is read without a count check.
+					// As in the glass check, an empty cluster layer returns "Empty".
+					if (oLayer.Pieces.Count <= 0) return "Empty";
 					sPartNum = ((ClusterPiece)oLayer.Pieces[0]).PartNumber;
 					foreach (ClusterPiece oPiece in oLayer.Pieces)
 					{
