@@ -120,7 +120,7 @@ namespace WeltaRia.DEC
 					this.tabOrLabelControl1.SelectedIndex = iCurrentTab;
 				}
 			}
-			else if (iControlIndexFromCurrentgID > 0)
+			else if (iControlIndexFromCurrentgID >= 0)
 			{
 				this.tabOrLabelControl1.SelectedIndex = iControlIndexFromCurrentgID;
 			}
