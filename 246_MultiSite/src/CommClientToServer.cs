@@ -14,9 +14,16 @@ namespace MultiSite
         /// holds all client callback references
         /// </summary>
         static Dictionary<string, RemotingCommEventHandler> m_dicCallbacks;
+        static readonly object m_oCallbacksLock = new object();
         public CommClientToServer()
         {
-            m_dicCallbacks = new Dictionary<string, RemotingCommEventHandler>();
+            lock (m_oCallbacksLock)
+            {
+                if (m_dicCallbacks == null)
+                {
+                    m_dicCallbacks = new Dictionary<string, RemotingCommEventHandler>();
+                }
+            }
         }
         /// <summary>
         /// add event to client -> server
@@ -86,12 +93,15 @@ namespace MultiSite
         /// <returns></returns>
         public bool RegisterClient(string ClientID, RemotingCommEventHandler Callback)
         {
-            if (m_dicCallbacks.ContainsKey(ClientID))
+            lock (m_oCallbacksLock)
             {
-                m_dicCallbacks[ClientID] = Callback;
-                return true;
+                if (m_dicCallbacks.ContainsKey(ClientID))
+                {
+                    m_dicCallbacks[ClientID] = Callback;
+                    return true;
+                }
+                m_dicCallbacks.Add(ClientID, Callback);
             }
-            m_dicCallbacks.Add(ClientID, Callback);
             if (OnClientRegistered != null)
             {
                 OnClientRegistered(ClientID);
@@ -105,9 +115,13 @@ namespace MultiSite
         /// <returns></returns>
         public bool UnRegisterClient(string ClientID)
         {
-            if (m_dicCallbacks.ContainsKey(ClientID))
+            bool bRemoved;
+            lock (m_oCallbacksLock)
             {
-                m_dicCallbacks.Remove(ClientID);
+                bRemoved = m_dicCallbacks.Remove(ClientID);
+            }
+            if (bRemoved)
+            {
                 if (OnClientUnRegistered != null)
                 {
                     OnClientUnRegistered(ClientID);
@@ -123,15 +137,18 @@ namespace MultiSite
         /// <returns></returns>
         public RemotingCommEventHandler GetClientCallback(string ClientID)
         {
-            if (m_dicCallbacks.ContainsKey(ClientID))
+            lock (m_oCallbacksLock)
             {
-                return m_dicCallbacks[ClientID];
+                if (m_dicCallbacks.ContainsKey(ClientID))
+                {
+                    return m_dicCallbacks[ClientID];
+                }
             }
             return null;
         }
         /// <summary>
-        /// get all clients callbacks
+        /// a copy of all clients callbacks, taken under the lock
         /// </summary>
-        public Dictionary<string, RemotingCommEventHandler> ClientCallbacks { get { return m_dicCallbacks; } }
+        public Dictionary<string, RemotingCommEventHandler> ClientCallbacks { get { lock (m_oCallbacksLock) { return new Dictionary<string, RemotingCommEventHandler>(m_dicCallbacks); } } }
     }
 }
