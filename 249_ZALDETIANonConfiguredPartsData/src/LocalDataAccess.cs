@@ -173,6 +173,8 @@ namespace ZALDETIA.NonConfiguredParts.Data
 				mySqlCommand1.CommandType = CommandType.Text;
 				Dr = mySqlCommand1.ExecuteReader();
 			}
+			try
+			{
 			if (Dr.Read())
 			{	
 				if (Dr["Class"] != DBNull.Value)
@@ -227,6 +229,7 @@ namespace ZALDETIA.NonConfiguredParts.Data
 						Imagebytes = System.Convert.FromBase64String((string)Dr["UnitDrawing"]);
 						System.IO.MemoryStream outstm = new System.IO.MemoryStream();
 						outstm.Write(Imagebytes, 0, Imagebytes.Length);
+						outstm.Position = 0;
 						itm.Image  = new Bitmap(outstm);
 					}
 				}
@@ -257,7 +260,11 @@ namespace ZALDETIA.NonConfiguredParts.Data
 
 
 			}
-			Dr.Close();
+			}
+			finally
+			{
+				Dr.Close();
+			}
 			return itm;
 		}
 
@@ -386,9 +393,9 @@ namespace ZALDETIA.NonConfiguredParts.Data
 		{
 			//This needs to be done because date uses different formatting depending on country
 			if (this.m_dtEffectiveDate == DateTime.MinValue)
-				return "#" + DateTime.Today.ToShortDateString() + "#";
+				return "#" + DateTime.Today.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) + "#";
 			else
-				return "#" + m_dtEffectiveDate.ToShortDateString() + "#";
+				return "#" + m_dtEffectiveDate.ToString("MM/dd/yyyy", System.Globalization.CultureInfo.InvariantCulture) + "#";
 
 		}
 
