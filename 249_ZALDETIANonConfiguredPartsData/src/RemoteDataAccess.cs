@@ -314,6 +314,7 @@ namespace ZALDETIA.NonConfiguredParts.Data
 						Imagebytes = System.Convert.FromBase64String((string)dsData.Tables[0].Rows[0]["UnitDrawing"]);
 						System.IO.MemoryStream outstm = new System.IO.MemoryStream();
 						outstm.Write(Imagebytes, 0, Imagebytes.Length);
+						outstm.Position = 0;
 						itm.Image  = new Bitmap(outstm);
 					}
 				}
