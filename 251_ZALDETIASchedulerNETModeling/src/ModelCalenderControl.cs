@@ -812,7 +812,8 @@ namespace ZALDETIA.SchedulerNET.Modeling
 						// Moves only the first schedule with a matching ID and then redraws the
 						// calendar and list for the destination cell.
 						d.StartDate = drop.DestinationCell.CellDate;
-						d.ShiftInstanceData = GetShiftInstance( drop.DestinationShift.ShiftID.ToString(), d.StartDate );
+						d.WorkCenterDataList = new WorkCenterDataList();
+						LoadScheduleData( d, GetShiftInstance( drop.DestinationShift.ShiftID.ToString(), d.StartDate ) );
 						LoadShiftsIntoCalender();
 						LoadListViewForSchedules(drop.DestinationCell.CellDate, d.ShiftInstanceData.ShiftInstanceID, d.ShiftInstanceData.ShiftID );
 						break;
@@ -830,7 +831,7 @@ namespace ZALDETIA.SchedulerNET.Modeling
 		private void myMonthCalendar1_DateClicked(object sender, EventArgs e)
 		{
 			ZALDETIA.WinControls.Component.Cell cell = (ZALDETIA.WinControls.Component.Cell)sender;
-			LoadListViewForSchedules( cell.CellDate, string.Empty, string.Empty );		
+			LoadListViewForSchedules( cell.CellDate, Guid.Empty.ToString(), string.Empty );		
 		}
 
 		/// <summary>
