@@ -385,11 +385,20 @@ namespace ZALDETIA.LineItemConfigurator.UI
             // The combo reload does not touch the list, so the old index is still valid. It is -1
             // when the list is empty.
             int iCur = lstTemplate.SelectedIndex;
+            ProductType ptCur = (ProductType)cmbProductType.SelectedItem;
             FormProductType frm = new FormProductType( da );
             frm.ShowDialog(this);
             frm.Dispose();
             PopulateCombo();
             lstTemplate.SelectedIndex = iCur;
+            for (int i = 0; ptCur != null && i < cmbProductType.Items.Count; i ++)
+            {
+                if (((ProductType)cmbProductType.Items[i]).ID == ptCur.ID)
+                {
+                    cmbProductType.SelectedIndex = i;
+                    break;
+                }
+            }
         }
 
         /// <summary>
