@@ -222,6 +222,8 @@ namespace ZALDETIA.LineItemConfigurator.UI
 		{
 			// Choosing any item cancels a pending Add, so a later Save renames that item instead.
 			bAdd = false;
+			if( this.lstProductType.SelectedItem == null )
+				return;
 			this.txtProductType.Text = ((ProductType)this.lstProductType.SelectedItem).ProductTypeName;
 		}
 
