@@ -38,11 +38,19 @@ namespace WeltaRia.CommonQAManagement
 
 			AWindowset oWS;
 
-			// Only the first window set is examined; any further sets in the group are ignored.
+			// Every window set in the group is examined and only questions common to all are kept.
 			oWS = oWG.WindowSets[0];
 
 			
 			QuestionGroupList oQGLi = CreateQGLFromWindowset(oWS);
+
+			for (int i = 1; i < oWG.WindowSets.Count; i++)
+			{
+				oWS = oWG.WindowSets[i];
+				QuestionGroupList oQGLtmp = CreateQGLFromWindowset(oWS);
+				if (oQGLi == null) oQGLi = oQGLtmp;
+				else if (oQGLtmp != null) oQGLi = UnionQGL(oQGLi, oQGLtmp);
+			}
 
 			return oQGLi;
 		}
