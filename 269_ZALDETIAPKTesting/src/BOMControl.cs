@@ -310,7 +310,7 @@ namespace ZALDETIA.PKTesting
         /// </summary>
         private void checkBoxBOMOverride_CheckedChanged(object sender, System.EventArgs e)
         {
-            if (!m_bLoading && oPKTest.BOMOverRide && !this.checkBoxBOMOverride.Checked)
+            if (!m_bLoading && oPKTest != null && oPKTest.BOMOverRide && !this.checkBoxBOMOverride.Checked)
             {
                 if (MessageBox.Show(this, PKTestingResources.Strings.ThisWillResetTheBOMToThePKGeneratedBOMAreYouSureYouWantToContinue,
                 PKTestingResources.Strings.Warning, MessageBoxButtons.YesNo) == DialogResult.Yes)
