@@ -277,6 +277,7 @@ namespace ZALDETIA.PKTesting
 					{
 						chkQtyDiscounts.Checked = true;
 						txtQtyDiscounts.Text = m_oLinePKAttributes[0].Value; 
+						m_iSimQty = val;
 					}
 				}
 			}
@@ -797,9 +798,10 @@ namespace ZALDETIA.PKTesting
             // Zero is allowed only when zeroOK is true. The Leave handler passes false, so its
             // minimum is 1.
             int minValue = zeroOK ? 0 : 1;   //Testharness excludes zero, the Window client allows it.
-            if (int.TryParse(txtQtyDiscounts.Text, out m_iSimQty))
+            int qty;
+            if (int.TryParse(txtQtyDiscounts.Text, out qty))
             {
-                if (m_iSimQty < minValue)
+                if (qty < minValue)
                 {
                     bOK = false;
                 }
@@ -807,6 +809,11 @@ namespace ZALDETIA.PKTesting
             else
             {
                 bOK = false;
+            }
+
+            if (bOK)
+            {
+                m_iSimQty = qty;
             }
 
             if (!bOK)
