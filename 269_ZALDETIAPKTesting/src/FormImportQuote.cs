@@ -697,8 +697,11 @@ namespace ZALDETIA.PKTesting
                 {
                     try
                     {
-                        this.Cursor = Cursors.WaitCursor;
-                        listViewImportLineItems.BeginUpdate();
+                        this.Invoke((MethodInvoker)delegate
+                        {
+                            this.Cursor = Cursors.WaitCursor;
+                            listViewImportLineItems.BeginUpdate();
+                        });
 
                         // open the file with the stream reader
                         // each line contains one line item master
@@ -765,7 +768,7 @@ namespace ZALDETIA.PKTesting
                                                 if (oLIM != null)
                                                 {
                                                     LineItemMasterWrapper wrap = new LineItemMasterWrapper(oLIM, quote.QuoteNumber);
-                                                    this.AddSelectedLine(wrap);
+                                                    this.Invoke((MethodInvoker)delegate { this.AddSelectedLine(wrap); });
                                                 }
                                             }
                                         }
@@ -787,8 +790,11 @@ namespace ZALDETIA.PKTesting
                     {
                         // EndUpdate in finally pairs the BeginUpdate made for each file, even when
                         // reading fails.
-                        this.Cursor = Cursors.Default;
-                        listViewImportLineItems.EndUpdate();
+                        this.Invoke((MethodInvoker)delegate
+                        {
+                            this.Cursor = Cursors.Default;
+                            listViewImportLineItems.EndUpdate();
+                        });
                     }
                 }
             }
