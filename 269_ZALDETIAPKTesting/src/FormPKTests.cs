@@ -399,9 +399,10 @@ namespace ZALDETIA.PKTesting
 										continue;
 									case ImportActions.OverWrite:
 										// For a name clash, the test found by name in this group
-										// gives up its ID to the incoming one.
+										// gives up its ID to the incoming one; with none there,
+										// the incoming test is stored as new.
 										PKTest oPrevTest = oAppObject.PKTestDataAccess.GetPKTest(oTest.Name, iGroupID);
-										oTest.PKTestID = oPrevTest.PKTestID;
+										oTest.PKTestID = oPrevTest != null ? oPrevTest.PKTestID : -1;
 										oAppObject.PKTestDataAccess.AddPKTest(oTest);
 										break;
 									case ImportActions.SaveAsNew:
