@@ -205,6 +205,7 @@ namespace ZALDETIA.PKTesting
                      {
                         m_oSelectedAttributes.Add(selAttrib);
                      }
+                     alProcessedAttributes.Add(selAttrib);
                   }
                   if (cAE.Type == DorroTo.PropControl.PropAttributeType.DropDownCheckBox)
                   {
