@@ -409,7 +409,10 @@ namespace ZALDETIA.PKTesting
             }
 
             m_oBackgroundWorker.ReportProgress(oReturnValue.ClientGroupingProcessedCount, oReturnValue.ID);
-            m_oWorkerSemaphore.Release();
+            if (!e.Cancel)
+            {
+                m_oWorkerSemaphore.Release();
+            }
             return oReturnValue;
         }
 
@@ -533,6 +536,7 @@ namespace ZALDETIA.PKTesting
                 if (_oPKTestingClass.ComparePKVersions)
                 {
                     ZALDETIA.CommonLibrary.Quotation.clsLineItemMaster LIM2 = null;
+                    bErrorHasOccurred = false;
                     LIM2 = RunConfigurator(pkTest, configStruct2, _oPKTestingClass.PKVersion2, ref resultData, false, ref bErrorHasOccurred, clientID, brandID);
                     if (bErrorHasOccurred)
                     {
@@ -2193,6 +2197,7 @@ namespace ZALDETIA.PKTesting
                 // Count the conformance rule errors
                 bool hasConformanceRuleErrors = oResultData_Results.ConformanceRuleResultsPK1.FailedRules().Count > 0 || oResultData_Results.ConformanceRuleResultsPK2.FailedRules().Count > 0;
                 PKTestThread._iTotalTestCases++;
+                bProcessGrouping = false;
                 if (bSuccess && oResultData_Results.BomMatches && oResultData_Results.DrawingMatches && oResultData_Results.NomenclatureMatches)
                 {
                     PKTestThread._iTotalTestCasesSuccess++;
