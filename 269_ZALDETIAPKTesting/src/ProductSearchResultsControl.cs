@@ -187,7 +187,7 @@ namespace ZALDETIA.PKTesting
                     if (errorMessagesStringBuilder.ToString() != String.Empty)
                     {
                         bRetVal = false;
-                        errorMessages = string.Format("{0} vs. {1}" + Environment.NewLine + "{2}", testDataLabel, comparedTestDataLabel, errorMessagesStringBuilder.ToString());
+                        errorMessages += string.Format("{0} vs. {1}" + Environment.NewLine + "{2}", testDataLabel, comparedTestDataLabel, errorMessagesStringBuilder.ToString());
                     }
                 }
             }
