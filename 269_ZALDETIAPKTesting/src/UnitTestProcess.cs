@@ -1154,7 +1154,10 @@ namespace ZALDETIA.PKTesting
 				{
 					ctlResults.UpdateProgressMessage("Finished", ((ResultData)e.Result).ID);
 				}
-				lvwTestResults.Items[m_iProcessingIndex].SubItems[SUBITEM_STATUS].Text = "OK";
+				if (lvwTestResults.Items[m_iProcessingIndex].SubItems[SUBITEM_STATUS].Text == "Processing groups...")
+				{
+					lvwTestResults.Items[m_iProcessingIndex].SubItems[SUBITEM_STATUS].Text = "OK";
+				}
 			}
 			Refresh();
 		}
@@ -4194,7 +4197,10 @@ namespace ZALDETIA.PKTesting
 			// when one was.
 			bomCustomCompare.lvwTestResults = lvwTestResults;
 			bomCustomCompare.Compare2PKVersions = m_oTesting.ComparePKVersions;
-			m_oProgrammingPoints.BomCustomCompare(bomCustomCompare);
+			if (m_oProgrammingPoints != null)
+			{
+				m_oProgrammingPoints.BomCustomCompare(bomCustomCompare);
+			}
 		}
 
 		/// <summary>
