@@ -307,10 +307,21 @@ namespace ZALDETIA.PKTesting
             {
                 if (process != null)
                 {
-                    process.CancelBtn.Enabled = true;
-                    if (process.ContinueWithOutUserClick)
+                    MethodInvoker finish = delegate
                     {
-                        process.Finish();
+                        process.CancelBtn.Enabled = true;
+                        if (process.ContinueWithOutUserClick)
+                        {
+                            process.Finish();
+                        }
+                    };
+                    if (process.InvokeRequired)
+                    {
+                        process.Invoke(finish);
+                    }
+                    else
+                    {
+                        finish();
                     }
                 }
             }
