@@ -71,7 +71,7 @@ namespace ZALDETIA.PartsConfigurator.Data
 
 					if (dbInfo.BrandExclusionsForClientGrouping != null && dbInfo.BrandExclusionsForClientGrouping.Count > 0)
 					{
-						selectQuery += "AND (Tree.Type <> 3 OR (Tree.Type = 3 AND ID IN " +
+						selectQuery += " AND (Tree.Type <> 3 OR (Tree.Type = 3 AND ID IN " +
 							"(SELECT TreeID FROM Brands WHERE ID NOT IN (" + String.Join(",", dbInfo.BrandExclusionsForClientGrouping) +
 								"))))";
 					}
