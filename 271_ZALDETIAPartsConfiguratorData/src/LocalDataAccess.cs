@@ -607,11 +607,10 @@ namespace ZALDETIA.PartsConfigurator.Data
 
                                 if (loadTree)
                                 {
-                                    // A null additional ID becomes 0 here, so tree positions are
-                                    // read from the main database even when the part came from
-                                    // another one.
-                                    List<ListTreeParent> position = GetPartTreePosition(oPart.PartID, AdditionalDatabaseID.GetValueOrDefault());
-                                    List<PartTreeNode> allTreeNodes = GetAllTreeNodes(AdditionalDatabaseID.GetValueOrDefault());
+                                    // Tree positions are read from the database the part came
+                                    // from.
+                                    List<ListTreeParent> position = GetPartTreePosition(oPart.PartID, info.AdditionalDatabaseID);
+                                    List<PartTreeNode> allTreeNodes = GetAllTreeNodes(info.AdditionalDatabaseID);
                                     DataAccessCommon.BuildPartParentTreeNodes(oPart, position, allTreeNodes);
                                 }
 
@@ -1539,7 +1538,7 @@ namespace ZALDETIA.PartsConfigurator.Data
         /// </summary>
         public bool IsPartStockPart(Guid clientID, Part part)
         {
-            using (OleDbCommand oCommand = new OleDbCommand("SELECT TOP 1 1 FROM PartsToClients WHERE ClientID = @ClientID AND PartID = @PartID AND NOT(PartType = @NonStockPartType)"))
+            using (OleDbCommand oCommand = new OleDbCommand("SELECT TOP 1 1 FROM PartsToClients WHERE ClientID = @ClientID AND PartID = @PartID AND (PartType IS NULL OR NOT(PartType = @NonStockPartType))"))
             {
                 oCommand.CommandType = CommandType.Text;
                 oCommand.Parameters.AddWithValue("@ClientID", clientID.ToString());
