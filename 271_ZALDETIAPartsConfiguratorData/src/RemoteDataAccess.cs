@@ -776,13 +776,13 @@ namespace ZALDETIA.PartsConfigurator.Data
             {
                 foreach (Part prt in lParts)
                 {
-                    // When AdditionalID is null, the tree position and tree nodes are read with ID
-                    // 0, whichever database the part came from.
-                    List<ListTreeParent> list = GetPartTreePosition(prt.PartID,AdditionalID??0);
+                    // The tree position and tree nodes are read from the database the part came
+                    // from.
+                    List<ListTreeParent> list = GetPartTreePosition(prt.PartID,prt.AdditionalDatabaseID);
                     List<PartTreeNode> treeNodes;
                     // The full node list is fetched again for every part. The cost grows with the
                     // number of parts times the size of the tree.
-                    treeNodes = GetAllTreeNodes(AdditionalID.GetValueOrDefault());
+                    treeNodes = GetAllTreeNodes(prt.AdditionalDatabaseID);
                     DataAccessCommon.BuildPartParentTreeNodes(prt, list, treeNodes);
                 }
 
@@ -948,7 +948,6 @@ namespace ZALDETIA.PartsConfigurator.Data
             List<Part> oRet = new List<Part>();
 
             HashSet<int> treeIdLookup = null;               // Used to avoid duplicate tree ids.
-            var treeIds = new List<int>();
             Dictionary<int, HashSet<int>> addlDbIdToTreeIdsDictionary = null;
             bool hasPartTreeNodes = searchCriteria.PartTreeNodes != null;
             // Ordering in SQL is only meaningful when results come from a single database. Merged
@@ -963,7 +962,7 @@ namespace ZALDETIA.PartsConfigurator.Data
                 foreach (PartTreeNode node in searchCriteria.PartTreeNodes)
                 {
                     // There is one set per database, so a tree ID is deduplicated within its
-                    // database. The same tree ID from two databases is added to treeIds twice.
+                    // database.
                     if (!addlDbIdToTreeIdsDictionary.TryGetValue(node.AdditionalDatabaseID, out treeIdLookup))
                     {
                         treeIdLookup = new HashSet<int>();
@@ -976,7 +975,6 @@ namespace ZALDETIA.PartsConfigurator.Data
                         if (treeId != -Int32.MaxValue && !treeIdLookup.Contains(treeId))
                         {
                             treeIdLookup.Add(treeId);
-                            treeIds.Add(treeId);
                         }
                     }    
                 }
@@ -1070,6 +1068,12 @@ namespace ZALDETIA.PartsConfigurator.Data
 
                 foreach (PartsDatabaseInfo dbInfo in m_AdditionalDatabaseIdToConnection.Values)
                 {
+                    HashSet<int> dbTreeIds;
+                    if (!addlDbIdToTreeIdsDictionary.TryGetValue(dbInfo.AdditionalDatabaseID, out dbTreeIds))
+                    {
+                        continue;
+                    }
+                    List<Part> dbParts = oRet.FindAll(x => x.AdditionalDatabaseID == dbInfo.AdditionalDatabaseID);
                     Dictionary<int, List<int>> parentChildTreeIds = new Dictionary<int, List<int>>();
 
                     SqlServerRetry sqlRetryPolicy = new SqlServerRetry(dbInfo.DatabaseConnectionString);
@@ -1082,9 +1086,9 @@ namespace ZALDETIA.PartsConfigurator.Data
                             // before the next query.
                             parentChildTreeIds = GetParentChildTreeIds(selectCommand);
 
-                            foreach (int treeId in treeIds)
+                            foreach (int treeId in dbTreeIds)
                             {
-                                var partFetched = this.FetchPartsByTreeId(selectCommand, treeId, oRet, parentChildTreeIds);
+                                var partFetched = this.FetchPartsByTreeId(selectCommand, treeId, dbParts, parentChildTreeIds);
 
                                 if (partFetched != null && partFetched.Count > 0)
                                 {
