@@ -3777,7 +3777,7 @@ namespace WeltaRia.ProgrammingPoints
 						// from takeoff data: the description value for takeoff configurators,
 						// otherwise the product type followed by width x height, measurement type
 						// and the number wide.
-						if (oParam.Quote.TouchQuote.QuoteType == TabletQuoteType.Assessment || oParam.Quote.TouchQuote.QuoteType == TabletQuoteType.Service)
+						if (oParam.Quote.TouchQuote != null && (oParam.Quote.TouchQuote.QuoteType == TabletQuoteType.Assessment || oParam.Quote.TouchQuote.QuoteType == TabletQuoteType.Service))
 						{
 							if (oParam.LineItemMaster != null && oParam.LineItemMaster != null && oParam.LineItemMaster.TouchQuote.TabletInformation != null &&
 									oParam.LineItemMaster.TouchQuote.TabletInformation.HasData() &&
