@@ -136,10 +136,9 @@ namespace ApplicationQuery.Broker
                             for (int i = 0; i < m_oQuote.LineItemMasters.Count; i++)
                             {
                                 var lineItemMaster = m_oQuote.LineItemMasters[i];
-                                // Master nodes are added only when the context is Quote or Line
-                                // Item Master. In a Line Item context, results attach to whatever
-                                // node the chain already points at.
-                                if (request.Context.Domain == "Quote" || request.Context.Domain == "Line Item Master")
+                                // Master nodes are added when the context is Quote, Line Item
+                                // Master or Line Item, so line items stay under their own master.
+                                if (request.Context.Domain == "Quote" || request.Context.Domain == "Line Item Master" || request.Context.Domain == "Line Item")
                                 {
                                     parentChain.Add(new KeyValuePair<string, int>("Line Item Master", i));
                                     graftTree.AddNode(parentChain.ToArray());
@@ -178,7 +177,7 @@ namespace ApplicationQuery.Broker
                                     }
                                 }
 
-                                if (request.Context.Domain == "Quote" || request.Context.Domain == "Line Item Master")
+                                if (request.Context.Domain == "Quote" || request.Context.Domain == "Line Item Master" || request.Context.Domain == "Line Item")
                                 {
                                     parentChain.RemoveAt(parentChain.Count - 1);
                                 }
