@@ -51,7 +51,7 @@ namespace ApplicationQuery.Broker
         /// <summary>
         /// Whether or not the underlying cache supports regions
         /// </summary>
-        public override bool SupportsPartitioning { get { return true; } }
+        public override bool SupportsPartitioning { get { return (_cache.DefaultCacheCapabilities & DefaultCacheCapabilities.CacheRegions) == DefaultCacheCapabilities.CacheRegions; } }
 
         /// <summary>
         /// Whether or not the underlying cache supports sliding expiration
@@ -189,14 +189,13 @@ namespace ApplicationQuery.Broker
             }
 
             var cacheItemPolicy = new CacheItemPolicy();
-            // Both expirations are copied when given, but MemoryCache throws if both are set in
-            // one policy.
+            // Only one expiration is copied, since MemoryCache throws if both are set in one
+            // policy; absolute expiration takes precedence.
             if (policy.AbsoluteExpiration != null)
             {
                 cacheItemPolicy.AbsoluteExpiration = (DateTimeOffset)policy.AbsoluteExpiration;
             }
-
-            if (policy.SlidingExpiration != null)
+            else if (policy.SlidingExpiration != null)
             {
                 cacheItemPolicy.SlidingExpiration = (TimeSpan)policy.SlidingExpiration;
             }
