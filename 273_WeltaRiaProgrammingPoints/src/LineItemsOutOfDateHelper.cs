@@ -341,9 +341,9 @@ namespace WeltaRia.ProgrammingPoints
 
             if (appObject.DataAccess.CatalogVersionFilteringRulesEnabled)
             {
-                // in client specific mode the minPKVersion and csPKVersion are our targets.
+                // in client specific mode minPKVersion is a floor and csPKVersion is our target.
 
-                if ((linePKVersion != minPKVersion)
+                if ((linePKVersion < minPKVersion)
                     || (!checkMinVersionOnly && csPKVersion > 0 && linePKVersion != csPKVersion))
                 {
                     return true;
