@@ -299,7 +299,7 @@ Public Class ElongatedCircle
         If InStr(Number, ".") > 0 Then
             Whole = Mid(Number, 1, InStr(Number, ".") - 1)
         Else
-            Whole = Number
+            Whole = Fix(Number)
         End If
         Remainder = Number - Whole
         ' Tolerance must be above zero, and it is turned into a count of steps per unit, so it
@@ -313,11 +313,11 @@ Public Class ElongatedCircle
         ReturnNumber = DecRemainder / Places
         Select Case RoundDirection
             Case RoundDirection.Up
-                If Remainder < DecRemainder Then
+                If Remainder > ReturnNumber Then
                     ReturnNumber += Tolerance
                 End If
             Case RoundDirection.Down
-                If Remainder > DecRemainder Then
+                If Remainder < ReturnNumber Then
                     ReturnNumber -= Tolerance
                 End If
         End Select
