@@ -457,8 +457,8 @@ Public Class MultiPanelDoor
                        Me.ArrowStartX + Me.ArrowWidth * 2.0! / 3.0!, Me.ArrowStartY - Me.ArrowWidth / 3.0!)
             arrow.AddLine(Me.ArrowStartX + Me.ArrowWidth * 2.0! / 3.0!, Me.ArrowStartY - Me.ArrowWidth / 3.0!,
                        Me.ArrowStartX + Me.ArrowWidth * 2.0! / 3.0!, Me.ArrowStartY - Me.ArrowWidth / 6.0!)
-            arrow.AddLine(Me.ArrowStartX + Me.ArrowWidth / 2.0!, Me.ArrowStartY - Me.ArrowWidth / 6.0!,
-                       Me.ArrowStartX + Me.ArrowWidth / 2.0!, Me.ArrowStartY - Me.ArrowWidth / 6.0!)
+            arrow.AddLine(Me.ArrowStartX + Me.ArrowWidth * 2.0! / 3.0!, Me.ArrowStartY - Me.ArrowWidth / 6.0!,
+                       Me.ArrowStartX + Me.ArrowWidth / 3.0!, Me.ArrowStartY - Me.ArrowWidth / 6.0!)
             Dim arrowList As New List(Of IDrawItems)
             arrowList.Add(arrow)
             Return arrowList
@@ -583,12 +583,13 @@ Public Class MultiPanelDoor
         Dim bGlassIsEmpty As Boolean = True
 
         ' With no list yet, one Glass is created per panel. When the existing count matches
-        ' the panel count, its entries are reused in order and refilled; otherwise a new Glass
-        ' is appended for each panel.
+        ' the panel count, its entries are reused in order and refilled; otherwise the list is
+        ' replaced and a new Glass is appended for each panel.
         If glass Is Nothing Then
             glass = New GlassList
         Else
             bGlassIsEmpty = glass.Count <> Me.PanelInfos.Count
+            If bGlassIsEmpty Then glass = New GlassList
         End If
 
         'Draw Overall Frame
@@ -606,7 +607,7 @@ Public Class MultiPanelDoor
         If Me.PocketLocation <> PocketLocations.None And Me.PocketLength > 0 Then
             lc = New LayerContainer(LayerNames.Pockets)
 
-            pocket2 = New Rectangle(Me.TrackLength - Me.PocketLength, Me.StartY, Me.PocketLength, Me.FrameHeight)
+            pocket2 = New Rectangle(Me.StartX + Me.TrackLength - Me.PocketLength, Me.StartY, Me.PocketLength, Me.FrameHeight)
             pocket1 = New Rectangle(Me.StartX, Me.StartY, Me.PocketLength, Me.FrameHeight)
 
             Select Case Me.PocketLocation
