@@ -283,6 +283,8 @@ Partial Public Class GP25
             QtsList.alQTS.Add(tempQts)
 
             tempQts = CreateQuestionStructure("X Pattern Division Height", QuestionTypes.Double, True)
+            QtsList.alQTS.Add(tempQts)
+
             tempQts = CreateQuestionStructure("Checkrail Orientation", QuestionTypes.YesNo, True)
             AddAnswerToQuestionStructure(tempQts, "Vertical", True)
             AddAnswerToQuestionStructure(tempQts, "N/A", True)
