@@ -102,7 +102,7 @@ Partial Public Class GP25
             Case WindowTypes.Parallelogram, WindowTypes.QuarterRound
                 ' If the master glass is quarter round or parallels then you cannot have any radlites at all
                 checkCount = 0
-                blnSkipSectionB = True
+                blnSkipSectionB = False
             Case Else
                 If checkCount > 0 Then
                     ' Force the section B radlite counting code to execute
@@ -323,7 +323,7 @@ Partial Public Class GP25
         Dim strlist() As String
         Dim trimval As String
         If Len(GlassDescription) > 0 Then
-            GlassDescription.Trim()
+            GlassDescription = GlassDescription.Trim()
             GlassDescription = GlassDescription & " "
         End If
         If Len(GlassDescription) > 0 Or qVisible Then
@@ -574,7 +574,7 @@ Partial Public Class GP25
             If Not IsNothing(tempTouchObj) Then
                 ' When TouchObj is a GrilleBar, this second call replaces the one above and uses
                 ' the touched bar's internal segments as the touch target.
-                GetLineGrilleBar = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, tempTouchObj, JoineryType.InternalBarThickness)
+                GetLineGrilleBar = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, tempTouchObj, BarThickness_Internal)
             End If
         Else
             GetLineGrilleBar = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, TouchObj)
