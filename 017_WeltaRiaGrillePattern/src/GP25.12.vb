@@ -298,9 +298,9 @@ Partial Public Class GP25
             Dim iSegment As ISegment
             Dim sRadiusSegment As RadiusSegment
             Dim aSegmentList As SegmentList
-            ' Indexes 0 to 2 visit the main, airspace and BOM lists. Each list is checked for
+            ' Indexes 0 to 3 visit the main, airspace, BOM and internal lists. Each list is checked for
             ' Nothing on its own.
-            For iGrillparts = 0 To 2
+            For iGrillparts = 0 To 3
                 aSegmentList = Nothing
                 If iGrillparts = 0 Then
                     aSegmentList = oOuterBar.GrilleBarSegments
