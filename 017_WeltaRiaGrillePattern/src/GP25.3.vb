@@ -377,7 +377,7 @@ Partial Public Class GP25
                                     ' The value is rounded to one extra place, then the text is
                                     ' cut after the tolerance's places. With tolerance 2, 12.3456
                                     ' becomes 12.346 and then 12.34.
-                                    oGlass.Questions("Vertical Specify " & iCnt).CurrentFloatValue = CSng(Mid(stringSpec, 1, InStr(stringSpec, ".") + CInt(JoineryI.RoundBarLocationsTolerance)))
+                                    oGlass.Questions("Vertical Specify " & iCnt).CurrentFloatValue = CSng(Mid(stringSpec, 1, If(InStr(stringSpec, ".") > 0, InStr(stringSpec, ".") + CInt(JoineryI.RoundBarLocationsTolerance), Len(stringSpec))))
                                 End If
                                 RoundOffset = RoundOffset + oGlass.Questions("Vertical Specify " & iCnt).CurrentFloatValue
                             Else
@@ -488,7 +488,7 @@ Partial Public Class GP25
                         If InStr(oGlass.Questions("Horizontal Specify " & iCnt).CurrentFloatValue, ".") > 0 Then
                             Dim stringSpec As String = CStr(CDbl(oGlass.Questions("Horizontal Specify " & iCnt).CurrentFloatValue))
                             stringSpec = Math.Round(CSng(stringSpec), CInt(JoineryI.RoundBarLocationsTolerance) + 1)
-                            oGlass.Questions("Horizontal Specify " & iCnt).CurrentFloatValue = CSng(Mid(stringSpec, 1, InStr(stringSpec, ".") + CInt(JoineryI.RoundBarLocationsTolerance)))
+                            oGlass.Questions("Horizontal Specify " & iCnt).CurrentFloatValue = CSng(Mid(stringSpec, 1, If(InStr(stringSpec, ".") > 0, InStr(stringSpec, ".") + CInt(JoineryI.RoundBarLocationsTolerance), Len(stringSpec))))
                         End If
                         RoundOffset = RoundOffset + oGlass.Questions("Horizontal Specify " & iCnt).CurrentFloatValue
                     Else
