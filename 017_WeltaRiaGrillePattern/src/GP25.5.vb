@@ -320,7 +320,7 @@ Partial Public Class GP25
                 If giCnt > 1 And giCnt = giNum Then
                     ' reset bDOVert to all False
                     ReDim bDOVert(giNum)
-                    For giLoop = 0 To UBound(bDOVert)
+                    For giLoop = 0 To UBound(bDOVert) - 1
                         oGlass.Questions("Vertical Changed " & giLoop + 1).CurrentStringValue = "False"
                     Next giLoop
                     ' After every flag is cleared, the nested call can mark at most the one
@@ -491,7 +491,7 @@ Partial Public Class GP25
                 If giCnt > 1 And giCnt = giNum Then
                     ' reset bDOHoriz to all False
                     ReDim bDOHoriz(giNum)
-                    For giLoop = 0 To UBound(bDOHoriz)
+                    For giLoop = 0 To UBound(bDOHoriz) - 1
                         oGlass.Questions("Horizontal Changed " & giLoop + 1).CurrentStringValue = "False"
                     Next giLoop
                     ValidateSpecifyOptions(oGlass, oChangedQ, oPrevChangedQ)
