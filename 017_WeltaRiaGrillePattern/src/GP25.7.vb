@@ -279,7 +279,7 @@ Partial Public Class GP25
             ' Hidden by default. It is shown only for YesOptional when the pane has a division.
             q.Visible = False
             Select Case JoineryI.MatchHeadSillValid
-                Case MatchHeadSill.No
+                Case MatchHeadSill.No, MatchHeadSill.YesAlwaysHead, MatchHeadSill.YesAlwaysSill
                     Select Case JoineryI.MatchHeadSillValid
                         Case MatchHeadSill.YesAlwaysHead
                             a = q.Answers("Match Head")
@@ -289,7 +289,7 @@ Partial Public Class GP25
                             a = q.Answers("Rectangle")
                     End Select
                     If Not IsNothing(a) Then
-                        q.CurrentAnswer = q.Answers("Rectangle")
+                        q.CurrentAnswer = a
                     End If
                 Case MatchHeadSill.YesOptional
                     If oGlass.Questions("Grille Division Type").CurrentStringValue <> "None" Then
