@@ -264,6 +264,7 @@ Partial Public Class GP25
                     oAns.Visible = False
                 End If
             Next
+            ValidateCurrentAnswer(oAnsWide)
         End If
         oAnsWide = oGlass.Questions("Checkrail Orientation")
         If Not IsNothing(oAnsWide) Then
