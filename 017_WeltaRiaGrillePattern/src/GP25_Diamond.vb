@@ -1061,7 +1061,7 @@ Partial Public Class GP25
 
                                     Dim Y_World As Double
 
-                                    Y_World = CsHeightArray(UBound(CsHeightArray))
+                                    Y_World = CsHeightArray(CInt(objGlass.Questions("Checkrail Bar Number").CurrentFloatValue))
                                     DrawingGrilleBars.Add(GetLineGrilleBar(CSng(MidX), CSng(Y_World), 0.0!, sngStandardGrilleApp, objGlass, TempGlass, NoDOGlass, JoineryI))
 
                             End Select
