@@ -61,7 +61,7 @@ Partial Public Class GP13
             CustPrevBars = CustomizePreviousBars(oglass, window, GBList, JoineryI)
 
             ' if CustPrevBars comes back NULL, use PrevGBList
-            If (Not IsNothing(CustPrevBars)) And (CustPrevBars.Count > 0) Then
+            If (Not IsNothing(CustPrevBars)) AndAlso (CustPrevBars.Count > 0) Then
                 FinalPrevBars = CustPrevBars
             End If
         End If
