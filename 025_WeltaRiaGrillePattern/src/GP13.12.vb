@@ -381,10 +381,9 @@ Partial Public Class GP13
                     ' decided at 357.
                     oCompSeg.RadiusSweepAngle = oCompSeg.RadiusEndAngle - 2 * Math.PI - oCompSeg.RadiusStartAngle
                 Else
-                    If oCompSeg.RadSeg.EndAngle > 0 And oCompSeg.RadiusStartAngle < oCompSeg.RadiusEndAngle Or _
-                        oCompSeg.RadSeg.EndAngle < 0 And oCompSeg.RadiusStartAngle > oCompSeg.RadiusEndAngle Then
+                    If oCompSeg.RadSeg.EndAngle < 0 And oCompSeg.RadiusStartAngle < oCompSeg.RadiusEndAngle Then
 
-                        oCompSeg.RadiusSweepAngle = oCompSeg.RadiusStartAngle - oCompSeg.RadiusEndAngle
+                        oCompSeg.RadiusSweepAngle = -(2 * Math.PI - (oCompSeg.RadiusEndAngle - oCompSeg.RadiusStartAngle))
 
                     Else
                         ' The long way round. Example: EndAngle positive, RadiusStartAngle 2.0
