@@ -415,7 +415,7 @@ Partial Public Class GP13
                                 End If
 
                                 'Joinery on Extreme side can never be to 0
-                                If oCompSeg1.Seg.SegmentType = SegmentTypes.RadialSegm Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadialSegm And (dJoineryAngle + FloatingPointNoise > PI And dJoineryAngle - FloatingPointNoise < PI) Then
+                                If (oCompSeg1.Seg.SegmentType = SegmentTypes.RadialSegm Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadialSegm) And (dJoineryAngle + FloatingPointNoise > PI And dJoineryAngle - FloatingPointNoise < PI) Then
                                     eType = ConstructionType.Miter
                                     Dim temp As Single
                                     ' A side whose O plus T sums to 0 falls back to SideO plus
