@@ -585,17 +585,17 @@ Partial Public Class GP13
                     ReDim ySpaces(UBound(yLoc) + 1)
                     For i = 0 To UBound(yLoc)
                         If i = 0 Then
-                            ySpaces(i) = CSng(yLoc(i) - oGlass.StartY)
+                            ySpaces(i) = CSng(yLoc(i) - (oGlass.StartY - window.StartY))
                         Else
                             ySpaces(i) = CSng(yLoc(i) - yLoc(i - 1))
                         End If
                         If i = UBound(yLoc) Then
                             If lowerBar IsNot Nothing Then
                                 ReDim Preserve ySpaces(UBound(ySpaces) + 1)
-                                ySpaces(i + 1) = CSng(lowerBar.DrawStartY - yLoc(i))
+                                ySpaces(i + 1) = CSng(lowerBar.DrawStartY - window.StartY - yLoc(i))
                                 ySpaces(i + 2) = oGlass.StartY + oGlass.Height - lowerBar.DrawStartY
                             Else
-                                ySpaces(i + 1) = CSng(oGlass.StartY + oGlass.Height - yLoc(i))
+                                ySpaces(i + 1) = CSng(oGlass.StartY + oGlass.Height - window.StartY - yLoc(i))
                             End If
                         End If
                     Next
@@ -622,7 +622,7 @@ Partial Public Class GP13
                     ' turn. The trailing gaps are implied.
                     For i = 0 To UBound(yLoc)
                         If i = 0 Then
-                            yLoc(i) = oGlass.StartY + ySpaces(i)
+                            yLoc(i) = oGlass.StartY - window.StartY + ySpaces(i)
                         Else
                             yLoc(i) = yLoc(i - 1) + ySpaces(i)
                         End If
@@ -661,9 +661,9 @@ Partial Public Class GP13
                             ' DrawStartY becomes the springline bar. CLGlassOffset is taken
                             ' from it as a window-relative value.
                             If gridToThru Then
-                                topHorzBar = New GrilleBar
+                                topHorzBar = Nothing
                                 For Each bar In horzBars
-                                    If bar.DrawStartY > topHorzBar.DrawStartY Then
+                                    If topHorzBar Is Nothing OrElse bar.DrawStartY > topHorzBar.DrawStartY Then
                                         topHorzBar = bar
                                     End If
                                 Next
@@ -751,8 +751,8 @@ Partial Public Class GP13
                 If JoineryI.RoundBarXLocationsfromGlass And specX Is Nothing Then
                     xTolerance = JoineryI.RoundBarLocationsTolerance
                     ' CInt rounds to nearest with ties to even, so this rounding runs only for
-                    ' a tolerance from −0.5 to 0.5 inclusive (0.5 itself converts to 0).
-                    If CInt(xTolerance) = 0 Then
+                    ' a nonzero tolerance from −0.5 to 0.5 inclusive (0.5 itself converts to 0).
+                    If xTolerance <> 0 AndAlso CInt(xTolerance) = 0 Then
                         ReDim xSpaces(UBound(xLoc) + 1)
                         For i = 0 To UBound(xLoc)
                             If i = 0 Then
@@ -866,6 +866,9 @@ Partial Public Class GP13
             End If
         End If
 
+        If xLoc Is Nothing Then
+            ResetArray(xLoc, 0)
+        End If
         numGothicDiv = 2
         glassSpan = glassEndX - glassOffsetX
         gothicSpacing = glassSpan / (numGothicDiv + 1)
@@ -1187,6 +1190,7 @@ Partial Public Class GP13
                         ' Directions are tried in the order Vertical_Away, ReverseConsistent,
                         ' Horizontal_Away. Any fallback, and total failure, is recorded as the
                         ' same limitation.
+                        GothicBars = Nothing
                         Try
                             GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(CornerOffSet), CSng(YCutLengthBar), BarWid, WeltaRia.Glass.Direction.Vertical_Away, WeltaRia.Glass.Gothic.Regular, oGlass, interiorGlass, internalGlass, JoineryI)
                         Catch ex1 As Exception
