@@ -57,14 +57,13 @@ Partial Public Class GP13
                 If Basex <= 0 Then
                     Basex = BarXLoc(0)
                 End If
-                BaseTop.X = BarXLoc(0) + (BarXLoc(0) - oglass.DOStartX) / 2
+                BaseTop.X = BarXLoc(0) + (BarXLoc(0) - (oglass.DOStartX - window.StartX)) / 2
             Else
-                Dim index As Integer
+                Dim index As Integer = CInt(Math.Floor((UBound(BarXLoc) + 1) / 2) - 1)
                 If Basex <= 0 Then
                     ' Picks the left bar of the middle pair. For example, 2 or 3 bars give index 0
                     ' and 5 bars give index 1. Index + 1 is always within range, because this
                     ' branch needs at least 2 bars.
-                    index = CInt(Math.Floor((UBound(BarXLoc) + 1) / 2) - 1)
                     Basex = BarXLoc(index)
                 End If
                 ' The top point sits midway between the chosen bar and the next one.
@@ -151,6 +150,7 @@ Partial Public Class GP13
                     Next
                     ' No ShowAllAnswers runs on this question, so answers in the empty cases keep
                     ' whatever visibility they already had.
+                    If oGlass.Questions("Lower Rectangle Specify Type") IsNot Nothing Then
                     For Each HorizCPW In oGlass.Questions("Lower Rectangle Specify Type").Answers
                         Select Case HorizCPW.BackendName
                             Case "CL Coordinates from OS Glass (Baseline)" 'No Slope Answers Needed
@@ -163,6 +163,7 @@ Partial Public Class GP13
                                 HorizCPW.Visible = False
                         End Select
                     Next
+                    End If
                 Case WindowTypes.GothicGrille, WindowTypes.Diamond, WindowTypes.CircleTop
                     If Not IsNothing(oGlass.Questions("Custom Specify Type").Answers("Hub(s) Width")) Then oGlass.Questions("Custom Specify Type").Answers("Hub(s) Width").Visible = True
                     If Not IsNothing(oGlass.Questions("Custom Specify Type").Answers("Outside to Outside")) Then oGlass.Questions("Custom Specify Type").Answers("Outside to Outside").Visible = True
