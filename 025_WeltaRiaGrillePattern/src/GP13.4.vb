@@ -222,10 +222,10 @@ Partial Public Class GP13
                                         BarXCoords(UBound(BarXCoords) - (i - 1)) = window.StartX + window.Width / 2 + (oGlass.Questions("Vertical Specify " & i).CurrentFloatValue - tempval) / 2
                                     Next
                                     ' Unlike the arch case, every slot at or below 0 is set, and
-                                    ' the value is half the width without StartX.
+                                    ' the value is the unit's center.
                                     For i = 1 To UBound(BarXCoords)
                                         If BarXCoords(i) <= 0 Then
-                                            BarXCoords(i) = window.Width / 2
+                                            BarXCoords(i) = window.StartX + window.Width / 2
                                         End If
                                     Next
                             End Select
