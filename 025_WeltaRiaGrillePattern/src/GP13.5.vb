@@ -722,8 +722,13 @@ Skipvertical:
                                     suma_vertical = Window.Height - suma_vertical
                             End Select
 
-                            ' The last horizontal answer is taken as "Number High" plus one.
-                            counter = oGlass.Questions("Number High").CurrentFloatValue + 1
+                            ' The last horizontal answer is taken as "Number High" plus one when
+                            ' the count is bars; otherwise "Number High" already counts the answers.
+                            If JoineryI.WideHighReference = WideHighReference.Number_Of_Bars Then
+                                counter = oGlass.Questions("Number High").CurrentFloatValue + 1
+                            Else
+                                counter = oGlass.Questions("Number High").CurrentFloatValue
+                            End If
 
                             If (oGlass.Questions("Horizontal Changed 1").CurrentStringValue = "True" Or oGlass.Questions("Horizontal Changed " & counter).CurrentStringValue = "True") And JoineryI.CustomSpecifyRounding <> RoundEnum.RoundAllValues Then
 
