@@ -85,12 +85,12 @@ Partial Public Class GP13
 
         Select Case specifyType
             Case "CL Coordinates from OS Unit", "CL Coordinates from OS Glass (Baseline)"
-                If oglass.Questions("Lower Rectangle Pattern").CurrentStringValue <> "Yes" And visLowRect = False Then
+                If (IsNothing(clrRECL) OrElse clrRECL.CurrentStringValue <> "Yes") And visLowRect = False Then
                     LRH -= 1
                 End If
             ' In daylight and continuous layouts, a showing lower rectangle adds one visible row.
             Case "Daylight Opening", "Daylight Opening (Left to Right, Top to Bottom)", "CL Coordinates from OS Glass (Continuous)", "CL Coordinates from OS Unit (Continuous)"
-                If (oglass.Questions("Lower Rectangle Pattern").CurrentStringValue = "Yes" And oglass.Questions("Lower Rectangle Pattern").Visible) Or visLowRect = True Then
+                If (Not IsNothing(clrRECL) AndAlso clrRECL.CurrentStringValue = "Yes" AndAlso clrRECL.Visible) Or visLowRect = True Then
                     LRH += 1
                 End If
             Case "Hub(s) Width", "Outside to Outside"
