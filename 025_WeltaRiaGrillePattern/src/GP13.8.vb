@@ -89,9 +89,11 @@ Partial Public Class GP13
             End If
 
             If bMustMatchHorizontal Then
-                ' When matching is required, Yes is hidden unless Number High equals the previous
-                ' horizontal bar count.
-                If oglass.Questions("Number High").CurrentFloatValue <> iAllowablePrevHorizNum Then
+                ' When matching is required, Yes is hidden unless Number High equals the count that
+                ' bringing the previous horizontal bars through would select.
+                Dim iExpectedHigh As Integer = iAllowablePrevHorizNum
+                If JoineryI.WideHighReference = WideHighReference.Daylight_Opening AndAlso oglass.GlassShape <> WindowTypes.Venetian_Picture AndAlso oglass.GlassShape <> WindowTypes.Custom_Arch_Picture Then iExpectedHigh = iAllowablePrevHorizNum + 1
+                If oglass.Questions("Number High").CurrentFloatValue <> iExpectedHigh Then
                     oquestion.Answers("Yes").Visible = False
                     If oquestion.CurrentStringValue = "Yes" Then
                         oquestion.CurrentAnswer = oquestion.Answers("No")
