@@ -329,14 +329,14 @@ Partial Public Class GP13
                                 blnDrawTopBar = False
                             End If
                             If blnDrawTopBar = True Then
-                                ' This loop reuses g, which the step loop's exit check after this
-                                ' region also reads.
-                                For Each g In oWindow.glass
+                                ' This loop uses its own variable, so g keeps the value the step
+                                ' loop's exit check after this region reads.
+                                For Each gTop As Glass In oWindow.glass
                                     JI = JoineryI
                                     With JI
                                         .LightSpeedHeightOffset = oWindow.Grilleapp.LightSpeedOffsetHead
                                         .LightSpeedWidthOffset = oWindow.Grilleapp.LightSpeedOffsetSide
-                                        GetDOHeight(g, oWindow, sngGBLength, sngGBWidth, JI)
+                                        GetDOHeight(gTop, oWindow, sngGBLength, sngGBWidth, JI)
                                     End With
                                     ' Only glass whose top edge lies below the arc top counts.
                                     ' gbMatchTop keeps the highest such edge across all steps.
