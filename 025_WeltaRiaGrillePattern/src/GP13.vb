@@ -40,7 +40,7 @@ Partial Public Class GP13
             For Each QQuestion In GlassI.Questions
                 If QQuestion.QuestionType = QuestionTypes.clsComboBox Or QQuestion.QuestionType = QuestionTypes.clsComboBoxStandard Then
                     ' Each combo question defaults to its first visible answer.
-                    For QCounter = 0 To QQuestion.Answers.Count
+                    For QCounter = 0 To QQuestion.Answers.Count - 1
                         If QQuestion.Answers.Item(QCounter).Visible Then
                             QQuestion.CurrentAnswer = QQuestion.Answers.Item(QCounter)
                             Exit For
@@ -63,7 +63,9 @@ Partial Public Class GP13
             ' those defaults are applied last.
             QQuestion = GlassI.Questions("Grille Division Type")
             QQuestion.CurrentAnswer = QQuestion.Answers("Typical")
+            Dim SavedOrigGlassList As GlassList = OrigWindowGlassList
             QuestionChangeLogic(QQuestion, QQuestion)
+            OrigWindowGlassList = SavedOrigGlassList
 
             SetCompanyDefaults(GlassI)
 
@@ -197,6 +199,7 @@ Partial Public Class GP13
         Next
         Dim quest As Question
         Dim ans As Answer
+        For Each ThisGlass In glass
         quest = ThisGlass.Questions("Grille Division Type")
         ans = quest.Answers(quest.CurrentAnswer.BackendName)
         'If the selected grille division type is hidden then we assign the first visible answer instead
@@ -208,6 +211,7 @@ Partial Public Class GP13
                 End If
             Next
         End If
+        Next
 
         GrilleBars.Clear()
 
