@@ -340,7 +340,7 @@ Partial Public Class GP13
                 If iNumHighCheck > 1 And iNumHighCheck = iNumWideCheck Then
                     ReDim bVertChanged(iNumWideCheck)
 
-                    For i = 0 To UBound(bVertChanged)
+                    For i = 0 To UBound(bVertChanged) - 1
                         oGlass.Questions("Vertical Changed " & i + 1).CurrentStringValue = "False"
                     Next
                     Call ValidateSpecifyOptions(oGlass, oChangedQ, oPrevChangedQ)
@@ -636,12 +636,6 @@ Partial Public Class GP13
                                 Else
                                     fHdeltaX = fHdeltaX - Grilleapp.BarThickness
                                 End If
-                            ElseIf JoineryI.DivisionType = GP13.DivisionType.Equal_Daylights And InStr(sSpecifyType, "CL Coord") > 0 Then
-                                If i = 1 Or i = UBound(bHorizChanged) Then
-                                    y(i) -= Grilleapp.BarThickness / 2
-                                Else
-                                    y(i) -= Grilleapp.BarThickness
-                                End If
                             End If
 
 
@@ -658,7 +652,7 @@ Partial Public Class GP13
                 If iNumHighCheck > 1 And iNumHighCheck = iNumWideCheck Then
                     ReDim bHorizChanged(iNumWideCheck)
 
-                    For i = 0 To UBound(bHorizChanged)
+                    For i = 0 To UBound(bHorizChanged) - 1
                         oGlass.Questions("Horizontal Changed " & i + 1).CurrentStringValue = "False"
                     Next
                     ' The springline flag is skipped when the change was to the last
@@ -697,8 +691,8 @@ Partial Public Class GP13
                             End If
                             If InStr(sSpecifyType, "Daylight") > 0 Then
 
-                                If JoineryI.DivisionType = GP13.DivisionType.Equal_CenterLines And bHorizChanged(i) = "False" Then
-                                    If i = 1 Or i = UBound(bVertChanged) Then
+                                If JoineryI.DivisionType = GP13.DivisionType.Equal_CenterLines And bHorizChanged(n) = "False" Then
+                                    If i = 1 Or i = UBound(bHorizChanged) Then
                                         y(n) -= Grilleapp.BarThickness / 2
                                     Else
                                         y(n) -= Grilleapp.BarThickness
@@ -710,18 +704,18 @@ Partial Public Class GP13
                                 If i = 1 Then
                                     y(n) = y(n) - oGlass.StartY + fGOSHeight
                                     If JoineryI.DivisionType = GP13.DivisionType.Equal_Daylights Then
-                                        y(i) += Grilleapp.BarThickness / 2
+                                        y(n) += Grilleapp.BarThickness / 2
                                     End If
 
                                 ElseIf i = UBound(bHorizChanged) Then
                                     y(n) = y(n) - (fGOSHeight + fWinHeight) + oGlass.StartY + oGlass.Height
                                     If JoineryI.DivisionType = GP13.DivisionType.Equal_Daylights Then
-                                        y(i) += Grilleapp.BarThickness / 2
+                                        y(n) += Grilleapp.BarThickness / 2
                                     End If
 
                                 Else
                                     If JoineryI.DivisionType = GP13.DivisionType.Equal_Daylights Then
-                                        y(i) += Grilleapp.BarThickness
+                                        y(n) += Grilleapp.BarThickness
                                     End If
                                 End If
 
@@ -774,12 +768,12 @@ Partial Public Class GP13
                         fHminX = (fWinHeight - fBarThickness * oGlass.Questions("Number High").CurrentFloatValue) / (oGlass.Questions("Number High").CurrentFloatValue + 1)
                     End If
 
-                    oGlass.Questions("Horizontal Specify 1").CurrentFloatValue = fHminX - oGlass.StartX + fHubWidth
+                    oGlass.Questions("Horizontal Specify 1").CurrentFloatValue = fHminX - oGlass.StartY + fGOSHeight
 
 
                     For i = 2 To UBound(bHorizChanged)
                         If i = UBound(bHorizChanged) Then
-                            oGlass.Questions("Horizontal Specify " & i).CurrentFloatValue = oGlass.Questions("Horizontal Specify " & i - 1).CurrentFloatValue + fHminX - (fHubWidth + fWinWidth) + oGlass.StartX + oGlass.Width
+                            oGlass.Questions("Horizontal Specify " & i).CurrentFloatValue = oGlass.Questions("Horizontal Specify " & i - 1).CurrentFloatValue + fHminX - (fGOSHeight + fWinHeight) + oGlass.StartY + oGlass.Height
                         Else
                             oGlass.Questions("Horizontal Specify " & i).CurrentFloatValue = oGlass.Questions("Horizontal Specify " & i - 1).CurrentFloatValue + fHminX
                         End If
