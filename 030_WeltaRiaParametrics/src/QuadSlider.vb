@@ -152,14 +152,14 @@ Public Class QuadSlider
                 dOpWidth = (dFrameWidth - dGlassLeftSideOffset - dGlassRightSideOffset) / 2
             Else
                 'whole is op
-                dOpWidth = m_AL("Center Proportion").f
-                dGlassLeftSideOffset = (dFrameWidth - dOpWidth) / 2
+                dOpWidth = m_AL("Center Proportion").f / 2
+                dGlassLeftSideOffset = (dFrameWidth - dOpWidth * 2) / 2
                 dGlassRightSideOffset = dGlassLeftSideOffset
             End If
         ElseIf InStr(sProportionType, "Glass Width") > 0 Then
             dGlassLeftSideOffset = dGlassLeftOffsets(0) + m_AL("Proportion").f + dGlassRightOffsets(0)
             dGlassRightSideOffset = dGlassLeftSideOffset
-            dOpWidth = dFrameWidth - dGlassLeftSideOffset - dGlassRightSideOffset
+            dOpWidth = (dFrameWidth - dGlassLeftSideOffset - dGlassRightSideOffset) / 2
         End If
 
         Dim dGlassInVX(3) As Single 'interior verts of glass
@@ -241,8 +241,8 @@ Public Class QuadSlider
                 End If
                 dDetailX = dDaylightInVX(j) - m_AL("Additional Detail " & i & " Side Offset").f
                 dDetailY = dDaylightInVY(j) - m_AL("Additional Detail " & i & " Sill Offset").f
-                dDetailWidth = dDaylightInVX(j) + m_AL("Additional Detail " & i & " Side Offset").f
-                dDetailHeight = dDaylightInVY(j) + m_AL("Additional Detail " & i & " Head Offset").f
+                dDetailWidth = dDaylightOutVX(j) + m_AL("Additional Detail " & i & " Side Offset").f
+                dDetailHeight = dDaylightOutVY(j) + m_AL("Additional Detail " & i & " Head Offset").f
                 oFrameLayer.AddPrime(DrawRectangleRegen(0, dDetailX, dDetailY, dDetailWidth - dDetailX, dDetailHeight - dDetailY, oFrameColor))
             Else
                 ' y and dVisHeight are only set by a "Frame" detail, so interlock lines take the
@@ -405,6 +405,8 @@ Public Class QuadSlider
                     Case 1
                         oPatternLayer.sLayerName = "Center Pattern Images"
                     Case 2
+                        oPatternLayer.sLayerName = "Center Right Pattern Images"
+                    Case 3
                         oPatternLayer.sLayerName = "Right Pattern Images"
                 End Select
                 oPatternLayer.AddPrime(oPictureRegion)
