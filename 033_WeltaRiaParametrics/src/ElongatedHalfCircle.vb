@@ -127,8 +127,8 @@ Public Class ElongatedHalfCircle
                 dstart = dx + dHead + ((dDepth - dHead) - Sqrt((dDepth - dHead) ^ 2 - (dSill - dFrameDepth) ^ 2))
                 ' This is the angle where the sill meets the right arc. dHi mirrors it onto the
                 ' left arc.
-                dLo = Atan((dSill - dFrameDepth) / (dDepth - dHead))
-                dHi = PI - Atan((dSill - dFrameDepth) / (dDepth - dHead))
+                dLo = Asin((dSill - dFrameDepth) / (dDepth - dHead))
+                dHi = PI - Asin((dSill - dFrameDepth) / (dDepth - dHead))
             Else
                 ' Here the sill sits short of the arc centres, so straight sides of length dl run
                 ' to the centre line before the arcs begin.
