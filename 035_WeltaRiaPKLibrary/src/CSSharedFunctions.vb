@@ -879,8 +879,8 @@ Public Class CSSharedFunctions
         GlassSize = Replace(GlassSize, " Left/Right Arch".ToUpper, "")
         GlassSize = Replace(GlassSize, " Right Arch".ToUpper, "")
         GlassSize = Replace(GlassSize, " Right".ToUpper, "")
-        GlassSize = Replace(GlassSize, " Left".ToUpper, "")
         GlassSize = Replace(GlassSize, " Left/Right".ToUpper, "")
+        GlassSize = Replace(GlassSize, " Left".ToUpper, "")
         GlassSize = Replace(GlassSize, " - OVAL".ToUpper, "")
         ' Longer suffixes that contain a shorter one are removed first, for example the HALF MOON
         ' variants before " HALF MOON". Otherwise the leftover words would stay in the height
@@ -1755,7 +1755,7 @@ Public Class CSSharedFunctions
             GlassHeight = tempvalue
         End If
         'Let's get the Glass Width Thickness Factote
-        If GlassWidth < 80 Then
+        If GlassWidth <= 80 Then
             WidthFactory = 3
         ElseIf GlassWidth > 80 And GlassWidth <= 90 Then
             WidthFactory = 4
@@ -2003,7 +2003,7 @@ Public Class CSSharedFunctions
             GlassInventory += 20
         ElseIf GlazingMethod.ToUpper.Contains("TRIPLE") Then
             GlassInventory += 30
-        ElseIf GlazingMethod.Contains("SINGLE") Then
+        ElseIf GlazingMethod.ToUpper.Contains("SINGLE") Then
             GlassInventory += 10
         ElseIf GlazingMethod.Contains("LAMINATED") Then
             ReturnValue = IGP_Glass_Type.UNKNOWN
@@ -2215,7 +2215,7 @@ Public Class CSSharedFunctions
             ReturnValue = "D"
         ElseIf GlazingMethod.ToUpper.Contains("TRIPLE") Then
             ReturnValue = "T"
-        ElseIf GlazingMethod.Contains("SINGLE") Then
+        ElseIf GlazingMethod.ToUpper.Contains("SINGLE") Then
             ReturnValue = "S"
         ElseIf GlazingMethod.Contains("LAMINATED") Then
             ReturnValue = ""
