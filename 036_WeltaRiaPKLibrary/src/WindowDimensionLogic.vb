@@ -203,11 +203,13 @@ Public Class WindowDimensionLogic
 					SourceWindow.Dimensions("Panel Width").Value = GetHingeDoor_DoorSlabPanelWidth(SourceWindow.ParentCommon)
 				End If
 
-				SourceWindow.Dimensions("Panel Width").Visible = True
-				SourceWindow.Dimensions("Panel Width").Locked = True
+				If Not (SourceWindow.Dimensions("Panel Width") Is Nothing) Then
+					SourceWindow.Dimensions("Panel Width").Visible = True
+					SourceWindow.Dimensions("Panel Width").Locked = True
 
-				If SourceWindow.ProductType = ProductTypes.Undefined Then
-					SourceWindow.Dimensions("Panel Width").Visible = False
+					If SourceWindow.ProductType = ProductTypes.Undefined Then
+						SourceWindow.Dimensions("Panel Width").Visible = False
+					End If
 				End If
 			End If
 		End If
@@ -1515,7 +1517,7 @@ Public Class WindowDimensionLogic
 					If Not (oQdimension Is Nothing) Then
 						FrameHeightValue = SourceWindow.Dimensions.GetDimensionValue("Frame Height")
 						If FrameHeightValue - height <> oQdimension.Value Then
-							Dim hasFramhalked As Boolean = (FrameHeightValue < 0 And oQdimension.Value = 0 Or oQdimension.Value = -1)
+							Dim hasFramhalked As Boolean = (FrameHeightValue < 0 And (oQdimension.Value = 0 Or oQdimension.Value = -1))
 							If hasFramhalked = False Then
 
 								StatusLogging.WriteSimpleLogMessage("<BeforeWindowSetFillWindows -> SyncCallSizeToFrameSize>  Call Height Dimension ""Call Height"" Updated To Syncronized With Frame Height Dimension ""Frame Height""", "", StatusErrorLevels.Information)
