@@ -663,13 +663,13 @@ Partial Public Class NonCS_DimensionLogic
                     If (WidthDimension.Value > 0 And (SSdimension.Value > 0 Or HeightDimension.Value > 0)) Then
                         roofPitch = windowset.Dimensions(RoofPitchRiseDimensionString).Value / NewDimension.Value
                         newSS = HeightDimension.Value - (WidthDimension.Value * roofPitch)
-                    End If
-                    If newSS <= 0 Then
-                        If Math.Abs(HeightDimension.Value - (SSdimension.Value + (WidthDimension.Value * roofPitch))) > (1 / 128) Then ' Tolerance value
-                            windowset.TrackDimensionChange(HeightDimension, SSdimension.Value + (WidthDimension.Value * roofPitch), AnsweredBy.Logic)
+                        If newSS <= 0 Then
+                            If Math.Abs(HeightDimension.Value - (SSdimension.Value + (WidthDimension.Value * roofPitch))) > (1 / 128) Then ' Tolerance value
+                                windowset.TrackDimensionChange(HeightDimension, SSdimension.Value + (WidthDimension.Value * roofPitch), AnsweredBy.Logic)
+                            End If
+                        Else
+                            SSdimension.SetValueAndAnsweredBy(newSS, AnsweredBy.Logic)
                         End If
-                    Else
-                        SSdimension.SetValueAndAnsweredBy(newSS, AnsweredBy.Logic)
                     End If
                 End If
         End Select
