@@ -357,11 +357,11 @@ Partial Public Class NonCS_DimensionLogic
                         If Depth2.Value > 0 And (HeadLength.Value > 0 Or Height.Value > 0) Then
                             roofPitch = windowset.Dimensions(generalX).Value / NewDimension.Value
                             InputValue = Depth2.Value - Height.Value / roofPitch
-                        End If
-                        If InputValue <= 0 Then
-                            Height.SetValueAndAnsweredBy((Depth2.Value - HeadLength.Value) * roofPitch, AnsweredBy.System)
-                        Else
-                            HeadLength.SetValueAndAnsweredBy((InputValue), AnsweredBy.System)
+                            If InputValue <= 0 Then
+                                Height.SetValueAndAnsweredBy((Depth2.Value - HeadLength.Value) * roofPitch, AnsweredBy.System)
+                            Else
+                                HeadLength.SetValueAndAnsweredBy((InputValue), AnsweredBy.System)
+                            End If
                         End If
                     End If
             End Select
@@ -507,8 +507,8 @@ Partial Public Class NonCS_DimensionLogic
                             wd.DimensionChangeLogic(wd.Dimensions("Frame Short Side"), wd.Dimensions("Frame Short Side"))
                             wd.Dimensions("Frame Head Length").SetValueAndAnsweredBy(windowset.Dimensions("Overall Frame Head Length").Value - (wd.StartX - windowset.StartX), AnsweredBy.System)
                         End If
-                        ' Uses the rise of the whole set, not of this window.
-                        wd.Dimensions("Frame Pitched Head Length").SetValueAndAnsweredBy(Math.Sqrt(radius ^ 2 + (wd.Width - wd.Dimensions("Frame Head Length").Value) ^ 2), AnsweredBy.System)
+                        ' Uses the rise over this window's own sloped run.
+                        wd.Dimensions("Frame Pitched Head Length").SetValueAndAnsweredBy(Math.Sqrt((slope * (wd.Width - wd.Dimensions("Frame Head Length").Value)) ^ 2 + (wd.Width - wd.Dimensions("Frame Head Length").Value) ^ 2), AnsweredBy.System)
                         wd.Dimensions("Frame Pitch Angle").SetValueAndAnsweredBy(Math.Atan(radius / (windowset.Dimensions("Overall Frame Width").Value - windowset.Dimensions("Overall Frame Head Length").Value)), AnsweredBy.System)
                         'End assignment of frame dimensions
                     Case WindowTypes.RectangularUpperLeft
