@@ -435,9 +435,7 @@ Partial Public Class NonCS_DimensionLogic
                     radiusSize.MullRadius = .Dimensions("Overall Frame Major Radius").Value
                     Select Case GetMullShapingPosition(currentMull, Windowset)
 
-                        Case MullShapingPosition.Middle
-
-                        Case MullShapingPosition.Left
+                        Case MullShapingPosition.Middle, MullShapingPosition.Left
                             newAngle = PI - System.Math.Acos(((.StartX + (.Width / 2)) - currentMull.StartX - currentMull.Width) / radiusSize.MullRadius)
                             angleStart = PI - System.Math.Acos(((.StartX + (.Width / 2)) - currentMull.StartX) / radiusSize.MullRadius)
                             heightOffset = (System.Math.Sqrt((radiusSize.MullRadius ^ 2) - (((.StartX + (.Width / 2)) - currentMull.StartX - currentMull.Width) ^ 2)) - (radiusSize.MullRadius - .Height))
@@ -627,7 +625,7 @@ Partial Public Class NonCS_DimensionLogic
 
                         newAngle = System.Math.Acos(((currentMull.StartX + currentMull.Width) - radiusSize.XCenter) / radiusSize.MullRadius)
                         angleStart = System.Math.Acos((currentMull.StartX - radiusSize.XCenter) / radiusSize.MullRadius)
-                        heightOffset = System.Math.Sqrt((radiusSize.MullRadius ^ 2) - ((currentMull.StartX + currentMull.Width - .StartX) ^ 2))
+                        heightOffset = System.Math.Sqrt((radiusSize.MullRadius ^ 2) - ((radiusSize.XCenter - currentMull.StartX - currentMull.Width) ^ 2))
                     Else 'Right
                         radiusSize.XCenter = .StartX
                         radiusSize.YCenter = .StartY
