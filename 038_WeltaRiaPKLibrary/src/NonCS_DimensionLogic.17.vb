@@ -40,9 +40,9 @@ Partial Public Class NonCS_DimensionLogic
                 EndDegree = Math.Acos((CurrentMull.StartX - RoundRadius.XCenter) / RoundRadius.MullRadius)
 
                 ' The height is the circle rise at the mull's right edge, measured from the
-                ' frame start, plus the short side. With radius 40, a right edge 12 in and a
-                ' short side of 20, that is sqrt(1600 - 144) + 20 = 58.16.
-                MullOffset = Math.Sqrt(RoundRadius.MullRadius ^ 2 - (CurrentMull.StartX + CurrentMull.Width - windowset.StartX) ^ 2) + windowset.Dimensions("Overall Frame Short Side").Value
+                ' circle centre, plus the short side. With radius 40, a right edge 12 from the
+                ' centre and a short side of 20, that is sqrt(1600 - 144) + 20 = 58.16.
+                MullOffset = Math.Sqrt(RoundRadius.MullRadius ^ 2 - (RoundRadius.XCenter - CurrentMull.StartX - CurrentMull.Width) ^ 2) + windowset.Dimensions("Overall Frame Short Side").Value
             Else 'Assume Right is done
                 RoundRadius.XCenter = windowset.StartX 'Centered on upper left with END swep
                 RoundRadius.YCenter = windowset.StartY + windowset.Dimensions("Overall Frame Short Side").Value
