@@ -151,7 +151,7 @@ Partial Public Class NonCS_DimensionLogic
                             ' answer that is larger than it, in collection order. For example, a
                             ' current value of 3 becomes 4. If no larger visible answer exists,
                             ' the hidden answer stays current.
-                            If Not TempDimensionColumns.CurrentAnswer.Visible Then
+                            If TempDimensionColumns.CurrentAnswer IsNot Nothing AndAlso Not TempDimensionColumns.CurrentAnswer.Visible Then
                                 For Each tempanswer As Answer In TempDimensionColumns.Answers.GetVisibleAnswers
                                     If tempanswer.FloatValue > TempDimensionColumns.CurrentAnswer.FloatValue Then
                                         ' AnsweredBy.Default marks this as a system choice rather
@@ -172,9 +172,9 @@ Partial Public Class NonCS_DimensionLogic
                 ' hidden. A roof pitch above 0 locks corner post height. A pitch that is missing,
                 ' unanswered or 0 unlocks it.
                 If TempllDimensionRoofPitch IsNot Nothing AndAlso TempllDimensionRoofPitch.CurrentAnswer IsNot Nothing AndAlso TempllDimensionRoofPitch.CurrentAnswer.FloatValue > 0 Then
-                    TempllDimensionCornerPostHeight.Locked = True
+                    If TempllDimensionCornerPostHeight IsNot Nothing Then TempllDimensionCornerPostHeight.Locked = True
                 Else
-                    TempllDimensionCornerPostHeight.Locked = False
+                    If TempllDimensionCornerPostHeight IsNot Nothing Then TempllDimensionCornerPostHeight.Locked = False
                 End If
 
             End If
