@@ -167,7 +167,7 @@ Partial Public Class NonCS_DimensionLogic : Inherits VSAPKLibrary
                                     'Do nothing
                                 Case Else
                                     'If the last window of the windowset changed then sync the dimension change up to the windowset
-                                    If window Is window.ParentWindowset.Windows(window.ParentWindowset.Windows.Count - 1) Then
+                                    If window.ParentWindowset IsNot Nothing AndAlso window Is window.ParentWindowset.Windows(window.ParentWindowset.Windows.Count - 1) Then
                                         SyncWindowToWindowsetDimensions(window.ParentWindowset)
                                     End If
                             End Select
@@ -389,7 +389,7 @@ Partial Public Class NonCS_DimensionLogic : Inherits VSAPKLibrary
                                 End Select
                             End If
                         Next
-                    ElseIf Not windowset.ParentWindowGroup.StackingInProgress Then
+                    ElseIf windowset.ParentWindowGroup Is Nothing OrElse Not windowset.ParentWindowGroup.StackingInProgress Then
                         'resets all call sizes measurements to custom (TFS3221815), exception: grouped windowsets
                         'Set the Custom callsize measurement in windows to the call size measurement in windowset
                         For Each window As AWindow In windowset.Windows
