@@ -20,7 +20,7 @@ Partial Public Class NonCS_DimensionLogic
     ''' <remarks></remarks>
     Public Overridable Function CallSizeToFrameSizeOffsets(ByVal sourceUnit As AWindow, ByVal offsets As OffsetSettings) As OffsetSettings
 
-        Dim bCallSizeForComponents As Boolean = False
+        Dim bCallSizeForComponents As Boolean = True
 
         'If MultiPanel use the width of the Panel for the Call size dimension
         If bCallSizeForComponents And MultiPanelSlabCallSize(sourceUnit) Then
