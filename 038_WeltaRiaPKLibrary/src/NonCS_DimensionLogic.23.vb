@@ -45,7 +45,7 @@ Partial Public Class NonCS_DimensionLogic
 
         Dim oWidthDimension As Dimension = Window.Dimensions("Call Width")
         If oWidthDimension IsNot Nothing AndAlso oWidthDimension.CurrentAnswer IsNot Nothing AndAlso oWidthDimension.CallSizeMeasurementKind = MeasurementTypes.TEW Then
-            Dim oWidth As Dimension = oWindowset.Dimensions("Overall Frame Radius")
+            Dim oWidth As Dimension = oWindowset.Dimensions("Overall Frame Width")
             If oWidth IsNot Nothing Then
                 For Each oRow As DimensionAnswerTargetValue In GetWindowExtraDimensionCallSizeAnswers(Window, MeasurementTypes.TEW)
                     If oRow.AnswerID = oWidthDimension.CurrentAnswer.ID Then
@@ -66,11 +66,11 @@ Partial Public Class NonCS_DimensionLogic
         If oHeightDimension IsNot Nothing AndAlso oHeightDimension.CurrentAnswer IsNot Nothing AndAlso oHeightDimension.CallSizeMeasurementKind = MeasurementTypes.TOW Then
             For Each oRow As DimensionAnswerTargetValue In GetWindowExtraDimensionCallSizeAnswers(Window, MeasurementTypes.TOW)
                 If oRow.AnswerID = oHeightDimension.CurrentAnswer.ID Then
-                    Dim oHeight As Dimension = oWindowset.Dimensions("Overall Frame Short Side")
-                    ' The frame height is set from the current answer's own value. Nothing changes
+                    Dim oHeight As Dimension = oWindowset.Dimensions("Overall Frame Height")
+                    ' The frame height is set from the row's target value. Nothing changes
                     ' when that value already matches or is not positive.
-                    If oHeight Is Nothing OrElse oHeight.Value = oHeightDimension.CurrentAnswer.FloatValue OrElse Not (oHeightDimension.CurrentAnswer.FloatValue > 0) Then Exit For
-                    oWindowset.TrackDimensionChange(oHeight, oHeightDimension.CurrentAnswer.FloatValue, AnsweredBy.User)
+                    If oHeight Is Nothing OrElse oHeight.Value = oRow.TargetValue OrElse Not (oRow.TargetValue > 0) Then Exit For
+                    oWindowset.TrackDimensionChange(oHeight, oRow.TargetValue, AnsweredBy.User)
                     Exit For
                 End If
             Next
