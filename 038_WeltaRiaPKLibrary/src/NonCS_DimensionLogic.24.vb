@@ -429,9 +429,9 @@ Partial Public Class NonCS_DimensionLogic
                     For Each wndmull As Mull In windowset.mulls
                         Select Case wndmull.MullOrientation
                             Case MullOrientations.Horizontal
-                                fOverAllSize = fOverAllSize + wndmull.Height
+                                If Not IsWidth Then fOverAllSize = fOverAllSize + wndmull.Height
                             Case MullOrientations.Vertical
-                                fOverAllSize = fOverAllSize + wndmull.Width
+                                If IsWidth Then fOverAllSize = fOverAllSize + wndmull.Width
                         End Select
 
                     Next
