@@ -206,7 +206,7 @@ Partial Public Class NonCS_DimensionLogic
         ' With no measuring workflow, nothing past shape filtering applies, including the
         ' split-door step at the end.
         If lDimWorkflowSettings.CurrentWorkFlow <> DimensionWorkflowSettingsTS.WorkflowTypes.None Then
-            Dim lTipToTipTypeDimension As Dimension = SourceWindowset.Dimensions("TipToTip Measurement Type")
+            Dim lTipToTipTypeDimension As Dimension = If(SourceWindowset IsNot Nothing, SourceWindowset.Dimensions("TipToTip Measurement Type"), Nothing)
             If lTipToTipTypeDimension IsNot Nothing _
                     AndAlso lTipToTipTypeDimension.CurrentAnswer IsNot Nothing Then
 
@@ -275,7 +275,7 @@ Partial Public Class NonCS_DimensionLogic
 
             'added also into SOQDimensionLogic
             'REX-16210 - 5.0 - TRQ dimension matrix update new dimension - Split Door SL
-            DimensionWF_SplitDoorSLDimension(SourceWindowset, SourceSubUnit, MeasurementTypes.WindowWidth)
+            If SourceWindowset IsNot Nothing Then DimensionWF_SplitDoorSLDimension(SourceWindowset, SourceSubUnit, MeasurementTypes.WindowWidth)
             '_____________________________________________________________________________
         End If
     End Sub
