@@ -482,7 +482,7 @@ Partial Public Class NonCS_DimensionLogic
                     End If
                 End If
                 diameterDim = SourceSubUnit.Dimensions.FindByType(MeasurementTypes.Diameter)
-                If diameterDim.Value <= 0 Then
+                If diameterDim IsNot Nothing AndAlso diameterDim.Value <= 0 Then
                     Dim sizeDim As Dimension = SourceSubUnit.Dimensions.FindByType(MeasurementTypes.StandardDiameter)
                     If sizeDim IsNot Nothing Then
                         For Each sizeAnswer As Answer In sizeDim.Answers
