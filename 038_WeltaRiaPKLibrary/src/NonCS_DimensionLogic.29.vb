@@ -183,7 +183,7 @@ FillAndExit:
         If SourceWindowset.GrowSize Then
 
             If SourceWindowset.ProductConfiguration = ProductConfigurations.NonBayOSWindow Then
-                SyncTipToTipSizesToCornerSizes(SourceWindowset, TipToTipOffSets)
+                SyncCornerSizesToTipToTipSizes(SourceWindowset, TipToTipOffSets)
             Else
                 newValue = OverallFrameWidth
                 If newValue >= 0 Then
