@@ -98,23 +98,25 @@ Partial Public Class NonCS_DimensionLogic
 
         '----- S T A R T t o   S E T   M U L L S -----
         XValues.Clear()
-        ' The lists are reused for mull coordinates. They are neither deduplicated nor sorted, so
-        ' IndexOf returns the first match in group mull order.
+        ' The lists are reused for mull coordinates. They are deduplicated and sorted, so
+        ' IndexOf returns the rank of the mull's position.
         YValues.Clear()
         ' get list of location coordinates for mulls
         For Each M As Mull In oAWindowGroup.mulls
             Select Case M.MullOrientation
                 Case WeltaRia.MullOrientations.Horizontal
-                    YValues.Add(M.StartY)
+                    If Not YValues.Contains(M.StartY) Then YValues.Add(M.StartY)
                 Case WeltaRia.MullOrientations.Vertical
-                    XValues.Add(M.StartX)
+                    If Not XValues.Contains(M.StartX) Then XValues.Add(M.StartX)
             End Select
         Next
+        XValues.Sort()
+        YValues.Sort()
         For Each M As Mull In oAWindowGroup.mulls
             Select Case M.MullOrientation
                 Case WeltaRia.MullOrientations.Horizontal
-                    ' Example: horizontal mulls at StartY 40, 20 and 40 are labelled MH1, MH2 and
-                    ' MH1. Mulls that share a coordinate share a number.
+                    ' Example: horizontal mulls at StartY 40, 20 and 40 are labelled MH2, MH1 and
+                    ' MH2. Mulls that share a coordinate share a number.
                     M.VisualIndicator = "MH" + CStr(YValues.IndexOf(M.StartY) + 1)
                 Case WeltaRia.MullOrientations.Vertical
                     M.VisualIndicator = "MV" + CStr(XValues.IndexOf(M.StartX) + 1)
