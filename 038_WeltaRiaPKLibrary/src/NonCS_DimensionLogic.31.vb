@@ -457,7 +457,7 @@ Partial Public Class NonCS_DimensionLogic
             Case OffsetLocations.LowerGlassRightSide
                 offsetParameterName = "Lower Glass to Sash Right Side Offset"
             Case OffsetLocations.LowerGlass
-                offsetParameterName = "Lower Glass to Sash Side offset"
+                offsetParameterName = "Lower Glass to Sash Side Offset"
             Case OffsetLocations.LowerGlassHead
                 offsetParameterName = "Lower Glass to Sash Head Offset"
             Case OffsetLocations.LowerGlassSill
