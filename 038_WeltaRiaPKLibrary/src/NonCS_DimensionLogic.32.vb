@@ -230,13 +230,13 @@ Partial Public Class NonCS_DimensionLogic
                 ' Now calculate the adp components for the bounding mulls
                 For Each tmull As Mull In BoundingMulls
                     ' The fill area for a bounding mull is built from the group's reversed
-                    ' components, every synced windowset's components, and the bounding mulls'
-                    ' components.
+                    ' components, every synced windowset's components, the draw-up-through mulls'
+                    ' components, and the other bounding mulls' components.
                     Dim ComponentsForThisMull As New List(Of IComponent)
                     ComponentsForThisMull.AddRange(TempWindowDescriptorADP.GetReversedComponents)
                     ComponentsForThisMull.AddRange(WindowSetComponents)
 
-                    For Each tmulladdcheck As Mull In BoundingMulls
+                    For Each tmulladdcheck As Mull In DrawUpThroughMulls
                         Dim mulladp As AAdvacnedDrawingParametric = tmulladdcheck.ADP
                         ComponentsForThisMull.AddRange(mulladp.Components)
                     Next
