@@ -583,8 +583,8 @@ Partial Public Class NonCS_DimensionLogic
                                     Dim fTallSide As Single = 0
                                     Dim fShortSide As Single = 0
 
-                                    ' Only the sloped case converts the ends to heights above
-                                    ' StartY. The Straight case below uses them as they stand.
+                                    ' The sloped case converts the ends to heights above StartY
+                                    ' here. The Straight case below subtracts StartY itself.
                                     ShapeMullBetweenWindowsetsParameters.fLeftEndY -= ShapeMullBetweenWindowsetsParameters.oVMull.StartY
                                     ShapeMullBetweenWindowsetsParameters.fRightEndY -= ShapeMullBetweenWindowsetsParameters.oVMull.StartY
 
@@ -610,8 +610,8 @@ Partial Public Class NonCS_DimensionLogic
                                     ' 0.546 × 2 ≈ 1.09.
                                     fTempPeakHeight = CSng(Math.Tan(fPitchAngleWS) * fWSHalfWidth)
                                     oPeakPitchPoint = New Mull.PointTop()
-                                    oPeakPitchPoint.LeftHeight = ShapeMullBetweenWindowsetsParameters.fLeftEndY
-                                    oPeakPitchPoint.RightHeight = ShapeMullBetweenWindowsetsParameters.fRightEndY
+                                    oPeakPitchPoint.LeftHeight = ShapeMullBetweenWindowsetsParameters.fLeftEndY - ShapeMullBetweenWindowsetsParameters.oVMull.StartY
+                                    oPeakPitchPoint.RightHeight = ShapeMullBetweenWindowsetsParameters.fRightEndY - ShapeMullBetweenWindowsetsParameters.oVMull.StartY
                                     oPeakPitchPoint.PeakHeight = fTempPeakHeight
                                     oPeakPitchPoint.Width = ShapeMullBetweenWindowsetsParameters.oVMull.Value
 
