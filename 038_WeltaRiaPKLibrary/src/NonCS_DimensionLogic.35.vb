@@ -588,10 +588,12 @@ Partial Public Class NonCS_DimensionLogic
                     ' Components are appended to the caller's list, not replacing what is already
                     ' there, so repeated calls accumulate entries.
                     SourceComponents.AddRange(UpdatedTemplate.Components)
+                    Success = True
                 Else
                     NewDimension.SetValueAndAnsweredBy(InputDimensionValue, WeltaRia.AnsweredBy.Library)
                     If TemplateGen.UpdateDimensioningTemplate(UpdatedTemplate) Then
                         SourceComponents.AddRange(UpdatedTemplate.Components)
+                        Success = True
                     End If
                     'This code is to make sure that if we fail we reset the dimension value.
                     If Not Success Then
