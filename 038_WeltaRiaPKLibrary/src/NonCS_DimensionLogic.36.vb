@@ -290,7 +290,7 @@ Partial Public Class NonCS_DimensionLogic
                         Select Case failedDim.QuestionType
                             Case QuestionTypes.FreeNumeric
                                 wset.TrackDimensionChange(failedDim, d.Value, AnsweredBy.User)
-                                failedList.Remove(d)
+                                failedList.Add(d)
                                 Continue For
                             Case QuestionTypes.Standard, QuestionTypes.DDL
                                 'need to get the correct answer
@@ -300,7 +300,7 @@ Partial Public Class NonCS_DimensionLogic
                                     Dim desiredAns As Answer = failedDim.Answers(d.CurrentAnswer.BackendName)
                                     If (desiredAns IsNot Nothing) AndAlso (desiredAns.Visible) Then
                                         wset.TrackDimensionChange(failedDim, desiredAns, AnsweredBy.User)
-                                        failedList.Remove(d)
+                                        failedList.Add(d)
                                     End If
                                 End If
                         End Select
@@ -310,7 +310,7 @@ Partial Public Class NonCS_DimensionLogic
 
             'check for failures
             Dim failedCount As Boolean = False
-            For Each dim1 As Dimension In failedList
+            For Each dim1 As Dimension In failedList.ToArray()
                 If CType(args.FailedDimensions, ZALDETIAArrayList3).Contains(dim1) Then
                     'try to fix this dimension!
                     failedList.Remove(dim1)
@@ -378,8 +378,9 @@ Partial Public Class NonCS_DimensionLogic
             'We have single slider windows that will use the call size logic
             'AP-40231
             Dim isWall As Boolean = False
-            ' frame1 is the door opening. It is index 0 except in SideliteDoorSidelite, where the
-            ' door is the middle opening. Any other structure leaves all three Nothing.
+            ' frame1 is the door opening. It is index 0 except in SideliteDoor, where it is index 1,
+            ' and SideliteDoorSidelite, where the door is the middle opening. Any other structure
+            ' leaves all three Nothing.
             Select Case ProductStructure
                 Case DoorProductStructure.Door, DoorProductStructure.Sidelite, DoorProductStructure.SingleWindow
                     frame1 = ws.Windows(0)
@@ -390,8 +391,8 @@ Partial Public Class NonCS_DimensionLogic
                     frame1 = ws.Windows(0)
                     sideLite1 = ws.Windows(1)
                 Case DoorProductStructure.SideliteDoor
-                    sideLite1 = ws.Windows(1)
-                    frame1 = ws.Windows(0)
+                    sideLite1 = ws.Windows(0)
+                    frame1 = ws.Windows(1)
                 Case DoorProductStructure.SideliteDoorSidelite
                     sideLite1 = ws.Windows(0)
                     frame1 = ws.Windows(1)
