@@ -78,9 +78,9 @@ Partial Public Class NonCS_DimensionLogic
                         ' 960.
                         DesiredWidth = WidthDim.Value - CSng(widthOffset.LeftSideOffset) - CSng(widthOffset.RightSideOffset)
                         If nomDimIsInches Then
-                            DesiredWidth = GeneralMath.ConvertMillimetersToInches(DesiredWidth)
-                        ElseIf nomDimIsMM Then
                             DesiredWidth = GeneralMath.ConvertInchesToMillimeters(DesiredWidth)
+                        ElseIf nomDimIsMM Then
+                            DesiredWidth = GeneralMath.ConvertMillimetersToInches(DesiredWidth)
                         End If
                         ' A value of -2 marks an answered but unusable size. It is kept apart from
                         ' -1 (unanswered), so the defaults below never overwrite it and the
@@ -95,9 +95,9 @@ Partial Public Class NonCS_DimensionLogic
                     If Not HeightDim.IsNotAnswered(True) Then
                         DesiredHeight = HeightDim.Value - CSng(widthOffset.BottomOffset) - CSng(widthOffset.TopOffset)
                         If nomDimIsInches Then
-                            DesiredHeight = GeneralMath.ConvertMillimetersToInches(DesiredHeight)
-                        ElseIf nomDimIsMM Then
                             DesiredHeight = GeneralMath.ConvertInchesToMillimeters(DesiredHeight)
+                        ElseIf nomDimIsMM Then
+                            DesiredHeight = GeneralMath.ConvertMillimetersToInches(DesiredHeight)
                         End If
                         If DesiredHeight <= 0 OrElse Not ValidFreeNumericDimensionInput(DesiredHeight) Then
                             DesiredHeight = -2
@@ -115,9 +115,9 @@ Partial Public Class NonCS_DimensionLogic
                         DesiredWidth = singleWidth
                     Else
                         ' Used when no default is stored or it does not parse. Backends using
-                        ' mtFeetInches get their own fallback values.
+                        ' mtMillimeters get their own fallback values.
                         DesiredWidth = 40
-                        If swBase.DataAccess.BackendMeasurementType = ManufacturerMeasurementTypes.mtFeetInches Then
+                        If swBase.DataAccess.BackendMeasurementType = ManufacturerMeasurementTypes.mtMillimeters Then
                             DesiredWidth = 2000
                         End If
                     End If
@@ -129,7 +129,7 @@ Partial Public Class NonCS_DimensionLogic
                         DesiredHeight = singleHeight
                     Else
                         DesiredHeight = 60
-                        If swBase.DataAccess.BackendMeasurementType = ManufacturerMeasurementTypes.mtFeetInches Then
+                        If swBase.DataAccess.BackendMeasurementType = ManufacturerMeasurementTypes.mtMillimeters Then
                             DesiredHeight = 3000
                         End If
                     End If
@@ -421,7 +421,9 @@ Partial Public Class NonCS_DimensionLogic
                                         MyWindowset.FillWindowsWrap()
                                     End If
                                     Dim LimitedByDT As Boolean = False
-                                    If Not TestDesiredSize(MyWindowset, DesiredWidth, DesiredHeight, wfSettings, LimitedByDT) AndAlso LimitedByDT Then
+                                    If TestDesiredSize(MyWindowset, DesiredWidth, DesiredHeight, wfSettings, LimitedByDT) Then
+                                        Return True
+                                    ElseIf LimitedByDT Then
                                         Return SetAndTestCustomSizes(MyWindowset, DesiredWidth, DesiredHeight, CustomHeight, wfSettings)
                                     End If
                                 End If
