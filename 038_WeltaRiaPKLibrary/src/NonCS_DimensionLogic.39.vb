@@ -114,7 +114,7 @@ Partial Public Class NonCS_DimensionLogic
             priority = 41
         ElseIf attribute.Attr1.Equals(String.Format("{0}:-:-:-:-", seriesName), StringComparison.InvariantCultureIgnoreCase) Then
             priority = 42
-        ElseIf attribute.Attr1.Equals(String.Format("{0}:-:-:-:", seriesName), StringComparison.InvariantCultureIgnoreCase) Then
+        ElseIf attribute.Attr1.Equals(String.Format("{0}:-:-:-", seriesName), StringComparison.InvariantCultureIgnoreCase) Then
             priority = 43
         ElseIf attribute.Attr1.Equals(String.Format("{0}:-:-", seriesName), StringComparison.InvariantCultureIgnoreCase) Then
             priority = 44
@@ -417,7 +417,7 @@ Partial Public Class NonCS_DimensionLogic
         ' With an empty desired type nothing is changed and TypeSet keeps its incoming value.
         If DesiredType <> "" Then
             'Get the DB Answer associated with this type (if it exists in the windowset) and use it to set the dimension CurrentAnswer if it is valid
-            DBANS = WinsetTTTMDim.Answers.Item(DesiredType)
+            If WinsetTTTMDim IsNot Nothing Then DBANS = WinsetTTTMDim.Answers.Item(DesiredType) Else DBANS = Nothing
             ' TypeSet records the requested type even when its answer is missing or hidden and
             ' nothing is applied; the return value tells whether it was applied.
             TypeSet = DesiredType
