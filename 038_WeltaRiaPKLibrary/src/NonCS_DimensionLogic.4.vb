@@ -77,7 +77,7 @@ Partial Public Class NonCS_DimensionLogic
                     Case LookConfigurations.Vertical
                         baseLookName = "Look Width Ratio"
                 End Select
-                look.SetRatio(windowset.Dimensions(baseLookName).CurrentAnswer.ID)
+                If windowset.Dimensions(baseLookName) IsNot Nothing Then look.SetRatio(windowset.Dimensions(baseLookName).CurrentAnswer.ID)
 
                 ' set the base look ratios
                 ' if we are using look needs (enter by overall size)
