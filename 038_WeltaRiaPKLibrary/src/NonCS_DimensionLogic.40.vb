@@ -252,7 +252,7 @@ Partial Public Class NonCS_DimensionLogic
                 Dim DimensionToSet As Dimension
                 DimensionToSet = ws.Dimensions(dimensionName)
 
-                If DimensionToSet.BackendName = "Desired Width" OrElse DimensionToSet.BackendName = "Desired Height" Then
+                If DimensionToSet Is Nothing OrElse DimensionToSet.BackendName = "Desired Width" OrElse DimensionToSet.BackendName = "Desired Height" Then
                     'if the answer's in Frame sizes for a TSR, skip it cause it's got to be set with DesiredTipToTipWidth/Height.  Respect the work Desired Sizes workflow has done.
                     Continue For
                 End If
