@@ -456,7 +456,7 @@ Partial Public Class NonCS_DimensionLogic
                     End If
                 Next
                 'In case of 36" Exterior door need Automatically Calculated Mullsizes,if any one 32Nom (customized Mull size)-it will applicable to all Windows.
-                If customizedMullSize AndAlso totalDoorWidth > 0 AndAlso totalDoorWidth <> desiredWidth Then
+                If customizedMullSize AndAlso desiredWidth > 0 AndAlso totalDoorWidth > 0 AndAlso totalDoorWidth <> desiredWidth Then
                     Dim newMullSize As Single = desiredWidth - totalDoorWidth
                     For Each mullToUpdate As Mull In sourceWindowset.mulls
                         mullToUpdate.Value = newMullSize / sourceWindowset.mulls.Count
@@ -465,7 +465,7 @@ Partial Public Class NonCS_DimensionLogic
                     Next
 
                 Else
-                    If autoCutDown AndAlso totalDoorWidth > 0 AndAlso totalDoorWidth <> desiredWidth Then
+                    If autoCutDown AndAlso desiredWidth > 0 AndAlso totalDoorWidth > 0 AndAlso totalDoorWidth <> desiredWidth Then
                         totalDoorWidth = GetConfiguredSizeForCutDownCallSize(sourceWindowset)
                         ' The total is replaced by the configured size here, and the difference is
                         ' how much must be taken off. Nothing happens unless that amount is above
@@ -649,7 +649,7 @@ Partial Public Class NonCS_DimensionLogic
             If startSizeAnswer < 0 OrElse endSizeAnswer < 0 Then
                 If setAnswerValue <= filterSize Then
                     startSizeAnswer = setAnswerValue
-                Else
+                ElseIf endSizeAnswer < 0 Then
                     endSizeAnswer = setAnswerValue
                 End If
             End If
