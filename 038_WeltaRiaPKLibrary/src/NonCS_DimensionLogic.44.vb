@@ -635,7 +635,7 @@ Partial Public Class NonCS_DimensionLogic
             End If
         End If
 
-        fDeltaHeight += GetBayBowProjectionAddons(windowset)
+        If fDeltaHeight > 0 Then fDeltaHeight += GetBayBowProjectionAddons(windowset)
 
         'Call user exit.
         ModifyBayBowProjection(windowset, fDeltaHeight)
