@@ -696,7 +696,7 @@ Partial Public Class NonCS_DimensionLogic
 
                     For Each tempWindow As AWindow In sourceWindowset.Windows
                         targetWindowDimension = tempWindow.Dimensions("Corner Unit Location")
-                        If SourceWindowSide = Convert.ToInt32(targetWindowDimension.Value) Then
+                        If SourceWindowSide = If(targetWindowDimension Is Nothing, 0, Convert.ToInt32(targetWindowDimension.Value)) Then
                             CurrentCountofUnitsWithSameSide += 1
                         End If
 
