@@ -82,6 +82,8 @@ Partial Public Class NonCS_DimensionLogic
             Side2AVMTotal = 0
             Side1VerticalMDCount = 0
             Side2VerticalMDCount = 0
+            Side1UnitWidth = 0
+            Side2UnitWidth = 0
 
             StartingXPos = SourceWindowset.StartX
             ' The following compensates for the frame that is shared between the two sides of the corner unit.
@@ -117,7 +119,7 @@ Partial Public Class NonCS_DimensionLogic
                     End If
                 End If
 
-                Select Case SideDim.CurrentAnswerBackendName
+                Select Case If(SideDim IsNot Nothing, SideDim.CurrentAnswerBackendName, "")
                     Case "Side 1"
 
                         Side1UnitWidth += TheWindow.Width
@@ -573,17 +575,17 @@ Partial Public Class NonCS_DimensionLogic
                         End If
                     Next
 
-                ' Takes the first sorted rating that the source meets or exceeds. A source below
-                ' every rating leaves 999999.
+                ' Takes the first sorted rating at or above the source. A source above every
+                ' rating leaves 999999.
                 Case RoundDirection.rdUp
                     For iLCV7 = 0 To UBound(dAllNegativeDPValues)
-                        If SourceNegativeDP >= dAllNegativeDPValues(iLCV7) Then
+                        If dAllNegativeDPValues(iLCV7) >= SourceNegativeDP Then
                             dNegativeDP = dAllNegativeDPValues(iLCV7)
                             Exit For
                         End If
                     Next
                     For iLCV6 = 0 To UBound(dAllPositiveDPValues)
-                        If SourcePositiveDP >= dAllPositiveDPValues(iLCV6) Then
+                        If dAllPositiveDPValues(iLCV6) >= SourcePositiveDP Then
                             dPositiveDP = dAllPositiveDPValues(iLCV6)
                             Exit For
                         End If
@@ -600,11 +602,9 @@ Partial Public Class NonCS_DimensionLogic
                                 dNegativeDP = dAllNegativeDPValues(iLCV5)
                                 Exit For
                             End If
-                        ElseIf iLCV5 = UBound(dAllNegativeDPValues) Then
-                            If SourceNegativeDP > dAllNegativeDPValues(iLCV5) Then
-                                dNegativeDP = dAllNegativeDPValues(iLCV5)
-                                Exit For
-                            End If
+                        ElseIf iLCV5 = UBound(dAllNegativeDPValues) AndAlso SourceNegativeDP > dAllNegativeDPValues(iLCV5) Then
+                            dNegativeDP = dAllNegativeDPValues(iLCV5)
+                            Exit For
                         Else
                             If dAllNegativeDPValues(iLCV5) > SourceNegativeDP Then
                                 If SourceNegativeDP - dAllNegativeDPValues(iLCV5 - 1) > dAllNegativeDPValues(iLCV5) - SourceNegativeDP Then
@@ -612,6 +612,7 @@ Partial Public Class NonCS_DimensionLogic
                                 Else
                                     dNegativeDP = dAllNegativeDPValues(iLCV5 - 1)
                                 End If
+                                Exit For
                             End If
                         End If
                     Next
@@ -622,18 +623,17 @@ Partial Public Class NonCS_DimensionLogic
                                 dPositiveDP = dAllPositiveDPValues(iLCV4)
                                 Exit For
                             End If
-                        ElseIf iLCV4 = UBound(dAllPositiveDPValues) Then
-                            If SourcePositiveDP > dAllPositiveDPValues(iLCV4) Then
-                                dPositiveDP = dAllPositiveDPValues(iLCV4)
-                                Exit For
-                            End If
+                        ElseIf iLCV4 = UBound(dAllPositiveDPValues) AndAlso SourcePositiveDP > dAllPositiveDPValues(iLCV4) Then
+                            dPositiveDP = dAllPositiveDPValues(iLCV4)
+                            Exit For
                         Else
-                            If dAllPositiveDPValues(iLCV4) > SourceNegativeDP Then
+                            If dAllPositiveDPValues(iLCV4) > SourcePositiveDP Then
                                 If SourcePositiveDP - dAllPositiveDPValues(iLCV4 - 1) > dAllPositiveDPValues(iLCV4) - SourcePositiveDP Then
                                     dPositiveDP = dAllPositiveDPValues(iLCV4)
                                 Else
                                     dPositiveDP = dAllPositiveDPValues(iLCV4 - 1)
                                 End If
+                                Exit For
                             End If
                         End If
                     Next
