@@ -60,7 +60,7 @@ Partial Public Class NonCS_DimensionLogic
             For Each window As AWindow In SourceWindowset.Windows
                 If window.Height > OverallFrameHeight Then OverallFrameHeight = window.Height
                 For Each windowMull As Mull In window.RightMulls
-                    If SourceWindowset.mulls.Contains(window.RightMull) Then
+                    If SourceWindowset.mulls.Contains(windowMull) Then
                         Select Case SourceWindowset.Shape
                             ' Mulls on zero-degree regular shapes never raise the height.
                             Case WindowTypes.RegularZeroDegree
