@@ -354,7 +354,7 @@ Partial Public Class NonCS_DimensionLogic
 
         For Each oRightMull As Mull In oWindow.RightMulls
 
-            If SourceWindowSet.mulls.Contains(oWindow.RightMull) Then
+            If SourceWindowSet.mulls.Contains(oRightMull) Then
 
                 oRightMull.StartX = oRightMull.LeftWindows.Item(0).EndX
 
@@ -506,7 +506,7 @@ Partial Public Class NonCS_DimensionLogic
 
         For Each oRightMull As Mull In oWindow.RightMulls
 
-            If SourceWindowSet.mulls.Contains(oWindow.RightMull) Then
+            If SourceWindowSet.mulls.Contains(oRightMull) Then
 
                 oRightMull.StartX = CType(oRightMull.LeftWindows.Item(0), AWindow).EndX
 
@@ -816,7 +816,6 @@ Partial Public Class NonCS_DimensionLogic
 
         Dim dblReturnValue As Single
         Dim Temp1 As Single
-        Dim Temp2 As Single
         Dim dblOverallFrameWidth As Single
         Dim dblOverallFrameHeight As Single
         Dim dblOverallFrameShortSide As Single
@@ -876,7 +875,7 @@ Partial Public Class NonCS_DimensionLogic
 
                 Else
 
-                    Temp2 = CSng(dblOverallFrameWidth * 3 / 4)
+                    Temp1 = CSng(dblOverallFrameWidth * 3 / 4)
 
                 End If
 
@@ -937,8 +936,8 @@ Partial Public Class NonCS_DimensionLogic
                 dblReturnValue = CSng(Math.Sqrt((dblOverallFrameRadius) ^ 2 - (dblOverallFrameWidth / 2) ^ 2) + (dblOverallFrameHeight - dblOverallFrameRadius))
 
             Case WindowTypes.ROUNDTOP
-                ' ROUNDTOP uses the full width rather than half of it under the square root.
-                dblReturnValue = CSng(Math.Sqrt(dblOverallFrameRadius ^ 2 - dblOverallFrameWidth ^ 2) - (dblOverallFrameRadius - dblOverallFrameHeight))
+                ' ROUNDTOP uses half the width under the square root, as TRAPEZOID does.
+                dblReturnValue = CSng(Math.Sqrt(dblOverallFrameRadius ^ 2 - (dblOverallFrameWidth / 2) ^ 2) - (dblOverallFrameRadius - dblOverallFrameHeight))
 
             Case Else
                 dblReturnValue = 0
