@@ -27,7 +27,7 @@ Partial Public Class NonCS_DimensionLogic
                     Case Is < 60
                         Return 22.125
                     Case Is < 84
-                        Return 34.1258
+                        Return 34.125
                     Case Else
                         Return 58.125
                 End Select
@@ -475,10 +475,10 @@ Partial Public Class NonCS_DimensionLogic
                 enable = False
             End If
         Else
-            ' Here lsMinRadius is still 0 when the short side is not positive, because this
-            ' check does not test the short side.
+            ' The short side is tested as well, so the frame radius is only set once a
+            ' minimum has been calculated.
             If (InStr(ChangedDimension.BackendName, "Width") > 0 Or InStr(ChangedDimension.BackendName, "Height") > 0) And _
-               (windowset.Dimensions("Overall Frame Width").Value > 0 And windowset.Dimensions("Overall Frame Height").Value > 0) Then
+               (windowset.Dimensions("Overall Frame Width").Value > 0 And windowset.Dimensions("Overall Frame Height").Value > 0 And windowset.Dimensions("Overall Frame Short Side").Value > 0) Then
                 windowset.Dimensions("Overall Frame Radius").SetValueAndAnsweredBy(lsMinRadius, AnsweredBy.Program)
             End If
         End If
