@@ -416,7 +416,7 @@ Partial Public Class NonCS_DimensionLogic
                             yHeightChange = (NewDimension.Value - windowset.Dimensions("Overall Frame Head Length").Value) / 2 * windowset.Dimensions("Roof Pitch Rise").Value / windowset.Dimensions("Roof Pitch Run").Value
                             If HeadwidthChange <= 0 Or yHeightChange <= 0 Then
                                 'Reject any values which are 0 or negative
-                            ElseIf HeadwidthChange < NewDimension.Value Then
+                            ElseIf 2 * HeadwidthChange < NewDimension.Value Then
                                 windowset.Dimensions("Overall Frame Head Length").SetValueAndAnsweredBy(NewDimension.Value - 2 * HeadwidthChange, AnsweredBy.Insert)
                             Else
                                 windowset.Dimensions("Overall Frame Short Side").SetValueAndAnsweredBy(windowset.Dimensions("Overall Frame Height").Value - yHeightChange, AnsweredBy.Insert)
@@ -445,7 +445,7 @@ Partial Public Class NonCS_DimensionLogic
                         HeadwidthChange = windowset.Dimensions("Roof Pitch Run").Value * (windowset.Dimensions("Overall Frame Height").Value - NewDimension.Value) / windowset.Dimensions("Roof Pitch Rise").Value
                         If NewDimension.Value >= windowset.Dimensions("Overall Frame Height").Value Then
                             NewDimension.SetValueAndAnsweredBy(OldDimension.Value, AnsweredBy.Insert)
-                        ElseIf HeadwidthChange < windowset.Dimensions("Overall Frame Width").Value Then
+                        ElseIf 2 * HeadwidthChange < windowset.Dimensions("Overall Frame Width").Value Then
                             windowset.Dimensions("Overall Frame Head Length").SetValueAndAnsweredBy(windowset.Dimensions("Overall Frame Width").Value - (2 * HeadwidthChange), AnsweredBy.Insert)
                         Else
                             windowset.Dimensions("Overall Frame Height").SetValueAndAnsweredBy(NewDimension.Value + yHeightChange, AnsweredBy.Insert)
