@@ -178,7 +178,7 @@ Partial Public Class NonCS_DimensionLogic
         Dim roofPitch As Single
         If Not IsNothing(roofPitchEntry) Then
             If roofPitchEntry.CurrentAnswer Is roofPitchEntry.Answers("Yes") Then
-                If Not IsNothing(windowset.Dimensions("Roof Pitch Entry")) Then
+                If Not IsNothing(windowset.Dimensions("Roof Pitch Rise")) AndAlso Not IsNothing(windowset.Dimensions("Roof Pitch Run")) Then
                     If windowset.Dimensions("Roof Pitch Rise").Value > 0 Then
                         hasRoofPitchValue = True
                         ' The pitch is rise/run, as for the triangle.
@@ -194,7 +194,7 @@ Partial Public Class NonCS_DimensionLogic
         Select Case NewDimension.BackendName
             Case "Overall Frame Width"
                 widthDim = NewDimension
-                If hasRoofPitchValue Then
+                If hasRoofPitchValue And Not IsNothing(heightDim) And Not IsNothing(shortSideDim) Then
                     ' For example, width 48, pitch 0.5 and height 30 give a short side of 18.
                     newShortSide = heightDim.Value - (widthDim.Value / 2) * roofPitch
                     ' If the new width would leave no short side, the height grows instead, to
@@ -237,7 +237,7 @@ Partial Public Class NonCS_DimensionLogic
                 If Not IsNothing(heightDim) And Not IsNothing(widthDim) And Not IsNothing(shortSideDim) Then ' make sure it's not nothing
                     shortSideDim = NewDimension ' what's in the dimension box as a maybe value could very well not be the answer and we don't want to change it out
                     If hasRoofPitchValue Then
-                        If Abs(heightDim.Value - shortSideDim.Value + (widthDim.Value / 2) * roofPitch) > 0.0078125 Then
+                        If Abs(heightDim.Value - shortSideDim.Value - (widthDim.Value / 2) * roofPitch) > 0.0078125 Then
                             ' The height is re-tracked to the short side plus (width/2)*pitch.
                             windowset.TrackDimensionChange(heightDim, shortSideDim.Value + (widthDim.Value / 2) * roofPitch, AnsweredBy.SystemAnswered)
                         End If
@@ -247,7 +247,7 @@ Partial Public Class NonCS_DimensionLogic
                             ' pitch from, so the entry is reverted.
                             If OldDimension.Value > 0 Then
                                 roofPitch = (heightDim.Value - OldDimension.Value) / (widthDim.Value / 2)
-                                If Abs(heightDim.Value - shortSideDim.Value + (widthDim.Value / 2) * roofPitch) > 0.0078125 Then
+                                If Abs(heightDim.Value - shortSideDim.Value - (widthDim.Value / 2) * roofPitch) > 0.0078125 Then
                                     windowset.TrackDimensionChange(heightDim, shortSideDim.Value + (widthDim.Value / 2) * roofPitch, AnsweredBy.SystemAnswered)
                                 End If
                             Else
@@ -283,7 +283,7 @@ Partial Public Class NonCS_DimensionLogic
                                 ' If the new pitch would leave no short side, the height is moved
                                 ' instead of the short side.
                                 If newShortSide <= 0 Then
-                                    If Abs(heightDim.Value - shortSideDim.Value + (widthDim.Value / 2) * roofPitch) > 0.0078125 Then
+                                    If Abs(heightDim.Value - shortSideDim.Value - (widthDim.Value / 2) * roofPitch) > 0.0078125 Then
                                         windowset.TrackDimensionChange(heightDim, shortSideDim.Value + (widthDim.Value / 2) * roofPitch, AnsweredBy.SystemAnswered)
                                     End If
                                 Else
@@ -303,7 +303,7 @@ Partial Public Class NonCS_DimensionLogic
                                 roofPitch = windowset.Dimensions("Roof Pitch Rise").Value / NewDimension.Value
                                 newShortSide = heightDim.Value - (widthDim.Value / 2) * roofPitch
                                 If newShortSide <= 0 Then
-                                    If Abs(heightDim.Value - shortSideDim.Value + (widthDim.Value / 2) * roofPitch) > 0.0078125 Then
+                                    If Abs(heightDim.Value - shortSideDim.Value - (widthDim.Value / 2) * roofPitch) > 0.0078125 Then
                                         windowset.TrackDimensionChange(heightDim, shortSideDim.Value + (widthDim.Value / 2) * roofPitch, AnsweredBy.SystemAnswered)
                                     End If
                                 Else
@@ -415,7 +415,7 @@ Partial Public Class NonCS_DimensionLogic
         Select Case NewDimension.BackendName  'dimension changed!
 
             Case "Overall Frame Width"
-                If windowset.Dimensions("Overall Frame Height").Value > 0 And windowset.Dimensions("Overall Frame Short Side").Value > 0 Then
+                If windowset.Dimensions("Overall Frame Height").Value > 0 And windowset.Dimensions("Overall Frame Short Side").Value > 0 And windowset.Width > 0 Then
                     ' Here h' is the height minus the short side, and the radius is worked out as
                     ' for the quarter ellipse. For example, width 4, height 5 and short side 2
                     ' give h' 3, tempX 2 and a radius of 2.5.
