@@ -257,7 +257,7 @@ Partial Public Class NonCS_DimensionLogic
                     End Select
                 Else
                     '// in a stacked situation, windows should sync the width of the call to the frame so that the call stacking logic works. (THIS IS A HACK FOR US)
-                    If GetPropertyBagFlag(win, "StackedConfiguration") Then
+                    If GetPropertyBagFlag(windowset, "StackedConfiguration") Then
                         ' Only the width flag is forced here, and the height flag is left as it
                         ' is.
                         SetCustomWindowProperty(win, "SyncFrameWidthToCallWidth", True)
