@@ -243,10 +243,10 @@ Public Class StileRailDoor
                 ' negative offsets shrink this loop. A Dim with bounds creates a new array on each
                 ' pass, which matters because oSegs keeps a reference to it.
                 Dim HTSegs(3) As CompSegment
-                ' Every TopRailShape other than "Standard Rectangle" takes the arc outline. It
+                ' Only the "Rectangle Out Quarter Arch In" TopRailShape takes the arc outline. It
                 ' uses CenterX, CenterY and TopRailInsideRadius left by the top rail step, and
-                ' those are set only in the "Rectangle Out Quarter Arch In" case.
-                If I = NumberOfRowsHigh And TopRailShape <> "Standard Rectangle" Then
+                ' those are set only in that case.
+                If I = NumberOfRowsHigh And TopRailShape = "Rectangle Out Quarter Arch In" Then
                     'Calc RadiusBox Connection
                     Dim StartXDelta, EndXDelta As Double
                     ' These are the heights from the opening's bottom up to the upper half of the
@@ -328,7 +328,7 @@ Public Class StileRailDoor
                     IStiles(J).Height = IStiles(J).EndY - IStiles(J).StartY
 
                     Dim STSegs(3) As CompSegment
-                    If I = NumberOfRowsHigh And TopRailShape <> "Standard Rectangle" Then
+                    If I = NumberOfRowsHigh And TopRailShape = "Rectangle Out Quarter Arch In" Then
                         'Calc RadiusBox Connection
                         Dim StartXDelta, EndXDelta As Double
                         StartXDelta = CenterY + Sqrt(TopRailInsideRadius ^ 2 - (CenterX - IStiles(J).StartX) ^ 2) - IStiles(J).StartY
