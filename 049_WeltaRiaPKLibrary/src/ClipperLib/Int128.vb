@@ -14,7 +14,7 @@ Namespace ClipperLib
         ''' equal to the input.
         ''' </summary>
         Public Sub New(_lo As Long)
-            lo = CULng(_lo)
+            lo = System.BitConverter.ToUInt64(System.BitConverter.GetBytes(_lo), 0)
             If _lo < 0 Then
                 hi = -1
             Else
@@ -95,12 +95,19 @@ Namespace ClipperLib
         ''' </summary>
         Public Shared Operator +(lhs As Int128, rhs As Int128) As Int128
             lhs.hi += rhs.hi
-            lhs.lo += rhs.lo
+            lhs.lo = AddWrap(lhs.lo, rhs.lo)
             If lhs.lo < rhs.lo Then
                 lhs.hi += 1
             End If
             Return lhs
         End Operator
+
+        Private Shared Function AddWrap(x As ULong, y As ULong) As ULong
+            If x > ULong.MaxValue - y Then
+                Return x - (ULong.MaxValue - y) - 1UL
+            End If
+            Return x + y
+        End Function
 
         Public Shared Operator -(lhs As Int128, rhs As Int128) As Int128
             Return lhs + (-rhs)
@@ -160,12 +167,7 @@ Namespace ClipperLib
             ' Only the upper 32 bits of the cross term reach hi here; the lower 32 bits are
             ' shifted into lo below.
             Dim hi As Long = CLng(a + (c >> 32))
-            Dim lo As ULong
-
-            Try
-                lo = (c << 32) + b
-            Catch ex As ArithmeticException
-            End Try
+            Dim lo As ULong = AddWrap(c << 32, b)
             ' If adding the shifted cross term wrapped lo, it now sits below b, so one is carried
             ' into hi.
             If lo < b Then
