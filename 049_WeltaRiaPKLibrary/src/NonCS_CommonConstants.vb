@@ -68,7 +68,7 @@ Public Class NonCS_CommonConstants
 
     'PK Constants - Tolerances/Precision
     Public Const GenericLineTolerance As Double = 0.001
-    Public Const GenericLinePrecision As Double = Double.MinValue
+    Public Const GenericLinePrecision As Double = Double.Epsilon
     ''' <summary>
     ''' The angle tolerance (0.0001) is ten times tighter than the line tolerance (0.001).
     ''' </summary>
