@@ -310,7 +310,9 @@ Public Class ParametricParameter
 
             ' Only an exact String or Single sets a known tag. A Double such as 2.5 is tagged
             ' Unknown, and FloatValue then returns -1.
-            If Value.GetType Is GetType(String) Then
+            If Value Is Nothing Then
+                oValueType = ValueTypes.Unknown
+            ElseIf Value.GetType Is GetType(String) Then
                 oValueType = ValueTypes.StringValue
             ElseIf Value.GetType Is GetType(Single) Then
                 oValueType = ValueTypes.FloatValue
