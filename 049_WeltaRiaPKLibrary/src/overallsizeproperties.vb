@@ -35,16 +35,16 @@ Public Class OverallSizeProperties
   End Property
   ''' <summary>
   ''' EndPoint.X minus StartPoint.X, which is negative when the end lies left of the start.
-  ''' Example: from 10 to 40 gives 30. Reads the fields directly, so no default Point is created.
+  ''' Example: from 10 to 40 gives 30. Reads through the properties, so a default Point is created when none was assigned.
   ''' </summary>
   Public ReadOnly Property Width As Single
     Get
-      Return m_EndPoint.X - m_StartPoint.X
+      Return EndPoint.X - StartPoint.X
     End Get
   End Property
   Public ReadOnly Property Height As Single
     Get
-      Return m_EndPoint.Y - m_StartPoint.Y
+      Return EndPoint.Y - StartPoint.Y
     End Get
   End Property
 End Class
