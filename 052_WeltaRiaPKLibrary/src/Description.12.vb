@@ -387,6 +387,7 @@ Partial Public Class Description
     ''' </summary>
     Private Function TranslateValuetoFrench_Answer(ByVal strString As String) As String
 
+        Dim strOriginal As String = strString
         If strString.Contains("'") Then
             strString = strString.Replace("'", "''")
         End If
@@ -519,6 +520,7 @@ Partial Public Class Description
         End If
 
         'No translation in Translations table. Check for scrub match in Custom Libraries.
+        strString = strOriginal
         value = DataAccess.LookupAttribute(strString, "-", "-", "179")
         If Len(value) > 0 Then
             strString = value
