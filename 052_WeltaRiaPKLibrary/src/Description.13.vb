@@ -596,7 +596,7 @@ Partial Public Class Description
             End Select
 
         Catch ex As Exception
-
+            Throw
         End Try
 
         Return DescFullPanel
