@@ -704,7 +704,7 @@ Partial Public Class Description
 					colorkindAnswer = ""
 			End Select
 
-			Select Case oQuestiomn.BackendName.ToUpper
+			Select Case colorkind
 				Case "UNANSWERED"
 					colorkindAnswer = ""
 			End Select
