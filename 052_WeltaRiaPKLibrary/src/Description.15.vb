@@ -123,7 +123,7 @@ Partial Public Class Description
 
     ''' <summary>
     ''' Looks up a non-deleted inventory item by exact code, with its stock unit of measure.
-    ''' Returns Nothing on any error, and an empty table when nothing matches.
+    ''' Returns Nothing on any error, which it traces, and an empty table when nothing matches.
     ''' </summary>
     Private Function SearchTrackpointPartCode(ByVal PartNumber As String) As DataTable
         Dim returnResults As DataTable = Nothing
@@ -163,7 +163,7 @@ Partial Public Class Description
 
 
         Catch tException As Exception
-
+            Trace.TraceError("SearchTrackpointPartCode failed for part '" & PartNumber & "': " & tException.ToString())
 
         Finally
             ' The connection is only closed when Open succeeded. If Open threw, there is
