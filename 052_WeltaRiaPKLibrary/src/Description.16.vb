@@ -149,7 +149,7 @@ Partial Public Class Description
                                 'place hub here
                                 Dim oHubType As Question = oW.glass.Item(0).Questions("Hub Type")
                                 ' The hub type is mentioned only when there are radius bars.
-                                If Not IsNothing(oHubType) Then
+                                If Not IsNothing(oHubType) AndAlso Not IsNothing(numRadiusQ) Then
                                     If numRadiusQ.CurrentFloatValue > 0 Then
                                         GrillePatternDescription = GrillePatternDescription & " with " & oHubType.CurrentStringValue
                                     End If
@@ -500,7 +500,7 @@ Partial Public Class Description
                                 If ar(c) <> "" Then
                                     ' lastValue always starts with ", ". When the reference value
                                     ' is empty, that prefix serves as the separator from earlier
-                                    ' text.
+                                    ' text, and is dropped when there is none.
                                     lastValue = lastValue & ", "
                                     If TranslateTo = DescriptionLanguage.French Then
                                         lastValue = lastValue & "Unité " & (c + 1).ToString & ": " & ar(c)
@@ -527,6 +527,8 @@ Partial Public Class Description
                                     If RVal_Temp.Length > 0 Then
                                         RVal_Temp = RVal_Temp & ", "
                                     End If
+                                ElseIf RVal_Temp.Length = 0 Then
+                                    lastValue = lastValue.Substring(2)
                                 End If
                             End If
                             ' The unit prefix is written only when some unit differs. If every
