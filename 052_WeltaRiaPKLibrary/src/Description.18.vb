@@ -528,7 +528,9 @@ Partial Public Class Description
                 If Not oWindow.QuestionGroups(qgUNITTYPE).Questions(Search).Visible And Not oWindow.QuestionGroups(qgUNITTYPE).Questions("Configuration Operation / Venting").Visible Then
                     OpeVent = ""
                 ElseIf oWindow.QuestionGroups(qgUNITTYPE).Questions(Search).Visible And oWindow.QuestionGroups(qgUNITTYPE).Questions("Configuration Operation / Venting").Visible Then
-                    OpeVent = oWindow.QuestionGroups(qgUNITTYPE).Questions("Configuration Operation / Venting").CurrentAnswer.DisplayName
+                    If oWindow.QuestionGroups(qgUNITTYPE).Questions("Configuration Operation / Venting").CurrentAnswer IsNot Nothing Then
+                        OpeVent = oWindow.QuestionGroups(qgUNITTYPE).Questions("Configuration Operation / Venting").CurrentAnswer.DisplayName
+                    End If
                 ElseIf oWindow.QuestionGroups(qgUNITTYPE).Questions(Search).Visible And Not oWindow.QuestionGroups(qgUNITTYPE).Questions("Configuration Operation / Venting").Visible Then
                     If oWindow.QuestionGroups(qgUNITTYPE).Questions(Search).CurrentAnswer IsNot Nothing Then
                         OpeVent = oWindow.QuestionGroups(qgUNITTYPE).Questions(Search).CurrentAnswer.DisplayName
