@@ -218,6 +218,7 @@ Partial Public Class Description
                                 If qu.BackendName = "Mulling Construction Method" AndAlso ow.ProductType = ProductTypes.Finestra Then
                                     'Don't generate description for Finestra mulling.  This goes to the Finestra hardware description.
                                 ElseIf qu.BackendName = "Toplite Installation" Then
+                                    If rstring.Length > 0 Then rstring += ", "
                                     'Determine if the toplite is to be installed
                                     If qu.CurrentAnswerBackendName.ToUpper.Contains("KNOCKED") Then
                                         'If not intalled, the language for no toplite is not consistent with the rest of the descriptions
