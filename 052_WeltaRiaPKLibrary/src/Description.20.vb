@@ -70,7 +70,7 @@ Partial Public Class Description
                 useExterior = False
                 useInterior = True
 
-            Case "Euro Black Ext Black Int"
+            Case "Black Ext Black Int", "Contemporary Black Ext Black Int"
                 translateExterior = "Black"
                 translateInterior = "Black"
                 useExterior = False
