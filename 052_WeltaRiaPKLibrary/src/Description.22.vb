@@ -394,7 +394,9 @@ Partial Public Class Description
                                                 End If
                                                 If Stuff.Contains(SPEnergeticGlass) Then
 
-                                                    Stuff = Stuff.Replace(SPEnergeticGlass, "")
+                                                    If SPEnergeticGlass <> "" Then
+                                                        Stuff = Stuff.Replace(SPEnergeticGlass, "")
+                                                    End If
                                                     If Stuff.EndsWith(" ") Then
                                                         Stuff = Stuff.Substring(0, Stuff.Length - 1)
                                                     End If
@@ -527,7 +529,9 @@ Partial Public Class Description
         ' In this mode most questions still add their separator but no text. This removes the
         ' empty ", , " runs that are left behind.
         If DescriptionMode = HingeDescriptionType.GlassMouldingOnly Then
-            sTemp = sTemp.Replace(", , ", "")
+            Do While sTemp.Contains(", , ")
+                sTemp = sTemp.Replace(", , ", ", ")
+            Loop
         End If
         If PanelNeeded = False Then
             Return ""
