@@ -244,7 +244,7 @@ Partial Public Class Description
         ' step, so the denominator is always a power of ten reduced by the common divisor.
         dec = Math.Round(dec, precision)
         Dim nInt As Single = Math.Floor(dec)
-        Dim nfracDec As Single = dec - nInt
+        Dim nfracDec As Decimal = CDec(dec) - CDec(nInt)
 
         If nfracDec = 0 Then Return nInt.ToString
 
