@@ -510,9 +510,10 @@ Partial Public Class Description
             End If
         End If
 
-        ' The separator before otherjambextension is always written. The brickmould block supplies
-        ' its own leading comma.
-        Return FrameDescription & ", " & otherjambextension & brickmould_nailfin_description
+        ' The separator before otherjambextension is written only when it has text. The brickmould
+        ' block supplies its own leading comma.
+        If otherjambextension <> "" Then FrameDescription &= ", " & otherjambextension
+        Return FrameDescription & brickmould_nailfin_description
 
     End Function
 
@@ -768,9 +769,6 @@ Partial Public Class Description
                                                         If oW.SeriesID = 18 Then
                                                             oJamb.ExteriorMaterial = ""
                                                         Else
-                                                            If frameDescription.Length > 0 And flagStileTypeAvailable = False Then
-                                                                frameDescription &= ", "
-                                                            End If
                                                             oJamb.ExteriorMaterial = dValue
                                                         End If
                                                     Case "Interior Jamb Extension Application Method"
@@ -869,7 +867,7 @@ Partial Public Class Description
                 If TranslateTo = DescriptionLanguage.French Then
                     ' French and English place the width, material and extension wording in
                     ' different orders. An unanswered material concatenates as empty text.
-                    JambExtension = ", Extension Intérieure " & oJamb.InteriorExtensionMaterial & " " & dec2frac(oJamb.InteriorExt, 6) & """ "
+                    JambExtension = "Extension Intérieure " & oJamb.InteriorExtensionMaterial & " " & dec2frac(oJamb.InteriorExt, 6) & """ "
                 Else
                     JambExtension = dec2frac(oJamb.InteriorExt, 6) & """ " & oJamb.InteriorExtensionMaterial & " Interior Extension "
                 End If
