@@ -362,6 +362,7 @@ Partial Public Class Description
                                             If qtest.Visible Or qtest.CommonLogicValue = CommonLogicValues.SuppressLogicEvents Then
                                                 matching = False
                                                 'check if there is a matching question in win2, and that they have the same answers
+                                                If qgunittype2 IsNot Nothing Then
                                                 For Each qtest2 As ParadigmPlus.Question In qgunittype2.Questions
                                                     If Not qtest2.BackendName = SourceQuestion.BackendName And qtest2.BackendName = qtest.BackendName Then
                                                         If qtest2.Visible Or qtest2.CommonLogicValue = CommonLogicValues.SuppressLogicEvents Then
@@ -375,6 +376,7 @@ Partial Public Class Description
                                                         Exit For
                                                     End If
                                                 Next
+                                                End If
                                             End If
 
                                             If matching = False Then
