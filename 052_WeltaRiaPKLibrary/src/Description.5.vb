@@ -403,7 +403,7 @@ Partial Public Class Description
                         End Try
 
                         ' The service remap runs only while this question is visible.
-                        If ow.QuestionGroups(qgPARTS).Questions.Item("Part_PTODesc").Visible Then
+                        If ow.QuestionGroups(qgPARTS) IsNot Nothing AndAlso ow.QuestionGroups(qgPARTS).Questions.Item("Part_PTODesc") IsNot Nothing AndAlso ow.QuestionGroups(qgPARTS).Questions.Item("Part_PTODesc").Visible Then
                             Dim PartNumber As String = ""
                             Dim PartCategory As String = ""
                             Try
