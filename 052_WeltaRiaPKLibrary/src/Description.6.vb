@@ -678,6 +678,7 @@ Partial Public Class Description
 
                         End If
                     Case "OMEGA"
+                        doorcategorycode = "04"
                         If bCommodity Then
                             ProductCode = "3061"
                         Else
@@ -905,7 +906,7 @@ Partial Public Class Description
     Private Function IsCommodity(ByVal oC As VSACommon) As Boolean
         Dim bReturn As Boolean = False
         For i As Integer = 0 To oC.Windows.Count - 1
-            If Not oC.Windows(i).QuestionGroups.Item(qgUNITTYPE).Questions.Item("Commodity Door") Is Nothing Then
+            If Not oC.Windows(i).QuestionGroups.Item(qgUNITTYPE) Is Nothing AndAlso Not oC.Windows(i).QuestionGroups.Item(qgUNITTYPE).Questions.Item("Commodity Door") Is Nothing Then
                 If oC.Windows(i).QuestionGroups.Item(qgUNITTYPE).Questions.Item("Commodity Door").CurrentAnswerBackendName = "Commodity Door" Then
                     i = oC.Windows.Count
                     bReturn = True
