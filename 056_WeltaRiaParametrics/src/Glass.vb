@@ -166,7 +166,7 @@ Public Class ReverseQuarterEyebrow
       dD = dWindowFrameRadius * Math.Sin(dTheta2 - dTheta1)
       dR2 = dWindowFrameRadius * Math.Cos(dTheta2 - dTheta1) + dWindowFrameShortSide
       Dim dsH As Double = 0.0
-      If dWindowFrameRadius + fHeadOffset > (dD - dStartPtX - fSideOffset) Then
+      If Math.Pow((dWindowFrameRadius + fHeadOffset), 2.0) > Math.Pow(dD + fSideOffset, 2.0) Then
         ' This is the height where the offset arc crosses the short side. With zero offsets the
         ' example gives 5.70 - 4.70 = 1.0, the short side itself.
         dsH = dR2 - fSillOffset - Math.Sqrt(Math.Pow((dWindowFrameRadius + fHeadOffset), 2.0) - Math.Pow(dD + fSideOffset, 2.0))
