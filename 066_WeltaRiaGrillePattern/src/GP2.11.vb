@@ -60,6 +60,10 @@ Partial Public Class GP2
         For i = 0 To UBound(CompSegs)
             ArchPrice = False
             NoSupportPrice = False
+            TempLadderCount = 0
+            HeadLadderCount = 0
+            RightLadderCount = 0
+            LeftLadderCount = 0
 
             CurrentSeg = CompSegs(i)
             If i < UBound(CompSegs) Then
@@ -258,10 +262,10 @@ Partial Public Class GP2
                                 Select Case TempJoinery.SupportBarPurpose
 
                                     Case SupportBarOrientations.AllComponents, SupportBarOrientations.HorizontalComponentsOnly
-                                        ' HeadLadderCount is never reset between segments, so each
-                                        ' further Head segment adds the running total again, not
-                                        ' just its own share. TempLadderCount, RightLadderCount
-                                        ' and LeftLadderCount behave the same way.
+                                        ' HeadLadderCount is reset at the start of each segment, so
+                                        ' each Head segment adds just its own share.
+                                        ' TempLadderCount, RightLadderCount and LeftLadderCount
+                                        ' behave the same way.
                                         HeadLadderCount = HeadLadderCount + CInt(tmpQuestion.CurrentFloatValue * LadderSegCount.Head)
                                     Case SupportBarOrientations.Headonly
                                         HeadLadderCount = HeadLadderCount + CInt(tmpQuestion.CurrentFloatValue * LadderSegCount.Head)
