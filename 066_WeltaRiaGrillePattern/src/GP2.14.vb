@@ -482,7 +482,8 @@ Partial Public Class GP2
 
         ' If the arc passes PI, the leftmost X is centre minus radius. Otherwise it comes from
         ' whichever end is angularly nearer PI.
-        If (StartAngle <= PI) And (EndAngle >= PI) Then
+        If ((StartAngle <= PI) And (EndAngle >= PI)) Or _
+           ((EndAngle < StartAngle) And ((StartAngle <= PI) Or (EndAngle >= PI))) Then
             StartPointX = CenterX - Radius
         Else
             tempSAngle = Abs(PI - StartAngle)
@@ -496,7 +497,7 @@ Partial Public Class GP2
         End If
 
         ' An arc that wraps past 0 reaches angle 0, which gives the rightmost X.
-        If (StartAngle >= EndAngle) And (EndAngle <= PI / 2) Then
+        If (StartAngle >= EndAngle) Then
             EndPointX = CenterX + Radius
         Else
             If StartAngle > PI Then
@@ -517,9 +518,10 @@ Partial Public Class GP2
             EndPointX = CenterX + Radius * Cos(OtherAngle)
         End If
 
-        ' If the arc passes 3*PI/2 or wraps, the minimum Y is centre minus radius.
-        If (StartAngle <= 4.71238898038469) And _
-            ((EndAngle > 4.71238898038469) Or (EndAngle < StartAngle)) Then
+        ' If the arc passes 3*PI/2, the minimum Y is centre minus radius.
+        If ((StartAngle <= 4.71238898038469) And _
+            ((EndAngle > 4.71238898038469) Or (EndAngle < StartAngle))) Or _
+           ((EndAngle < StartAngle) And (EndAngle >= 4.71238898038469)) Then
             StartPointY = CenterY - Radius
         Else
             If StartAngle < PI / 2 Then
@@ -546,7 +548,8 @@ Partial Public Class GP2
 
         ' If the arc passes PI/2, the maximum Y is centre plus radius. 7.853981633974483 is
         ' 5*PI/2, used to measure forward distance to PI/2 from angles past 3*PI/2.
-        If ((StartAngle <= PI / 2) Or ((StartAngle > EndAngle) And (EndAngle <= PI / 2))) And (EndAngle >= PI / 2) Then
+        If ((StartAngle <= PI / 2) And (EndAngle >= PI / 2)) Or _
+           ((StartAngle > EndAngle) And ((StartAngle <= PI / 2) Or (EndAngle >= PI / 2))) Then
             EndPointY = CenterY + Radius
         Else
             If StartAngle <= PI / 2 Then
