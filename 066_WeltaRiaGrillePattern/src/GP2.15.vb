@@ -306,11 +306,10 @@ Partial Public Class GP2
                                 Else
                                     oConnection = CSettings.PolyTrapSSide
                                 End If
-                                ' And binds tighter than Or here, so this reads as: the first
-                                ' bar is an arc, or the second bar is an arc and the angle is
-                                ' within 1/32 rad of Pi. When the first bar is an arc, this
-                                ' miter branch is taken at any angle above square.
-                                If oCompSeg1.Seg.SegmentType = CType(1, SegmentTypes) Or oCompSeg2.Seg.SegmentType = CType(1, SegmentTypes) And dSegAngle + 0.03125 > Pi And dSegAngle - 0.03125 < Pi Then
+                                ' The arc tests are grouped, so this reads as: either bar is
+                                ' an arc and the angle is within 1/32 rad of Pi. Other arc
+                                ' joints above square use the table below.
+                                If (oCompSeg1.Seg.SegmentType = CType(1, SegmentTypes) Or oCompSeg2.Seg.SegmentType = CType(1, SegmentTypes)) And dSegAngle + 0.03125 > Pi And dSegAngle - 0.03125 < Pi Then
                                     oConnection = ConstructionType.Miter
                                     Dim dSideT As Single
                                     ' This uses the left or right side's own O + T and falls
@@ -800,8 +799,8 @@ Partial Public Class GP2
                             ' This is an exact comparison, so only an angle of exactly Pi
                             ' takes this path. The two points lie T apart along X. For a left
                             ' or right side bar, the distance then equals that side's T, and
-                            ' Acos(1) below gives a cut angle of 0. For a head bar, X is SideT
-                            ' while Acos uses HeadT.
+                            ' Acos(1) below gives a cut angle of 0. For a head bar, X is HeadT,
+                            ' matching the Acos below.
                             If dSegAngle = Pi Then
                                 pntSillConLoc.X = 0
                                 pntSillConLoc.Y = 0
@@ -810,7 +809,7 @@ Partial Public Class GP2
                                 ElseIf oStaySeg.Orientation = CSOrientation.RightSide Then
                                     pntHeadConLoc.X = CSettings.RightSideT
                                 Else
-                                    pntHeadConLoc.X = CSettings.SideT
+                                    pntHeadConLoc.X = CSettings.HeadT
                                 End If
                                 pntHeadConLoc.Y = 0
                             Else
