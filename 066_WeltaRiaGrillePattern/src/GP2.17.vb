@@ -487,6 +487,7 @@ Partial Public Class GP2
                             If oglass.Width <= 10 Then
                                 If oglass.Questions("Vertical Bars") IsNot Nothing Then
                                     oglass.Questions("Vertical Bars").CurrentAnswer = oglass.Questions("Vertical Bars").Answers("Centered")
+                                    oglass.Questions("Number Wide").CurrentAnswer = oglass.Questions("Number Wide").Answers("0")
                                     oglass.Questions("Number High").CurrentAnswer = oglass.Questions("Number High").Answers("0")
                                 End If
                             End If
@@ -519,7 +520,7 @@ Partial Public Class GP2
             End If
             ' This runs for every glass, even when no preset ran. A centered vertical bar leaves
             ' only the answer "0" visible for Number Wide, but the current answer is not reset.
-            If oglass.Questions("Vertical Bars").CurrentAnswerBackendName = "Centered" Then
+            If oglass.Questions("Vertical Bars") IsNot Nothing AndAlso oglass.Questions("Vertical Bars").CurrentAnswerBackendName = "Centered" Then
                 oglass.Questions("Number Wide").HideAllAnswers()
                 oglass.Questions("Number Wide").Answers("0").Visible = True
             End If
