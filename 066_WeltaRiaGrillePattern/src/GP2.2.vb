@@ -312,7 +312,7 @@ Partial Public Class GP2
                                     ' three-entry array.
                                     SuppCntr = 1
                                     UB = UBound(BarArraytoSort) - 1
-                                    ReDim SupportBarLoc(UBound(BarArraytoSort) - 2)
+                                    ReDim SupportBarLoc(Max(UBound(BarArraytoSort) - 2, -1))
                                 End If
                             End If
                             If UBound(BarArraytoSort) >= 0 Then
