@@ -474,9 +474,7 @@ Partial Public Class GP2
 
                     End If
 
-                    ' MidBarSupport is accepted here but not in the prairie-bar branch below.
-                    ' With MidBarSupport and matching horizontal prairie bars, no side
-                    ' supports are made.
+                    ' MidBarSupport is accepted here and in the prairie-bar branch below.
                     If (eSBValid = SupportBarsValid.MidBarSupport Or eSBValid = SupportBarsValid.StubSupports Or eSBValid = SupportBarsValid.FullSupports Or eSBValid = SupportBarsValid.OptionalSupports) And bPrevHorzT = False Then
 
                         If oGlass.GlassShape = WindowTypes.Quarter_Full_Lite Then
@@ -620,7 +618,7 @@ Partial Public Class GP2
                         For iCount = 1 To UBound(TSBoffset)
                             TSBoffset(iCount) = TSBoffset(iCount - 1) + dblSBBWide
                         Next
-                    ElseIf (eSBValid = SupportBarsValid.StubSupports Or eSBValid = SupportBarsValid.FullSupports Or eSBValid = SupportBarsValid.OptionalSupports) And bPrevHorzT Then
+                    ElseIf (eSBValid = SupportBarsValid.MidBarSupport Or eSBValid = SupportBarsValid.StubSupports Or eSBValid = SupportBarsValid.FullSupports Or eSBValid = SupportBarsValid.OptionalSupports) And bPrevHorzT Then
                         ' if there is prairie bar support
                         ' find out which prairie bars touch the sides
                         oVSBList = GetPreviousHorizontalGrilleBars(oGlass)
@@ -703,14 +701,12 @@ Partial Public Class GP2
 
                                                     Dim oNewGrillebar As GrilleBar = GetLineGrilleBar(dblSBX, dblSBY, 1.5707963267948966, Grilleapp.BarThickness, False, oLastSupportBar, oGlass, JoineryType.InteriorGrilles.Glass, JoineryType.InteriorGrilles.Glass, JoineryI)
 
-                                                    ' These flags are set on the last bar already in
-                                                    ' oGBList, not on the new support, so oGBList must
-                                                    ' hold at least one bar. Head and right-side stubs
-                                                    ' pass False and clear StartTouch; sill and
-                                                    ' left-side stubs pass True and set it.
-                                                    oGBList(oGBList.Count - 1).StartTouch = False
+                                                    ' These flags are set on the new support. Head and
+                                                    ' right-side stubs pass False and clear StartTouch;
+                                                    ' sill and left-side stubs pass True and set it.
+                                                    oNewGrillebar.StartTouch = False
 
-                                                    oGBList(oGBList.Count - 1).EndTouch = True
+                                                    oNewGrillebar.EndTouch = True
 
                                                     oTempGBList.Add(oNewGrillebar)
 
@@ -718,9 +714,9 @@ Partial Public Class GP2
                                                 Case CSOrientation.Sill
                                                     Dim oNewGrillebar As GrilleBar = GetLineGrilleBar(dblSBX, dblSBY, 1.5707963267948966, Grilleapp.BarThickness, True, oLastSupportBar, oGlass, JoineryType.InteriorGrilles.Glass, JoineryType.InteriorGrilles.Glass, JoineryI)
 
-                                                    oGBList(oGBList.Count - 1).StartTouch = True
+                                                    oNewGrillebar.StartTouch = True
 
-                                                    oGBList(oGBList.Count - 1).EndTouch = False
+                                                    oNewGrillebar.EndTouch = False
 
                                                     oTempGBList.Add(oNewGrillebar)
                                             End Select
@@ -751,19 +747,18 @@ Partial Public Class GP2
                                                 Case CSOrientation.RightSide
                                                     Dim oNewGrillebar As GrilleBar = GetLineGrilleBar(dblSBX, dblSBY, 0, Grilleapp.BarThickness, False, oLastSupportBar, oGlass, JoineryType.InteriorGrilles.Glass, JoineryType.InteriorGrilles.Glass, JoineryI)
 
-                                                    ' Same rule as for the head: the last bar in oGBList
-                                                    ' must exist and gets StartTouch cleared, matching
-                                                    ' the False passed above.
-                                                    oGBList(oGBList.Count - 1).StartTouch = False
-                                                    oGBList(oGBList.Count - 1).EndTouch = True
+                                                    ' Same rule as for the head: the new support gets
+                                                    ' StartTouch cleared, matching the False passed above.
+                                                    oNewGrillebar.StartTouch = False
+                                                    oNewGrillebar.EndTouch = True
                                                     oTempGBList.Add(oNewGrillebar)
 
                                                 Case CSOrientation.LeftSide
                                                     Dim oNewGrillebar As GrilleBar = GetLineGrilleBar(dblSBX, dblSBY, 0, Grilleapp.BarThickness, True, oLastSupportBar, oGlass, JoineryType.InteriorGrilles.Glass, JoineryType.InteriorGrilles.Glass, JoineryI)
-                                                    ' The last bar in oGBList gets StartTouch set,
+                                                    ' The new support gets StartTouch set,
                                                     ' matching the True passed above.
-                                                    oGBList(oGBList.Count - 1).StartTouch = True
-                                                    oGBList(oGBList.Count - 1).EndTouch = False
+                                                    oNewGrillebar.StartTouch = True
+                                                    oNewGrillebar.EndTouch = False
                                                     oTempGBList.Add(oNewGrillebar)
                                             End Select
                                     End Select
@@ -776,8 +771,7 @@ Partial Public Class GP2
             End If
         End If
 
-        ' Only the new supports are returned. oGBList gains no bars here, only changed touch
-        ' flags on its last entry.
+        ' Only the new supports are returned. oGBList gains no bars here.
         Return oTempGBList
     End Function
 
