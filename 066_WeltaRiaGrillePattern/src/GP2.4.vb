@@ -613,13 +613,13 @@ Partial Public Class GP2
                                                      CS3D(i).OSRadius, _
                                                      EndAngle, _
                                                      Grilleapp.BarThickness))
+                                        ' The draw start is set to the segment's end point and the
+                                        ' draw end to its start point.
+                                        Bars(Bars.Count - 1).DrawStartX = CS3D(i).EndPoint.X
+                                        Bars(Bars.Count - 1).DrawStartY = CS3D(i).EndPoint.Y
+                                        Bars(Bars.Count - 1).DrawEndX = CS3D(i).StartPoint.X
+                                        Bars(Bars.Count - 1).DrawEndY = CS3D(i).StartPoint.Y
                                     End If
-                                    ' The draw start is set to the segment's end point and the
-                                    ' draw end to its start point.
-                                    Bars(Bars.Count - 1).DrawStartX = CS3D(i).EndPoint.X
-                                    Bars(Bars.Count - 1).DrawStartY = CS3D(i).EndPoint.Y
-                                    Bars(Bars.Count - 1).DrawEndX = CS3D(i).StartPoint.X
-                                    Bars(Bars.Count - 1).DrawEndY = CS3D(i).StartPoint.Y
                                 Catch
                                 End Try
                                 CS2 = CalcCompLengths(cs, Os)
