@@ -2041,19 +2041,20 @@ namespace ZALDETIA.AutoloaderLib
         public int WCFTimeOutMinutes { get; set; }
 
         /// <summary>
-        /// One text-encoded and one MTOM client are cached per instance and reused for every later
-        /// call, whatever UpdateServer is passed. The address, binding and message-size settings
-        /// used on the first call therefore stick, and only the session header is refreshed.
+        /// One text-encoded and one MTOM client are cached per instance and reused for later calls
+        /// to the same UpdateServer while the client has not faulted or closed; otherwise a new one
+        /// is built. The binding and message-size settings used when a client was built stick, and
+        /// only the session header is refreshed.
         /// </summary>
         private IAutoloaderServicesWCF CreateAutoloaderServicesWCF(string UpdateServer, string SessionID, bool UseMTOM)
         {
-            if (UseMTOM && this.oMTOMWCF != null)
+            if (UseMTOM && this.oMTOMWCF != null && IsClientUsable(this.oMTOMWCF, UpdateServer + "/MTOM"))
             {
                 this.UpdateSessionOnProxy(this.oMTOMWCF, SessionID);
                 return this.oMTOMWCF.Channel;
             }
 
-            if (!UseMTOM && this.oTextWCF != null)
+            if (!UseMTOM && this.oTextWCF != null && IsClientUsable(this.oTextWCF, UpdateServer))
             {
                 this.UpdateSessionOnProxy(this.oTextWCF, SessionID);
                 return this.oTextWCF.Channel;
@@ -2148,6 +2149,12 @@ namespace ZALDETIA.AutoloaderLib
             }
 
             return myWcfClient.Channel;
+        }
+
+        private static bool IsClientUsable(WcfClient<IAutoloaderServicesWCF> client, string address)
+        {
+            return client.State != CommunicationState.Faulted && client.State != CommunicationState.Closed
+                && client.Endpoint.Address.Uri == new Uri(address);
         }
 
         /// <summary>
