@@ -256,10 +256,9 @@ namespace WeltaRia.DEC
 			bool bFound = false;
 			if(oSG.Spacer != null && oSG.Spacer.PartNumber != null && oSG.Spacer.PartNumber.Length > 0)
 			{
-				// The stored part number is used as a regex pattern with case ignored, so it
-				// matches any catalogue number that contains it, and the first match in list order
-				// wins.
-				Regex regex = new Regex(oSG.Spacer.PartNumber, RegexOptions.IgnoreCase);
+				// The stored part number is matched literally and in full, with case ignored, and
+				// the first match in list order wins.
+				Regex regex = new Regex("^" + Regex.Escape(oSG.Spacer.PartNumber) + "$", RegexOptions.IgnoreCase);
 
 				UpdateStatus("Checking spacer types ...");
 				// Empty type, empty width and zero thickness fetch the spacer catalogue without
