@@ -479,9 +479,8 @@ namespace WeltaRia.DEC
 		/// </summary>
 		private void OnPropertyChanged()
 		{
-			// Raised with no null check, so this throws if no handler is attached when an editor
-			// reports a change.
-			PropertyChanged();
+			if (PropertyChanged != null)
+				PropertyChanged();
 		}
 
 		/// <summary>
