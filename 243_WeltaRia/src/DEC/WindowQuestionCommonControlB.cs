@@ -806,7 +806,9 @@ namespace WeltaRia.DEC
             }
 
             this.AddQuestions(SourceWindows, TargetWindows, null, Order1, Order2);
-            if (DimensionGroupOrder == Order2)
+            // With equal orders Order1 and Order2 are the same: the dimensions went in above, so
+            // the grilles go in here.
+            if (DimensionGroupOrder == Order2 && GrilleGroupOrder != Order2)
             {
                 this.AddDimensions(SourceWindows, SourceWindows, m_oPCIDimension);
 
