@@ -961,6 +961,7 @@ namespace WeltaRia.DEC
         {
             // regular tiptotip
             if (oWS.TipToTipType != TipToTipTypes.None &&
+                this.oWG.ParadigmPlusAppConfig.TipToTip &&
                 this.oWG.WindowSets.Count == 1 &&
                 oWS.TipToTipVisible &&
                 !oWS.HasAlignedWithMulls())
