@@ -1370,6 +1370,7 @@ namespace WeltaRia.DEC
         private void UpdateTipToTipDimensions(AWindowset oWS, PropCategoryItem oPCI)
         {
             if (oWS.TipToTipType != TipToTipTypes.None &&
+                    AppConfig.TipToTip &&
                     oWG.WindowSets.Count == 1 &&
                 oWS.TipToTipVisible &&
                 !oWS.HasAlignedWithMulls()) // They may have different dimensions, so hidden tip to tip questions could be different
