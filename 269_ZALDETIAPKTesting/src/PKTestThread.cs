@@ -281,7 +281,10 @@ namespace ZALDETIA.PKTesting
             {
                 var data = (ResultData)e.Result;
                 this.OnUpdateResults("Finished", data.ID, null);
-                this.OnUpdateListViewItem(this.m_iProcessingIndex, SUBITEM_STATUS, "OK", null);
+                if (this.m_oLVI.SubItems[SUBITEM_STATUS].Text == "Processing groups...")
+                {
+                    this.OnUpdateListViewItem(this.m_iProcessingIndex, SUBITEM_STATUS, "OK", null);
+                }
             }
         }
 
