@@ -621,10 +621,21 @@ namespace ZALDETIA.PKTesting
                 // and closes the dialog when no user click is required.
                 if (form != null)
                 {
-                    form.CancelBtn.Enabled = true;
-                    if (form.ContinueWithOutUserClick)
+                    MethodInvoker finish = delegate
                     {
-                        form.Finish();
+                        form.CancelBtn.Enabled = true;
+                        if (form.ContinueWithOutUserClick)
+                        {
+                            form.Finish();
+                        }
+                    };
+                    if (form.InvokeRequired)
+                    {
+                        form.Invoke(finish);
+                    }
+                    else
+                    {
+                        finish();
                     }
                 }
             }
