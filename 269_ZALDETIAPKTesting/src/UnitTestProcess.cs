@@ -1077,8 +1077,8 @@ namespace ZALDETIA.PKTesting
 							// A new semaphore with no free slot makes WaitOne below block this
 							// loop until the worker releases it, so one case's client groups
 							// finish before the next case starts. The worker releases it at the
-							// end of ProcessClientGroupingTestCase, and the completion handler
-							// releases it on error or cancel.
+							// end of an uncancelled ProcessClientGroupingTestCase, and the
+							// completion handler releases it on error or cancel.
 							m_oWorkerSemaphore = new Semaphore(0, 1);
 
 							m_oBackgroundWorker = new BackgroundWorker() { WorkerReportsProgress = true, WorkerSupportsCancellation = true };
@@ -1325,7 +1325,10 @@ namespace ZALDETIA.PKTesting
 				}
 			}
 			m_oBackgroundWorker.ReportProgress(returnValue.ClientGroupingProcessedCount, returnValue.ID);
-			m_oWorkerSemaphore.Release();
+			if (!e.Cancel)
+			{
+				m_oWorkerSemaphore.Release();
+			}
 			return returnValue;
 		}
 
