@@ -1503,6 +1503,7 @@ namespace ZALDETIA.PKTesting
 				// the PK 2 conversion uses the second markup and effective dates.
 				if (m_oTesting.ComparePKVersions)
 				{
+					bFatalErrorsEncountered = false;
 					clsLineItemMaster LIM2 = RunConfigurator(pkTest, configStruct2, m_oTesting.PKVersion2, ref resultData, false,
 															 ref bFatalErrorsEncountered, clientID, brandID);
 
