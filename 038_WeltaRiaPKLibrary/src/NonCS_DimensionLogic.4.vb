@@ -506,7 +506,7 @@ Partial Public Class NonCS_DimensionLogic
 
                             For Each wMull As Mull In wWindow.RightMulls
                                 ' changed here to have a shape associated with the mull 
-                                If SourceWindowSet.mulls.Contains(wWindow.RightMull) Then
+                                If SourceWindowSet.mulls.Contains(wMull) Then
                                     ' startX has already moved past this window, so the mull
                                     ' is placed at the window's right edge.
                                     wMull.StartX = startX
