@@ -560,8 +560,8 @@ Partial Public Class NonCS_DimensionLogic
         Dim stackedConfig As Boolean = False
 
         'Get the stacked config flag
-        If Not IsNothing(SharedLibrary.GetPropertyBagItem(SourceWindow, "StackedConfiguration")) Then
-            stackedConfig = CBool(SharedLibrary.GetPropertyBagItem(SourceWindow, "StackedConfiguration"))
+        If SourceWindow.ParentWindowset IsNot Nothing AndAlso Not IsNothing(SharedLibrary.GetPropertyBagItem(SourceWindow.ParentWindowset, "StackedConfiguration")) Then
+            stackedConfig = CBool(SharedLibrary.GetPropertyBagItem(SourceWindow.ParentWindowset, "StackedConfiguration"))
         End If
 
         Dim callheight As WeltaRia.Dimension
