@@ -311,7 +311,7 @@ Inherits Parametric
       If fDO_Radius < fOSCurrentSideO Then
         fSlideWidth = Sqrt(Pow((fROP - fOSCurrentHeadO), 2) - Pow((fOSCurrentSideO - fDO_Radius), 2)) - fOSCurrentSillO + fUDL
       Else
-        fSlideWidth = fRH - fOSCurrentSillO - fOSCurrentSideO
+        fSlideWidth = fRH - fOSCurrentSillO - fOSCurrentHeadO
       End If
 
       ' Angles are in radians. A left-facing arc sweeps from near PI/2 to PI, with the centre at
@@ -367,12 +367,11 @@ Inherits Parametric
         glass0.DOWidth = fEndAngle
 
         If sOperation = "Double Hung" Then
-          ' In double hung, the upper daylight opening loses the lower sash proportion from its
-          ' height.
-          glass0.DOHeight = fUDL + fROP - fOSCurrentSillO - fOSCurrentHeadO - fSillProp
+          ' In double hung, the current sill offset already holds the lower sash proportion.
+          glass0.DOHeight = fUDL + fROP - fOSCurrentSillO - fOSCurrentHeadO
         Else
           If fDO_Radius > fOSCurrentSideO Then
-            glass0.DOHeight = fUDL + fROP - fASOSSillO(1) - fASOSHeadO(1)
+            glass0.DOHeight = fUDL + fROP - fOSCurrentSillO - fOSCurrentHeadO
           Else
             glass0.DOHeight = Sqrt(Pow((fROP - fOSCurrentHeadO), 2) - Pow((fOSCurrentSideO - fDO_Radius), 2)) - fOSCurrentSillO + fUDL
           End If
