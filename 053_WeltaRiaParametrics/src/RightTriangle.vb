@@ -434,7 +434,7 @@ Public Class RightTriangle
                 G.DOStartY = StartY + JHO
                 G.DOWidth = WorkHorizontal
                 If WorkOperation = "DoubleHung" Then
-                    G.DOHeight = FrameShortSide - JHO - JLO - FrameCenterProportion
+                    G.DOHeight = FrameShortSide - JHO - JLO
                 ElseIf FacingSide = "Left" Then
                     G.DOHeight = HO
                 Else
@@ -530,7 +530,7 @@ Public Class RightTriangle
                 ' so this looks up "Additional Detail 3 Type" on every pass.
                 If Not IsNothing(m_AL("Additional Detail " & CStr(k + 1) & " Type")) Then
                     OMA = StartY + GlassSillOffset(0) + FrameCenterProportion - DLOHeadOffset(0)
-                    oPC.AddPrime(New Primes.DrawLine(WorkOriginX, OMA, WorkOriginX + WorkHorizontal, OMA, 0.0, Color.White, 0))
+                    oPC.AddPrime(New Primes.DrawLine(WorkOriginX - WorkHorizontal, OMA, WorkOriginX, OMA, 0.0, Color.White, 0))
                 End If
             End If
             ' New Glass objects are added only once, after the daylight opening pass has filled
