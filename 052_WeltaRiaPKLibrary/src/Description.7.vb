@@ -140,6 +140,7 @@ Partial Public Class Description
                 nextHeight = GetNextLargerAnswer(currentWindow.Height, currentWindow.Dimensions("Call Height"))
 
                 unitTransomWidthDim = DataAccess.LookupPricingDim("Weight Entry Door Slab-Sidelite ", NET_WEIGHT, nextWidth, nextHeight, CT, 1)
+                Dim slabFound As Boolean = unitTransomWidthDim < 999998.0F
 
                 strSL = String.Empty
                 oCurrentQuestion = Nothing
@@ -196,9 +197,9 @@ Partial Public Class Description
                 ' panel count too.
                 unitTransomWidthDim = unitTransomWidthDim * GetPanelCount(currentWindow)
 
-                ' A value of 999998 or more is treated as no entry, so it adds nothing. The
-                ' same rule applies to every lookup below.
-                If unitTransomWidthDim < 999998.0F Then
+                ' A lookup of 999998 or more is no entry, so it adds nothing. The same rule
+                ' applies to every lookup below.
+                If slabFound Then
                     unitWeight += unitTransomWidthDim
                 End If
 
@@ -209,6 +210,7 @@ Partial Public Class Description
             'NOTE : Glass Weight
             '-----------------------------------------------------
             If panelWidth > 0 And panelHeight > 0 Then
+                doorGlassWeight = 0
                 Dim strDDGL As String = String.Empty
                 oCurrentQuestion = Nothing
                 oCurrentQuestionGroup = currentWindow.QuestionGroups("Sidelite Panel")
