@@ -166,7 +166,7 @@ Public Class FullCircle
         If InStr(Number, ".") > 0 Then
             wholeNumber = Mid(Number, 1, InStr(Number, ".") - 1)
         Else
-            wholeNumber = Number
+            wholeNumber = Fix(Number)
         End If
 
         Fraction = (Number - wholeNumber)
@@ -180,9 +180,9 @@ Public Class FullCircle
         RoundNumber = numerator / Decimals
 
         If RoundDirection = WeltaRia.Parametrics.FullCircle.RoundDirection.Up Then
-            If Fraction < numerator Then RoundNumber += Tolerance
+            If Fraction > RoundNumber Then RoundNumber += Tolerance
         ElseIf RoundDirection = WeltaRia.Parametrics.FullCircle.RoundDirection.Down Then
-            If Fraction > numerator Then RoundNumber -= Tolerance
+            If Fraction < RoundNumber Then RoundNumber -= Tolerance
         End If
 
         ' Rounding can push the fraction to a whole step. For example, 2.998 at 1/128 gives
