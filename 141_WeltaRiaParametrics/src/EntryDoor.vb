@@ -1345,13 +1345,12 @@ Public Class EntryDoor
         Dim ScaledNumber As Single
         Dim Hold As Integer
 
-        ' The whole part is split off the text form of Number at ".", so the result depends on the
-        ' current culture's decimal separator. Without a ".", whole takes the full value and the
-        ' fraction is 0. Negative fractions end up clamped to 0, so -2.5 comes back as -2.
+        ' The whole part is split off the text form of Number at "." or, without one, truncated
+        ' toward zero. Negative fractions end up clamped to 0, so -2.5 comes back as -2.
         If InStr(Number, ".") > 0 Then
             whole = Mid(Number, 1, InStr(Number, ".") - 1)
         Else
-            whole = Number
+            whole = Fix(Number)
         End If
 
         Fraction = Number - whole
@@ -1361,11 +1360,11 @@ Public Class EntryDoor
         ScaledNumber = ScaledFraction / Hold
 
         If RoundDirection = RoundDirection.Up Then
-            If Fraction < ScaledFraction Then
+            If Fraction > ScaledNumber Then
                 ScaledNumber = ScaledNumber + Tolerance
             End If
         ElseIf RoundDirection = RoundDirection.Down Then
-            If Fraction > ScaledFraction Then
+            If Fraction < ScaledNumber Then
                 ScaledNumber = ScaledNumber - Tolerance
             End If
         End If
