@@ -1208,14 +1208,12 @@ Public Class EntryDoor
             ' draws nothing.
             If insert(X).Operation = "Left" Then
                 OperationLayer.AddPrime(New RenderControl.Primes.DrawLine(insert(X).StartX, insert(X).StartY + (insert(X).Height / 2), insert(X).StartX + insert(X).Width, insert(X).StartY, 0, Color.Blue, 1))
-                oALLayers.Add(OperationLayer)
                 OperationLayer.AddPrime(New RenderControl.Primes.DrawLine(insert(X).StartX, insert(X).StartY + (insert(X).Height / 2), insert(X).StartX + insert(X).Width, insert(X).EndY, 0, Color.Blue, 1))
-                oALLayers.Add(OperationLayer)
+                If Not oALLayers.Contains(OperationLayer) Then oALLayers.Add(OperationLayer)
             ElseIf insert(X).Operation = "Right" Then
                 OperationLayer.AddPrime(New RenderControl.Primes.DrawLine(insert(X).StartX, insert(X).StartY, insert(X).StartX + insert(X).Width, insert(X).StartY + (insert(X).Height / 2), 0, Color.Blue, 1))
-                oALLayers.Add(OperationLayer)
                 OperationLayer.AddPrime(New RenderControl.Primes.DrawLine(insert(X).StartX, insert(X).EndY, insert(X).StartX + insert(X).Width, insert(X).StartY + (insert(X).Height / 2), 0, Color.Blue, 1))
-                oALLayers.Add(OperationLayer)
+                If Not oALLayers.Contains(OperationLayer) Then oALLayers.Add(OperationLayer)
 
             End If
             ' Acrylic Block Num Wide ends up as the column count (InHeightNum) and Num High as the
