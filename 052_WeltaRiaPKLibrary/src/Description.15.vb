@@ -93,7 +93,7 @@ Partial Public Class Description
                         ColorFinishDesc = GenerateDescription_ColorFinish(w)
                         If ColorFinishDesc <> "" Then m_description = m_description & vbCrLf & vbCrLf & ColorFinishDesc
                         'END of #ZALDETIA-11758#
-                        If w.QuestionGroups(qgPARTS).Questions("Part_PTODesc").Visible = True Then
+                        If w.QuestionGroups(qgPARTS).Questions("Part_PTODesc") IsNot Nothing AndAlso w.QuestionGroups(qgPARTS).Questions("Part_PTODesc").Visible = True Then
                             Dim SearchPartCode As String = ""
                             Dim SearchPartCategory As String = ""
                             Try
