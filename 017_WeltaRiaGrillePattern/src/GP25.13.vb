@@ -643,9 +643,9 @@ Partial Public Class GP25
             End If
         End If
 
-        ' An arc through PI reaches CenterX - Radius. Otherwise the leftmost point is the end
-        ' nearer to PI.
-        If StartAngle <= PI And EndAngle >= PI Then
+        ' An arc through PI, also a wrapped one, reaches CenterX - Radius. Otherwise the leftmost
+        ' point is the end nearer to PI.
+        If (StartAngle <= PI And EndAngle >= PI) Or (EndAngle < StartAngle And (StartAngle <= PI Or EndAngle >= PI)) Then
             xMin = CenterX - Radius
         Else
             thisAngle1 = Math.Abs(PI - StartAngle)
@@ -659,8 +659,8 @@ Partial Public Class GP25
         End If
 
 
-        ' A wrapped arc ending at or below PI/2 passes angle zero and reaches CenterX + Radius.
-        If StartAngle >= EndAngle And EndAngle <= (PI / 2) Then
+        ' A wrapped arc passes angle zero and reaches CenterX + Radius.
+        If StartAngle >= EndAngle Then
             xMax = CenterX + Radius
         Else
             If StartAngle > PI Then
@@ -682,7 +682,7 @@ Partial Public Class GP25
         End If
 
         ' The lowest point lies at 3PI/2. Otherwise the end nearer to 3PI/2 sets yMin.
-        If StartAngle <= (PI * 3 / 2) And (EndAngle > (PI * 3 / 2) Or EndAngle < StartAngle) Then
+        If (StartAngle <= (PI * 3 / 2) And (EndAngle > (PI * 3 / 2) Or EndAngle < StartAngle)) Or (EndAngle < StartAngle And EndAngle >= (PI * 3 / 2)) Then
             yMin = CenterY - Radius
         Else
             If StartAngle < PI / 2 Then
