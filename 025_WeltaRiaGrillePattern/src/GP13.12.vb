@@ -562,7 +562,7 @@ Partial Public Class GP13
         Dim dEndDiff, dStartDiff As Double
 
         'smallest X
-        If StartAngle <= Math.PI And EndAngle >= Math.PI Then
+        If (StartAngle <= Math.PI And EndAngle >= Math.PI) Or (EndAngle < StartAngle And (StartAngle <= Math.PI Or EndAngle >= Math.PI)) Then
             dMinX = CenterX - Radius
         Else
             dStartDiff = Math.Abs(Math.PI - StartAngle)
@@ -572,7 +572,7 @@ Partial Public Class GP13
         End If
 
         'largest X
-        If StartAngle >= EndAngle And EndAngle <= Math.PI / 2 Then
+        If StartAngle >= EndAngle Then
             dMaxX = CenterX + Radius
         Else
             If StartAngle > Math.PI Then
@@ -590,7 +590,7 @@ Partial Public Class GP13
         End If
 
         'smallest Y
-        If StartAngle <= 3 * Math.PI / 2 And (EndAngle > 3 * Math.PI / 2 Or EndAngle < StartAngle) Then
+        If (StartAngle <= 3 * Math.PI / 2 And (EndAngle > 3 * Math.PI / 2 Or EndAngle < StartAngle)) Or (EndAngle < StartAngle And EndAngle >= 3 * Math.PI / 2) Then
             dMinY = CenterY - Radius
         Else
             If StartAngle < Math.PI / 2 Then
