@@ -612,7 +612,7 @@ Partial Public Class GP12
 
         ' An arc that passes angle PI reaches the leftmost point. Otherwise the end nearer to PI
         ' sets the minimum X.
-        If StartAngle <= PI And TempAngle >= PI Then
+        If (StartAngle <= PI And TempAngle >= PI) Or (TempAngle < StartAngle And (StartAngle <= PI Or TempAngle >= PI)) Then
             StartX = CenterX - Radius
         Else
             a = Abs(PI - StartAngle)
@@ -626,7 +626,7 @@ Partial Public Class GP12
         End If
 
         ' An arc whose end wrapped below its start has crossed angle 0, the rightmost point.
-        If StartAngle >= TempAngle And TempAngle <= PI / 2 Then
+        If StartAngle >= TempAngle Then
             EndX = CenterX + Radius
         Else
             If StartAngle > PI Then
@@ -649,7 +649,7 @@ Partial Public Class GP12
 
         ' Minimum Y is taken at 3 * PI / 2 and maximum Y at PI / 2. An arc passing that angle uses
         ' the full radius; otherwise the end nearer to it is used.
-        If StartAngle <= 3 * PI / 2 And (TempAngle > 3 * PI / 2 Or TempAngle < StartAngle) Then
+        If (StartAngle <= 3 * PI / 2 And (TempAngle > 3 * PI / 2 Or TempAngle < StartAngle)) Or (TempAngle < StartAngle And TempAngle >= 3 * PI / 2) Then
             StartY = CenterY - Radius
         Else
             If StartAngle < PI / 2 Then
@@ -674,7 +674,7 @@ Partial Public Class GP12
             StartY = CenterY - (Radius * (Cos(c)))
         End If
 
-        If (StartAngle <= PI / 2 Or (StartAngle > TempAngle AndAlso TempAngle <= PI / 2)) AndAlso TempAngle >= PI / 2 Then
+        If (StartAngle <= PI / 2 AndAlso TempAngle >= PI / 2) OrElse (StartAngle > TempAngle AndAlso (StartAngle <= PI / 2 OrElse TempAngle >= PI / 2)) Then
             EndY = CenterY + Radius
         Else
             If StartAngle <= PI / 2 Then

@@ -564,7 +564,7 @@ Partial Public Class GP5
 
         'end angle and start angle/arc angle fall on either side of 180 degree mark
         'hence it passes over the left most point (x value)
-        If (StartAngle <= System.Math.PI And EndAngle >= System.Math.PI) Then
+        If (StartAngle <= System.Math.PI And EndAngle >= System.Math.PI) Or (EndAngle < StartAngle And (StartAngle <= System.Math.PI Or EndAngle >= System.Math.PI)) Then
             StartX = CenterX - Radius
         Else
             ' Otherwise the least X is at whichever end point is nearer 180°, and n is that
@@ -581,8 +581,8 @@ Partial Public Class GP5
             StartX = CenterX - Radius * Cos(n)
         End If
 
-        ' A wrapped arc ending at or before 90° passes 0°, where X is greatest.
-        If (StartAngle >= EndAngle And EndAngle <= System.Math.PI / 2) Then
+        ' A wrapped arc passes 0°, where X is greatest.
+        If (StartAngle >= EndAngle) Then
             EndX = CenterX + Radius
         Else
             If StartAngle > System.Math.PI Then
@@ -606,10 +606,10 @@ Partial Public Class GP5
             EndX = CenterX + Radius * Cos(n)
         End If
 
-        ' Y is least at 270°, so an arc reaching past 270° or wrapping past 0° gets CenterY -
+        ' Y is least at 270°, so an arc passing 270°, wrapped past 0° or not, gets CenterY -
         ' Radius.
         If ((StartAngle <= 3 * System.Math.PI / 2) And _
-        (EndAngle > 3 * System.Math.PI / 2 Or EndAngle < StartAngle)) Then
+        (EndAngle > 3 * System.Math.PI / 2 Or EndAngle < StartAngle)) Or (EndAngle < StartAngle And EndAngle >= 3 * System.Math.PI / 2) Then
 
             StartY = CenterY - Radius
         Else
@@ -642,8 +642,8 @@ Partial Public Class GP5
         ' Y is greatest at 90°. Otherwise n is the angular distance from the nearer end point to
         ' 90°, with angles past 270° measured forward through 360°; for 30° to 60° that gives 10 ×
         ' cos 30° = 8.66.
-        If ((StartAngle <= System.Math.PI / 2 Or (StartAngle > EndAngle And EndAngle <= System.Math.PI / 2)) And _
-        EndAngle >= System.Math.PI / 2) Then
+        If ((StartAngle <= System.Math.PI / 2 And EndAngle >= System.Math.PI / 2) Or _
+        (StartAngle > EndAngle And (StartAngle <= System.Math.PI / 2 Or EndAngle >= System.Math.PI / 2))) Then
             EndY = CenterY + Radius
         Else
             If StartAngle <= System.Math.PI / 2 Then

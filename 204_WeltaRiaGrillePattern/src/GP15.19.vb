@@ -446,7 +446,7 @@ Partial Public Class GP15
         Dim MinX As Double
         ' An arc that passes π reaches the leftmost point, CenterX − Radius. Otherwise the end
         ' nearest π sets MinX.
-        If StartAngle <= Math.PI And EndAngle >= Math.PI Then
+        If (StartAngle <= Math.PI And EndAngle >= Math.PI) Or (EndAngle < StartAngle And (StartAngle <= Math.PI Or EndAngle >= Math.PI)) Then
             MinX = CenterX - Radius
         Else
             Dim A2 As Double = Math.Abs(Math.PI - StartAngle)
@@ -461,7 +461,7 @@ Partial Public Class GP15
         End If
 
         Dim MaxX As Double
-        If StartAngle >= EndAngle And EndAngle <= Math.PI / 2 Then
+        If StartAngle >= EndAngle Then
             MaxX = CenterX + Radius
         Else
             Dim A2 As Double
@@ -486,9 +486,9 @@ Partial Public Class GP15
         End If
 
         Dim MinY As Double
-        ' An arc that passes 3π/2, or wraps past 0 after starting at or below 3π/2, reaches
-        ' CenterY − Radius.
-        If StartAngle <= 3 * Math.PI / 2 And (EndAngle > 3 * Math.PI / 2 Or EndAngle < StartAngle) Then
+        ' An arc that passes 3π/2, also one that wraps past 0 and starts at or below or ends at or
+        ' above 3π/2, reaches CenterY − Radius.
+        If (StartAngle <= 3 * Math.PI / 2 And (EndAngle > 3 * Math.PI / 2 Or EndAngle < StartAngle)) Or (EndAngle < StartAngle And EndAngle >= 3 * Math.PI / 2) Then
             MinY = CenterY - Radius
         Else
             Dim A2, A3, Angle As Double

@@ -512,7 +512,7 @@ Partial Public Class GP3
         ' If the arc passes PI, the extreme is the full radius. Otherwise it comes from the end
         ' point angularly nearer to PI, since cos of that distance gives the X reach. The Y tests
         ' below follow the same pattern around 3*PI/2 and PI/2.
-        If StartAngle <= PI And EndAngle >= PI Then 'xmin
+        If (StartAngle <= PI And EndAngle >= PI) Or (EndAngle < StartAngle And (StartAngle <= PI Or EndAngle >= PI)) Then 'xmin
             xPointMin = CenterX - Radius
         Else
             TempStart = Abs(PI - StartAngle)
@@ -524,7 +524,7 @@ Partial Public Class GP3
             End If
             xPointMin = CenterX - Radius * Cos(deltAnglePart5)
         End If
-        If StartAngle >= EndAngle And EndAngle <= (PI / 2) Then  'xmax
+        If StartAngle >= EndAngle Then  'xmax
             xPointMax = CenterX + Radius
         Else
             If StartAngle > PI Then
@@ -545,8 +545,8 @@ Partial Public Class GP3
             xPointMax = CenterX + Radius * Cos(deltAnglePart5)
         End If
         ' End < Start means the arc wrapped past zero, so it also passes 3*PI/2 when it starts at
-        ' or before that angle.
-        If StartAngle <= (3 * PI / 2) And (EndAngle > (3 * PI / 2) Or EndAngle < StartAngle) Then 'yMin
+        ' or before that angle or ends at or after it.
+        If (StartAngle <= (3 * PI / 2) And (EndAngle > (3 * PI / 2) Or EndAngle < StartAngle)) Or (EndAngle < StartAngle And EndAngle >= (3 * PI / 2)) Then 'yMin
             yPointMin = CenterY - Radius
 
         Else
@@ -571,7 +571,7 @@ Partial Public Class GP3
             End If
             yPointMin = CenterY - Radius * Cos(deltAnglePart5)
         End If
-        If (StartAngle <= (PI / 2) Or StartAngle > EndAngle And EndAngle <= (PI / 2)) And EndAngle >= (PI / 2) Then  'ymax
+        If (StartAngle <= (PI / 2) And EndAngle >= (PI / 2)) Or (StartAngle > EndAngle And (StartAngle <= (PI / 2) Or EndAngle >= (PI / 2))) Then  'ymax
             yPointMax = CenterY + Radius
         Else
 
