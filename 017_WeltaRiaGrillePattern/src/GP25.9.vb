@@ -213,7 +213,7 @@ PrevGB.DrawStartY - barThickness * 3 / 4 < PrevGB.DrawEndY And PrevGB.Radius <= 
                             End If
 
                             If fnd Then
-                                For Each tempGlass In tempwin.glass
+                                For Each topGlass As Glass In tempwin.glass
                                     tmpJoineryI = JoineryI
                                     With tmpJoineryI
                                         ' The earlier window's head offset is used for the head,
@@ -224,7 +224,7 @@ PrevGB.DrawStartY - barThickness * 3 / 4 < PrevGB.DrawEndY And PrevGB.Radius <= 
                                         .LightSpeed_SillOffset = tempwin.Grilleapp.LightSpeedOffsetHead
                                         .LightSpeedWidthOffset = tempwin.Grilleapp.LightSpeedOffsetSide
                                     End With
-                                    GetDOHeight(tempGlass, tempwin, GLDOStartY, GLDOHeight, tmpJoineryI)
+                                    GetDOHeight(topGlass, tempwin, GLDOStartY, GLDOHeight, tmpJoineryI)
                                     If GLDOStartY + GLDOHeight < DOStartY + DOHeight Then
                                         ' SGGB keeps the highest glass top edge that still lies
                                         ' below the current opening's top by more than a bar
