@@ -1252,6 +1252,7 @@ Partial Public Class GP13
 
                 For i = 0 To UBound(xLoc)
                     If xLoc(i) > 0 Then
+                        GothicBars = Nothing
                         If Not IsNothing(LowerRadSeg) Then
                             Select Case GlassShape
                                 Case WindowTypes.Eyebrow, WindowTypes.RoundBottom
