@@ -172,7 +172,7 @@ Partial Public Class GP12
         ' A non-empty description gets a trailing space, so "Upper" with a backend name "Number
         ' Wide" shows as "Upper Number Wide".
         If Len(GlassDescription) > 0 Then
-            GlassDescription.Trim()
+            GlassDescription = GlassDescription.Trim()
             GlassDescription += " "
         End If
 

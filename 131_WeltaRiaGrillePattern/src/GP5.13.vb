@@ -245,7 +245,7 @@ Partial Public Class GP5
         Dim CategoriesHideShowOnly As String() = Split("Grille Division Type,Number Wide,Number High", ",")
 
         If Len(GlassDescription) > 0 Then
-            GlassDescription.Trim()
+            GlassDescription = GlassDescription.Trim()
             ' The trailing space joins the prefix to the backend name. For example, "Upper " &
             ' "Number Wide" gives "Upper Number Wide".
             GlassDescription &= " "

@@ -461,7 +461,7 @@ Partial Public Class GP15
         Dim QuestionName As String
 
         If Len(GlassDescription) > 0 Then
-            GlassDescription.Trim()
+            GlassDescription = GlassDescription.Trim()
             GlassDescription = GlassDescription & " "
         End If
 
