@@ -467,7 +467,7 @@ Partial Public Class GP5
             ' When it runs, the second call's result replaces the first one entirely.
             If Not IsNothing(TouchOutSide) Then
                 'Since version 5.591 there is a new parameter which allows internal startouches be touched by another properly.
-                GetLineGrilleBar = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, TouchOutSide, JoineryType.InternalBarThickness)
+                GetLineGrilleBar = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, TouchOutSide, CopingOffset)
             End If
         Else
             GetLineGrilleBar = oGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, TouchObj)
