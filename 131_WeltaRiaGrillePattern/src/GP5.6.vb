@@ -621,7 +621,7 @@ Partial Public Class GP5
                     ' work, so this call must exit at once and not write stale values.
                     If iTrueCount > 1 And iTrueCount = iForNumOfSpaces Then
                         ReDim bSpecifyCL(iForNumOfSpaces)
-                        For i = 0 To UBound(bSpecifyCL)
+                        For i = 0 To UBound(bSpecifyCL) - 1
                             oGlass.Questions.Item(strLadderBackendName & "Vertical Changed " & i + 1).CurrentStringValue = "False"
                         Next
                         ValidateSpecifyOptions(oGlass, oChangedQ, oPrevChangedQ)
@@ -807,7 +807,7 @@ Partial Public Class GP5
                 ' Same reset and rerun as for the verticals when every horizontal space is locked.
                 If iTrueCount > 1 And iTrueCount = iForNumOfSpaces Then
                     ReDim bSpecifyCL_Horizontal(iForNumOfSpaces)
-                    For i = 0 To UBound(bSpecifyCL_Horizontal)
+                    For i = 0 To UBound(bSpecifyCL_Horizontal) - 1
                         oGlass.Questions.Item("Horizontal Changed " & i + 1).CurrentStringValue = "False"
                     Next
                     ValidateSpecifyOptions(oGlass, oChangedQ, oPrevChangedQ)
