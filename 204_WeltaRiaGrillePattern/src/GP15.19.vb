@@ -276,8 +276,8 @@ Partial Public Class GP15
 				ElseIf oCompSeg.RadiusEndAngle >= 3 * System.Math.PI / 2 - Theta And oCompSeg.RadiusEndAngle <= 2 * System.Math.PI + Theta And oCompSeg.RadiusStartAngle >= 0 - Theta And oCompSeg.RadiusStartAngle <= System.Math.PI / 2 + Theta Then
 					oCompSeg.RadiusSweepAngle = oCompSeg.RadiusEndAngle - 2 * System.Math.PI - oCompSeg.RadiusStartAngle
 				Else
-					If oCompSeg.RadSeg.EndAngle > 0 And oCompSeg.RadiusStartAngle < oCompSeg.RadiusEndAngle Or oCompSeg.RadSeg.EndAngle < 0 And oCompSeg.RadiusStartAngle > oCompSeg.RadiusEndAngle Then
-						oCompSeg.RadiusSweepAngle = oCompSeg.RadiusStartAngle - oCompSeg.RadiusEndAngle
+					If oCompSeg.RadSeg.EndAngle < 0 And oCompSeg.RadiusStartAngle < oCompSeg.RadiusEndAngle Then
+						oCompSeg.RadiusSweepAngle = -(2 * System.Math.PI - (oCompSeg.RadiusEndAngle - oCompSeg.RadiusStartAngle))
 					Else
 						oCompSeg.RadiusSweepAngle = 2 * System.Math.PI - (oCompSeg.RadiusStartAngle - oCompSeg.RadiusEndAngle)
 					End If
