@@ -438,10 +438,9 @@ Partial Public Class GP25
                         ' In the mirrored case the sweep is negative. Example: RadiusEndAngle 350°
                         ' and RadiusStartAngle 10° give 350° - 360° - 10° = -20°.
                         clsCompSegmentB.RadiusSweepAngle = clsCompSegmentB.RadiusEndAngle - (2 * PI) - clsCompSegmentB.RadiusStartAngle
-                    ElseIf clsCompSegmentB.RadSeg.EndAngle > 0 And clsCompSegmentB.RadiusStartAngle < clsCompSegmentB.RadiusEndAngle Or _
-                        clsCompSegmentB.RadSeg.EndAngle < 0 And clsCompSegmentB.RadiusStartAngle > clsCompSegmentB.RadiusEndAngle Then
+                    ElseIf clsCompSegmentB.RadSeg.EndAngle < 0 And clsCompSegmentB.RadiusStartAngle < clsCompSegmentB.RadiusEndAngle Then
 
-                        clsCompSegmentB.RadiusSweepAngle = clsCompSegmentB.RadiusStartAngle - clsCompSegmentB.RadiusEndAngle
+                        clsCompSegmentB.RadiusSweepAngle = -(2 * PI - (clsCompSegmentB.RadiusEndAngle - clsCompSegmentB.RadiusStartAngle))
                     Else
                         clsCompSegmentB.RadiusSweepAngle = 2 * PI - (clsCompSegmentB.RadiusStartAngle - clsCompSegmentB.RadiusEndAngle)
                     End If
