@@ -359,9 +359,8 @@ Partial Public Class GP5
                     ' 350° and RadiusStartAngle 10° give (350 - 360) - 10 = -20°.
                     CompSeg.RadiusSweepAngle = (CompSeg.RadiusEndAngle - 2 * System.Math.PI) - _
                     CompSeg.RadiusStartAngle
-                ElseIf (CompSeg.RadSeg.EndAngle > 0 And CompSeg.RadiusStartAngle < CompSeg.RadiusEndAngle) Or _
-                (CompSeg.RadSeg.EndAngle < 0 And CompSeg.RadiusStartAngle > CompSeg.RadiusEndAngle) Then
-                    CompSeg.RadiusSweepAngle = CompSeg.RadiusStartAngle - CompSeg.RadiusEndAngle
+                ElseIf CompSeg.RadSeg.EndAngle < 0 And CompSeg.RadiusStartAngle < CompSeg.RadiusEndAngle Then
+                    CompSeg.RadiusSweepAngle = -(2 * System.Math.PI - (CompSeg.RadiusEndAngle - CompSeg.RadiusStartAngle))
                     'this is the case where a negative arc passes across and end/start angle=0
                 Else
                     CompSeg.RadiusSweepAngle = 2 * System.Math.PI - (CompSeg.RadiusStartAngle - CompSeg.RadiusEndAngle)
