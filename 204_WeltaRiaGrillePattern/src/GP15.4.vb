@@ -290,6 +290,7 @@ Partial Public Class GP15
 
                     ' Same filtering for the lower rectangle, but there hub and outside
                     ' answers appear only for the clipped trapezoid.
+                    If Not IsNothing(oGlass.Questions("Lower Rectangle Specify Type")) Then
                     For Each answCurrent In oGlass.Questions("Lower Rectangle Specify Type").Answers
                         sBackname = answCurrent.BackendName
                         Select Case sBackname
@@ -309,6 +310,7 @@ Partial Public Class GP15
 
                         End Select
                     Next
+                    End If
 
                 Case WindowTypes.FanWithLower, WindowTypes.DiamondWithLower, WindowTypes.FanWithLowerStepped
                     ' Hub width sizing needs a hub, so it is offered only when at least one
