@@ -497,7 +497,7 @@ Partial Public Class GP12
                                 ' string length. Example with 2 places: 3.14159 becomes 3.142,
                                 ' then "3.14". Only values whose string form has a period are
                                 ' cut, so whole numbers pass through unchanged.
-                                oGlass.Questions("Vertical Specify " & nBarCounter).CurrentFloatValue = CSng(Mid(sRoundVert, 1, InStr(sRoundVert, ".") + CInt(JoineryI.RoundBarLocationsTolerance)))
+                                oGlass.Questions("Vertical Specify " & nBarCounter).CurrentFloatValue = CSng(Mid(sRoundVert, 1, If(InStr(sRoundVert, ".") > 0, InStr(sRoundVert, ".") + CInt(JoineryI.RoundBarLocationsTolerance), Len(sRoundVert))))
                             End If
                             fValueToAdjust += oGlass.Questions("Vertical Specify " & nBarCounter).CurrentFloatValue
                         ElseIf JoineryI.CustomSpecifyRounding = RoundEnum.RoundAllValues Then
@@ -597,7 +597,7 @@ Partial Public Class GP12
                             If InStr(CStr(oGlass.Questions("Horizontal Specify " & nBarCounter).CurrentFloatValue), ".") > 0 Then
                                 sRoundHoriz = CStr(CDbl(oGlass.Questions("Horizontal Specify " & nBarCounter).CurrentFloatValue))
                                 sRoundHoriz = CStr(Round(CSng(sRoundHoriz), CInt(JoineryI.RoundBarLocationsTolerance) + 1))
-                                oGlass.Questions("Horizontal Specify " & nBarCounter).CurrentFloatValue = CSng(Mid(sRoundHoriz, 1, InStr(sRoundHoriz, ".") + CInt(JoineryI.RoundBarLocationsTolerance)))
+                                oGlass.Questions("Horizontal Specify " & nBarCounter).CurrentFloatValue = CSng(Mid(sRoundHoriz, 1, If(InStr(sRoundHoriz, ".") > 0, InStr(sRoundHoriz, ".") + CInt(JoineryI.RoundBarLocationsTolerance), Len(sRoundHoriz))))
                             End If
                             fValueToAdjust += oGlass.Questions("Horizontal Specify " & nBarCounter).CurrentFloatValue
                         ElseIf JoineryI.CustomSpecifyRounding = RoundEnum.RoundAllValues Then

@@ -523,7 +523,7 @@ Partial Public Class GP5
                                     If InStr(oGlass.Questions(QuestionPrefix & "Vertical Specify " & i).CurrentFloatValue, ".") > 0 Then
                                         Newstr = CDbl(oGlass.Questions(QuestionPrefix & "Vertical Specify " & i).CurrentFloatValue)
                                         Newstr = Math.Round(CSng(Newstr), CInt(Tol) + 1)
-                                        oGlass.Questions(QuestionPrefix & "Vertical Specify " & i).CurrentFloatValue = CSng(Mid(Newstr, 1, InStr(Newstr, ".") + CInt(Tol)))
+                                        oGlass.Questions(QuestionPrefix & "Vertical Specify " & i).CurrentFloatValue = CSng(Mid(Newstr, 1, If(InStr(Newstr, ".") > 0, InStr(Newstr, ".") + CInt(Tol), Len(Newstr))))
                                     End If
                                     ' rCount sums only visible values, and only when one of the
                                     ' three rounding branches applies. With any other
@@ -625,7 +625,7 @@ Partial Public Class GP5
                                 If InStr(oGlass.Questions("Horizontal Specify " & i).CurrentFloatValue, ".") > 0 Then
                                     NewHstr = CDbl(oGlass.Questions("Horizontal Specify " & i).CurrentFloatValue)
                                     NewHstr = Math.Round(CSng(NewHstr), CInt(Tol) + 1)
-                                    oGlass.Questions("Horizontal Specify " & i).CurrentFloatValue = CSng(Mid(NewHstr, 1, InStr(NewHstr, ".") + CInt(Tol)))
+                                    oGlass.Questions("Horizontal Specify " & i).CurrentFloatValue = CSng(Mid(NewHstr, 1, If(InStr(NewHstr, ".") > 0, InStr(NewHstr, ".") + CInt(Tol), Len(NewHstr))))
                                 End If
                                 rCount = rCount + oGlass.Questions("Horizontal Specify " & i).CurrentFloatValue
                             ElseIf JoineryI.CustomSpecifyRounding = RoundEnum.RoundAllValues Then

@@ -691,7 +691,7 @@ Partial Public Class GP15
                                 If InStr((oGlass.Questions("Vertical Specify " & I).CurrentFloatValue), ".") > 0 Then
                                     tmpString = CStr(CDbl(oGlass.Questions("Vertical Specify " & I).CurrentFloatValue))
                                     tmpString = Math.Round(CSng(tmpString), CInt(JoineryItem.RoundBarLocationsTolerance) + 1)
-                                    oGlass.Questions("Vertical Specify " & I).CurrentFloatValue = (Mid(tmpString, 1, InStr(tmpString, ".") + CInt(JoineryItem.RoundBarLocationsTolerance)))
+                                    oGlass.Questions("Vertical Specify " & I).CurrentFloatValue = (Mid(tmpString, 1, If(InStr(tmpString, ".") > 0, InStr(tmpString, ".") + CInt(JoineryItem.RoundBarLocationsTolerance), Len(tmpString))))
                                 End If
                                 Minus += (oGlass.Questions("Vertical Specify " & I).CurrentFloatValue)
                             ElseIf JoineryItem.CustomSpecifyRounding = RoundEnum.RoundAllValues Then
@@ -909,7 +909,7 @@ Partial Public Class GP15
                                 If InStr((oGlass.Questions("Horizontal Specify " & I).CurrentFloatValue), ".") > 0 Then
                                     tmpString = CStr(CDbl(oGlass.Questions("Horizontal Specify " & I).CurrentFloatValue))
                                     tmpString = Math.Round(CSng(tmpString), CInt(JoineryItem.RoundBarLocationsTolerance) + 1)
-                                    oGlass.Questions("Horizontal Specify " & I).CurrentFloatValue = (Mid(tmpString, 1, InStr(tmpString, ".") + CInt(JoineryItem.RoundBarLocationsTolerance)))
+                                    oGlass.Questions("Horizontal Specify " & I).CurrentFloatValue = (Mid(tmpString, 1, If(InStr(tmpString, ".") > 0, InStr(tmpString, ".") + CInt(JoineryItem.RoundBarLocationsTolerance), Len(tmpString))))
                                 End If
                                 Minus += oGlass.Questions("Horizontal Specify " & I).CurrentFloatValue
                             ElseIf JoineryItem.CustomSpecifyRounding = RoundEnum.RoundAllValues Then
