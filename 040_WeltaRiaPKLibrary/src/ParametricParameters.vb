@@ -307,10 +307,11 @@ Public Class ParametricParameter
 
             oValue = value
 
-            ' value must not be Nothing, since GetType is called on it. Only exact String and
-            ' Single are recognised. Assigning a Double such as 2.5 stores it but marks it
-            ' Unknown, so FloatValue then returns -1.
-            If value.GetType Is GetType(String) Then
+            ' Only exact String and Single are recognised. Assigning a Double such as 2.5, or
+            ' Nothing, stores it but marks it Unknown, so FloatValue then returns -1.
+            If value Is Nothing Then
+                oValueType = ValueTypes.Unknown
+            ElseIf value.GetType Is GetType(String) Then
                 oValueType = ValueTypes.StringValue
             ElseIf value.GetType Is GetType(Single) Then
                 oValueType = ValueTypes.FloatValue
