@@ -595,7 +595,7 @@ Partial Public Class WindowDrawing
 
         ' If the arc passes pi, the left edge is a full radius out. Otherwise the endpoint nearest
         ' pi sets it: radius 10 with the nearest end 60 degrees from pi gives CenterX - 5.
-        If StartAngle <= Math.PI And EndAngle >= Math.PI Then
+        If (StartAngle <= Math.PI And EndAngle >= Math.PI) Or (EndAngle < StartAngle And (StartAngle <= Math.PI Or EndAngle >= Math.PI)) Then
             XLeft = CenterX - Radius
         Else
             OAPos1 = Math.Abs(Math.PI - StartAngle)
@@ -608,7 +608,7 @@ Partial Public Class WindowDrawing
             XLeft = CenterX - (Radius * Math.Cos(OARelVal))
         End If
 
-        If StartAngle >= EndAngle And EndAngle <= (Math.PI / 2) Then
+        If StartAngle >= EndAngle Then
             XRight = CenterX + Radius
         Else
             If StartAngle > Math.PI Then
@@ -629,7 +629,7 @@ Partial Public Class WindowDrawing
             XRight = CenterX + (Radius * Math.Cos(OARelVal))
         End If
 
-        If StartAngle <= (Math.PI * 3 / 2) And (EndAngle > (Math.PI * 3 / 2) Or EndAngle < StartAngle) Then
+        If (StartAngle <= (Math.PI * 3 / 2) And (EndAngle > (Math.PI * 3 / 2) Or EndAngle < StartAngle)) Or (EndAngle < StartAngle And EndAngle >= (Math.PI * 3 / 2)) Then
             YTop = CenterY - Radius
         Else
             If StartAngle < (Math.PI / 2) Then
