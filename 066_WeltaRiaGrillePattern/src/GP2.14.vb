@@ -313,11 +313,9 @@ Partial Public Class GP2
                     ' Same wrap with the roles swapped, giving a negative sweep. End 355 and start
                     ' 5 degrees give -10 degrees.
                     CompSeg.RadiusSweepAngle = CompSeg.RadiusEndAngle - 2 * PI - CompSeg.RadiusStartAngle
-                ElseIf ((CompSeg.RadSeg.EndAngle > 0) And _
-                        (CompSeg.RadiusStartAngle < CompSeg.RadiusEndAngle)) Or _
-                       ((CompSeg.RadSeg.EndAngle < 0) And _
-                        (CompSeg.RadiusStartAngle > CompSeg.RadiusEndAngle)) Then
-                    CompSeg.RadiusSweepAngle = CompSeg.RadiusStartAngle - CompSeg.RadiusEndAngle
+                ElseIf (CompSeg.RadSeg.EndAngle < 0) And _
+                       (CompSeg.RadiusStartAngle < CompSeg.RadiusEndAngle) Then
+                    CompSeg.RadiusSweepAngle = -(2 * PI - (CompSeg.RadiusEndAngle - CompSeg.RadiusStartAngle))
                 Else
                     CompSeg.RadiusSweepAngle = 2 * PI - (CompSeg.RadiusStartAngle - CompSeg.RadiusEndAngle)
                 End If
