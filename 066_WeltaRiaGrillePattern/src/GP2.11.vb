@@ -737,7 +737,7 @@ Partial Public Class GP2
         QuestionNames = Split("Grille Division Type,Number Wide,Number High,Horizontal Bars,Vertical Bars", ",")
         EmptyNames = Split("", ",")
         If Len(GlassDescription) > 0 Then
-            GlassDescription.Trim()
+            GlassDescription = GlassDescription.Trim()
             ' The trailing space separates the label from the question name, as in "Lower Number
             ' Wide".
             GlassDescription = GlassDescription + " "
