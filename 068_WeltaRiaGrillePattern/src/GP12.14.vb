@@ -421,11 +421,10 @@ Partial Public Class GP12 : Inherits clsGrillePattern
                                     ' Polygon Post Back Side
                                     [CType] = CSettings.PolyTrapSSide
                                 End If
-                                ' And binds tighter than Or in Visual Basic, so this reads: Seg1
-                                ' radial Or (Seg2 radial And angle within 1/32 of PI). A radial
-                                ' Seg1 therefore forces Miter at any angle above PI/2, replacing
+                                ' The radial tests are grouped, so this reads: Seg1 or Seg2 radial,
+                                ' and the angle within 1/32 of PI. Other radial joints above PI/2 keep
                                 ' the RadExtEyeSide value just chosen.
-                                If oCompSeg1.Seg.SegmentType = SegmentTypes.RadialSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadialSegment And angle + 1 / 32 > PI And angle - 1 / 32 < PI Then
+                                If (oCompSeg1.Seg.SegmentType = SegmentTypes.RadialSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadialSegment) And angle + 1 / 32 > PI And angle - 1 / 32 < PI Then
                                     [CType] = ConstructionType.Miter
                                     Dim Side As Single
                                     ' Side falls back to SideO+SideT when the Left or Right pair
