@@ -1154,10 +1154,9 @@ Public Class StileRailDoor
                                 Else
                                     CT = CSettings.PolyTrapSSide
                                 End If
-                                ' And binds tighter than Or, so a radius oCompSeg1 takes this
-                                ' branch at any angle. The near-π test applies only when oCompSeg2
-                                ' is the radius.
-                                If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius And Angle + 1 / 32 > PI And Angle - 1 / 32 < PI Then 'Check if arc connection is 9 or 3
+                                ' The radius tests are grouped, so this branch takes a joint where
+                                ' either segment is the radius and the angle is within 1/32 of π.
+                                If (oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius) And Angle + 1 / 32 > PI And Angle - 1 / 32 < PI Then 'Check if arc connection is 9 or 3
                                     CT = ConstructionType.Miter
                                     Settings(0) = CSettings.HeadO + CSettings.HeadT
                                     Settings(1) = CSettings.HeadO + CSettings.HeadT

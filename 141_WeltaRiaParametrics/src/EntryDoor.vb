@@ -2128,7 +2128,7 @@ Public Class EntryDoor
                                 Else
                                     tfcoc = CSettings.PolyTrapSSide
                                 End If
-                                If oCompSeg1.Seg.SegmentType = 1 Or oCompSeg2.Seg.SegmentType = 1 And tAngle + 0.03125 > Math.PI And tAngle - 0.03125 < Math.PI Then
+                                If (oCompSeg1.Seg.SegmentType = 1 Or oCompSeg2.Seg.SegmentType = 1) And tAngle + 0.03125 > Math.PI And tAngle - 0.03125 < Math.PI Then
                                     tfcoc = ConstructionType.Miter
                                     oPntHld(0) = CSettings.HeadO + CSettings.HeadT
                                     oPntHld(1) = CSettings.HeadO + CSettings.HeadT
