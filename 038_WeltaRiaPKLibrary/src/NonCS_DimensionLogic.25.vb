@@ -203,10 +203,10 @@ Partial Public Class NonCS_DimensionLogic
 
         FilterDimensionsByShape(SourceSubUnit.Dimensions, lShape, True, True)
         Dim lDimWorkflowSettings As DimensionWorkflowSettingsTS = DimensionWorkflowSettingsTS.GetSettings(SourceWindow)
-        ' With no measuring workflow, nothing past shape filtering applies, including the
-        ' split-door step at the end.
-        If lDimWorkflowSettings.CurrentWorkFlow <> DimensionWorkflowSettingsTS.WorkflowTypes.None Then
-            Dim lTipToTipTypeDimension As Dimension = If(SourceWindowset IsNot Nothing, SourceWindowset.Dimensions("TipToTip Measurement Type"), Nothing)
+        ' With no measuring workflow or no window set, nothing past shape filtering applies,
+        ' including the split-door step at the end.
+        If lDimWorkflowSettings.CurrentWorkFlow <> DimensionWorkflowSettingsTS.WorkflowTypes.None AndAlso SourceWindowset IsNot Nothing Then
+            Dim lTipToTipTypeDimension As Dimension = SourceWindowset.Dimensions("TipToTip Measurement Type")
             If lTipToTipTypeDimension IsNot Nothing _
                     AndAlso lTipToTipTypeDimension.CurrentAnswer IsNot Nothing Then
 
@@ -275,7 +275,7 @@ Partial Public Class NonCS_DimensionLogic
 
             'added also into SOQDimensionLogic
             'REX-16210 - 5.0 - TRQ dimension matrix update new dimension - Split Door SL
-            If SourceWindowset IsNot Nothing Then DimensionWF_SplitDoorSLDimension(SourceWindowset, SourceSubUnit, MeasurementTypes.WindowWidth)
+            DimensionWF_SplitDoorSLDimension(SourceWindowset, SourceSubUnit, MeasurementTypes.WindowWidth)
             '_____________________________________________________________________________
         End If
     End Sub
