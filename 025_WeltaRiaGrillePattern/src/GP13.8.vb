@@ -70,6 +70,11 @@ Partial Public Class GP13
         'Bring Horizontal Bars Through
         oprevBarsNum = GetPreviousHorizontalGrilleBars(oglass)
         iAllowablePrevHorizNum = oprevBarsNum.Count
+        ' Number High that bringing these bars through selects. Outside Venetian and custom arches,
+        ' daylight counts are one more than the bars brought through. For example, 2 previous bars
+        ' select Number High answer "3".
+        Dim iExpectedHigh As Integer = iAllowablePrevHorizNum
+        If JoineryI.WideHighReference = WideHighReference.Daylight_Opening AndAlso oglass.GlassShape <> WindowTypes.Venetian_Picture AndAlso oglass.GlassShape <> WindowTypes.Custom_Arch_Picture Then iExpectedHigh = iAllowablePrevHorizNum + 1
 
         '*** Bring Horizontal Bars Through
 
@@ -91,8 +96,6 @@ Partial Public Class GP13
             If bMustMatchHorizontal Then
                 ' When matching is required, Yes is hidden unless Number High equals the count that
                 ' bringing the previous horizontal bars through would select.
-                Dim iExpectedHigh As Integer = iAllowablePrevHorizNum
-                If JoineryI.WideHighReference = WideHighReference.Daylight_Opening AndAlso oglass.GlassShape <> WindowTypes.Venetian_Picture AndAlso oglass.GlassShape <> WindowTypes.Custom_Arch_Picture Then iExpectedHigh = iAllowablePrevHorizNum + 1
                 If oglass.Questions("Number High").CurrentFloatValue <> iExpectedHigh Then
                     oquestion.Answers("Yes").Visible = False
                     If oquestion.CurrentStringValue = "Yes" Then
@@ -108,27 +111,8 @@ Partial Public Class GP13
         If oquestion.CurrentStringValue = "Yes" Then
             If bDaylightChangeable Then
                 oquestionNum = oglass.Questions("Number High")
-
-
-                If JoineryI.WideHighReference = WideHighReference.Daylight_Opening Then
-                    Select Case oglass.GlassShape
-                        Case WindowTypes.Venetian_Picture
-                            ' The answer is looked up by its text, so an answer keyed by this
-                            ' count must exist.
-                            oquestionNum.CurrentAnswer = oquestionNum.Answers(CStr(iAllowablePrevHorizNum))
-                        Case WindowTypes.Custom_Arch_Picture
-                            oquestionNum.CurrentAnswer = oquestionNum.Answers(CStr(iAllowablePrevHorizNum))
-                        Case Else
-                            ' Outside Venetian and custom arches, daylight counts are one more
-                            ' than the bars brought through. For example, 2 previous bars select
-                            ' Number High answer "3".
-                            oquestionNum.CurrentAnswer = oquestionNum.Answers(CStr(iAllowablePrevHorizNum + 1))
-
-                    End Select
-
-                Else
-                    oquestionNum.CurrentAnswer = oquestionNum.Answers(CStr(iAllowablePrevHorizNum))
-                End If
+                ' The answer is looked up by its text, so an answer keyed by this count must exist.
+                oquestionNum.CurrentAnswer = oquestionNum.Answers(CStr(iExpectedHigh))
                 ' The count is locked while bars are brought through, so it cannot drift from the
                 ' previous pane.
                 oquestionNum.Locked = True
