@@ -102,7 +102,6 @@ Partial Public Class GP25
             Case WindowTypes.Parallelogram, WindowTypes.QuarterRound
                 ' If the master glass is quarter round or parallels then you cannot have any radlites at all
                 checkCount = 0
-                blnSkipSectionB = False
             Case Else
                 If checkCount > 0 Then
                     ' Force the section B radlite counting code to execute
