@@ -36,10 +36,6 @@ namespace ZALDETIA.AutoloaderLib
             ArrayList fileRecord = new ArrayList();
             string fileName = "unassigned";
             string fileVersion = "none";
-            int filesize = 0;
-            int chunkNumber = 0;
-            long? chunkSize = null;
-            ZipTypes zipType = ZipTypes.Zip;
 
             XmlTextReader remoteTextReader = new XmlTextReader(remoteManifest.ManifestFile, XmlNodeType.Document, null);
             remoteTextReader.XmlResolver = null;
@@ -80,10 +76,10 @@ namespace ZALDETIA.AutoloaderLib
                         if (remoteTextReader.MoveToAttribute("version"))
                             fileVersion = remoteTextReader.Value;
 
-                        filesize = 0;
-                        chunkNumber = 0;
-                        chunkSize = null;
-                        zipType = ZipTypes.Zip;
+                        int filesize = 0;
+                        int chunkNumber = 0;
+                        long? chunkSize = null;
+                        ZipTypes zipType = ZipTypes.Zip;
 
                         if (remoteTextReader.MoveToAttribute("filesize"))
                             filesize = int.Parse(remoteTextReader.Value);
