@@ -4,11 +4,8 @@ using System.Reflection;
 using System.Windows.Forms;
 using Moq;
 using Xunit;
-using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.IDataAccess;
 
 namespace Suite.Tests
@@ -21,11 +18,6 @@ namespace Suite.Tests
         public void ASpaceTypedInsideMaxRecordsIsRefusedAndTheSearchRuns()
         {
             string dir = Path.Combine(Path.GetTempPath(), "rk-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(dir);
-            new Encryption().Encrypt("<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:1/\"/></CONFIGURATION>", Path.Combine(dir, "Paradigm.config.enc"));
-            File.WriteAllText(Path.Combine(dir, "paradigmIP.config"), "<CONFIGURATION/>");
-            var app = new clsApplicationObject(new ApplicationObjectCreationParams
-                { AppPath = dir, AppConfig = new clsApplicationConfiguration(dir), SkipLocalDataAccessInitialization = true });
             var data = new Mock<ARemoteDataAccessSQL>();
             data.Setup(d => d.GetLimitedUserList()).Returns(new GuidNameList());
             data.Setup(d => d.GetLimitedMachineList()).Returns(new GuidNameList());
@@ -33,18 +25,17 @@ namespace Suite.Tests
             data.Setup(d => d.GetRemotingMessageLogForDisplay(It.IsAny<AuditRemotingMessageLogSearch>()))
                 .Callback<AuditRemotingMessageLogSearch>(s => asked = s)
                 .Returns(new AuditRemotingMessageLogDisplayList());
-            app.RemoteDataAccessSQL = data.Object;
-            using (var form = new WeltaRia.RemotingAuditLog(null, app))
+            using (var form = new WeltaRia.RemotingAuditLog(null, ServerLogsTests.App(dir, data.Object)))
             {
                 form.Show();
-                var box = (TextBox)typeof(WeltaRia.RemotingAuditLog).GetField("textMaxRecords", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+                var box = ServerLogsTests.Field<TextBox>(form, "textMaxRecords");
                 box.Text = "100";
                 box.SelectionStart = 1;
                 var key = new KeyPressEventArgs(' ');
                 typeof(WeltaRia.RemotingAuditLog).GetMethod("KeyPressedInt", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { box, key });
                 if (!key.Handled)
                     box.SelectedText = " "; // what the box does with a key the handler lets through
-                typeof(WeltaRia.RemotingAuditLog).GetMethod("butSearch_Click", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { null, EventArgs.Empty });
+                ServerLogsTests.Call(form, "butSearch_Click");
             }
             Assert.Equal(100, asked.MaxRecords);
             Directory.Delete(dir, true);

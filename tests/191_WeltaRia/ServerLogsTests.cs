@@ -17,7 +17,7 @@ namespace Suite.Tests
 {
     public class ServerLogsTests
     {
-        private static clsApplicationObject App(string dir, ARemoteDataAccessSQL data)
+        internal static clsApplicationObject App(string dir, ARemoteDataAccessSQL data)
         {
             Directory.CreateDirectory(dir);
             new Encryption().Encrypt("<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:1/\"/></CONFIGURATION>", Path.Combine(dir, "Paradigm.config.enc"));
@@ -28,8 +28,8 @@ namespace Suite.Tests
             return app;
         }
 
-        private static T Field<T>(object form, string name) => (T)form.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
-        private static void Call(object form, string name) => form.GetType().GetMethod(name, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { null, EventArgs.Empty });
+        internal static T Field<T>(object form, string name) => (T)form.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+        internal static void Call(object form, string name) => form.GetType().GetMethod(name, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { null, EventArgs.Empty });
 
         // The hash code log: a quote number lists its lines, a line lists its hash code audit records, and the diff of
         // two records' XML marks what only the first and only the second holds.
