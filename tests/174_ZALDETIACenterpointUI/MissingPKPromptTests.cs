@@ -7,8 +7,6 @@ using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CenterpointUI;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Security;
-using ZALDETIA.User;
 
 namespace Suite.Tests
 {
@@ -19,16 +17,9 @@ namespace Suite.Tests
         public void AClickBesideTheButtonsDoesNotOpenTheQuote()
         {
             string dir = Path.Combine(Path.GetTempPath(), "mpk-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(dir);
             try
             {
-                new Encryption().Encrypt("<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:1/\"/></CONFIGURATION>", Path.Combine(dir, "Paradigm.config.enc"));
-                File.WriteAllText(Path.Combine(dir, "paradigmIP.config"), "<CONFIGURATION/>");
-                var app = new clsApplicationObject(new ApplicationObjectCreationParams
-                {
-                    AppPath = dir, AppConfig = new clsApplicationConfiguration(dir), SkipLocalDataAccessInitialization = true,
-                    User = new clsUser { UserID = Guid.NewGuid(), UserName = "ann" }
-                });
+                clsApplicationObject app = ReportingAndNotesTests.App(dir);
                 app.TranslationConfig = new TranslationConfiguration(Application.CurrentCulture.Name);   // as the start sets it
                 using (var prompt = new MissingPKPrompt(null, 2, false, true, true, app))
                 {

@@ -25,7 +25,7 @@ namespace Suite.Tests
 {
     public class ReportingAndNotesTests
     {
-        private static clsApplicationObject App(string dir)
+        internal static clsApplicationObject App(string dir)
         {
             Directory.CreateDirectory(dir);
             new Encryption().Encrypt("<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:1/\"/></CONFIGURATION>", Path.Combine(dir, "Paradigm.config.enc"));
