@@ -1,5 +1,3 @@
-using System.Collections;
-using DorroTo.RenderControl.Primes;
 using ZALDETIA.ObrazoShapeIdentifier;
 using Xunit;
 
@@ -11,12 +9,7 @@ namespace Suite.Tests
         [Fact]
         public void IsoscelesTriangleGetsItsBaseAndHeight()
         {
-            DrawRegion region = new DrawRegion();
-            region.AddLine(0, 0, 15, 20);
-            region.AddLine(15, 20, 30, 0);
-            region.AddLine(30, 0, 0, 0);
-
-            clsObrazoShape shape = new clsObrazoShapeConverter().IdentifyShape(new ArrayList { region });
+            clsObrazoShape shape = new clsObrazoShapeConverter().IdentifyShape(ShapeIdentifierTests.Outline(0, 0, 15, 20, 30, 0));
 
             Assert.Equal(EObrazoShapes.IsoscelesTriangle, shape.ObrazoShape);
             Assert.Equal(7, shape.ShapeNumber);

@@ -7,7 +7,7 @@ namespace Suite.Tests
 {
     public class ShapeIdentifierTests
     {
-        private static ArrayList Outline(params float[] corners)
+        internal static ArrayList Outline(params float[] corners)
         {
             DrawRegion region = new DrawRegion();
             for (int i = 0; i < corners.Length; i += 2)
