@@ -1860,12 +1860,7 @@ namespace ZALDETIA.ManualLineConfigurator.UI
 				{
 					// Only the children and deeper levels are examined. oLI's own PO line is not
 					// checked.
-					if(cli.POLineItem.BookDate != DateTime.MinValue)
-					{
-						bReturn = true;
-						break;
-					}
-					else if(LineItemWasBooked(cli))
+					if(cli.POLineItem.BookDate != DateTime.MinValue || LineItemWasBooked(cli))
 					{
 						bReturn = true;
 						break;
