@@ -1,7 +1,6 @@
 using System;
 using System.Collections;
-using System.Data.SQLite;
-using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using Moq;
@@ -20,37 +19,12 @@ namespace Suite.Tests
     {
         private static void WithStainedGlass(string[] sql, AStainedGlass design, Action test)
         {
-            string folder = Path.Combine(Path.GetTempPath(), "weltaria-sgparts-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(folder);
-            string path = Path.Combine(folder, "ParadigmPlus.db3");
-            using (var conn = new SQLiteConnection("Data Source=" + path))
-            {
-                conn.Open();
-                new SQLiteCommand("CREATE TABLE SG_Dimension (ID int, Dimension text, DimensionValue text)", conn).ExecuteNonQuery();
-                new SQLiteCommand("CREATE TABLE SG_Backer (Width text, Name text, PartNumber text, Description text, Type text)", conn).ExecuteNonQuery();
-                foreach (string statement in sql)
-                    new SQLiteCommand(statement, conn).ExecuteNonQuery();
-            }
-            var da = new LocalDataAccess();
-            try
-            {
-                da.WorkingPath = folder;
-                da.Initialize(path, null, null, null, null, null, null, null, PKDataMethods.DBDriven, new ParadigmPlusAppConfig((string)null), 1,
-                    new Hashtable(), DateTime.Today, DateTime.Today, false, null, null, 1, ManufacturerMeasurementTypes.Imperial,
-                    ManufacturerMeasurementTypes.Imperial, "", null, null, null, null, null, null, DateTime.Today, null, null, null, WebConfiguratorContext.None);
-                SGHelper.Clear();
-                SGHelper.oDA = da;
-                SGHelper.oSG = design;
-                test();
-            }
-            finally
-            {
-                SGHelper.Clear();
-                SGHelper.oSG = null;
-                da.Dispose();
-                SQLiteConnection.ClearAllPools();
-                Directory.Delete(folder, true);
-            }
+            StainedGlassTests.WithStainedGlassData(
+                new[] { "CREATE TABLE SG_Backer (Width text, Name text, PartNumber text, Description text, Type text)" }.Concat(sql).ToArray(), () =>
+                {
+                    SGHelper.oSG = design;
+                    test();
+                });
         }
 
         private static Mock<AStainedGlass> Design()

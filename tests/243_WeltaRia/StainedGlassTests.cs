@@ -16,7 +16,7 @@ namespace Suite.Tests
         /// The stained glass configurator's data: a product database whose SG_Dimension table names the display unit of each
         /// kind of part, opened through LocalDataAccess as the configurator opens it.
         /// </summary>
-        private static void WithStainedGlassData(string[] sql, Action test)
+        internal static void WithStainedGlassData(string[] sql, Action test)
         {
             string folder = Path.Combine(Path.GetTempPath(), "weltaria-sg-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(folder);
