@@ -62,6 +62,7 @@ Partial Public Class GP2
         Dim oSideQuestion As Question
 
         'First find out if the pattern is a mulitple question set pattern and validate glass count
+        JoineryI = GetPatternJoineryType(oglass)
         GetDOWidth(oglass, window, dMoveX, dglYdist, JoineryI)
         GetDOHeight(oglass, window, dMoveY, dglXdist, JoineryI)
         blnSameGls = True
