@@ -137,6 +137,7 @@ Partial Public Class GP2
          If (HorzCount = 0) AndAlso Not IsNothing(oGlass.Questions("Horizontal Bars").Answers("Top & Bottom")) Then
             oGlass.Questions("Horizontal Bars").Answers("Top & Bottom").Visible = False
             Me.ValidateCurrentAnswer(oGlass.Questions("Horizontal Bars"))
+            LoopAnswer = oGlass.Questions("Horizontal Bars").CurrentStringValue
             HorzCount = HorzMax
          End If
 
