@@ -383,7 +383,9 @@ Partial Public Class GP2
 
         Select Case JoineryI.PatternType
             Case PatternTypes.Ladder
-                g.Questions("Grille Bar Spacing").CurrentFloatValue = JoineryI.StandardBarToBarSpacing
+                For Each g In glass
+                    g.Questions("Grille Bar Spacing").CurrentFloatValue = JoineryI.StandardBarToBarSpacing
+                Next
             ' For DblPrairie, the bar-to-bar spacing overwrites the Grille Bar Spacing set above
             ' on every glass.
             Case PatternTypes.DblPrairie
@@ -423,6 +425,7 @@ Partial Public Class GP2
                 ' "Typical" when that answer is visible and some backend name contains "Typical",
                 ' and "Custom" otherwise.
                 If question.Locked Then
+                    bFoundTypicalAnswer = False
                     If question.Answers("Typical").Visible Then
                         For Each answer In question.Answers
                             If InStr(answer.BackendName, "Typical") > 0 Then
