@@ -107,7 +107,7 @@ Partial Public Class GP2
             If Not OutSegs Is Nothing And Not ISegs Is Nothing Then
                 ' Skips the edge, rather than indexing past the end, when the second offset
                 ' produced fewer entries than OutSegs.
-                If ISegs.Length > UBound(OutSegs) And OutSegs.Length > UBound(OutSegs) Then
+                If ISegs.Length > strBar And OutSegs.Length > strBar Then
 
                     oDR = New DrawRegion(oFill)
 
