@@ -548,11 +548,11 @@ Partial Public Class GP2
                 'determine if the division type is valid based on if there is a valid divider for it
                 ValidHorz = False
 
-                ' Visibility of the horizontal bring-through question is read from the first pane.
-                ' The vertical test below reads it from this pane.
+                ' Visibility of the horizontal bring-through question is read from this pane, as
+                ' in the vertical test below.
                 If Not IsNothing(NewGlass.Questions("Bring Horizontal Bars Through")) _
                 AndAlso (NewGlass.Questions("Bring Horizontal Bars Through").CurrentStringValue = "Yes" _
-                And glass(0).Questions("Bring Horizontal Bars Through").Visible) Then
+                And NewGlass.Questions("Bring Horizontal Bars Through").Visible) Then
                     ValidHorz = True
                 End If
 
@@ -1354,7 +1354,7 @@ Partial Public Class GP2
                                                                 tempgrillebar4 = GetLineGrilleBar(NewGlass.DOStartX + NewGlass.DOWidth - BarW, HalfSupportY + BarW, 0, Grilleapp.BarThickness, False, RightRefBar,
                                                                                                   NewGlass, CutLengthGlass, internalCutLengthGlass, JoineryI)
                                                                 tempgrillebar4.GrilleBarType = GrilleBarTypes.Support
-                                                                tempgrillebar4.StartTouch = True
+                                                                tempgrillebar4.EndTouch = True
                                                                 ' Supports with no segments are not added to
                                                                 ' sillslist. Vertical bars can then only be bounded
                                                                 ' by a support that actually drew.
@@ -1739,11 +1739,11 @@ Partial Public Class GP2
 
                     Select Case LitePattern
                         Case FLWType.LitePattern12
-                            ' Lite pattern 12 uses a band widened by a third of the glass height
+                            ' Lite pattern 12 uses a band narrowed by a third of the glass height
                             ' at each end. Heights outside that band are also reset to the middle.
                             If FrankBarDOHeight < NewGlass.DOStartY + NewGlass.Height / 3 - window.StartY Then
                                 FrankBarDOHeight = FrankBarY
-                            ElseIf FrankBarDOHeight > NewGlass.DOStartY + NewGlass.DOHeight + NewGlass.Height / 3 - window.StartY Then
+                            ElseIf FrankBarDOHeight > NewGlass.DOStartY + NewGlass.DOHeight - NewGlass.Height / 3 - window.StartY Then
                                 FrankBarDOHeight = FrankBarY
                             End If
                     End Select
@@ -1952,7 +1952,7 @@ Partial Public Class GP2
 
                                         'Get the curved portion to attach to
                                         For Each gb As GrilleBar In GrillesBars
-                                            If gb.GrilleBarType = GrilleBarTypes.Curved AndAlso gb.CenterX - TRadSegment.CenterX <= 0.03125 AndAlso gb.CenterY - TRadSegment.CenterY <= 0.03125 Then
+                                            If gb.GrilleBarType = GrilleBarTypes.Curved AndAlso Math.Abs(gb.CenterX - TRadSegment.CenterX) <= 0.03125 AndAlso Math.Abs(gb.CenterY - TRadSegment.CenterY) <= 0.03125 Then
                                                 CurvedBar = gb
                                             End If
                                         Next
