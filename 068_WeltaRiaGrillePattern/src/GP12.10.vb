@@ -272,7 +272,7 @@ Partial Public Class GP12
         ValidateGAIandGlass(GoodToSet)
 
         For i = 0 To glass.Count - 1
-            Dim GD As Question = glass(i).Questions("Grille Division Type"), A As Answer, AnyMatch As Boolean
+            Dim GD As Question = glass(i).Questions("Grille Division Type"), A As Answer, AnyMatch As Boolean = False
             If GoodToSet(i) Then
                 If GD.Locked Then
                     'Reset the standard for each lite. If grille division is being changed for a particular door, it matters. 
