@@ -494,13 +494,14 @@ Partial Public Class GP12
                         qTemp = oGlass.Questions("Pattern Configuration")
                         Select Case qTemp.CurrentStringValue 'checks the self assembly type
 
-                            Case Is = "Closed Hub", "Solid Hub", "Split Hub"
+                            Case Is = "Closed Hub", "Solid Hub"
                                 nRadiusBars = nRadiusBars + (NumSpokes + 1)
 
                             Case Is = "Open Hub"
                                 nRadiusBars = nRadiusBars + 1
                             Case Is = "Split Hub"
-                                nRadiusBars = nRadiusBars + 2
+                                ' 4 for this shape, as in the question-based overload.
+                                nRadiusBars = nRadiusBars + 4
 
                         End Select
 
@@ -565,13 +566,13 @@ Partial Public Class GP12
                         NumberOfRadiusLites = nRadiusBars
                 End Select
 
-            ' Width was raised by one above for a bar-count reference, so it ends at the input
-            ' value while height ends one lower. With an at-side reference, 3 by 4 gives 3 * 3 =
-            ' 9.
+            ' Width was raised by one above for a bar-count reference, so it is lowered by two
+            ' here and ends one lower, like height. With an at-side reference, 3 by 4 gives 2 * 3
+            ' = 6.
             Case WindowTypes.RectangleCasing
 
                 If JoineryI.WideHighReference = WideHighReference.Number_Of_Bars Then
-                    NumWide = NumWide - 1
+                    NumWide = NumWide - 2
                     NumHigh = NumHigh - 1
                 End If
                 NumberOfLites = NumWide * NumHigh
