@@ -95,6 +95,7 @@ Partial Public Class GP12
                 ' for them. Panes that match none of the four tests also get the
                 ' Lower/Center/Upper names.
                 Dim IsHoriz As Boolean
+                Dim IsRevHoriz As Boolean = False
                 IsHoriz = False
                 'Figure out if there are 3 horiz or 3 vertical glasses
                 If (FullGlassList(0).DOStartY + (FullGlassList(0).DOHeight / 2)) < (FullGlassList(1).DOStartY) Then
@@ -107,21 +108,22 @@ Partial Public Class GP12
                     ElseIf (FullGlassList(1).DOStartX + (FullGlassList(1).DOWidth / 2)) < (FullGlassList(0).DOStartX) Then
                         ' Right/Center/Left Glasses
                         IsHoriz = True
+                        IsRevHoriz = True
                     End If
                 End If
 
-                ' In both horizontal orders index 0 is named Left. The geometry only picks which
-                ' name set applies.
+                ' In the horizontal case index 0 is named Left, or Right when the list runs right
+                ' to left. The geometry picks which name set applies.
                 If IsHoriz Then
                     If GlassCompare(oglass, FullGlassList(0)) Then
-                        strGlassDescription = "Left"
+                        strGlassDescription = IIf(IsRevHoriz, "Right", "Left")
                     ElseIf GlassCompare(oglass, FullGlassList(1)) Then
                         strGlassDescription = "Center"
                     ElseIf GlassCompare(oglass, FullGlassList(2)) Then
-                        strGlassDescription = "Right"
+                        strGlassDescription = IIf(IsRevHoriz, "Left", "Right")
                     End If
                 Else
-                    ' Likewise index 0 is Lower and index 2 is Upper, and the code does not check
+                    ' Here index 0 is Lower and index 2 is Upper, and the code does not check
                     ' which pane is higher.
                     If GlassCompare(oglass, FullGlassList(0)) Then
                         strGlassDescription = "Lower"
