@@ -523,7 +523,9 @@ Partial Public Class GP12
                     For lVS = 0 To UBound(VBool, 1)
                         oGlass.Questions("Vertical Changed " & CStr(lVS + 1)).CurrentStringValue = "False"
                     Next
-                    Call ValidateSpecifyOptions(oGlass, oChangedQ, oPrevChangedQ)
+                    ' The changed division stays fixed, except where it and its mirror are all
+                    ' the divisions, which would flag them all again.
+                    Call ValidateSpecifyOptions(oGlass, If(bCSTB And lVSmax = 2, Nothing, oChangedQ), oPrevChangedQ)
                     Exit Sub
                 End If
 
