@@ -50,7 +50,7 @@ Partial Public Class GP12
         Next
 
         For i = 1 To NumAddWide
-            If (i = 1) And NumAddWide >= 3 Or i = NumAddWide Then
+            If (i = 1 Or i = NumAddWide) And NumAddWide >= 3 Then
                 grilleq = oglass.Questions("Horizontal Specify " & i)
                 If Not IsNothing(grilleq) Then grilleq.CurrentFloatValue = bordersize
                 grilleq = oglass.Questions("Horizontal Changed " & i)
