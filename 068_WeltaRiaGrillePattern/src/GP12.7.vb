@@ -153,7 +153,7 @@ Partial Public Class GP12
 				dblLeast = 2
 		End Select
 
-		If JoineryI.WideHighReference = WideHighReference.Number_Of_Bars Then
+		If JoineryI.WideHighReference = WideHighReference.Number_Of_Bars And oglass.GlassShape = WindowTypes.Pentagonal Then
 			dblLeast -= 1
 		End If
 
