@@ -123,7 +123,7 @@ Partial Public Class GP12
             'to determine the number of horizontal bars
             If oQHighVisible Then
                 Dim oGBar As GrilleBar
-                Select Case oGlass.GlassShape
+                Select Case GlassShape
                     Case WindowTypes.Rectangle
                         oNumQ = oGlass.Questions("Number High")
                         Select Case JoineryI.HorizontalDivisionReference
@@ -351,7 +351,7 @@ Partial Public Class GP12
                     ' i.e number of hub = number of radius bar +1
                     Select Case oGlass.Questions("Pattern Configuration").CurrentStringValue
                         Case "Closed Hub", "Solid Hub", "Split Hub"
-                            Select Case oGlass.GlassShape
+                            Select Case GlassShape
                                 Case WindowTypes.HalfCircle
                                     ' CInt rounds halves to even, so 7 vertical bars give 7 / 2 -
                                     ' 1 = 2.5, which becomes 2, and 8 give 3. For shapes other
