@@ -307,13 +307,13 @@ Partial Public Class GP12
                             ' zero and no match bar is added further down.
                             If NOHighbars < 1 Then CanDrawMatchPart = False
                             If CanDrawMatchPart = True Then
-                                For Each oWGlass In tempWindow.glass
+                                For Each oMatchGlass As Glass In tempWindow.glass
                                     Dim GlJoineryinfo As JoineryInfo = JoineryI
                                     ' That pane's DO is measured with its own unit's head and side
                                     ' offsets, not this unit's.
                                     GlJoineryinfo.LightSpeedHeightOffset = tempWindow.Grilleapp.LightSpeedOffsetHead
                                     GlJoineryinfo.LightSpeedWidthOffset = tempWindow.Grilleapp.LightSpeedOffsetSide
-                                    Call GetDOHeight(oWGlass, tempWindow, GlassTop, GlassHeight, GlJoineryinfo)
+                                    Call GetDOHeight(oMatchGlass, tempWindow, GlassTop, GlassHeight, GlJoineryinfo)
                                     ' Keeps the highest DO top among that unit's panes that still
                                     ' sits below this pane's DO top. The match bar is hung from
                                     ' this value.
