@@ -6,6 +6,7 @@ Partial Public Class GP12
     Inherits clsGrillePattern
     Private JoineryI As JoineryInfo
     Public OrigWindowGlassList As GlassList
+    Private intQuestionChangeDepth As Integer
     Public Sub New()
     End Sub
     Public Overrides Sub Initialize()
@@ -54,7 +55,7 @@ Partial Public Class GP12
             If window.glass.Item(IntSl).StartX > window.glass.Item(IntTr).Width Then
                 IntSl = 1
                 IntTr = 0
-            ElseIf Not (window.glass.Item(IntTr).StartX > window.glass.Item(IntSl).Height) Then
+            ElseIf Not (window.glass.Item(IntTr).StartX > window.glass.Item(IntSl).Width) Then
                 IntSl = -1
                 IntSl = -1
             End If
@@ -140,8 +141,15 @@ Partial Public Class GP12
         If Me.glass.Count > 0 Then JoineryI = GetJoineryTypeForPattern(Me.glass(0))
 
         'reorder glassList to laySpec if necessary
-        Me.OrigWindowGlassList = Me.glass
-        If JoineryI.ReorderGlass Then ReorderGlass()
+        Dim blnReorderedHere As Boolean = False
+        If intQuestionChangeDepth = 0 Then
+            Me.OrigWindowGlassList = Me.glass
+            If JoineryI.ReorderGlass Then
+                ReorderGlass()
+                blnReorderedHere = True
+            End If
+        End If
+        intQuestionChangeDepth += 1
 
 
         'set default values for other radius bars and spokes if radius bars or spokes were changed
@@ -221,7 +229,8 @@ Partial Public Class GP12
             End If
         End If
 
-        If JoineryI.ReorderGlass Then ReorderGlass(True)
+        intQuestionChangeDepth -= 1
+        If blnReorderedHere Then ReorderGlass(True)
 
 
     End Sub
