@@ -57,9 +57,8 @@ Public Class NonCS_UnitTest
             GetAvailableWindowLimitations(oCurrentWindow, alWindowLimitations, LibraryObject.DataAccess)
 
             If CType(oParams, SelectUnitTestDimensionsParameters).CheckCallSizeVsLimitation Then
-                ' The message is assigned, not appended, so after the loop it holds only the last
-                ' window's result.
-                oParams.CallSizeVsLimitationMessage = CheckCallSizesVsLimitations(oCurrentWindow, alWindowsetLimitations, alWindowLimitations)
+                ' The message is appended, so after the loop it holds every window's result.
+                oParams.CallSizeVsLimitationMessage &= CheckCallSizesVsLimitations(oCurrentWindow, alWindowsetLimitations, alWindowLimitations)
             End If
 
             ' This block sits inside the window loop. With N windows, every windowset dimension is
@@ -250,6 +249,8 @@ Public Class NonCS_UnitTest
 
 #Region " Private Methods "
 
+    Private ReadOnly m_cRandomGenerator As Random = New Random()
+
 
     ''' <summary>
     ''' Picks a random position from 1 to VisibleAnswerCount among the visible answers only. If that
@@ -328,8 +329,7 @@ Public Class NonCS_UnitTest
     ''' </summary>
     Private Function GetRandomNumber(ByVal iStart As Integer, ByVal iEnd As Integer) As Integer
         If iStart < iEnd Then
-            Dim cRandomGenerator As Random = New Random()
-            Dim cRandomNumber As Integer = cRandomGenerator.Next(iStart, iEnd)
+            Dim cRandomNumber As Integer = m_cRandomGenerator.Next(iStart, iEnd)
             Return cRandomNumber
         Else
             Return iStart
