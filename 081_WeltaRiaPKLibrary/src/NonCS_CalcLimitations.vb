@@ -1113,7 +1113,7 @@ Public Class NonCS_CalcLimitations
 
         'Validate windowset alignment
         Dim LeftA As Integer = 0
-        ' RightA starts at LeftA, and sets with zero or negative width or height are skipped
+        ' RightA starts just after LeftA, and sets with zero or negative width or height are skipped
         ' on either side of the pair.
         Do While LeftA <= SourceWindowGroup.WindowSets.Count - 2
             AWindowSet1 = SourceWindowGroup.WindowSets.Item(LeftA)
@@ -1121,7 +1121,7 @@ Public Class NonCS_CalcLimitations
                 'Quiet reject empty windows sets
             Else
 
-                Dim RightA As Integer = LeftA
+                Dim RightA As Integer = LeftA + 1
                 Do Until RightA > SourceWindowGroup.WindowSets.Count - 1
                     AWindowSet2 = SourceWindowGroup.WindowSets.Item(RightA)
                     If AWindowSet2.Width <= 0 OrElse AWindowSet2.Height <= 0 Then
@@ -1519,7 +1519,7 @@ Public Class NonCS_CalcLimitations
                 'Quiet reject empty windows sets
             Else
 
-                Dim RightA As Integer = LeftA
+                Dim RightA As Integer = LeftA + 1
                 Do Until RightA > SourceWindowGroup.WindowSets.Count - 1
                     AWindowSet2 = SourceWindowGroup.WindowSets.Item(RightA)
                     If AWindowSet2.Width <= 0 OrElse AWindowSet2.Height <= 0 Then
@@ -2591,7 +2591,7 @@ Public Class NonCS_CalcLimitations
             If oADP IsNot Nothing Then
                 For Each lim As Limitations In oADP.GetAllLimitations
                     ModifyADPLimitation(lim, SourceWindow, SourceCommon)
-                    If lim IsNot Nothing OrElse Len(lim.Message) = 0 Then
+                    If lim IsNot Nothing AndAlso Len(lim.Message) <> 0 Then
                         'Adds limitations from ADP to the common object limitationerrors collection
                         SourceCommon.LimitationErrors.Add(lim)
                     End If
