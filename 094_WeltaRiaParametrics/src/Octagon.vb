@@ -360,8 +360,8 @@ Public Class Octagon
                 sY(2) = sDOY2
             End If
             ' sX starts all zero, so the layer is added only when a branch set a point. This block
-            ' sits inside the loop, so it runs on every pass.
-            If sX(0) > 0 Then
+            ' sits inside the loop, so the layer is added only on the daylight opening pass.
+            If sX(0) > 0 And bDO Then
                 lrContainer3.AddPrime(New DrawLine(sX(0), sY(0), sX(1), sY(1), 0, Color.White, 1))
                 lrContainer3.AddPrime(New DrawLine(sX(1), sY(1), sX(2), sY(2), 0, Color.White, 1))
                 oALLayers.Add(lrContainer3)
