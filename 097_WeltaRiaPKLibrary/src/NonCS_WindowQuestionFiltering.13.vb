@@ -256,7 +256,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
         For Each SourceWin As AWindow In allSourceWinObjs
             allQuestList.AddRange(GetAllQuestionList(SourceWin))
             allDimensionList.AddRange(SourceWin.Dimensions)
-            If Not IsNothing(SourceWindow.ParentWindowset) Then allDimensionList.AddRange(SourceWin.ParentWindowset.Dimensions)
+            If Not IsNothing(SourceWin.ParentWindowset) Then allDimensionList.AddRange(SourceWin.ParentWindowset.Dimensions)
         Next
 
         If Not IsNothing(allQuestList) Then
@@ -297,7 +297,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
         If Not IsNothing(window.Grilleapp) Then allQuestList.AddRange(window.Grilleapp.Questions)
 
         'Include all questions at parent window glass
-        If Not IsNothing(window.Grillepattern) Then
+        If Not IsNothing(window.glass) Then
             For Each glassObj As Glass In window.glass
                 allQuestList.AddRange(glassObj.Questions)
             Next
