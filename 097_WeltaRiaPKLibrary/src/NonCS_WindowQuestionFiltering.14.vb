@@ -183,6 +183,10 @@ Partial Public Class NonCS_WindowQuestionFiltering
         ' OrElse stops at the first failure, so the pattern is not touched when the app step
         ' fails. Steps that already succeeded stay applied to the target. ErrorMessages must be
         ' non-null whenever a step can fail.
+        If (TargetWindow.GrilleEngine Is Nothing) Then
+            ErrorMessages.Add("The grille engine does not exist on the target window.  Cannot apply grilles without a valid instance of the grille engine.")
+            Return False
+        End If
         If (Not CopyGrilleApp(SourceWindow, TargetWindow, CopyOptions, ErrorMessages)) OrElse _
             (Not CopyGrillePattern(SourceWindow, TargetWindow, CopyOptions, ErrorMessages)) Then
             Return False
