@@ -530,7 +530,8 @@ Partial Public Class NonCS_WindowQuestionFiltering
             'Bail out early if a nfrc window doesn't have a cpd
             If windowRatings("CPD").NotSet Then
                 ' A window without a CPD sorts before one that has it. When both lack a CPD, the
-                ' first argument always sorts first.
+                ' two compare equal.
+                If compareToRatings("CPD").NotSet Then Return 0
                 Return -1
             ElseIf compareToRatings("CPD").NotSet Then
                 Return 1
