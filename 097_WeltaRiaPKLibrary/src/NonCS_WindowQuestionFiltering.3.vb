@@ -108,7 +108,8 @@ Partial Public Class NonCS_WindowQuestionFiltering
                 End Select
             Case "FEETANDINCHES"
                 Select Case DataAccess.UserMeasurementType
-                    Case CommonLibrary.ManufacturerMeasurementTypes.Decimal_Feet_Inches
+                    Case CommonLibrary.ManufacturerMeasurementTypes.Decimal_Feet_Inches, _
+                         CommonLibrary.ManufacturerMeasurementTypes.Fractional_Feet_Inches
                         Return CommonLibrary.GeneralMath.GetFeetInchesAndFraction(DimensionValue, FractionalTolerance)
                     Case CommonLibrary.ManufacturerMeasurementTypes.Decimal_Feet
                         ' FEETANDINCHES returns directly and ignores UseFractional. A Decimal_Feet
