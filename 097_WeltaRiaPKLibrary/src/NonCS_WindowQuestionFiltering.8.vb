@@ -250,6 +250,9 @@ Partial Public Class NonCS_WindowQuestionFiltering
 
         'We need to pass in the reference to the circle panel
         If AdpToUse.CirclePanel IsNot CirclePanel Then
+            If CirclePanel IsNot Nothing Then
+                CirclePanel.AutoCalculateShape = False
+            End If
             'To avoid any potential memory leaks, the instance in the ADP actually belongs to this window
             AdpToUse.CirclePanel = CirclePanel
             NeedsUpdate = True
