@@ -94,26 +94,26 @@ Partial Public Class NonCS_WindowQuestionFiltering
         ' here, so a reused stile or rail is re-parented to this slab.
         If NewHeadRail Is SRSlab.HeadRail = False Then
             SRSlab.HeadRail = NewHeadRail
-            NewHeadRail.ParentSlab = SRSlab
+            If NewHeadRail IsNot Nothing Then NewHeadRail.ParentSlab = SRSlab
             Recalculate = True
         End If
 
         If NewSillRail Is SRSlab.SillRail = False Then
             SRSlab.SillRail = NewSillRail
-            NewSillRail.ParentSlab = SRSlab
+            If NewSillRail IsNot Nothing Then NewSillRail.ParentSlab = SRSlab
             Recalculate = True
         End If
 
 
         If NewStileRail Is SRSlab.LeftStile = False Then
             SRSlab.LeftStile = NewStileRail
-            NewStileRail.ParentSlab = SRSlab
+            If NewStileRail IsNot Nothing Then NewStileRail.ParentSlab = SRSlab
             Recalculate = True
         End If
 
         If NewRightStile Is SRSlab.RightStile = False Then
             SRSlab.RightStile = NewRightStile
-            NewRightStile.ParentSlab = SRSlab
+            If NewRightStile IsNot Nothing Then NewRightStile.ParentSlab = SRSlab
             Recalculate = True
         End If
 
@@ -175,7 +175,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
 
         Dim NewSubPanelCreated As Boolean = False
         NewPanels = New List(Of StileAndRailSlab)(window.SubUnits.GetByType(SubUnitTypes.VSP_Panel).Count)
-        NewInterlocks = New List(Of AAdvacnedDrawingParametric)(window.SubUnits.GetByType(SubUnitTypes.VSP_Panel).Count - 1)
+        NewInterlocks = New List(Of AAdvacnedDrawingParametric)(Math.Max(0, window.SubUnits.GetByType(SubUnitTypes.VSP_Panel).Count - 1))
 
         For Each oSubunit As AWindow In window.SubUnits
             NewADPCreated = UpdateStileRailParametricRecurse(oSubunit, ADPsToRecalc)
