@@ -449,10 +449,10 @@ Partial Public Class NonCS_WindowQuestionFiltering
             Dim loc As GlassLocations
             Dim measurementType As CombineGrillePatternQAType
             Dim AnswerString As String
-            ' Start X, start Y, width and height joined with no separator, e.g. 0, 0, 24, 36
-            ' gives "002436". This keeps over-glass descriptors for panes at different places
-            ' apart.
-            Dim GPval As String = g.StartX & g.StartY & g.Width & g.Height
+            ' Start X, start Y, width and height joined with semicolons (a comma can be the decimal
+            ' separator), e.g. 0, 0, 24, 36 gives "0;0;24;36". This keeps over-glass descriptors for
+            ' panes at different places apart.
+            Dim GPval As String = g.StartX & ";" & g.StartY & ";" & g.Width & ";" & g.Height
 
             AnswerString = String.Empty
 
