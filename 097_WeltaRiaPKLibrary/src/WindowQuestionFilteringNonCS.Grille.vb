@@ -835,7 +835,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
                 infoToQuestions.Add(info.Key, foundQuestion)
             Next
 
-            If infoToQuestions.Values.Where(Function(pred) pred IsNot Nothing).Count() <> infoToQuestions.Count() Then
+            If infoToQuestions.Values.Where(Function(pred) pred IsNot Nothing).Count() = infoToQuestions.Count() Then
                 Return True
             End If
 
