@@ -153,6 +153,7 @@ Public Class NonCS_Pricing
         m_Common.Discounts.Clear()
         m_Common.CustomerPricingModifiers.Clear()
         m_Common.CostModifiers.Clear()
+        m_Common.AppliedPromotions.Clear()
         _ruleTargetedPromotion = False
         ' Promotion lookups fill this while the rules generate mods, and AddAppliedPromotions
         ' reads it afterwards, so it is rebuilt for each run.
