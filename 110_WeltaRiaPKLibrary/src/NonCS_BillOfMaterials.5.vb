@@ -230,14 +230,16 @@ Partial Public Class NonCS_BillOfMaterials
     End Function
 
     ''' <summary>
-    ''' Only "Width" and "Height" are handled. Any other name returns a message string. Unlike the
-    ''' glass question lookups, there is no check for a missing window or glass list before Count is
-    ''' read.
+    ''' Only "Width" and "Height" are handled. Any other name returns a message string. Like the
+    ''' glass question lookups, a missing window or glass list gives "0" before Count is read.
     ''' </summary>
     Protected Overridable Function GetGlassDimension(ByVal oBOMLookupRoutinesAttributes As BOMLookupRoutineAttributes, ByVal GlassLocation As String, ByVal DimensionName As String) As String
         Dim GlassNum As Integer
         Dim oGlass As Glass
 
+        If oBOMLookupRoutinesAttributes.ReferenceWindow Is Nothing Then Return "0"
+
+        If oBOMLookupRoutinesAttributes.ReferenceWindow.glass Is Nothing Then Return "0"
 
         If oBOMLookupRoutinesAttributes.ReferenceWindow.glass.Count = 0 Then Return "0"
 
