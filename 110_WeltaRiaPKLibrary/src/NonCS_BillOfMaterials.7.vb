@@ -230,14 +230,16 @@ Partial Public Class NonCS_BillOfMaterials
     End Sub
 
     ''' <summary>
-    ''' Writes no meter part. The whole centimeter value is written as a fraction at Precision /
-    ''' 10, after being rounded at Precision.
+    ''' Writes whole meters, then the centimeter remainder as a fraction at Precision /
+    ''' 10, after the value is rounded at Precision.
     ''' </summary>
     Public Overridable Sub Base_DecimalCentimeters_Instruction_FractionalMeterCentimeters_Precision_Millimeters(ByVal Instruction As BOMInstruction)
         Dim CM As Single
+        Dim M As Integer
         CM = Single.Parse(Instruction.Value, CultureInfo.InvariantCulture)
         CM = SharedLibrary.MathHelpers.Round(CM, Instruction.Precision, Instruction.RoundingDirection)
-        Instruction.Value = GeneralMath.ConvertDecimalToFraction(CM, Instruction.Precision / 10.0F, Instruction.RoundingDirection) & " CM"
+        M = Convert.ToInt32(Math.Truncate(CM / 100.0F))
+        Instruction.Value = M.ToString & " M " & GeneralMath.ConvertDecimalToFraction(CM - (M * 100), Instruction.Precision / 10.0F, Instruction.RoundingDirection) & " CM"
     End Sub
 
 #End Region
