@@ -130,6 +130,10 @@ Partial Public Class NonCS_BillOfMaterials
                 ' set above.
                 parsedHorizontalPhantomBar.Quantity = 1
                 parsedHorizontalPhantomBar.Length = 0
+                If originalGrilleBOM Is Nothing Then
+                    originalGrilleBOM = New GrilleBOMLogic.GrilleBarBOMList
+                    GrilleSettings.ParsedGrilleBOM = originalGrilleBOM
+                End If
                 originalGrilleBOM.Add(parsedHorizontalPhantomBar)
             End If
             ' Notches already on the phantom bar are merged after the new ones, so at an equal
@@ -166,6 +170,10 @@ Partial Public Class NonCS_BillOfMaterials
                 parsedVerticalPhantomBar.EndY = GrilleSettings.SourceGlass.DOStartY + GrilleSettings.SourceGlass.DOHeight - GrilleSettings.Coping_Offset.Head
                 parsedVerticalPhantomBar.Quantity = 1
                 parsedVerticalPhantomBar.Length = 0
+                If originalGrilleBOM Is Nothing Then
+                    originalGrilleBOM = New GrilleBOMLogic.GrilleBarBOMList
+                    GrilleSettings.ParsedGrilleBOM = originalGrilleBOM
+                End If
                 originalGrilleBOM.Add(parsedVerticalPhantomBar)
             End If
             ' This is the same merge as for the horizontal bar: existing start-touch notches win
