@@ -664,9 +664,11 @@ Partial Public Class NonCS_BillOfMaterials
         ' set back to Production once it returns.
         m_eReasonForBOMGeneration = ReasonsForBOMGeneration.Pricing
 
-        GenerateBOM(SourceCommon)
-
-        m_eReasonForBOMGeneration = ReasonsForBOMGeneration.Production
+        Try
+            GenerateBOM(SourceCommon)
+        Finally
+            m_eReasonForBOMGeneration = ReasonsForBOMGeneration.Production
+        End Try
     End Sub
 
     ''' <summary>
