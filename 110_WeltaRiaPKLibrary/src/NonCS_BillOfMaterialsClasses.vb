@@ -453,10 +453,10 @@ Partial Public Class NonCS_BillOfMaterials
                 Return m_sLookupName
             End Get
             Set(ByVal Value As String)
-                ' Equals is called on the current value, so it must not be Nothing at this
-                ' point. Clear keeps it String.Empty, but SetLookupProperties assigns its
+                ' When the current value is Nothing the new value is always taken. Clear
+                ' keeps it String.Empty, but SetLookupProperties assigns its
                 ' argument as is.
-                If Not m_sLookupName.Equals(Value) Then
+                If m_sLookupName Is Nothing OrElse Not m_sLookupName.Equals(Value) Then
                     m_sLookupName = Value
                 End If
             End Set
