@@ -69,7 +69,7 @@ Partial Public Class NonCS_BillOfMaterials
                 Single.TryParse(SettingValue, GrilleSetting.Stem_Thickness_T_Intersection)
             Case "STEM_THICKNESS_X_INTERSECTION"
                 Single.TryParse(SettingValue, GrilleSetting.Stem_Thickness_X_Intersection)
-            Case "STEM_THICKNESS_T_INTERSECTION_WIDECR"
+            Case "STEM_THICKNESS_X_INTERSECTION_WIDECR"
                 Single.TryParse(SettingValue, GrilleSetting.Stem_Thickness_X_Intersection_WideCR)
         End Select
 
