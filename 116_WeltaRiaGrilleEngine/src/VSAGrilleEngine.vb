@@ -33,8 +33,11 @@ Public Class VSAGrilleEngine
         For Each oW As AWindow In windowset.Windows
             Dim oGA As AGrilleApp = Nothing
             ' With an empty AllGrilleApps, oGA stays Nothing and the window is skipped.
-            For Each oGA In oW.AllGrilleApps
-                If oGA.DisplayName = grilleapp.DisplayName Then Exit For
+            For Each oCandidate As AGrilleApp In oW.AllGrilleApps
+                If oCandidate.DisplayName = grilleapp.DisplayName Then
+                    oGA = oCandidate
+                    Exit For
+                End If
             Next
             If oGA Is Nothing = False Then
                 ApplyAppAndQuestions(oW, oGA.GAI)
@@ -130,8 +133,11 @@ Public Class VSAGrilleEngine
     Public Overrides Function ApplyCommonGrilleAppToAllWindowSets(ByVal grilleapp As AGrilleApp) As Boolean
         For Each oW As AWindow In Windows
             Dim oGA As AGrilleApp = Nothing
-            For Each oGA In oW.AllGrilleApps
-                If oGA.DisplayName = grilleapp.DisplayName Then Exit For
+            For Each oCandidate As AGrilleApp In oW.AllGrilleApps
+                If oCandidate.DisplayName = grilleapp.DisplayName Then
+                    oGA = oCandidate
+                    Exit For
+                End If
             Next
             If oGA Is Nothing = False Then
                 ApplyAppAndQuestions(oW, oGA.GAI)
