@@ -44,7 +44,7 @@ Partial Public Class CalcLimitations : Inherits GeneratedScript_CalcLimitations
                                         ' Make sure we're not changing the unanswered answer here.
                                         If oW.QuestionGroups(qgUNITTYPE).Questions(qFACTORYMULLING).CurrentAnswer.BackendName <> sStartingAnswerBackendName Then
                                             ' But if the value is actually unanswered, loop and test again.
-                                            If sStartingAnswerBackendName.ToUpper <> "UNANSWERED" Then
+                                            If oW.QuestionGroups(qgUNITTYPE).Questions(qFACTORYMULLING).CurrentAnswer.BackendName.ToUpper <> "UNANSWERED" Then
                                                 ' We didn't have consistent factory mulling value, so this is an error.
                                                 bReturnCode = False
                                             Else
@@ -54,7 +54,9 @@ Partial Public Class CalcLimitations : Inherits GeneratedScript_CalcLimitations
                                         End If
                                     Else
                                         ' This is our standard value.
-                                        sStartingAnswerBackendName = oW.QuestionGroups(qgUNITTYPE).Questions(qFACTORYMULLING).CurrentAnswer.BackendName
+                                        If oW.QuestionGroups(qgUNITTYPE).Questions(qFACTORYMULLING).CurrentAnswer.BackendName.ToUpper <> "UNANSWERED" Then
+                                            sStartingAnswerBackendName = oW.QuestionGroups(qgUNITTYPE).Questions(qFACTORYMULLING).CurrentAnswer.BackendName
+                                        End If
                                     End If
 
                                 End If
@@ -62,8 +64,7 @@ Partial Public Class CalcLimitations : Inherits GeneratedScript_CalcLimitations
                         End If
                     End If
 ' Reaching this label skips the rest of the current window only. The reference answer stays as it
-' was, so once a set's first answer is UNANSWERED in any case, later windows in that set never
-' raise the error.
+' was, and an UNANSWERED answer never becomes the reference answer of a set.
 TEST_AGAIN:
                 Next oW
             Next oWS
@@ -116,14 +117,14 @@ TEST_AGAIN:
                                             dSillDepth = oSillDepth.CurrentAnswer.FloatValue
                                             ' Only in the case where both the sill and jamb depth have been answered to valid values, and the sill depth is NOT deeper by more than an inch or so
                                             ' than the jamb depth do we fire the error.
-                                            If dJambDepth > 0 AndAlso dSillDepth > 0 AndAlso dJambDepth <= (dSillDepth - 1.5) Then
-                                                ' Worked example: with a sill depth of 6 the jamb
-                                                ' must be above 0 and at most 4.5 to return True. A
-                                                ' jamb of 4.75, or a zero or negative depth on
-                                                ' either question, returns False.
-                                                Return True
-                                            Else
+                                            If dJambDepth > 0 AndAlso dSillDepth > 0 AndAlso dJambDepth > (dSillDepth - 1.5) Then
+                                                ' Worked example: with a sill depth of 6 a jamb of
+                                                ' 4.75 returns False. A jamb of at most 4.5, or a
+                                                ' zero or negative depth on either question,
+                                                ' returns True.
                                                 Return False
+                                            Else
+                                                Return True
                                             End If
 
                                         End If
