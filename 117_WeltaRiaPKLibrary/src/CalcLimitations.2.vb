@@ -80,10 +80,8 @@ Partial Public Class CalcLimitations
                             ' out-of-range unit ends the method.
                             Exit Sub
                         End If
-                        ' A unit within range also ends the scan, so units after the first one
-                        ' with a matched height are not checked. Units without a match let the
-                        ' loop continue.
-                        Exit For
+                        ' A unit within range lets the loop continue to the next unit, as do
+                        ' units without a match.
                     End If
             End Select
         Next
@@ -199,6 +197,7 @@ Partial Public Class CalcLimitations
         Dim oCamingSidelite As Object = Nothing
         Dim oCamingDoor As Object = Nothing
         Dim oCamingTransom As Object = Nothing
+        Dim oCamingTransomUnit As Object = Nothing
         Dim strSideliteCaming As String
         Dim strDoorTransomCaming As String
         Dim strDoorCaming As String
@@ -261,6 +260,7 @@ Partial Public Class CalcLimitations
                         Else
                             strGlassTransomCaming = oWindow.QuestionGroups(qgDOORPANEL).Questions(qDOORPANELGLASSCAMING).CurrentAnswer.BackendName
                             strGlassTransomCamingDisplayName = oWindow.QuestionGroups(qgDOORPANEL).Questions(qDOORPANELGLASSCAMING).CurrentAnswer.DisplayName
+                            oCamingTransomUnit = oWindow.QuestionGroups(qgDOORPANEL).Questions(qDOORPANELGLASSCAMING)
                             If oWindow.QuestionGroups(qgDOORPANEL).Questions(qDOORPANELGLASSCAMING).VisibleAnswerCount <= 1 Then bTransomOneAnswerOnly = True
                         End If
                     End If
@@ -372,11 +372,11 @@ Partial Public Class CalcLimitations
                         Dim thisLimitation As New Limitations
                         thisLimitation.LimitationLevel = LimitationLevels.Recommended
                         thisLimitation.LimitationType = LimitationTypes.Exclusion
-                        thisLimitation.ReferenceToSource = oCamingSidelite
+                        thisLimitation.ReferenceToSource = oCamingTransomUnit
                         If bFrenchPlease = False Then
-                            thisLimitation.Message = "The caming in your sidelite doesn't match with the other camings in your door configuration"
+                            thisLimitation.Message = "The caming in your transom doesn't match with the other camings in your door configuration"
                         Else
-                            thisLimitation.Message = "Votre choix de baguettes pour le volet latéral n'est pas similaire aux autres réponses sélectionnées dans la configuration de votre porte."
+                            thisLimitation.Message = "Votre choix de baguettes pour l'imposte n'est pas similaire aux autres réponses sélectionnées dans la configuration de votre porte."
                         End If
                         oCommon.LimitationErrors.Add(thisLimitation)
                     End If
