@@ -161,8 +161,8 @@ Partial Public Class CalcLimitations
                         If dDimension < 0 Then 'assign the value
                             dDimension = CSSharedFunctions.GetDimensionAnswerFloatValue(oW, dimensionName)
                         Else
-                            Dim dW As String = CSSharedFunctions.GetDimensionAnswerFloatValue(oW, dimensionName)
-                            ' dW is a String, so the test converts it back to a number. Readings
+                            Dim dW As Single = CSSharedFunctions.GetDimensionAnswerFloatValue(oW, dimensionName)
+                            ' dW is a Single, like the reference value. Readings
                             ' of zero or below count as unanswered and never as a mismatch.
                             If dW > 0 And dDimension <> dW Then
                                 bContinue = False
@@ -174,7 +174,7 @@ Partial Public Class CalcLimitations
                             If dDimension < 0 Then 'assign the value
                                 dDimension = CSSharedFunctions.GetDimensionAnswerFloatValue(s, dimensionName)
                             Else
-                                Dim dW As String = CSSharedFunctions.GetDimensionAnswerFloatValue(s, dimensionName)
+                                Dim dW As Single = CSSharedFunctions.GetDimensionAnswerFloatValue(s, dimensionName)
                                 If dW > 0 And dDimension <> dW Then
                                     bContinue = False
                                     Exit For
