@@ -117,7 +117,7 @@ Partial Public Class CalcLimitations
                             ' Right Arch" must go before " Right", and " Half Moon Beveled" before
                             ' " Half Moon", or a stray " Arch" or " Beveled" would stay and break
                             ' the exact size matches below.
-                            sGlass = Replace(sGlass, " Round Top", "").Replace(" With Top Flower", "").Replace(" Left Arch", "").Replace(" Left/Right Arch", "").Replace(" Right Arch", "").Replace(" Right", "").Replace(" Left", "").Replace(" Left/Right", "").Replace(" - OVAL", "")
+                            sGlass = Replace(sGlass, " Round Top", "").Replace(" With Top Flower", "").Replace(" Left Arch", "").Replace(" Left/Right Arch", "").Replace(" Right Arch", "").Replace(" Left/Right", "").Replace(" Right", "").Replace(" Left", "").Replace(" - OVAL", "")
                             sGlass = Replace(sGlass, " Half moon triple glazed", "").Replace(" Half Moon Beveled", "").Replace(" Half Moon", "").Replace(" Camber Top", "").Replace(" Scroll Top", "").Replace(" Extended Arch", "")
                             If sGlass.Contains(" x ") Then
                                 Dim s() As String = Split(sGlass, " x ")
@@ -185,7 +185,7 @@ Partial Public Class CalcLimitations
                             iBoreBackset = 0
                             Dim bshow As Boolean = False
                             'set iBoreHeight
-                            If Not qBoreHeight.CurrentAnswerBackendName Is Nothing Then
+                            If Not qBoreHeight Is Nothing AndAlso Not qBoreHeight.CurrentAnswerBackendName Is Nothing Then
                                 If qBoreHeight.CurrentAnswerBackendName.ToUpper.Contains("STANDARD") Or qBoreHeight.CurrentAnswerBackendName.ToUpper.Contains("UNANSWERED") Then
                                     iBoreHeight = 45.875
                                 Else
@@ -196,7 +196,7 @@ Partial Public Class CalcLimitations
                             End If
                             ' A missing backset answer counts as 2 3/4. An answer that matches
                             ' neither size leaves the backset at 0.
-                            If Not qBoreBackset.CurrentAnswerBackendName Is Nothing Then
+                            If Not qBoreBackset Is Nothing AndAlso Not qBoreBackset.CurrentAnswerBackendName Is Nothing Then
                                 If qBoreBackset.CurrentAnswerBackendName.ToUpper.Contains("2 3/8") Then
                                     iBoreBackset = 2.375
                                 ElseIf qBoreBackset.CurrentAnswerBackendName.ToUpper.Contains("2 3/4") Then
@@ -358,10 +358,10 @@ Partial Public Class CalcLimitations
                                     Dim l As New Limitations
                                     l.LimitationLevel = LimitationLevels.Warning
                                     l.LimitationType = LimitationTypes.Product
-                                    l.Message = "The Two Steps PVC Installation moulding with WS guard AND the 2 3/8"""" backset are selected, this may cause problems with certain hardware, it is STRONGLY recommended to change the stopper type to the PVC Installation Moulding with weatherstrip guard."
+                                    l.Message = "The Two Steps PVC Installation moulding with WS guard AND the 2 3/8"" backset are selected, this may cause problems with certain hardware, it is STRONGLY recommended to change the stopper type to the PVC Installation Moulding with weatherstrip guard."
                                     If Not oCommon Is Nothing Then
                                         If CommonConstants.TranslateToFrench(oCommon) Then
-                                            l.Message = "La Moulure d'installation à deux étages en PVC avec l'écartement de 2 3/8"""" est sélectionnée. Il est fortement recommandé de sélectionner la Moulure Multifonctions en PVC afin d'éviter des problèmes d'interférences avec certaines quincailleries."
+                                            l.Message = "La Moulure d'installation à deux étages en PVC avec l'écartement de 2 3/8"" est sélectionnée. Il est fortement recommandé de sélectionner la Moulure Multifonctions en PVC afin d'éviter des problèmes d'interférences avec certaines quincailleries."
                                         End If
                                     End If
                                     CType(oCommon.LimitationErrors, System.Collections.ArrayList).Add(l)
@@ -532,6 +532,8 @@ Partial Public Class CalcLimitations
             End If
             If Not oW.QuestionGroups.Item(qgHARDWARE).Questions.Item("Bore Backset") Is Nothing AndAlso Not oW.QuestionGroups.Item(qgHARDWARE).Questions.Item("Bore Backset").CurrentAnswer Is Nothing Then
                 If oW.QuestionGroups.Item(qgHARDWARE).Questions.Item("Bore Backset").CurrentAnswer.BackendName.ToUpper.Contains("UNANSWERED") Then
+                    bokparameters = False
+                Else
                     iBoreBackset = oW.QuestionGroups.Item(qgHARDWARE).Questions.Item("Bore Backset").CurrentAnswer.FloatValue
                 End If
             End If
@@ -582,7 +584,9 @@ Partial Public Class CalcLimitations
             If Not oW.QuestionGroups.Item(qgHARDWARE).Questions.Item("Center to Center distance (inches)") Is Nothing Then
                 If Not oW.QuestionGroups.Item(qgHARDWARE).Questions.Item("Center to Center distance (inches)").CurrentAnswer Is Nothing Then
                     If oW.QuestionGroups.Item(qgHARDWARE).Questions.Item("Center to Center distance (inches)").CurrentAnswer.BackendName.ToUpper.Contains("UNANSWERED") Then
-                        iBoreBackset = oW.QuestionGroups.Item(qgHARDWARE).Questions.Item("Center to Center distance (inches)").CurrentAnswer.FloatValue
+                        bokparameters = False
+                    Else
+                        iBoreCentertoCenter = oW.QuestionGroups.Item(qgHARDWARE).Questions.Item("Center to Center distance (inches)").CurrentAnswer.FloatValue
                     End If
                 End If
             End If
