@@ -212,8 +212,8 @@ Partial Public Class CalcLimitations
     '           suitable for one another
     '----------------------------------------------------------------------------
     Private Sub ValidateBrickmould(ByVal oCommon As WeltaRia.VSACommon)
-        ' Any exception, such as a missing brickmould or frame question, ends the whole check
-        ' silently, and remaining windows are not validated.
+        ' Any unexpected exception ends the whole check silently, and remaining windows are not
+        ' validated.
         Try
             If oCommon Is Nothing = False AndAlso oCommon.Windows Is Nothing = False Then
                 For Each oWindow As Window In oCommon.Windows
@@ -231,7 +231,8 @@ Partial Public Class CalcLimitations
 
                                     ' All four answers must be present, or the window is skipped
                                     ' with no message.
-                                    If oBrickMouldQuestion.CurrentAnswerBackendName Is Nothing = False AndAlso oExtFrameQuestion.CurrentAnswerBackendName Is Nothing = False AndAlso oIntQuestion.CurrentAnswerBackendName Is Nothing = False AndAlso oSwing.CurrentAnswerBackendName Is Nothing = False Then
+                                    If oBrickMouldQuestion Is Nothing = False AndAlso oExtFrameQuestion Is Nothing = False AndAlso oIntQuestion Is Nothing = False AndAlso _
+                                       oBrickMouldQuestion.CurrentAnswerBackendName Is Nothing = False AndAlso oExtFrameQuestion.CurrentAnswerBackendName Is Nothing = False AndAlso oIntQuestion.CurrentAnswerBackendName Is Nothing = False AndAlso oSwing.CurrentAnswerBackendName Is Nothing = False Then
                                         If oSwing.CurrentAnswerBackendName.ToUpper = "INSWING" Then
                                             '1. Original Warning: for INSWING DOORS: PVC or PVC-Capped brickmould selected AND exterior frame material chosen was wood - limitation must warn the user that this is not allowed
                                             If oBrickMouldQuestion.CurrentAnswerBackendName.Contains("PVC") AndAlso oExtFrameQuestion.CurrentAnswerBackendName = "Wood" Then
