@@ -671,7 +671,7 @@ Partial Public Class CalcLimitations
                     If W.Grilleapp.GAI = 0 Or W.Grilleapp.GAI = 10 Then 'If the grille app is no grille or no gardient then continue
                         Continue For
                     End If
-                    If Not grillvalues.Contains(W.Grilleapp.GAI.ToString()) Then 'if the grille App is different then add it to a variable
+                    If Not ("," & grillvalues & ",").Contains("," & W.Grilleapp.GAI.ToString() & ",") Then 'if the grille App is different then add it to a variable
                         If grillvalues.Length > 0 Then
                             grillvalues = grillvalues & ","
                         End If
