@@ -40,8 +40,8 @@ Partial Public Class CalcLimitations
                                 End If
                             End If
                             ' The reference unit itself is never flagged, since its own GAI text
-                            ' is contained in the stored value.
-                            If Not GAIError.Contains(win.Grilleapp.GAI.ToString) Then
+                            ' equals the stored value.
+                            If GAIError <> win.Grilleapp.GAI.ToString Then
                                 ' One limitation is added per differing unit, so several units
                                 ' with the same other grille produce several identical messages.
                                 Dim oLimit = New Limitations
@@ -130,13 +130,13 @@ Partial Public Class CalcLimitations
                     ' and "AB" count as the same value.
                     sAnsElementSTDGlassed = GetAnswerBackendName(w, sGlassedPartNumber, sglazingMethodAnsName).ToUpper.Replace(" ", "").Replace("/", "")
                     If sAnsElementSTDGlassed = "UNANSWERED" Then sAnsElementSTDGlassed = ""
-                    ' Methods containing VENT or BLIND are treated as unanswered and never cause a
-                    ' mismatch.
-                    If sAnsElementSTDGlassed.Contains("VENT") Or sAnsElementSTDGlassed.Contains("BLIND") Then sAnsElementSTDGlassed = ""
+                    ' Methods containing VENT, ESTA, DELTA or BLIND are treated as unanswered and
+                    ' never cause a mismatch.
+                    If sAnsElementSTDGlassed.Contains("VENT") Or sAnsElementSTDGlassed.Contains("ESTA") Or sAnsElementSTDGlassed.Contains("DELTA") Or sAnsElementSTDGlassed.Contains("BLIND") Then sAnsElementSTDGlassed = ""
                     ' Distinct values are collected as a comma-separated list, and the duplicate
-                    ' test is a substring check against the whole list. A comma in the list means
-                    ' at least two different values were seen.
-                    If Not sAnsElementValueSTDGlassed.Contains(sAnsElementSTDGlassed) And sAnsElementSTDGlassed.Length > 0 Then
+                    ' test looks for the whole value between commas in the list. A comma in the
+                    ' list means at least two different values were seen.
+                    If Not ("," & sAnsElementValueSTDGlassed & ",").Contains("," & sAnsElementSTDGlassed & ",") And sAnsElementSTDGlassed.Length > 0 Then
                         If sAnsElementValueSTDGlassed.Length > 0 Then sAnsElementValueSTDGlassed &= ","
                         sAnsElementValueSTDGlassed &= sAnsElementSTDGlassed
                     End If
@@ -146,8 +146,8 @@ Partial Public Class CalcLimitations
                     If sAnsElementFoamProfile = "UNANSWERED" Then sAnsElementFoamProfile = ""
                     ' The listed decorative types are cleared, so they never cause a mismatch.
                     If sAnsElementFoamProfile.Contains("ESTA") Or sAnsElementFoamProfile.Contains("DELTA") Or sAnsElementFoamProfile.Contains("Chinchilla".ToUpper) Or sAnsElementFoamProfile.Contains("SANDBLAST") Or sAnsElementFoamProfile.Contains("ESQUIRE") Or _
-                        sAnsElementFoamProfile.Contains("GLUE CHIP") Or sAnsElementFoamProfile.Contains("PINHEAD") Or sAnsElementFoamProfile.Contains("NIAGARA") Or sAnsElementFoamProfile.Contains("CUSTOM") Then sAnsElementFoamProfile = ""
-                    If Not sAnsElementValueFoamProfile.Contains(sAnsElementFoamProfile) And sAnsElementFoamProfile.Length > 0 Then
+                        sAnsElementFoamProfile.Contains("GLUECHIP") Or sAnsElementFoamProfile.Contains("PINHEAD") Or sAnsElementFoamProfile.Contains("NIAGARA") Or sAnsElementFoamProfile.Contains("CUSTOM") Then sAnsElementFoamProfile = ""
+                    If Not ("," & sAnsElementValueFoamProfile & ",").Contains("," & sAnsElementFoamProfile & ",") And sAnsElementFoamProfile.Length > 0 Then
                         If sAnsElementValueFoamProfile.Length > 0 Then sAnsElementValueFoamProfile &= ","
                         sAnsElementValueFoamProfile &= sAnsElementFoamProfile
                     End If
@@ -156,7 +156,7 @@ Partial Public Class CalcLimitations
                     sAnsElementEngGlass = GetAnswerBackendName(w, sGlassedPartNumber, sEngGlassAnsName).ToUpper.Replace(" ", "").Replace("/", "")
                     ' Only unanswered energetic glass is ignored. No values are excluded here.
                     If sAnsElementEngGlass = "UNANSWERED" Then sAnsElementEngGlass = ""
-                    If Not sAnsElementValueEngGlass.Contains(sAnsElementEngGlass) And sAnsElementEngGlass.Length > 0 Then
+                    If Not ("," & sAnsElementValueEngGlass & ",").Contains("," & sAnsElementEngGlass & ",") And sAnsElementEngGlass.Length > 0 Then
                         If sAnsElementValueEngGlass.Length > 0 Then sAnsElementValueEngGlass &= ","
                         sAnsElementValueEngGlass &= sAnsElementEngGlass
                     End If
@@ -232,7 +232,7 @@ Partial Public Class CalcLimitations
                     sAnsElementSTDGlassed = GetAnswerBackendName(win, sGlassedPartNumber, sglazingMethodAnsName).ToUpper.Replace(" ", "").Replace("/", "")
                     If sAnsElementSTDGlassed = "UNANSWERED" Then sAnsElementSTDGlassed = ""
                     If sAnsElementSTDGlassed.Contains("VENT") Or sAnsElementSTDGlassed.Contains("ESTA") Or sAnsElementSTDGlassed.Contains("DELTA") Or sAnsElementSTDGlassed.Contains("BLIND") Then sAnsElementSTDGlassed = ""
-                    If Not errorsgForGlsss.Contains(sAnsElementSTDGlassed) And sAnsElementSTDGlassed.Length > 0 Then
+                    If Not ("," & errorsgForGlsss & ",").Contains("," & sAnsElementSTDGlassed & ",") And sAnsElementSTDGlassed.Length > 0 Then
                         ' Question and answer are joined with "|", which
                         ' GenerateErrorMessageSTDGlassType splits on.
                         errorColgForGlass.Add(GetQuestionDisplayName(win, sGlassedPartNumber, sglazingMethodAnsName) + "|" + GetAnswerDisplayName(win, sGlassedPartNumber, sglazingMethodAnsName))
@@ -244,8 +244,8 @@ Partial Public Class CalcLimitations
                     sAnsElementFoamProfile = GetAnswerBackendName(win, sGlassedPartNumber, sglazingTypeAnsName).ToUpper.Replace(" ", "").Replace("/", "")
                     If sAnsElementFoamProfile = "UNANSWERED" Then sAnsElementFoamProfile = ""
                     If sAnsElementFoamProfile.Contains("ESTA") Or sAnsElementFoamProfile.Contains("DELTA") Or sAnsElementFoamProfile.Contains("Chinchilla".ToUpper) Or sAnsElementFoamProfile.Contains("SANDBLAST") Or sAnsElementFoamProfile.Contains("ESQUIRE") Or _
-                         sAnsElementFoamProfile.Contains("GLUE CHIP") Or sAnsElementFoamProfile.Contains("PINHEAD") Or sAnsElementFoamProfile.Contains("NIAGARA") Or sAnsElementFoamProfile.Contains("CUSTOM") Then sAnsElementFoamProfile = ""
-                    If Not errorsgForFoamprofile.Contains(sAnsElementFoamProfile) And sAnsElementFoamProfile.Length > 0 Then
+                         sAnsElementFoamProfile.Contains("GLUECHIP") Or sAnsElementFoamProfile.Contains("PINHEAD") Or sAnsElementFoamProfile.Contains("NIAGARA") Or sAnsElementFoamProfile.Contains("CUSTOM") Then sAnsElementFoamProfile = ""
+                    If Not ("," & errorsgForFoamprofile & ",").Contains("," & sAnsElementFoamProfile & ",") And sAnsElementFoamProfile.Length > 0 Then
                         errorColgForFoamprofile.Add(GetQuestionDisplayName(win, sGlassedPartNumber, sglazingTypeAnsName) + "|" + GetAnswerDisplayName(win, sGlassedPartNumber, sglazingTypeAnsName))
                         If errorsgForFoamprofile.Length > 0 Then errorsgForFoamprofile &= ","
                         errorsgForFoamprofile &= sAnsElementFoamProfile
@@ -254,7 +254,7 @@ Partial Public Class CalcLimitations
                     Dim sAnsElementEngGlass As String = ""
                     sAnsElementEngGlass = GetAnswerBackendName(win, sGlassedPartNumber, sEngGlassAnsName).ToUpper.Replace(" ", "").Replace("/", "")
                     If sAnsElementEngGlass = "UNANSWERED" Then sAnsElementEngGlass = ""
-                    If Not errorsgForEngGlass.Contains(sAnsElementEngGlass) And sAnsElementEngGlass.Length > 0 Then
+                    If Not ("," & errorsgForEngGlass & ",").Contains("," & sAnsElementEngGlass & ",") And sAnsElementEngGlass.Length > 0 Then
                         errorColgForEngGlass.Add(GetQuestionDisplayName(win, sGlassedPartNumber, sEngGlassAnsName) + "|" + GetAnswerDisplayName(win, sGlassedPartNumber, sEngGlassAnsName))
                         If errorsgForEngGlass.Length > 0 Then errorsgForEngGlass &= ","
                         errorsgForEngGlass &= sAnsElementEngGlass
@@ -405,6 +405,10 @@ Partial Public Class CalcLimitations
                     End If
                     sQuestionGlassHeight = "Custom Door Glass Height"
                     sQuestionGlassSize = "Custom Door Glass Size"
+                Case Else
+                    sFrameElementOffset = ""
+                    sFrameElementGlassSize = ""
+                    sFrameElementGlassStyle = ""
             End Select
 
             ' Only units whose type set all three names are checked. A unit with no glass, or with
