@@ -15,12 +15,13 @@ Partial Public Class CalcLimitations
         bIsEnglish = CommonConstants.IsEnglishClient(oCommon, Nothing)
 
         For Each oWindowSet As Windowset In oCommon.WindowSets
+            slidingDoorName = ""
             If oWindowSet.Windows.Count > 1 Then
                 For Each oWindow As Window In oWindowSet.Windows
                     If oWindow.ProductType = ProductTypes.ptHinges Then
                         ' slidingDoorName collects the upper-cased sidelite style of every hinge
-                        ' unit, comma separated, across all window sets, since it is never cleared
-                        ' between sets. Contains is a substring test, so a style that is part of
+                        ' unit in the current window set, comma separated, and is cleared for
+                        ' each set. Contains is a substring test, so a style that is part of
                         ' an earlier entry also counts as already seen.
                         If slidingDoorName.Contains(CSSharedFunctions.GetAnswerBackendName(oWindow, qgUNITTYPE, "Direct Set Sidelite Options").ToUpper()) Then
                             Continue For
@@ -173,7 +174,8 @@ Partial Public Class CalcLimitations
             If Not oWindow Is Nothing AndAlso
              Not oWindow.QuestionGroups.Item("Frame") Is Nothing AndAlso
              Not oWindow.QuestionGroups.Item("Frame").Questions.Item("Sill Type") Is Nothing AndAlso
-       oWindow.QuestionGroups.Item("Frame").Questions.Item("Sill Type").Visible AndAlso oWindow.QuestionGroups.Item("Frame").Questions.Item("Sill Type").CurrentAnswerBackendName.ToUpper = "Handicapped".ToUpper Then
+       oWindow.QuestionGroups.Item("Frame").Questions.Item("Sill Type").Visible AndAlso
+       oWindow.QuestionGroups.Item("Frame").Questions.Item("Sill Type").CurrentAnswerBackendName IsNot Nothing AndAlso oWindow.QuestionGroups.Item("Frame").Questions.Item("Sill Type").CurrentAnswerBackendName.ToUpper = "Handicapped".ToUpper Then
                 Dim oLimitation As Limitations
                 oLimitation = New Limitations
                 oLimitation.LimitationLevel = LimitationLevels.llStatusAllWindows
@@ -436,7 +438,7 @@ Partial Public Class CalcLimitations
 
                         If sillHornExtQuestion IsNot Nothing Then
                             If sillHornExtQuestion.Visible Then
-                                If sillHornQuestion.CurrentAnswer.FloatValue > 0 And sillHornExtQuestion.CurrentAnswer.FloatValue < brickMouldDepth Then
+                                If sillHornExtQuestion.CurrentAnswer.FloatValue > 0 And sillHornExtQuestion.CurrentAnswer.FloatValue < brickMouldDepth Then
                                     Dim oLimitation As New Limitations
                                     oLimitation.LimitationLevel = LimitationLevels.llStatusOnlySelectedWindow
                                     oLimitation.LimitationType = LimitationTypes.ltUserReviewRecommended
@@ -445,7 +447,7 @@ Partial Public Class CalcLimitations
                                         oLimitation.Message = "Veuillez noter que la partie du seuil qui dépasse doit mesurer " & brickMouldDepth & " au minimum. Veuillez ajuster votre réponse."
                                     End If
                                     oCommon.LimitationErrors.Add(oLimitation)
-                                    oLimitation.ReferenceToSource = sillHornQuestion
+                                    oLimitation.ReferenceToSource = sillHornExtQuestion
                                     Return
                                 End If
                             End If
