@@ -158,7 +158,7 @@ Public Class TripleHung
         Dim Pos As Integer
         Dim bDummyGlass As Boolean
         ' Panes are appended only when the list is absent or empty. An existing non-empty list
-        ' is updated in place by pane index, and no entries are added.
+        ' is updated in place, in the order of the drawn panes, and no entries are added.
         If glass Is Nothing Then
             glass = New GlassList
             AllowGlassUpdate = True
@@ -446,6 +446,7 @@ Public Class TripleHung
         ' Setting Glass.
         ' =================================================================================================
         Dim primeGlass As WeltaRia.Glass
+        Dim GlassIndex As Integer = 0
         For Pos = 0 To 2
             ' A pane that is not drawn gets no glass entry. Its daylight opening and arrow are
             ' still drawn above.
@@ -462,8 +463,8 @@ Public Class TripleHung
                 If AllowGlassUpdate = True Then
                     primeGlass = New Glass
                 Else
-                    ' With reuse, list entry Pos is treated as pane Pos.
-                    primeGlass = glass.Item(Pos)
+                    ' With reuse, list entries follow the drawn panes in order.
+                    primeGlass = glass.Item(GlassIndex)
                 End If
                 ' Primes and segments are cleared before the outline is rebuilt, so redraws of
                 ' a reused pane do not pile up segments.
@@ -508,6 +509,7 @@ Public Class TripleHung
                     primeGlass.DOSegments.AddLineSegment(DOEndX(Pos), DOStartY(Pos), DOStartX(Pos), DOStartY(Pos))
                 End If
                 If AllowGlassUpdate = True Then glass.Add(primeGlass)
+                GlassIndex += 1
             End If
         Next
         Return ReturnArray
