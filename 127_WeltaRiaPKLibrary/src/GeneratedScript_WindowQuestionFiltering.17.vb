@@ -228,10 +228,10 @@ OrElse winProps.QV47_UnitType_MullingConstructionMethodAnswer = "Box to Box - Mo
         End If
 
 
-        ' This upper custom limit is 9.8125, while the nearby blocks use their own limits. Each
+        ' This upper custom limit is 11.0625, as in R64355, while the nearby blocks use their own limits. Each
         ' block stands alone, so changing one limit changes one answer only.
         If winProps.QV76_Frame_JambWidthAnswer = "Other (Jamb Extension Included)" AndAlso winProps.QV88_Frame_CustomJambOverallWidthFloatValue < 4.5625 _
-            OrElse winProps.QV76_Frame_JambWidthAnswer = "Other (Jamb Extension Included)" AndAlso winProps.QV88_Frame_CustomJambOverallWidthFloatValue > 9.8125 _
+            OrElse winProps.QV76_Frame_JambWidthAnswer = "Other (Jamb Extension Included)" AndAlso winProps.QV88_Frame_CustomJambOverallWidthFloatValue > 11.0625 _
          OrElse winProps.QV119_Frame_JambWidthFloatValue > 6.0625 Then
             If Not winProps.Q110_Frame_SillDepth Is Nothing Then
                 winProps.Q110_Frame_SillDepth.Answers.SetVisible(False, "6 1/16"" (w/ 1 1/2"" Extended Sill)")
