@@ -308,7 +308,7 @@ Partial Public Class GeneratedScript_WindowQuestionFiltering
                 End If
             End If
         End If
-        If ((winProps.QV66_SidelitePanel_SideliteGlassFamilyAnswer = ("Bore No Glass")) AndAlso (winProps.QV66_SidelitePanel_SideliteGlassFamilyAnswer = ("No Glass"))) = True Then
+        If ((winProps.QV66_SidelitePanel_SideliteGlassFamilyAnswer = ("Bore No Glass")) OrElse (winProps.QV66_SidelitePanel_SideliteGlassFamilyAnswer = ("No Glass"))) = True Then
             If (winProps.Q154_SidelitePanel_SideliteCamingOptions Is Nothing) = False Then
                 winProps.Q154_SidelitePanel_SideliteCamingOptions.Visible = False
 
