@@ -331,7 +331,7 @@ Partial Public Class GeneratedScript_WindowQuestionFiltering
             End If
         End If
 
-        If winProps.QV10_UnitType_CommodityDoorAnswer = "Economy" AndAlso winProps.QV10_UnitType_CommodityDoorAnswer = "Commodity Stock Program QC" Then
+        If winProps.QV10_UnitType_CommodityDoorAnswer = "Economy" OrElse winProps.QV10_UnitType_CommodityDoorAnswer = "Commodity Stock Program QC" Then
             'QuestionMapAction (75) ActionType - ROP_HideDisAllowed
             'Push action down to the Answers Component (Question)
             If Not winProps.Q94_Frame_BrickmouldorNailFin Is Nothing Then
@@ -435,7 +435,7 @@ Partial Public Class GeneratedScript_WindowQuestionFiltering
             End If
         End If
 
-        If winProps.QV10_UnitType_CommodityDoorAnswer = "Economy" AndAlso winProps.QV10_UnitType_CommodityDoorAnswer = "Commodity Stock Program QC" Then
+        If winProps.QV10_UnitType_CommodityDoorAnswer = "Economy" OrElse winProps.QV10_UnitType_CommodityDoorAnswer = "Commodity Stock Program QC" Then
             'QuestionMapAction (165) ActionType - ROP_HideDisAllowed
             'Push action down to the Answers Component (Question)
             If Not winProps.Q94_Frame_BrickmouldorNailFin Is Nothing Then
