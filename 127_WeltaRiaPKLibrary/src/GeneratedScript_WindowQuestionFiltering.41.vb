@@ -54,9 +54,9 @@ Partial Public Class GeneratedScript_WindowQuestionFiltering
 
         End If
 
-         ' The series-1 branch reads the window's series. The series-18 branch reads
-         ' wsProps.iWSSeries, the window set's series.
-         If ((winProps.iBasePType = WeltaRia.ProductTypes.FLCAC AndAlso winProps.iSeriesID = 1) OrElse (winProps.iBasePType = WeltaRia.ProductTypes.FLCAC AndAlso wsProps.iWSSeries = 18)) Then
+         ' The series-1 branch reads the window's series. The series-18 branch also reads
+         ' the window's own series.
+         If ((winProps.iBasePType = WeltaRia.ProductTypes.FLCAC AndAlso winProps.iSeriesID = 1) OrElse (winProps.iBasePType = WeltaRia.ProductTypes.FLCAC AndAlso winProps.iSeriesID = 18)) Then
 
             If (winProps.Q275_RequiredPanels_CenterLeftPanelInteriorRow IsNot Nothing) Then
                 winProps.Q275_RequiredPanels_CenterLeftPanelInteriorRow.Visible = True
