@@ -46,13 +46,12 @@ Inherits WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering
         End If
 #End Region
 #Region "Begin Rule, line # 87369"
-        ' Rule 87369 hides the same answer as rule 87367. Visibility ends up the same, but with
-        ' history enabled the change is logged twice.
+        ' Rule 87369 hides the other contour answer, the PVC capped one.
         If runRule Then
             If winProps.Q94_Frame_BrickmouldorNailFin IsNot Nothing Then
-                winProps.Q94_Frame_BrickmouldorNailFin.Answers.SetVisible(False, "Contour Wood Brickmould 2""")
+                winProps.Q94_Frame_BrickmouldorNailFin.Answers.SetVisible(False, "Contour PVC Capped Wood Brickmould 2""")
                 If ParadigmPlusAppConfig.CanViewQAScriptHistory Then
-                    SharedLibrary.AddQAScriptHistory(87369, "Frame", "Brickmould or Nail Fin", "Contour Wood Brickmould 2""", SharedLibrary.QAHistoryActions.VisibleFalse, "", winProps.oWindow)
+                    SharedLibrary.AddQAScriptHistory(87369, "Frame", "Brickmould or Nail Fin", "Contour PVC Capped Wood Brickmould 2""", SharedLibrary.QAHistoryActions.VisibleFalse, "", winProps.oWindow)
                 End If
             End If
         End If
