@@ -98,7 +98,7 @@ Partial Public Class GeneratedScript_WindowQuestionFiltering
             (String.IsNullOrEmpty(winProps.QV149_DoorPanel_GlassSizeAnswer) OrElse winProps.QV149_DoorPanel_GlassSizeAnswer.IndexOf("scroll", StringComparison.InvariantCultureIgnoreCase) < 0) Then
 
             If (winProps.Q32_DoorPanel_GlassMoulding IsNot Nothing) Then
-                winProps.Q32_DoorPanel_GlassMoulding.Answers.SetVisible(True, "No Glass Moulding")
+                winProps.Q32_DoorPanel_GlassMoulding.Answers.SetVisible(False, "No Glass Moulding")
                 If (Me.SeldaVexAppConfig.CanViewQAScriptHistory) Then
                     AddQAScriptHistory(66458, "Door Panel", "Glass Moulding", "No Glass Moulding", SharedLibrary.QAHistoryActions.Hide, "", winProps.oWindow)
                 End If
