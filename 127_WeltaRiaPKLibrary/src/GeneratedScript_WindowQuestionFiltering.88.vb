@@ -284,11 +284,11 @@ Private Sub GrilleAppAndPatternFiltering_S1(ByVal SourceWindow As AWindow, ByVal
     End If
     'Line #49
     Dim LineResult49 As Boolean = (winProps.iPType <> ProductTypes.Entry AndAlso Not String.IsNullOrEmpty(winProps.QV17_DoorPanel_GlassSizeAnswer) AndAlso winProps.QV17_DoorPanel_GlassSizeAnswer.IndexOf("OVAL", StringComparison.InvariantCultureIgnoreCase) >= 0)
-    ' The sidelite glass-size test also requires a non-Entry product. An Entry sidelite with
-    ' "OVAL" therefore does not trigger it.
+    ' The sidelite glass-size test applies only to Entry products. An Entry sidelite with
+    ' "OVAL" therefore triggers it.
     If LineResult49 = False Then
         'Line #50
-        LineResult49 = (winProps.iPType <> ProductTypes.Entry AndAlso Not String.IsNullOrEmpty(winProps.QV18_SidelitePanel_SideliteGlassSizeAnswer) AndAlso winProps.QV18_SidelitePanel_SideliteGlassSizeAnswer.IndexOf("OVAL", StringComparison.InvariantCultureIgnoreCase) >= 0)
+        LineResult49 = (winProps.iPType = ProductTypes.Entry AndAlso Not String.IsNullOrEmpty(winProps.QV18_SidelitePanel_SideliteGlassSizeAnswer) AndAlso winProps.QV18_SidelitePanel_SideliteGlassSizeAnswer.IndexOf("OVAL", StringComparison.InvariantCultureIgnoreCase) >= 0)
         'END IF Line #50
     End If
     'Line #51
