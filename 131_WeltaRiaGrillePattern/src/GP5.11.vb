@@ -203,6 +203,8 @@ Partial Public Class GP5
 
                             For j As Integer = i + 1 To oCurrWindow.Glass.Count - 1
 
+                                Include = False
+
                                 ' Pairs whose X ranges touch or overlap set Include, which
                                 ' means no in-between bar is made for them. Only glasses with
                                 ' a horizontal gap between them get one.
