@@ -571,7 +571,7 @@ Partial Public Class GP5 : Inherits clsGrillePattern
             ' The +1 is the lite left inside the ladders. For NumberWide 3, head 1 with "Top
             ' Only", NumberHigh 4, and left and right 1 with "Left & Right": 3 + 3 + 3 + 1 =
             ' 10.
-            oglass.Questions.Item("Number of Lites").CurrentFloatValue = HeadBars + SillBars + LeftBars + RightBars + 1
+            oglass.Questions.Item("Number of Lites").CurrentFloatValue = HeadBars + SillBars + LeftBars + RightBars + numlites + 1
         End If
 
         'IF no radius there are no radius LITES
