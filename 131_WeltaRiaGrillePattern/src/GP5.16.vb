@@ -256,9 +256,9 @@ Partial Public Class GP5
                                     Size(1) = CSettings.SillO + CSettings.SillT
                                 Case GP5.ConstructionType.LapSillThrough
                                     If oCompSeg1.Orientation = CSOrientation.LeftSide Then
-                                        Size(0) = CSettings.LeftSideO
+                                        Size(0) = CSettings.LeftSideO + CSettings.LeftSideT
                                     Else
-                                        Size(0) = CSettings.RightSideO
+                                        Size(0) = CSettings.RightSideO + CSettings.RightSideT
                                     End If
                                     Size(1) = CSettings.SillO
                                 Case GP5.ConstructionType.Miter
