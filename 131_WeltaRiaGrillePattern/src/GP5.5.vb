@@ -88,7 +88,7 @@ Partial Public Class GP5
                 Next
             Case "CL Coordinates from OS Glass (Continuous)", "CL Coordinates from OS Unit (Continuous)", _
                 "Daylight Opening", "Daylight Opening (Left to Right, Top to Bottom)", "Hub(s) Width", _
-                "Outside to Outside"
+                "Outside to Outside", "CL Coordinates from Daylight Opening"
                 ' Check to see if any Horizontal Grille Division has been custom
                 ' specified.
                 For lngH = 0 To UBound(BarYCoords) + 1
@@ -253,7 +253,7 @@ Partial Public Class GP5
                     Next
                 End If
             Case "CL Coordinates from OS Glass (Continuous)", "CL Coordinates from OS Unit (Continuous)", _
-                "Daylight Opening", "Daylight Opening (Left to Right, Top to Bottom)"
+                "Daylight Opening", "Daylight Opening (Left to Right, Top to Bottom)", "CL Coordinates from Daylight Opening"
                 ' As with the horizontal check, one entry past the last bar is read in each array.
                 For lngV = 0 To UBound(BarXCoords) + 1
                     If oGlass.Questions.Item("Vertical Changed " & CStr(lngV + 1)).CurrentStringValue = "True" Then
@@ -391,6 +391,34 @@ Partial Public Class GP5
                                                   oGlass.Questions.Item("Lower Vertical Specify " & CStr(lngV + 1)).CurrentFloatValue + _
                                                   lngBarThickness / 2
                     Next
+                Case "Hub(s) Width", "Outside to Outside"
+                    ' These patterns work from the Center Line outward.
+                    If UBound(BarLowerXCoords) >= 1 Then
+                        sglOutToOutTrans = 0
+
+                        If strInputType = "Outside to Outside" Then
+                            sglOutToOutTrans = lngBarThickness
+                        End If
+
+                        If (DivisionLowerX - 1) Mod 2 = 1 Then
+                            intNumVertBars = CInt((DivisionLowerX - 2) / 2)
+                        Else
+                            intNumVertBars = CInt((DivisionLowerX - 1) / 2)
+                        End If
+
+                        For lngV = 1 To intNumVertBars
+                            BarLowerXCoords(lngV - 1) = window.Width / 2 - (oGlass.Questions.Item("Lower Vertical Specify " & CStr(lngV)).CurrentFloatValue - sglOutToOutTrans) / 2
+                            BarLowerXCoords(UBound(BarLowerXCoords) - (lngV - 1)) = window.Width / 2 + (oGlass.Questions.Item("Lower Vertical Specify " & CStr(lngV)).CurrentFloatValue - sglOutToOutTrans) / 2
+                        Next
+
+                        For lngV = 1 To UBound(BarLowerXCoords)
+                            If BarLowerXCoords(lngV) <= 0 Then BarLowerXCoords(lngV) = window.Width / 2
+                        Next
+
+                        For lngV = 0 To UBound(BarLowerXCoords)
+                            BarLowerXCoords(lngV) += window.StartX
+                        Next
+                    End If
             End Select
         End If
 
