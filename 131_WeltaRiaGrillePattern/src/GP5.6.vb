@@ -169,7 +169,7 @@ Partial Public Class GP5
                 If oChangedQ.BackendName = "Number Wide" Then
                     bRevalVertical = True
                 ElseIf oChangedQ.BackendName = "Horizontal Bars" _
-                AndAlso (oChangedQ.CurrentStringValue = "None" Or oPrevChangedQ.CurrentStringValue = "None") Then
+                AndAlso (oChangedQ.CurrentStringValue = "None" OrElse (Not oPrevChangedQ Is Nothing AndAlso oPrevChangedQ.CurrentStringValue = "None")) Then
                     bRevalVertical = True
                 End If
             End If
@@ -209,7 +209,7 @@ Partial Public Class GP5
                 If oChangedQ.BackendName = "Lower Number Wide" Then
                     bRevalLowerVertical = True
                 ElseIf oChangedQ.BackendName = "Horizontal Bars" _
-                AndAlso (oChangedQ.CurrentStringValue = "None" Or oPrevChangedQ.CurrentStringValue = "None") Then
+                AndAlso (oChangedQ.CurrentStringValue = "None" OrElse (Not oPrevChangedQ Is Nothing AndAlso oPrevChangedQ.CurrentStringValue = "None")) Then
                     bRevalLowerVertical = True
                 End If
 
@@ -246,7 +246,7 @@ Partial Public Class GP5
                 If oChangedQ.BackendName = "Number High" Then
                     bRevalHorizontal = True
                 ElseIf oChangedQ.BackendName = "Vertical Bars" _
-                AndAlso (oChangedQ.CurrentStringValue = "None" Or oPrevChangedQ.CurrentStringValue = "None") Then
+                AndAlso (oChangedQ.CurrentStringValue = "None" OrElse (Not oPrevChangedQ Is Nothing AndAlso oPrevChangedQ.CurrentStringValue = "None")) Then
                     bRevalHorizontal = True
                 End If
 
@@ -359,7 +359,7 @@ Partial Public Class GP5
                     End If
                 Next
             ElseIf (JoineryI.DivisionType = DivisionType.Prairie _
-            And (JoineryI.LadderType <> LadderType.TopOnly Or JoineryI.LadderType <> LadderType.NewEngland)) _
+            And (JoineryI.LadderType <> LadderType.TopOnly And JoineryI.LadderType <> LadderType.NewEngland)) _
             And oGlass.Questions("Grille Division Type").CurrentStringValue <> "Custom Specify" Then
                 For i = 1 To iIndex
                     If InStr(oGlass.Questions.Item("Vertical Bars").CurrentStringValue, "Left") > 0 And i = 1 Then
@@ -942,14 +942,14 @@ Partial Public Class GP5
                 Next
                 If bCSOG = True Then
                     If JoineryI.NumberHighReference = WideHighReference.Daylight_Opening Then
-                        fSpaceSize = (iTotalBarHeight - fVertMathTotal) / oGlass.Questions("Number High").CurrentFloatValue
+                        fSpaceSize = (iTotalBarHeight - fHorzMathTotal) / oGlass.Questions("Number High").CurrentFloatValue
                     Else
-                        fSpaceSize = (iTotalBarHeight - fVertMathTotal) / (oGlass.Questions("Number High").CurrentFloatValue + 1)
+                        fSpaceSize = (iTotalBarHeight - fHorzMathTotal) / (oGlass.Questions("Number High").CurrentFloatValue + 1)
                     End If
-                    oGlass.Questions("Horizontal Specify 1").CurrentFloatValue = fSpaceSize - oGlass.StartX + iMissingWidth
+                    oGlass.Questions("Horizontal Specify 1").CurrentFloatValue = fSpaceSize - oGlass.StartY + iMissingHeight
                     For i = 2 To UBound(bSpecifyCL_Horizontal)
                         If i = UBound(bSpecifyCL_Horizontal) Then
-                            oGlass.Questions("Horizontal Specify " & i).CurrentFloatValue = oGlass.Questions("Horizontal Specify " & i - 1).CurrentFloatValue + fSpaceSize - (iMissingWidth + iTotalBarWidth) + oGlass.StartX + oGlass.Width
+                            oGlass.Questions("Horizontal Specify " & i).CurrentFloatValue = oGlass.Questions("Horizontal Specify " & i - 1).CurrentFloatValue + fSpaceSize - (iMissingHeight + iTotalBarHeight) + oGlass.StartY + oGlass.Height
                         Else
                             oGlass.Questions("Horizontal Specify " & i).CurrentFloatValue = oGlass.Questions("Horizontal Specify " & i - 1).CurrentFloatValue + fSpaceSize
                         End If
@@ -984,7 +984,7 @@ Partial Public Class GP5
 
                         oGlass.Questions(strLadderBackendName & "Vertical Specify 1").CurrentFloatValue = iMissingWidth + fSpaceSize + iMathArray3(0) / 2 - window.StartX
                         For i = 2 To UBound(bSpecifyCL) - 1
-                            oGlass.Questions(strLadderBackendName & "Vertical Specify " & i).CurrentFloatValue = oGlass.Questions(strLadderBackendName & "Vertical Specify " & i - 1).CurrentFloatValue + fSpaceSize + iMathArray3(i - 2) + iMathArray3(i - 1) / 2
+                            oGlass.Questions(strLadderBackendName & "Vertical Specify " & i).CurrentFloatValue = oGlass.Questions(strLadderBackendName & "Vertical Specify " & i - 1).CurrentFloatValue + fSpaceSize + iMathArray3(i - 2) / 2 + iMathArray3(i - 1) / 2
                         Next
                     End If
                 Next
@@ -1000,9 +1000,9 @@ Partial Public Class GP5
                     If JoineryI.NumberHighReference = WideHighReference.Daylight_Opening Then
                         fSpaceSize = (iTotalBarHeight - fHorzMathTotal) / oGlass.Questions("Number High").CurrentFloatValue
                     Else
-                        fSpaceSize = (iTotalBarHeight - fHorzMathTotal * oGlass.Questions("Number High").CurrentFloatValue) / (oGlass.Questions("Number High").CurrentFloatValue + 1)
+                        fSpaceSize = (iTotalBarHeight - fHorzMathTotal) / (oGlass.Questions("Number High").CurrentFloatValue + 1)
                     End If
-                    oGlass.Questions("Horizontal Specify 1").CurrentFloatValue = iMissingHeight + fSpaceSize + iMathArray4(0) / 2
+                    oGlass.Questions("Horizontal Specify 1").CurrentFloatValue = iMissingHeight + fSpaceSize + iMathArray4(0) / 2 - window.StartY
                     For i = 2 To UBound(bSpecifyCL_Horizontal)
                         oGlass.Questions("Horizontal Specify " & i).CurrentFloatValue = oGlass.Questions("Horizontal Specify " & i - 1).CurrentFloatValue + fSpaceSize + iMathArray4(i - 2) / 2 + iMathArray4(i - 1) / 2
                     Next
