@@ -483,11 +483,11 @@ Partial Public Class GP5
             If CompSegments.Length > 0 Then
                 OAStartX = (CompSegments(0)).OAStartX
                 OAWidth = CompSegments(0).OAWidth
+                DOStartX = OAStartX
+                DOWidth = OAWidth
             End If
         End If
 
-        DOStartX = OAStartX
-        DOWidth = OAWidth
     End Function
 
 End Class
