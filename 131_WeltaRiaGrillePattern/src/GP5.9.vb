@@ -200,13 +200,17 @@ Partial Public Class GP5
                     End If
                 End If
             Next i
+            ' A bar count needs one more section than its value, so it stops one step lower.
+            Dim iBarStep As Integer = 1
+            If (JoineryI.NumberWideReference = WideHighReference.Daylight_Opening And iX = 0) Or _
+               (JoineryI.NumberHighReference = WideHighReference.Daylight_Opening And iX = 1) Then iBarStep = 0
             'ADDED 9/27/2011 FOR HEADER/SILL NOT TO GO BELOW STANDARD FOR 45 AND UP GLASS
             If i > 10 Then
                 ' A count above 10 is not left as the limit. When the current answer is above 9,
                 ' the limit becomes one past it so that answer stays shown. Otherwise i steps down
                 ' to the nearest count that has an answer keyed by it.
                 If WideHighQuestion.CurrentFloatValue > 9 Then
-                    i = WideHighQuestion.CurrentFloatValue + 1
+                    i = WideHighQuestion.CurrentFloatValue + 1 + iBarStep
                 Else
                     Do Until WideHighQuestion.Answers(CStr(i)) IsNot Nothing
                         i = i - 1
@@ -286,7 +290,7 @@ Partial Public Class GP5
                             If AnswerList.Item(CStr(iCounter)).FloatValue < i Then
                                 AnswerList.Item(CStr(iCounter)).Visible = True
                             End If
-                        ElseIf AnswerList.Item(CStr(iCounter)).FloatValue + 1 <= i Then
+                        ElseIf AnswerList.Item(CStr(iCounter)).FloatValue + 1 < i Then
                             AnswerList.Item(CStr(iCounter)).Visible = True
                         End If
                         'If the careful selection of the answer set it by the percent tolerance get reset, then change to the maximum
@@ -294,11 +298,11 @@ Partial Public Class GP5
                         '   less than the maximum for resolution; though.
                         If Not AnswerList.Item(CStr(iCounter)).Visible Then
                             ' A current selection that just became hidden because it reached the
-                            ' limit is moved to the answer keyed i - 1. Example: limit 5 and
-                            ' current 6 select "4".
+                            ' limit is moved to the answer keyed i - 1, or i - 2 for bars. Example:
+                            ' limit 5 and current 6 select "4".
                             If WideHighQuestion.CurrentFloatValue = AnswerList.Item(CStr(iCounter)).FloatValue Then
-                                If AnswerList.Item(CStr(iCounter)).FloatValue >= i Then
-                                    WideHighQuestion.CurrentAnswer = WideHighQuestion.Answers(CStr(i - 1))
+                                If AnswerList.Item(CStr(iCounter)).FloatValue + iBarStep >= i Then
+                                    WideHighQuestion.CurrentAnswer = WideHighQuestion.Answers(CStr(i - 1 - iBarStep))
                                 End If
                             End If
                         End If
@@ -374,6 +378,7 @@ Partial Public Class GP5
                                     If LadderAnswer.FloatValue <> iHandCount Then
                                         LadderAnswer.Visible = False
                                     Else
+                                        LadderAnswer.Visible = True
                                         oGlass.Questions("Number Wide").CurrentAnswer = LadderAnswer
                                     End If
                                 Next
@@ -446,7 +451,7 @@ Partial Public Class GP5
         End If
         If iCompMinWide >= 0 Then
             For Each CurrentAnswer In oGlass.Questions("Number Wide").Answers
-                If CurrentAnswer.FloatValue > iCompMaxWide Then
+                If CurrentAnswer.FloatValue > iCompMinWide Then
                     CurrentAnswer.Visible = False
                 End If
             Next
@@ -460,7 +465,7 @@ Partial Public Class GP5
         End If
         If iCompMinHigh >= 0 Then
             For Each CurrentAnswer In oGlass.Questions("Number High").Answers
-                If CurrentAnswer.FloatValue > iCompMaxHigh Then
+                If CurrentAnswer.FloatValue > iCompMinHigh Then
                     CurrentAnswer.Visible = False
                 End If
             Next
@@ -656,7 +661,7 @@ Partial Public Class GP5
                         ValidateCurrentAnswer(oGlass, WideHighQuestion)
                     End If
                 End If
-                i = i + i
+                i = i + 1
             Loop
             i = 1
             Do While i < iDivisionsWide
@@ -667,12 +672,12 @@ Partial Public Class GP5
                         ValidateCurrentAnswer(oGlass, WideHighQuestion)
                     End If
                 End If
-                i = i + i
+                i = i + 1
             Loop
         End If
         ' Runs once, on the last pane, after every pane has been processed. A Number High answer
         ' on glass(0) stays shown only if no other pane has hidden its match. The current answer
-        ' is then validated on this pane.
+        ' is then validated on glass(0).
         If JoineryI.AllDOsSame And glass.Count > 1 AndAlso oGlass Is glass(glass.Count - 1) Then
             For i = 1 To glass.Count - 1
                 For Each CurrentAnswer In glass.Item(0).Questions("Number High").Answers
@@ -684,7 +689,7 @@ Partial Public Class GP5
                     End If
                 Next
             Next
-            ValidateCurrentAnswer(oGlass, oGlass.Questions("Number High"))
+            ValidateCurrentAnswer(glass.Item(0), glass.Item(0).Questions("Number High"))
         End If
     End Sub
 
