@@ -260,7 +260,7 @@ Partial Public Class GP5
               If Not firstglass Then
                 q = gls.Questions(changedquestion.BackendName)
                 ' Only positive spacings are copied, so 0 or -1 leaves the other panes unchanged.
-                If changedquestion.CurrentFloatValue > 0 Then
+                If changedquestion.CurrentFloatValue > 0 And Not q.Locked Then
                   q.CurrentFloatValue = changedquestion.CurrentFloatValue 'spacing
                 End If
               End If
