@@ -238,7 +238,7 @@ Public Class EntryDoor
                 DrBox.AddLine(insert(ADoor).EndX, insert(ADoor).StartY, insert(ADoor).EndX, insert(ADoor).EndY)
                 DrBox.AddLine(insert(ADoor).EndX, insert(ADoor).EndY, insert(ADoor).EndX + AstragalThickness, insert(ADoor).EndY)
                 DrBox.AddLine(insert(ADoor).EndX + AstragalThickness, insert(ADoor).EndY, insert(ADoor).EndX + AstragalThickness, insert(ADoor).StartY)
-                DrBox.AddLine(insert(ADoor).EndX + AstragalThickness, insert(ADoor).StartY, insert(ADoor).StartX, insert(ADoor).StartY)
+                DrBox.AddLine(insert(ADoor).EndX + AstragalThickness, insert(ADoor).StartY, insert(ADoor).EndX, insert(ADoor).StartY)
                 InLayer.AddPrime(DrBox)
             End If
         Next
@@ -261,6 +261,10 @@ Public Class EntryDoor
                     MasterImagefilenamecc = m_AL("Pattern Image Name 1").sB
                     BaseImage = MasterImagefilename
                 End If
+            Else
+                MasterImagefilename = m_AL("Pattern Image Name").sB
+                MasterImagefilenamecc = m_AL("Pattern Image Name 1").sB
+                BaseImage = MasterImagefilename
             End If
         Else
             MasterImagefilename = m_AL("Pattern Image Name").sB
@@ -393,7 +397,7 @@ Public Class EntryDoor
             ' file on disk. The cut-out outlines then fall back to the four-line rectangle, and
             ' Half Round is no longer recorded as the glass shape.
             Dim GlassRadius As Boolean = True
-            If Not m_AL("Glass Image Name 1") Is Nothing And Not m_AL("Glass Image Name 1").sB.ToString.Contains("notfound") Then
+            If Not m_AL("Glass Image Name 1") Is Nothing AndAlso Not m_AL("Glass Image Name 1").sB.ToString.Contains("notfound") Then
                 If Not ColorStr = "Rectangle" Then
 
                     If System.IO.File.Exists(m_AL("Glass Image Name 1").sB) Then
@@ -453,21 +457,18 @@ Public Class EntryDoor
                     offset = 0.0
                     Select Case SlabStyle
                         Case "9-Panel"
-                            Row = Row - 8
+                            If X = 0 Then Row = Row - 8
                         Case "6-Panel Narrow "
                             thirtysix = 1.5
                         Case "8-Panel Parliament"
-                            Row = (Row - (8 + 13 / 16))
+                            If X = 0 Then Row = (Row - (8 + 13 / 16))
                         Case Else
                             thirtysix = 2.375
                     End Select
                     If (X Mod 2) = 0 Then
                         CutoutNumber = X / 2
                         If CutoutNumber > 0 Then
-                            RadiusOff = RadiusOff + (CutoutNumber * outlength)
-                            If (CutoutNumber Mod 2) = 0 Then
-                                RadiusOff = RadiusOff + ((CutoutNumber / 2) * (AstragalThickness))
-                            End If
+                            RadiusOff = RadiusOff + (CutoutNumber * (outlength + AstragalThickness))
 
                         End If
 
@@ -480,7 +481,7 @@ Public Class EntryDoor
                         cutoutstiles(X).EndY = Row
                     Else
                         If CutoutNumber > 0 Then
-                            RadiusOff = RadiusOff + (CutoutNumber * outlength)
+                            RadiusOff = RadiusOff + (CutoutNumber * (outlength + AstragalThickness))
                         End If
                         CutoutNumber = (X - (X Mod 2)) / 2
 
@@ -745,6 +746,24 @@ Public Class EntryDoor
                             cutoutstiles(X - 1).StartX = ((instartx + (AstragalThickness * 2) + (StileWidth * 8) + (PanelWidth * 5))) / NumofAstragals
 
                             cutoutstiles(X - 1).EndX = ((instartx + (AstragalThickness * 2) + (StileWidth * 8) + (PanelWidth * 6))) / NumofAstragals
+
+                            pitchwidth = PanelWidth - ((cutoutstiles(X - 1).EndX - cutoutstiles(X - 1).StartX))
+
+                            cutoutstiles(X - 1).StartX = cutoutstiles(X - 1).StartX - (pitchwidth / 2)
+                            cutoutstiles(X - 1).EndX = cutoutstiles(X - 1).EndX + (pitchwidth / 2)
+                        ElseIf X = 7 Then
+                            cutoutstiles(X - 1).StartX = ((instartx + (AstragalThickness * 3) + (StileWidth * 10) + (PanelWidth * 6))) / NumofAstragals
+
+                            cutoutstiles(X - 1).EndX = ((instartx + (AstragalThickness * 3) + (StileWidth * 10) + (PanelWidth * 7))) / NumofAstragals
+
+                            pitchwidth = PanelWidth - ((cutoutstiles(X - 1).EndX - cutoutstiles(X - 1).StartX))
+
+                            cutoutstiles(X - 1).StartX = cutoutstiles(X - 1).StartX - (pitchwidth / 2)
+                            cutoutstiles(X - 1).EndX = cutoutstiles(X - 1).EndX + (pitchwidth / 2)
+                        ElseIf X = 8 Then
+                            cutoutstiles(X - 1).StartX = ((instartx + (AstragalThickness * 3) + (StileWidth * 11) + (PanelWidth * 7))) / NumofAstragals
+
+                            cutoutstiles(X - 1).EndX = ((instartx + (AstragalThickness * 3) + (StileWidth * 11) + (PanelWidth * 8))) / NumofAstragals
 
                             pitchwidth = PanelWidth - ((cutoutstiles(X - 1).EndX - cutoutstiles(X - 1).StartX))
 
@@ -1193,6 +1212,7 @@ Public Class EntryDoor
             br.AddLine(insert(X).StartX, insert(X).EndY, insert(X).EndX, insert(X).EndY)
             br.AddLine(insert(X).EndX, insert(X).EndY, insert(X).EndX, insert(X).StartY)
             br.AddLine(insert(X).EndX, insert(X).StartY, insert(X).StartX, insert(X).StartY)
+            InsertLayer.AddPrime(br)
         Next
         oALLayers.Add(InsertLayer)
         Dim PatternImagelayer As RenderControl.Primes.LayerContainer
@@ -1286,7 +1306,7 @@ Public Class EntryDoor
                 End If
             End If
             dppr = New DrawRegion
-            Dictr.Fill = Color.Black
+            dppr.Fill = Color.Black
             ' The deadbolt sits BoreDistance toward the head from the lock centre, in the same
             ' column. When no lock bore has set centerx, the deadbolt's own diameter places the
             ' column. Only leaf 1 draws the deadbolt arc.
