@@ -120,11 +120,11 @@ Partial Public Class NonCS_DrawingLogic
             Dim vwidth As Single
             ' With no legs, the frame width becomes the chord where the circle crosses the base
             ' line. With radius 30 and dip 10 that is 2 * sqrt(800), about 56.57. StartX is
-            ' replaced by half of the leftover width: for width 60 it becomes (60 - 56.57) / 2,
+            ' moved right by half of the leftover width: for width 60 it grows by (60 - 56.57) / 2,
             ' about 1.71.
             vwidth = CSng(Math.Sqrt((ArcRadius ^ 2) - (ArcDipDistance) ^ 2) * 2)
             'Reset StartX translation parameter
-            StartX = (TotalFrameWidth - vwidth) / 2
+            StartX = StartX + (TotalFrameWidth - vwidth) / 2
             TotalFrameWidth = vwidth
         End If
 
