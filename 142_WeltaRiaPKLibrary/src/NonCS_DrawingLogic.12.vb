@@ -153,7 +153,7 @@ Partial Public Class NonCS_DrawingLogic
             'get the slab and glass information from the database.
             entrydoorpanelGroup = window.DataAccess.GetEntryDoorSlabGlassOffsetGroup(window)
             ' With no offset group, or a group with no offsets, each slab counts one pane.
-            If entrydoorpanelGroup IsNot Nothing AndAlso entrydoorpanelGroup.Offsets IsNot Nothing Then
+            If entrydoorpanelGroup IsNot Nothing AndAlso entrydoorpanelGroup.Offsets IsNot Nothing AndAlso entrydoorpanelGroup.Offsets.Count > 0 Then
                 intGlassCount = entrydoorpanelGroup.Offsets.Count
             End If
 
