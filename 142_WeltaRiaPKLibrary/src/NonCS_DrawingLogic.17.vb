@@ -127,7 +127,7 @@ Partial Public Class NonCS_DrawingLogic
 
             ' The fixed side, head and sill are read from the left-or-left-center locations.
             DrawingInfo.Parameters.Add("Daylight Opening Fixed Side Offset from Glass", GetDaylightOpeningOffsetValue(window, DrawingInfo.ProductType, OffsetLocations.LeftOrLeftCenterSide, lUnitDLOOffsetList))
-            DrawingInfo.Parameters.Add("Daylight Opening Fixed Interlock Offset from Glass", GetDaylightOpeningOffsetValue(window, DrawingInfo.ProductType, OffsetLocations.OperatingOrLeftCenterInterlock, lUnitDLOOffsetList))
+            DrawingInfo.Parameters.Add("Daylight Opening Fixed Interlock Offset from Glass", GetDaylightOpeningOffsetValue(window, DrawingInfo.ProductType, OffsetLocations.LeftOrLeftCenterInterlock, lUnitDLOOffsetList))
             DrawingInfo.Parameters.Add("Daylight Opening Fixed Head Offset from Glass", GetDaylightOpeningOffsetValue(window, DrawingInfo.ProductType, OffsetLocations.LeftOrLeftCenterHead, lUnitDLOOffsetList))
             DrawingInfo.Parameters.Add("Daylight Opening Fixed Sill Offset from Glass", GetDaylightOpeningOffsetValue(window, DrawingInfo.ProductType, OffsetLocations.LeftOrLeftCenterSill, lUnitDLOOffsetList))
 
