@@ -194,8 +194,8 @@ Partial Public Class NonCS_DrawingLogic
 
                 DrawingInfo.Parameters.AddOrSetValue("Window Group Width", lWindowGroupWidth)
                 DrawingInfo.Parameters.AddOrSetValue("Window Group Height", lWindowGroupHeight)
-                DrawingInfo.Parameters.AddOrSetValue("Window Group StartY", lMinWindowStartX)
-                DrawingInfo.Parameters.AddOrSetValue("Window Group StartX", lMinWindowStartY)
+                DrawingInfo.Parameters.AddOrSetValue("Window Group StartY", lMinWindowStartY)
+                DrawingInfo.Parameters.AddOrSetValue("Window Group StartX", lMinWindowStartX)
             End If
 
             Dim lBoundingArea As RectangleF = RectangleF.FromLTRB(left:=lMinWindowStartX, top:=lMinWindowStartY, _
