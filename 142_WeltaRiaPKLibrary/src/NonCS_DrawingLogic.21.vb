@@ -550,7 +550,7 @@ Partial Public Class NonCS_DrawingLogic
                         If Not windowGroup Is Nothing AndAlso Not windowGroup.CurrentAnswer Is Nothing Then
                             Select Case windowGroup.CurrentAnswerBackendName
                                 Case "Left", "Both"
-                                    For Each dimclass As DrawDimensionClass In col_AllWidthLevels
+                                    For Each dimclass As DrawDimensionClass In col_GlassWidthDimensions
                                         dimclass.StartCoordinate += dimPocketLength
                                         dimclass.EndCoordinate += dimPocketLength
                                     Next
