@@ -70,16 +70,16 @@ Partial Public Class NonCS_DrawingLogic
                     mc.Side2Width += w.Width
                 End If
             Next w
-            ' maxSideWidth ends up holding the smallest right mull width, and only that one
+            ' maxSideWidth ends up holding the largest right mull width, and only that one
             ' width is added, once, to the current side.
             If win.RightMulls IsNot Nothing AndAlso win.RightMulls.Count > 0 Then
-                Dim maxSideWidth As Single = Single.MaxValue
+                Dim maxSideWidth As Single = Single.MinValue
                 For Each m As WeltaRia.Mull In win.RightMulls
-                    If m.Width < maxSideWidth Then
+                    If m.Width > maxSideWidth Then
                         maxSideWidth = m.Width
                     End If
                 Next m
-                If maxSideWidth < Single.MaxValue Then
+                If maxSideWidth > Single.MinValue Then
                     Select Case nSideNumber
                         Case 1
                             mc.Side1Width += maxSideWidth
@@ -334,7 +334,7 @@ Partial Public Class NonCS_DrawingLogic
                             End If
                         Case ProductTypes.SlidingDoorInSwing
                             'Draw Leaf Length Dimension
-                            sDisplay = ConvertDistanceForDisplay(FinalOverallDim.Value, oDrawingSettings)
+                            sDisplay = ConvertDistanceForDisplay(fOAWidth, oDrawingSettings)
                             AddDrawDimension(lHLinesAll, lWidthLinesWin, fOAStartX, fOAWidth, Single.MaxValue, sDisplay,
                                                          oDrawingSettings.OverallDetails.FontSize, oDrawingSettings.OverallDetails.FontFamily, oDrawingSettings.OverallDetails.Color)
                     End Select
