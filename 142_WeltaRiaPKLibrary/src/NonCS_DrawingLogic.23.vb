@@ -430,9 +430,9 @@ Partial Public Class NonCS_DrawingLogic
                         Select Case specialPanel.StandardSpecialPanelType
                             Case SpecialConfigurationParametric.StandardSpecialTypes.WoodInsertPanel
                                 Dim circlePanel As CircleInsertConfigurationParametric = TryCast(ADP, CircleInsertConfigurationParametric)
-                                ' This call's result is not assigned, so changedOffsets stays
-                                ' False on this path.
-                                Me.GetOffsetsStileRailPanel(window, circlePanel.CalculationSpecifications.WoodPanelSpecifications())
+                                ' This call's result is assigned, so changedOffsets reports
+                                ' any change on this path.
+                                changedOffsets = Me.GetOffsetsStileRailPanel(window, circlePanel.CalculationSpecifications.WoodPanelSpecifications())
                         End Select
                     End If
                 End If
