@@ -195,8 +195,10 @@ Partial Public Class NonCS_DrawingLogic : Inherits VSAPKLibrary
                         End If
                     Case ProductConfigurations.OutsideCornerUnitTopDown
 
-                        Dim oCornerUnitTypeAnwser As WeltaRia.Answer
-                        oCornerUnitTypeAnwser = oWindow.Dimensions("Corner Unit Location").CurrentAnswer
+                        Dim oCornerUnitTypeAnwser As WeltaRia.Answer = Nothing
+                        If Not oWindow.Dimensions("Corner Unit Location") Is Nothing Then
+                            oCornerUnitTypeAnwser = oWindow.Dimensions("Corner Unit Location").CurrentAnswer
+                        End If
 
                         If Not oCornerUnitTypeAnwser Is Nothing Then
                             Select Case oCornerUnitTypeAnwser.FloatValue
