@@ -304,8 +304,9 @@ Partial Public Class NonCS_DrawingLogic
                 ' Primes are copied only when the unit has layers to copy.
                 drawSection.CopyPrimesFromUnit(oInfo.Unit, True, True)
             End If
+            If oInfo.Unit Is Nothing Then Continue For
             Dim settings = GetDimensionDrawingSettings(oInfo.Unit.ParentWrapping, drawSection)
-            If Not settings.DimensionDetails.Draw Then Return
+            If Not settings.DimensionDetails.Draw Then Continue For
 
             Dim unitLines = New DetailDimensionSectionLines
             GetDetailDimensionLinesAll(oInfo.Unit, unitLines, settings)
