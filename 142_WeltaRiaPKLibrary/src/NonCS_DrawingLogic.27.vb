@@ -210,10 +210,10 @@ Partial Public Class NonCS_DrawingLogic
         If SourceDetail.AssociatedSubUnits.Count <> CompairDetail.AssociatedSubUnits.Count Then Return False
         For Each sw As AWindow In SourceDetail.AssociatedSubUnits
             ' Only sub-units whose type is in SubUnitTypeToCheck have their answers compared. Each
-            ' one is checked against every compare sub-unit of the same type.
+            ' one is checked against the compare sub-unit of the same type at the same position.
             If SubUnitTypeToCheck.Contains(sw.SubUnitType) Then
                 For Each comparesw As AWindow In CompairDetail.AssociatedSubUnits
-                    If sw.SubUnitType = comparesw.SubUnitType Then
+                    If sw.SubUnitType = comparesw.SubUnitType AndAlso SourceDetail.AssociatedSubUnits.IndexOf(sw) = CompairDetail.AssociatedSubUnits.IndexOf(comparesw) Then
                         For Each qg As QuestionGroup In sw.QuestionGroups
                             For Each q As Question In qg.Questions
                                 Dim compareQ As Question = comparesw.QuestionGroups.FindQuestion(q.BackendName)
