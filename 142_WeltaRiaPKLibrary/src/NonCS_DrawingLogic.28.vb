@@ -193,7 +193,7 @@ Partial Public Class NonCS_DrawingLogic
                     Next
 
                     Dim deltaX As Single = x - OldLeft
-                    Dim deltaY As Single = 0 + (0) + 0
+                    Dim deltaY As Single = 0 - OldBottom
 
                     OldBottom += deltaY
                     OldTop += deltaY
