@@ -340,7 +340,7 @@ Partial Public Class NonCS_DrawingLogic : Inherits VSAPKLibrary
                                     Select Case currentQuestion.QuestionType
                                         ' if it is a float type question, attempt to set the float value
                                         Case QuestionTypes.FloatType
-                                            grilleDataCache.Data = CStr(currentQuestion.CurrentFloatValue)
+                                            grilleDataCache.Data = currentQuestion.CurrentFloatValue.ToString(Globalization.CultureInfo.InvariantCulture)
                                             'if it is a string type question, attempt to set the string value
                                         Case QuestionTypes.StringType
                                             grilleDataCache.Data = CStr(currentQuestion.CurrentStringValue)
