@@ -447,10 +447,10 @@ Partial Public Class NonCS_DrawingLogic
                             End Select
                         Next
 
-                        ' Add the layer to the list that are going to be removed and increment the layer index.
+                        ' Add the layer to the list that are going to be removed.
                         indexList.Add(layerIndex)
-                        layerIndex += 1
                 End Select
+                layerIndex += 1
             Next
 
             ' Go through the list and remove the layers that were combined.
@@ -724,6 +724,7 @@ Partial Public Class NonCS_DrawingLogic
             ' checks.
             If panel.BoreHoles.Count > 0 AndAlso panel.DrawBoreHoles Then
                 For Each bh As BoreHole In panel.BoreHoles
+                    boreHoleRegion = New DrawRegion
                     boreHoleRegion.Fill = bh.FillColor
                     boreHoleRegion.LineColor = bh.LineColor
 
