@@ -215,6 +215,9 @@ Inherits VSAPKLibrary
 
         ' Shifts every track number so the smallest becomes 1. For example, Standard stacking with
         ' "X-XXX" gives 1, 1, 0, -1, and adding Abs(-1) + 1 = 2 turns that into 3, 3, 2, 1.
+        If TrackNumbers.Count = 0 Then
+            Return TrackNumbers
+        End If
         Dim MinTrackNumber As Integer = TrackNumbers.Min()
         If MinTrackNumber < 1 Then
             MinTrackNumber = Abs(MinTrackNumber) + 1
