@@ -161,6 +161,7 @@ Partial Public Class NonCS_DrawingLogic
                         If DrawSettings.NotchLocation = GrilleBOMLogic.DrawingDimensionProperties.NotchLocationEnum.BarEnd Then
                             Point1.Y = CSng(GrilleSettings.OriginalGrilleBOM(ctr).EndY) 'GLP016: EndY instead of EndX 
                         Else
+                            Dim notchFound As Boolean = False
                             For ctr2 = 0 To GrilleSettings.OriginalGrilleBOM.Count - 1
                                 If ctr2 <> ctr Then
                                     For notchCtr = 0 To GrilleSettings.OriginalGrilleBOM(ctr2).Notches.Count - 1
@@ -168,10 +169,15 @@ Partial Public Class NonCS_DrawingLogic
                                         ' by reference, not by position.
                                         If GrilleSettings.OriginalGrilleBOM(ctr2).Notches(notchCtr).Length > 0 AndAlso GrilleSettings.OriginalGrilleBOM(ctr2).Notches(notchCtr).GrilleBar Is GrilleSettings.OriginalGrilleBOM(ctr).GrilleBar Then
                                             Point1.Y = CSng(GrilleSettings.OriginalGrilleBOM(ctr2).StartY + GrilleSettings.OriginalGrilleBOM(ctr2).Notches(notchCtr).y) 'GLP016: StartY instead of StartX 
+                                            notchFound = True
                                         End If
                                     Next
                                 End If
                             Next
+                            If Not notchFound Then
+                                ReDim Preserve TempPointArray(UBound(TempPointArray) - 1)
+                                Goto SkipCode
+                            End If
                         End If
                         TempPointArray(UBound(TempPointArray)) = Point1
                         Goto SkipCode
@@ -387,15 +393,21 @@ SkipCode:
                         If DrawSettings.NotchLocation = GrilleBOMLogic.DrawingDimensionProperties.NotchLocationEnum.BarEnd Then
                             Point6.X = CSng(GrilleSettings.OriginalGrilleBOM(ctr).StartX)
                         Else
+                            Dim notchFound As Boolean = False
                             For ctr2 = 0 To GrilleSettings.OriginalGrilleBOM.Count - 1
                                 If ctr2 <> ctr Then
                                     For notchCtr = 0 To GrilleSettings.OriginalGrilleBOM(ctr2).Notches.Count - 1
                                         If GrilleSettings.OriginalGrilleBOM(ctr2).Notches(notchCtr).Length > 0 AndAlso GrilleSettings.OriginalGrilleBOM(ctr2).Notches(notchCtr).GrilleBar Is GrilleSettings.OriginalGrilleBOM(ctr).GrilleBar Then
                                             Point6.X = CSng(GrilleSettings.OriginalGrilleBOM(ctr2).StartX + GrilleSettings.OriginalGrilleBOM(ctr2).Notches(notchCtr).x)
+                                            notchFound = True
                                         End If
                                     Next
                                 End If
                             Next
+                            If Not notchFound Then
+                                ReDim Preserve TempPointArray(UBound(TempPointArray) - 1)
+                                Goto SkipCode2
+                            End If
                         End If
                         'GLP 778 
                         'If condition is for setting for the horizontal setting Y value, 
@@ -712,6 +724,7 @@ SkipCode2:
                     End If
                 Next
                 If Not NotSingleArc Then
+                    angSpokeFacing = 0
                     For Each oSeg As ISegment In GrilleSettings.OriginalGrilleBOM(ctr).GrilleBar.GrilleBarSegments
                         If oSeg.SegmentType = SegmentTypes.Arc Then
                             ArcSegment = CType(oSeg, RadiusSegment)
