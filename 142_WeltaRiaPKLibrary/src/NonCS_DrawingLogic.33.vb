@@ -663,9 +663,9 @@ Partial Public Class NonCS_DrawingLogic
             End Function
 
             Public Overloads Function GetHashCode(ByVal obj As DrawDimensionClass) As Integer Implements System.Collections.Generic.IEqualityComparer(Of DrawDimensionClass).GetHashCode
-                ' This uses the same three fields as Equals. Each coordinate is rounded up to
-                ' the tolerance step, so near-equal values tend to share a hash.
-                Return $"{SharedLibrary.Round(obj.StartCoordinate, fTol, RoundingDirections.Up)}|{SharedLibrary.Round(obj.EndCoordinate, fTol, RoundingDirections.Up)}|{obj.DisplayText}".GetHashCode
+                ' Only the text is hashed. Coordinates that are equal within the tolerance can
+                ' still round to different steps, so they cannot take part in the hash.
+                Return If(obj.DisplayText, String.Empty).GetHashCode
             End Function
         End Class
     End Class
