@@ -264,7 +264,7 @@ Partial Public Class NonCS_DrawingLogic : Inherits VSAPKLibrary
                 Else
                     ' The sash head's underside sits below the frame's slope by both heads'
                     ' vertical thickness, (SashHeadWidth + HeadWidth) / cos(pitch).
-                    RSashTopY = Convert.ToSingle(Slope * (SashLeftX + RSashWidth) + (Y + FrameShortSide) - Slope * X - (SashHeadWidth + HeadWidth) / Sin(PI / 2 - hPitch))
+                    RSashTopY = Convert.ToSingle(Slope * (RJambWidth + RSashWidth) + (Y + FrameShortSide) - (SashHeadWidth + HeadWidth) / Sin(PI / 2 - hPitch))
                 End If
 
                 FrameShortPoint1 = New PointF(X + FrameWidth - RJambSillRun, RJambTopY)
