@@ -317,10 +317,17 @@ Partial Public Class NonCS_DrawingLogic
 
         'Collect the glass-to-frame and glass-to-daylight Opening dimensions for all the units 
         For unitCount As Integer = 1 To drawingInfo.UnitWide
-            glassToFrameSillOffsetArr(unitCount - 1) = drawingInfo.UnitParameters(unitCount)("Glass Sill Offset").FloatValue
-            glassToFrameLeftSideOffsetArr(unitCount - 1) = drawingInfo.UnitParameters(unitCount)("Glass Left Side Offset").FloatValue
-            glassToFrameRightSideOffsetArr(unitCount - 1) = drawingInfo.UnitParameters(unitCount)("Glass Right Side Offset").FloatValue
-            glassToFrameHeadOffsetArr(unitCount - 1) = drawingInfo.UnitParameters(unitCount)("Glass Head Offset").FloatValue
+            If Not (drawingInfo.UnitParameters(unitCount)("Glass Sill Offset") Is Nothing) Then
+                glassToFrameSillOffsetArr(unitCount - 1) = drawingInfo.UnitParameters(unitCount)("Glass Sill Offset").FloatValue
+                If (drawingInfo.UnitParameters(unitCount)("Glass Side Offset") Is Nothing) Then
+                    glassToFrameLeftSideOffsetArr(unitCount - 1) = drawingInfo.UnitParameters(unitCount)("Glass Left Side Offset").FloatValue
+                    glassToFrameRightSideOffsetArr(unitCount - 1) = drawingInfo.UnitParameters(unitCount)("Glass Right Side Offset").FloatValue
+                Else
+                    glassToFrameLeftSideOffsetArr(unitCount - 1) = drawingInfo.UnitParameters(unitCount)("Glass Side Offset").FloatValue
+                    glassToFrameRightSideOffsetArr(unitCount - 1) = glassToFrameLeftSideOffsetArr(unitCount - 1)
+                End If
+                glassToFrameHeadOffsetArr(unitCount - 1) = drawingInfo.UnitParameters(unitCount)("Glass Head Offset").FloatValue
+            End If
             'Check to see if the user specifified the offsets for the glass or just the daylight opening
             'If they brought in a parameter for glass then use that, else use the calculation for a
             'default daylight opening.
