@@ -107,8 +107,8 @@ Partial Public Class NonCS_DrawingLogic
             Dim glassToHeadOffsetRight As Single = glassToHeadOffset
             'Get the sill, head, left side, and right side dimensions of the Daylight Opening from the frame
             'Use the new Daylight Opening offsets from glass.  Should all be available from our drop down menu calculations
-            Dim dayToSillOffset As Single = parameters("Daylight Opening Sill Offset from Glass").f
-            Dim dayToHeadOffset As Single = parameters("Daylight Opening Head Offset from Glass").f
+            Dim dayToSillOffset As Single
+            Dim dayToHeadOffset As Single
             Dim dayToHeadOffsetLeft As Single = dayToHeadOffset
             Dim dayToHeadOffsetRight As Single = dayToHeadOffset
 
