@@ -77,7 +77,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
         If boolCondition_QV2_DoorPanel_DoorGlassStyle_Q11 = False Then
             Dim boolCondition_QV4_SidelitePanel_SideliteGlassStyle_Q11 As Boolean
-            boolCondition_QV4_SidelitePanel_SideliteGlassStyle_Q11 = (winProps.iPType = 39) AndAlso (winProps.QV4_SidelitePanel_SideliteGlassFamilyAnswer <> "Standard Complete Line")
+            boolCondition_QV4_SidelitePanel_SideliteGlassStyle_Q11 = (winProps.iPType = 39) AndAlso (winProps.QV4_SidelitePanel_SideliteGlassFamilyAnswer <> "Standard Complete Line") AndAlso (winProps.QV4_SidelitePanel_SideliteGlassFamilyAnswer <> "Standard Quick Ship")
 
             boolCondition_QV2_DoorPanel_DoorGlassStyle_Q11 = boolCondition_QV4_SidelitePanel_SideliteGlassStyle_Q11
         End If
@@ -238,7 +238,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         End If
         If boolCondition_QV2_DoorPanel_GlassMouldingType_Q19 = False Then
             Dim boolCondition_QV4_SidelitePanel_SideliteGlassMouldingStyle_Q19 As Boolean
-            boolCondition_QV4_SidelitePanel_SideliteGlassMouldingStyle_Q19 = (winProps.QV4_SidelitePanel_SideliteGlassMouldingAnswer = "Craftsman Flushmount (for 3/4"" Glass)")
+            boolCondition_QV4_SidelitePanel_SideliteGlassMouldingStyle_Q19 = (winProps.QV4_SidelitePanel_SideliteGlassMouldingAnswer = "Contemporary Aluminum Ext/PVC Int")
 
             boolCondition_QV2_DoorPanel_GlassMouldingType_Q19 = boolCondition_QV4_SidelitePanel_SideliteGlassMouldingStyle_Q19
         End If
