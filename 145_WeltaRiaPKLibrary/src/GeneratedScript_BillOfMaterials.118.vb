@@ -202,7 +202,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         Dim winProps As New WindowInfo_WNRCE134(SourceWindow)
         ' R84284 runs only for the assembly IDs tested here. Inside it, exclusion further requires
         ' series 18 together with Plywood-PVC extension material.
-        If AssemblyID = 214 OrElse AssemblyID = 214 OrElse AssemblyID = 216 OrElse AssemblyID = 217 Then
+        If AssemblyID = 214 OrElse AssemblyID = 215 OrElse AssemblyID = 216 OrElse AssemblyID = 217 Then
             rc = CSAssemblyRoutingCodeFiltering_Case134_R84284(SourceWindow, AssemblyID, RoutingCodeID, rc, winProps)
         End If
         ' This runs whether or not the assembly test above matched. Any series other than 18, 19
