@@ -10,7 +10,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
 #Region "Case Id=35"
 
     ''' <summary>
-    ''' Sets up to three stain properties for case 35 from the window's answers. Because rc is
+    ''' Sets up to two stain properties for case 35 from the window's answers. Because rc is
     ''' passed ByVal, the caller's variable never changes. When no rule matches, the function
     ''' returns rc exactly as it came in. Otherwise it returns the value of the last rule that
     ''' matched, and each matching rule writes its own history entry against its own property.
@@ -51,7 +51,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         End If
         ' Both alternatives require Fiberglass and Factory Staining and differ only in the stain
         ' answer. The parentheses keep each three-way AND together.
-        oRule.SetMainProperties(Global.PK1.En.BOMPartProperties.INTERIORSTAINCOLOR, 0, 35)
+        oRule.SetMainProperties(Global.PK1.En.BOMPartProperties.EXTERIORSTAINCOLOR, 0, 35)
 
         'If "QV_ColorFinish_Stainingmode" = "Factory Staining" 
         'AND "QV_UnitType_SlabMaterial" = "Fiberglass" 
@@ -74,7 +74,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             lookupValue = CSRuleVariableValue(oRule, New RuleVariable("QV29_ColorFinish_ExteriorStainColorAnswer", RuleVariableTypes.String, winProps.QV29_ColorFinish_ExteriorStainColorAnswer, RuleSections.ssLookupVariables, "Color / Finish", "Exterior Stain Color"))
             bomValue = DataAccess.LookupAttribute(lookupValue, String.Empty, String.Empty, "459")
             rc = bomValue
-            AddHistoryLogEntryLookupTableRule(Global.PK1.En.BOMPartProperties.INTERIORSTAINCOLOR, rc, AssemblyID, InstructionID, -1, -1, NonCS_BillOfMaterials.BomHistoryActions.InsertValue, NonCS_BillOfMaterials.BomHistoryTargets.BOM, "Stain Door Exterior Color")
+            AddHistoryLogEntryLookupTableRule(Global.PK1.En.BOMPartProperties.EXTERIORSTAINCOLOR, rc, AssemblyID, InstructionID, -1, -1, NonCS_BillOfMaterials.BomHistoryActions.InsertValue, NonCS_BillOfMaterials.BomHistoryTargets.BOM, "Stain Door Exterior Color")
 
         End If
         ' "Yes (Interior and Exterior)" is a different answer from "Yes (Interior and Exterior
