@@ -47,7 +47,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         End If
         If Not bCondition Then
             ' The frame width test is strict, so a width of exactly 83.375 does not qualify here.
-            bCondition = winProps.iSeriesID <> 19 AndAlso winProps.iSeriesID <> 19 AndAlso winProps.iSeriesID <> 24 AndAlso winProps.iBasePType = 24 AndAlso winProps.iSeriesID <> 23 AndAlso winProps.DV1_FrameWidthValue > 83.375
+            bCondition = winProps.iSeriesID <> 2 AndAlso winProps.iSeriesID <> 19 AndAlso winProps.iSeriesID <> 24 AndAlso winProps.iBasePType = 24 AndAlso winProps.iSeriesID <> 23 AndAlso winProps.DV1_FrameWidthValue > 83.375
         End If
         If Not bCondition Then
             ' The PType 25 threshold is also strict: 125.125 fails and 125.126 passes.
