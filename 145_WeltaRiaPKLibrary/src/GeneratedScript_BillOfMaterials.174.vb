@@ -118,10 +118,10 @@ Partial Public Class GeneratedScript_BillOfMaterials
             rc = GetWindowInstructionValue_Case1136_R90579(AssemblyID, InstructionID, rc, oRule, winProps)
         End If
         oRule.SetMainProperties(90530, 0, 0, 0, 0, 0)
-        ' Each of these three lookups reads the same answer again. Because AndAlso stops at
+        ' Each of these four lookups reads the same answer again. Because AndAlso stops at
         ' the first mismatch, this branch runs only when the glass type is none of the three
-        ' Low-E answers. An empty answer also passes.
-        If CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.ListAnswer, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.Window, "Glass", "Glass Type")) <> "Low-E/Argon" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.ListAnswer, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.Window, "Glass", "Glass Type")) <> "LowE-PLUS" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.ListAnswer, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.Window, "Glass", "Glass Type")) <> "Prime LowE" Then
+        ' Low-E answers and not Custom. An empty answer also passes.
+        If CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.ListAnswer, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.Window, "Glass", "Glass Type")) <> "Low-E/Argon" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.ListAnswer, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.Window, "Glass", "Glass Type")) <> "LowE-PLUS" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.ListAnswer, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.Window, "Glass", "Glass Type")) <> "Prime LowE" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.ListAnswer, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.Window, "Glass", "Glass Type")) <> "Custom" Then
             rc = GetWindowInstructionValue_Case1136_R90530(AssemblyID, InstructionID, rc, oRule, winProps)
         End If
 
@@ -178,7 +178,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         Return rc
     End Function
     ''' <summary>
-    ''' Used for any glass type other than Low-E/Argon, LowE-PLUS and Prime LowE.
+    ''' Used for any glass type other than Low-E/Argon, LowE-PLUS, Prime LowE and Custom.
     ''' </summary>
     Private Function GetWindowInstructionValue_Case1136_R90530(ByVal AssemblyID As Integer, ByVal InstructionID As Integer, ByVal rc As String, ByVal oRule As BOMRule, ByVal winProps As WindowInfo_WNAIV1136) As String 'Other Rule Actions
         Dim strAnswer As String = String.Empty
