@@ -467,11 +467,11 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' set rcString, and this text is appended to the grille type. A "Yes" answer and a
         ' "No" answer exclude each other, so at most one of the two suffixes is added.
         If bMatch = True Then
-            strValue = "w/ Spacer Bar"
+            strValue = " w/ Spacer Bar"
             rcString += strValue
             AddHistoryLogEntryStandardValueRule(54553, rcString, AssemblyID, InstructionID,
             -1, -1, BomHistoryActions.baAppended, BomHistoryTargets.btInstruction,
-            "w/ Spacer Bar")
+            " w/ Spacer Bar")
         End If
 
         ' Case 3 
