@@ -428,7 +428,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             AddHistoryLogEntryStandardValueRule(85141, rc, AssemblyID, InstructionID, -1, -1, BomHistoryActions.SetValue, BomHistoryTargets.SmartCode, "MTS")
         End If
 
-        bRuleFound = True
+        bRuleFound = Not winProps.CF_IsHingeThermoStock
         If bRuleFound Then
             sTempValue = "MTO"
             rc = sTempValue
