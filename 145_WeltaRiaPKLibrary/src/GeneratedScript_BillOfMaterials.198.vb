@@ -540,9 +540,6 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
         If CSRuleVariableValue(oRule, New RuleVariable("QV4_ga_GrilleColorAnswer", _
         RuleVariableTypes.UserQuestion, gaProps.QV4_ga_GrilleColorAnswer, RuleSections.None, _
-        String.Empty, "Grille Color")) = "White" OrElse _
-        CSRuleVariableValue(oRule, New RuleVariable("QV4_ga_GrilleColorAnswer", _
-        RuleVariableTypes.UserQuestion, gaProps.QV4_ga_GrilleColorAnswer, RuleSections.None, _
         String.Empty, "Grille Color")) = "Unanswered" Then
 
             sInstructionValue = "WH"
