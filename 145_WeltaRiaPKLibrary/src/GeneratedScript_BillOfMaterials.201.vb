@@ -627,8 +627,9 @@ Private Function GetWindowInstructionValue_Case717_R62836(ByVal AssemblyID As In
     If bLeaveIVInRCAlone Then
       rc = GetWindowInstructionValue_Case718_R62857(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
     End If
-    ' This block computes (Not A11I517C2 And Not A11I517C3) Or (A11I517C3 And Not A11I482Cas And
-    ' Not A11I481Cas). Conditions that the first block already evaluated come from the cache here.
+    ' This block computes (Not A11I517C2 And Not A11I517C3) Or (Not A11I517C2 And A11I517C3 And
+    ' Not A11I482Cas And Not A11I481Cas). Conditions that the first block already evaluated come
+    ' from the cache here.
     If winProps.CFNotSet_A11I517C2 Then
       winProps.CF_A11I517C2 = CustomCondition("A11I517C2", New CustomBOMValueConditionParam(oAttributes))
       winProps.CFNotSet_A11I517C2 = False
@@ -641,7 +642,7 @@ Private Function GetWindowInstructionValue_Case717_R62836(ByVal AssemblyID As In
       End If
       bLeaveIVInRCAlone = Not winProps.CF_A11I517C3
     End If
-    If Not bLeaveIVInRCAlone Then
+    If Not bLeaveIVInRCAlone AndAlso Not winProps.CF_A11I517C2 Then
       If winProps.CFNotSet_A11I517C3 Then
         winProps.CF_A11I517C3 = CustomCondition("A11I517C3", New CustomBOMValueConditionParam(oAttributes))
         winProps.CFNotSet_A11I517C3 = False
@@ -662,9 +663,7 @@ Private Function GetWindowInstructionValue_Case717_R62836(ByVal AssemblyID As In
         bLeaveIVInRCAlone = Not winProps.CF_A11I481Cas
       End If
     End If
-    ' Overlap case: when A11I517C2 and A11I517C3 both hold and neither Cas condition does, the
-    ' first block has already called R62857, and this "F" then overwrites its result. In every
-    ' other combination exactly one of the two blocks runs.
+    ' The two blocks are complements, so in every combination exactly one of them runs.
     If bLeaveIVInRCAlone Then
       sExpectedVariable = "F"
       rc = sExpectedVariable
