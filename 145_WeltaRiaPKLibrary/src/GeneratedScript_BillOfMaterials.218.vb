@@ -621,7 +621,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ElseIf SCN_OUT.Length = 0 Then
           SCN_OUT = String.Format(m_sError, "59032", "divide by")
         End If
-        AddHistoryLogEntryStandardValueRule(59032, SCN_OUT, AssemblyID, InstructionID, -1, -1, BomHistoryActions.AddRule, BomHistoryTargets.InstructionOutput, "2")        '*/'59032
+        AddHistoryLogEntryStandardValueRule(59032, SCN_OUT, AssemblyID, InstructionID, -1, -1, BomHistoryActions.OperationRule, BomHistoryTargets.InstructionOutput, "2")        '*/'59032
       End If
 
 
