@@ -800,7 +800,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             result &= tempValue
 
             ' The logged result already includes the suffix, so the entry shows the final value.
-            AddHistoryLogEntryStandardValueRule(54269, result, AssemblyID, InstructionID, -1, -1, BomHistoryActions.RemoveValueRuleType, BomHistoryTargets.Value, "-L40")
+            AddHistoryLogEntryStandardValueRule(54269, result, AssemblyID, InstructionID, -1, -1, BomHistoryActions.SetValueRuleType, BomHistoryTargets.Value, "-L40")
         End If 'GUARD: Answer Equals Value
 
         Return result
