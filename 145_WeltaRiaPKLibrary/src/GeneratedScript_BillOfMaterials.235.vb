@@ -119,7 +119,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
         End If
 
-        ' Series 19 appears twice in this list. Any one match sends the window to the J-trim
+        ' Any one match in this list sends the window to the J-trim
         ' rules, and every other series keeps "0".
         wmFound = oDataObject.iSeriesID = 5
         If Not wmFound Then wmFound = oDataObject.iSeriesID = 4
@@ -129,7 +129,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         If Not wmFound Then wmFound = oDataObject.iSeriesID = 21
         If Not wmFound Then wmFound = oDataObject.iSeriesID = 22
         If Not wmFound Then wmFound = oDataObject.iSeriesID = 23
-        If Not wmFound Then wmFound = oDataObject.iSeriesID = 19
+        If Not wmFound Then wmFound = oDataObject.iSeriesID = 24
         If wmFound Then
             WindowInstructionValue = GetWindowInstructionValue_Case1030_R76493(AssemblyID, InstructionID, WindowInstructionValue, oRules, oDataObject, oAttributes)
         End If
