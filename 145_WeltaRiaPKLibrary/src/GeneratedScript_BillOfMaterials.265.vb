@@ -938,7 +938,7 @@ bRequired = (WindowInfo.iPType <> ProductTypes.Screen)
 bRequired = bRequired AndAlso (WindowInfo.iPType <> ProductTypes.Placeholder7)
 bRequired = bRequired AndAlso (WindowInfo.iPType <> ProductTypes.Placeholder8)
 bRequired = bRequired AndAlso (WindowInfo.iPType <> ProductTypes.Placeholder6)
-bRequired = bRequired AndAlso (WindowInfo.iPType <> ProductTypes.Placeholder8)
+bRequired = bRequired AndAlso (WindowInfo.iPType <> ProductTypes.Placeholder9)
 bRequired = bRequired AndAlso (WindowInfo.iPType <> ProductTypes.Placeholder14)
 If bRequired Then
 ' This rule runs after rule 72624, so when both apply it receives that rule's result as its
