@@ -129,7 +129,8 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' OrElse short-circuits, so IndexOf runs only on a non-empty answer. An empty glass type
         ' takes this branch and appends "-".
         If ((String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV7_Glass_GlassTypeAnswer", RuleVariableTypes.Question, winProps.QV7_Glass_GlassTypeAnswer, RuleSections.None, "Glass", "Glass Type"))) OrElse CSRuleVariableValue(oRule, New RuleVariable("QV7_Glass_GlassTypeAnswer", RuleVariableTypes.Question, winProps.QV7_Glass_GlassTypeAnswer, RuleSections.None, "Glass", "Glass Type")).IndexOf("Low-E", StringComparison.InvariantCultureIgnoreCase) < 0) AndAlso _
-            CSRuleVariableValue(oRule, New RuleVariable("QV7_Glass_GlassTypeAnswer", RuleVariableTypes.Question, winProps.QV7_Glass_GlassTypeAnswer, RuleSections.None, "Glass", "Glass Type")) <> "LowE-PLUS") Then
+            CSRuleVariableValue(oRule, New RuleVariable("QV7_Glass_GlassTypeAnswer", RuleVariableTypes.Question, winProps.QV7_Glass_GlassTypeAnswer, RuleSections.None, "Glass", "Glass Type")) <> "LowE-PLUS" AndAlso _
+            CSRuleVariableValue(oRule, New RuleVariable("QV7_Glass_GlassTypeAnswer", RuleVariableTypes.Question, winProps.QV7_Glass_GlassTypeAnswer, RuleSections.None, "Glass", "Glass Type")) <> "Prime LowE") Then
             sInstructionValue = "-"
 
             rc &= sInstructionValue
