@@ -312,7 +312,7 @@ Public Partial Class GeneratedScript_BillOfMaterials
             b = winProps.CF_DoesAssemblyNameContainExteriorRow
         End If
         If Not b Then
-            b = CSRuleVariableValue(rp, New RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Rule, winProps.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.None, "Base Color", "Exterior Aluminum Base Color")) = "Commercial Brown (A19)"
+            b = CSRuleVariableValue(rp, New RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Rule, winProps.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.None, "Base Color", "Exterior Aluminum Base Color")) = "Commercial Brown (K-7390)"
             If b Then
                 If winProps.CFNotSet_DoesAssemblyNameContainExteriorRow Then
                     winProps.CF_DoesAssemblyNameContainExteriorRow = CustomCondition("DoesAssemblyNameContainExteriorRow", New NonCS_BillOfMaterials.CustomBOMValueConditionParam(colInfo))
