@@ -370,10 +370,10 @@ Partial Public Class GeneratedScript_BillOfMaterials
               (CSRuleVariableValue(oRule, New RuleVariable("QV4_BaseColor_InteriorAluminumBaseColorAnswer", RuleVariableTypes.Answer, winProps.QV4_BaseColor_InteriorAluminumBaseColorAnswer, RuleSections.Default, "Base Color", "Interior Aluminum Base Color")) = "White #141")
         If bOK Then
 
-            sVal1 = "W137"
+            sVal1 = "W141"
             sReturnValue = sVal1
             rc = sReturnValue
-            AddHistoryLogEntryStandardValueRule(72650, rc, AssemblyID, InstructionID, -1, -1, NonCS_BillOfMaterials.BomHistoryActions.Default, NonCS_BillOfMaterials.BomHistoryTargets.AssignedValue, "W137")
+            AddHistoryLogEntryStandardValueRule(72650, rc, AssemblyID, InstructionID, -1, -1, NonCS_BillOfMaterials.BomHistoryActions.Default, NonCS_BillOfMaterials.BomHistoryTargets.AssignedValue, "W141")
 
         End If
 
