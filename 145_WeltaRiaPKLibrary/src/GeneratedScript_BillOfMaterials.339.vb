@@ -151,9 +151,9 @@ Partial Public Class GeneratedScript_BillOfMaterials
 		' Series 1 with the interior answer "White #141" gets the fixed code set by this rule.
 		oRule.SetMainProperties(72652, 0, 640, 0, 0, 0)
 		If winProps.iSeriesID = 1 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV4_BaseColor_InteriorAluminumBaseColorAnswer", RuleVariableTypes.IAnswer, winProps.QV4_BaseColor_InteriorAluminumBaseColorAnswer, RuleSections.History, "Base Color", "Interior Aluminum Base Color")) = "White #141" Then
-			thisSpecialValue = "W137"
+			thisSpecialValue = "W141"
 			rc = thisSpecialValue
-			AddHistoryLogEntryStandardValueRule(72652, rc, AssemblyID, InstructionID, -1, -1, NonCS_BillOfMaterials.BomHistoryActions.Evaluated, NonCS_BillOfMaterials.BomHistoryTargets.Rule, "W137")
+			AddHistoryLogEntryStandardValueRule(72652, rc, AssemblyID, InstructionID, -1, -1, NonCS_BillOfMaterials.BomHistoryActions.Evaluated, NonCS_BillOfMaterials.BomHistoryTargets.Rule, "W141")
 		End If
 		GetWindowInstructionValue_Case640_R66848 = rc
 	End Function
