@@ -137,14 +137,13 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' The trailing doubled quote is an escaped inch mark, so the text compared is 4 9/16"
         ' with the mark included.
         blnMatch = CSRuleVariableValue(oRule, New RuleVariable("QV3_Frame_SillTypeAnswer", RuleVariableTypes.SILENT, oWinProps.QV3_Frame_SillTypeAnswer, RuleSections.CONDITION, "Frame", "Sill Type")) = "Low Profile Sill" _
-        AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV4_Frame_BaseSillDepthAnswer", RuleVariableTypes.SILENT, oWinProps.QV4_Frame_BaseSillDepthAnswer, RuleSections.CONDITION, "Frame", "Base Sill Depth")) = "4 9/16"""
+        AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillDepthAnswer", RuleVariableTypes.SILENT, oWinProps.QV5_Frame_SillDepthAnswer, RuleSections.CONDITION, "Frame", "Sill Depth")) = "4 9/16"""
         'Rules that are true should return a value.
         'Rules that are false should not return a value, and just basically WIN the audit.
         If blnMatch = True Then
-            ' This rule reads the base sill depth (QV4), while the next one reads the sill
-            ' depth (QV5). The two are tested independently, so a Low Profile Sill can get
-            ' "4", "6", both or neither. Example: Black Anodized, Low Profile Sill and base
-            ' depth 4 9/16" give "HH___BALPS-4".
+            ' This rule and the next one both read the sill depth (QV5) against different
+            ' exact literals, so a Low Profile Sill gets "4", "6" or neither. Example: Black
+            ' Anodized, Low Profile Sill and sill depth 4 9/16" give "HH___BALPS-4".
             strCondition = "4"
             strResult &= strCondition
 
