@@ -206,15 +206,15 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
 
         If winProps.iBasePType = ProductTypes.eSRT Then
-            If winProps.CFNotSet_DoesAssemblyNameContainSliderLeft Then
-                winProps.CF_DoesAssemblyNameContainSliderLeft = CustomCondition("DoesAssemblyNameContainSliderLeft", New CustomBOMValueConditionParam(oAttributes))
-                winProps.CFNotSet_DoesAssemblyNameContainSliderLeft = False
+            If winProps.CFNotSet_DoesAssemblyNameContainSliderRight Then
+                winProps.CF_DoesAssemblyNameContainSliderRight = CustomCondition("DoesAssemblyNameContainSliderRight", New CustomBOMValueConditionParam(oAttributes))
+                winProps.CFNotSet_DoesAssemblyNameContainSliderRight = False
             End If
         End If
-        ' The eSRT branch also tests the slider-left condition, not slider-right. Assemblies
+        ' The eSRT branch tests the slider-right condition. Assemblies
         ' 132 and 171 get "R" unconditionally. "L" is always appended before "R" when both
         ' apply.
-        If (winProps.iBasePType = ProductTypes.eSRT AndAlso winProps.CF_DoesAssemblyNameContainSliderLeft) OrElse AssemblyID = 132 OrElse AssemblyID = 171 Then
+        If (winProps.iBasePType = ProductTypes.eSRT AndAlso winProps.CF_DoesAssemblyNameContainSliderRight) OrElse AssemblyID = 132 OrElse AssemblyID = 171 Then
             sPartID = "R"
             rc = rc & sPartID
             Me.AddHistoryLogEntryStandardValueRule(83982, rc, AssemblyID, -1, PartID, -1, BomHistoryActions.CREATE_VARIABLE_VALUE, BomHistoryTargets.ASSEMBLY_VARIABLE, "R")
