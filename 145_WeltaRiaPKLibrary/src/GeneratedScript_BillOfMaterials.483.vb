@@ -477,8 +477,8 @@ Partial Public Class GeneratedScript_BillOfMaterials
         If lblnDoValueRule Then
             lstrResultValue = "AA___"
             mvarBOMRuleResult = lstrResultValue
-            ' The prefix is logged under ID 50340, while the lookup below sets and logs 50342.
-            AddHistoryLogEntryStandardValueRule(50340, mvarBOMRuleResult, AssemblyID, -1, PartID, -1, BomHistoryActions.Add, BomHistoryTargets.BOMPart, lstrResultValue)
+            ' The prefix is logged under ID 50341, while the lookup below sets and logs 50342.
+            AddHistoryLogEntryStandardValueRule(50341, mvarBOMRuleResult, AssemblyID, -1, PartID, -1, BomHistoryActions.Add, BomHistoryTargets.BOMPart, lstrResultValue)
 
             mClassOBJ.SetMainProperties(50342, 0, 0, 268, 0, 0)
             mClassOBJ.SetLookupProperties(335, 382, "Frame PVC Color Code (EntranceDoor)")
