@@ -80,7 +80,7 @@ RuleSections.RS_Color_Finish, "Color / Finish", "Paint")) <> "Yes (Exterior and 
 ( _
 CSRuleVariableValue(oRule, New RuleVariable("QV4_ColorFinish_PaintAnswer", _
 RuleVariableTypes.Part, winProps.QV4_ColorFinish_PaintAnswer, _
-RuleSections.RS_Color_Finish, "Color / Finish", "Paint")) <> "Exterior")
+RuleSections.RS_Color_Finish, "Color / Finish", "Paint")) <> "Yes (Exterior and Interior Different)")
         ' Second way to reach VC: the base type is not sliding and the frame options color is
         ' cream white. An empty or null sBasePType counts as not sliding.
         If Not (boolResult) Then
