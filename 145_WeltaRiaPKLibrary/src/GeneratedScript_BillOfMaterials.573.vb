@@ -229,11 +229,11 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
     oRule.SetMainProperties(57298, 0, 0, 0, 267, 0)
     If CSRuleVariableValue(oRule, New RuleVariable("QV35_DoorPanel_DynastieMouldingInstallationAnswer", RuleVariableTypes.Answer, winProps.QV35_DoorPanel_DynastieMouldingInstallationAnswer, Nothing, "Door Panel", "Dynastie Moulding Installation")) = "Both Sides" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV37_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer", RuleVariableTypes.Answer, winProps.QV37_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer, Nothing, "Sidelite Panel", "Sidelite Dynastie Moulding Installation Option")) = "Both Sides" Then
-      ' This separator has no leading space, unlike " / INT: " in R75480. Example: door "Both
-      ' Sides" gives "EXT: " & exterior color & "/ INT: " & interior color.
-      v = "/ INT: "
+      ' This separator matches " / INT: " in R75480. Example: door "Both
+      ' Sides" gives "EXT: " & exterior color & " / INT: " & interior color.
+      v = " / INT: "
       rc &= v
-      AddHistoryLogEntryStandardValueRule(57298, rc, AssemblyID, InstructionID, PartID, -1, BomHistoryActions.CommittedAdded, BomHistoryTargets.StandardValue, "/ INT: ")
+      AddHistoryLogEntryStandardValueRule(57298, rc, AssemblyID, InstructionID, PartID, -1, BomHistoryActions.CommittedAdded, BomHistoryTargets.StandardValue, " / INT: ")
       ' oRule's main properties switch to 57299 partway through this block, matching the id
       ' given to the history entry for the interior color lookup.
       oRule.SetMainProperties(57299, 0, 0, 0, 267, 0)
