@@ -44,11 +44,13 @@ Partial Public Class GeneratedScript_BillOfMaterials
             If Not oWindow.ParentWindow Is Nothing Then
 
                 Dim gn As QuestionGroup = Nothing
-                ' Unlike the other classes, this one searches the parent whenever the unit has a
-                ' parent and its own group lacks the question, whatever
-                ' XmlUtilityClass.CanUseClonedQuestions says. The group returned in gn is
+                ' As in the other classes, this one searches the parent only when the unit has a
+                ' parent, its own group lacks the question, and
+                ' XmlUtilityClass.CanUseClonedQuestions is false. The group returned in gn is
                 ' discarded; only the question is kept.
-                If (Me.Q4_SidelitePanel_SteelSideliteStyle Is Nothing) Then oWindow.ParentWindow.FindQuestion("Sidelite Panel", "Steel Sidelite Style", gn, Me.Q4_SidelitePanel_SteelSideliteStyle)
+                If Not XmlUtilityClass.CanUseClonedQuestions Then
+                    If (Me.Q4_SidelitePanel_SteelSideliteStyle Is Nothing) Then oWindow.ParentWindow.FindQuestion("Sidelite Panel", "Steel Sidelite Style", gn, Me.Q4_SidelitePanel_SteelSideliteStyle)
+                End If
             End If
 
             If Not Me.Q4_SidelitePanel_SteelSideliteStyle Is Nothing Then
