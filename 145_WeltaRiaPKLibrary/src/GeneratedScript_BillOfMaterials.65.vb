@@ -787,7 +787,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' DETERMINE IF BEGINNING OF ET SHOULD OCCUR BASED ON ROOT LOGIC OF CF's
         'FROM WINDOW: ASSY OUTER CONTAINMENT LOWER_zz_BOM
         'FROM GRILLEAPP: LMT_SWITCH_ENGINE_LINE_BILL_OF_MATERIALS_GRID_ACTLMT_zz_BOM
-        If (info.iSeriesID <> 19 OrElse info.iSeriesID <> 24 OrElse info.iSeriesID = 1 OrElse info.iSeriesID = 18) Then
+        If (info.iSeriesID = 19 OrElse info.iSeriesID = 24 OrElse info.iSeriesID = 1 OrElse info.iSeriesID = 18) Then
             ' BEGINNING (my child window CANNOT modify assembly or assy instr filtering, 
             ' so do not support other branches)
 
