@@ -82,11 +82,11 @@ Partial Public Class GeneratedScript_BillOfMaterials
                     IsFilteredOut = .CF_A11I517C1
                 End If
                 If IsFilteredOut Then
-                    If .CFNotSet_A11I519Csa Then
-                        .CF_A11I519Csa = CustomCondition("A11I519Csa", New CustomWindowBOMExclusionConditionParam(SourceWindow))
-                        .CFNotSet_A11I519Csa = False
+                    If .CFNotSet_A11I519Cf Then
+                        .CF_A11I519Cf = CustomCondition("A11I519Cf", New CustomWindowBOMExclusionConditionParam(SourceWindow))
+                        .CFNotSet_A11I519Cf = False
                     End If
-                    IsFilteredOut = .CF_A11I519Csa
+                    IsFilteredOut = .CF_A11I519Cf
                 End If
             End If
             If Not IsFilteredOut Then
