@@ -210,7 +210,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
     'Rule - 84307
     If winProps.iSeriesID <> 18 OrElse winProps.iSeriesID = 18 AndAlso winProps.QV2_Frame_LumaExtensionMaterialAnswer = "Plywood-PVC" Then
       rc = False
-      AddHistoryLogEntryFilterRule(84306, rc, AssemblyID, -1, PartID, -1, BomHistoryActions.PartFilterRuleFalied, BomHistoryTargets.BomPart)
+      AddHistoryLogEntryFilterRule(84307, rc, AssemblyID, -1, PartID, -1, BomHistoryActions.PartFilterRuleFalied, BomHistoryTargets.BomPart)
     End If
 
     Return rc
