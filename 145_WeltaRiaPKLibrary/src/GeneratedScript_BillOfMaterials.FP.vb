@@ -432,15 +432,16 @@ Partial Public Class GeneratedScript_BillOfMaterials
             rc = GetWindowInstructionValue_Case1033_R76719(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
 
-        ' A Custom width of 9.75 or 10 also passes the > 9.25 test below, so such a frame gets
-        ' both R76716 and R76723. For example, height class 6.8 with rc "1000" gives 1000 + 90
-        ' + 120 = 1210.
+        ' A Custom width of 9.75 or 10 is left out of the > 9.25 test below, because R76716
+        ' already applies to it, so such a frame gets only the R76716 allowance.
         oRule.SetMainProperties(76723, 0, 0, 0, 0, 0)
         'Or  (Jamb Width Answer = Other (Jamb Extension Included))
         '	And (Other Jamb Extension Width Answer = Custom)
         If CSRuleVariableValue(oRule, New RuleVariable("QV3_Frame_JambWidthAnswer", RuleVariableTypes.Answer, winProps.QV3_Frame_JambWidthAnswer, RuleSections.Frame, "Frame", "Jamb Width")) = "Other (Jamb Extension Included)" AndAlso _
             CSRuleVariableValue(oRule, New RuleVariable("QV2_Frame_OtherJambExtensionWidthAnswer", RuleVariableTypes.Answer, winProps.QV2_Frame_OtherJambExtensionWidthAnswer, RuleSections.Frame, "Frame", "Other Jamb Extension Width")) = "Custom" AndAlso _
-            CSRuleVariableValue(oRule, New RuleVariable("QV4_Frame_CustomJambOverallWidthFloatValue", RuleVariableTypes.Answer, winProps.QV4_Frame_CustomJambOverallWidthFloatValue, RuleSections.Frame, "Frame", "Custom Jamb Overall Width")) > 9.25 Then
+            CSRuleVariableValue(oRule, New RuleVariable("QV4_Frame_CustomJambOverallWidthFloatValue", RuleVariableTypes.Answer, winProps.QV4_Frame_CustomJambOverallWidthFloatValue, RuleSections.Frame, "Frame", "Custom Jamb Overall Width")) > 9.25 AndAlso _
+            CSRuleVariableValue(oRule, New RuleVariable("QV4_Frame_CustomJambOverallWidthFloatValue", RuleVariableTypes.Answer, winProps.QV4_Frame_CustomJambOverallWidthFloatValue, RuleSections.Frame, "Frame", "Custom Jamb Overall Width")) <> 9.75 AndAlso _
+            CSRuleVariableValue(oRule, New RuleVariable("QV4_Frame_CustomJambOverallWidthFloatValue", RuleVariableTypes.Answer, winProps.QV4_Frame_CustomJambOverallWidthFloatValue, RuleSections.Frame, "Frame", "Custom Jamb Overall Width")) <> 10 Then
             rc = GetWindowInstructionValue_Case1033_R76723(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
 
         End If
@@ -634,8 +635,8 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
     ''' <summary>
     ''' Same height groups with larger allowances: 6, 6.8 or 6.10 add 120 and class 8 adds 150.
-    ''' It is reached for a Custom extension wider than 9.25, and that range includes the 9.75
-    ''' and 10 widths that already passed R76716.
+    ''' It is reached for a Custom extension wider than 9.25, other than the 9.75 and 10
+    ''' widths that R76716 handles.
     ''' </summary>
     Private Function GetWindowInstructionValue_Case1033_R76723(ByVal AssemblyID As Integer, ByVal InstructionID As Integer, ByVal rc As String, ByVal oRule As BOMRule, ByVal winProps As WindowInfo_WNAIV1033, ByVal oAttributes As BOMLookupRoutineAttributes) As String
         Dim bCalcIsDone As Boolean
@@ -645,8 +646,8 @@ Partial Public Class GeneratedScript_BillOfMaterials
         iRcValue = 0
         iAddValue = 0
 
-        ' Normally this reads the cached result left by R76716 when both rules apply to the
-        ' same frame.
+        ' This reads a cached result when an earlier rule already evaluated the same height
+        ' class for this winProps.
         If winProps.CFNotSet_isCallFrameHeight6 Then
             winProps.CF_isCallFrameHeight6 = CustomCondition("isCallFrameHeight(6)", New CustomBOMValueConditionParam(oAttributes))
             winProps.CFNotSet_isCallFrameHeight6 = False
@@ -673,8 +674,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             End If
         End If
 
-        ' For example, "1000" becomes "1120". If R76716 ran first, rc already includes its
-        ' allowance.
+        ' For example, "1000" becomes "1120".
         If bCalcIsDone Then
             sAddFrameValue = "120"
             'ensure that the existing value (rc) is defined
