@@ -50,14 +50,13 @@ Partial Public Class GeneratedScript_BillOfMaterials
         'and will apply to all part numbers and qualifiers.
         'A more specifc case should apply to each trim type due to the parts being different.
         '---------------------------------------------------------------------------------------------------------
-        If (WindowProperty.iSeriesID <> 21 And WindowProperty.iSeriesID <> 22 And WindowProperty.iSeriesID <> 23 And WindowProperty.iSeriesID <> 19) Then
+        If (WindowProperty.iSeriesID <> 21 And WindowProperty.iSeriesID <> 22 And WindowProperty.iSeriesID <> 23 And WindowProperty.iSeriesID <> 24) Then
             strTemp = "RV__"
             returnValue = strTemp
             AddHistoryLogEntryStandardValueRule(88746, returnValue, AssemblyID, -1, PartID, -1, BomHistoryActions.eQualifierRule, BomHistoryTargets.ePart, "RV__")
         End If
-        ' The two series tests overlap. Series 24 passes both, and because these lines assign
-        ' rather than append, AV__ replaces RV__ although both rules are written to the history
-        ' log. Series 19 passes neither, so its number starts with the colour code.
+        ' The two series tests are complements, so exactly one of RV__ or AV__ is assigned and
+        ' written to the history log.
         If (WindowProperty.iSeriesID = 21 Or WindowProperty.iSeriesID = 22 Or WindowProperty.iSeriesID = 23 Or WindowProperty.iSeriesID = 24) Then
             strTemp = "AV__"
             returnValue = strTemp
