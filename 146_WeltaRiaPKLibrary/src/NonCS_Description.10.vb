@@ -343,9 +343,8 @@ Partial Public Class NonCS_Description
 
                         Case PARTIAL_DESCRIPTION_COMMAND_NEW_LINE
                             Dim descItem As New DescriptionItem
-                            ' The order is read from the same AttrValue that is parsed again
-                            ' below to name and place the section.
-                            descItem.Order = Convert.ToInt32(DescoutTbl.AttrValue)
+                            ' The order is set below from the parsed AttrValue, which also
+                            ' names and places the section.
                             descItem.Visible = True
                             descItem.EndOfLine = True
                             descItem.DisplayType = ItemDisplayType.ValueOnly
@@ -357,6 +356,7 @@ Partial Public Class NonCS_Description
                             Dim value As String = DescoutTbl.AttrValue
                             Dim order As Integer
                             If Int32.TryParse(value, order) Then
+                                descItem.Order = order
                                 ' For example, the value "3" adds a section named "NewLine_3"
                                 ' at order 3, holding the one line-break item. Each such row
                                 ' adds its own section.
