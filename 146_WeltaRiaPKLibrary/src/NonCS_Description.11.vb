@@ -96,10 +96,10 @@ Partial Public Class NonCS_Description
         Dim ConditionDictionary As New Dictionary(Of String, List(Of AttributeRecord))
 
         Dim ConditionRows As List(Of AttributeRecord) = SourceDescription.ConditionTable
-        ' Rows whose action name starts with CUSTOMACTION are not actions but named condition
-        ' groups, keyed by the full Attr1 text; other rows refer to a group by that exact name in
-        ' Attr3.
-        For Each Row As AttributeRecord In (From tRow As AttributeRecord In ConditionRows Where tRow.Attr1 IsNot Nothing AndAlso tRow.Attr1.StartsWith(TABLE_ACTION_CUSTOM_ACTION))
+        ' Rows whose action name starts with, but is not exactly, CUSTOMACTION are not actions but
+        ' named condition groups, keyed by the full Attr1 text; other rows refer to a group by that
+        ' exact name in Attr3.
+        For Each Row As AttributeRecord In (From tRow As AttributeRecord In ConditionRows Where tRow.Attr1 IsNot Nothing AndAlso tRow.Attr1.StartsWith(TABLE_ACTION_CUSTOM_ACTION) AndAlso tRow.Attr1 <> TABLE_ACTION_CUSTOM_ACTION)
             ConditionalFormatRows.Add(Row)
             If Not ConditionDictionary.ContainsKey(Row.Attr1) Then ConditionDictionary.Add(Row.Attr1, New List(Of AttributeRecord))
             ConditionDictionary(Row.Attr1).Add(Row)
