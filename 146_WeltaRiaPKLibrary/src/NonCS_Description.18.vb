@@ -149,7 +149,7 @@ Partial Public Class NonCS_Description
 								' hub answer.
 								Dim QuestHubType As Question = NewW.glass(0).Questions(GRILLE_QUESTION_HUB_TYPE)
 								If Not IsNothing(QuestHubType) Then 'and there are radius bars
-									If QuestNumRadius.CurrentFloatValue > 0 Then
+									If QuestNumRadius IsNot Nothing AndAlso QuestNumRadius.CurrentFloatValue > 0 Then
 										BasicString = BasicString & GRILLE_HUB_TYPE_CONJUNCTION & QuestHubType.CurrentStringValue
 									End If
 								End If
