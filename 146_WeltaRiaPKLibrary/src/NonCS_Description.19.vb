@@ -419,7 +419,7 @@ Partial Public Class NonCS_Description
 
                 ' If ReportAsDecimal is FALSE then the answer will be formatted as a fraction.  Otherwise, if bolRoundDimensions
                 ' is TRUE, the answer will be rounded based upon the FractionTolerance setting.
-                If IsNumeric(ConvertedNumber) Then
+                If IsNumeric(ConvertedNumber) AndAlso ConvertedNumber <> "NaN" Then
                     ' The same formatting rules apply as in the name-and-answer case. Here the
                     ' number text alone is the whole line.
                     If ReportAsDecimal Then
@@ -775,14 +775,14 @@ Partial Public Class NonCS_Description
             If Len(DescGroup.FormattedGroupDescription) > 0 Then
                 If ShowDescGroup Then
                     ' Separators go only between groups, never before the first text.
-                    ' LineFeedCount defaults to 1. The override must return integer text, since it
-                    ' is converted before any check. A value of 0 or less adds no break.
+                    ' LineFeedCount defaults to 1. An override that is not whole-number text, or a
+                    ' value of 0 or less, adds no break.
                     If Len(DescriptionClass.FullLineItemDescription) > 0 Then
                         LineFeedCount = 1
                         If DescriptionClass.IsAdditionalDescription Then
-                            LineFeedCount = Convert.ToInt32(Desc_OverrideValues("LineFeedCount", LineFeedCount.ToString(), DescGroup.HeaderBackEndName, DescriptionClass, SourceCommon, Nothing))
+                            Integer.TryParse(Desc_OverrideValues("LineFeedCount", LineFeedCount.ToString(), DescGroup.HeaderBackEndName, DescriptionClass, SourceCommon, Nothing), LineFeedCount)
                         Else
-                            LineFeedCount = Convert.ToInt32(Desc_OverrideValues("LineFeedCount", LineFeedCount.ToString(), DescGroup, SourceCommon, Nothing))
+                            Integer.TryParse(Desc_OverrideValues("LineFeedCount", LineFeedCount.ToString(), DescGroup, SourceCommon, Nothing), LineFeedCount)
                         End If
                         ' Groups left out of the line item description add no separator either.
                         If IsNumeric(LineFeedCount) AndAlso DescGroup.AddToLineItemShortDescription Then
