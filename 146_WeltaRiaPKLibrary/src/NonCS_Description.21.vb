@@ -215,7 +215,7 @@ Partial Public Class NonCS_Description
                     If Not SourceCommon.Windows Is Nothing AndAlso SourceCommon.Windows.Contains(windowset.Windows.Item(i)) Then
                         ' Children are always labelled "Window", one tier deeper, and tied to the
                         ' windowset's first group.
-                        descList.AddRange(BuildWindowDescList(windowset.Windows(i), i + 1, NewTier, descList(0), "Window"))
+                        descList.AddRange(BuildWindowDescList(windowset.Windows(i), i + 1, NewTier, If(descList.Count > 0, descList(0), Nothing), "Window"))
 
                     End If
 
@@ -308,7 +308,7 @@ Partial Public Class NonCS_Description
 
                         'Set the associated descgroup 
                         If AssociatedDescGroup Is Nothing Then
-                            descGroup.AssociatedDescGroup = descList(0)
+                            descGroup.AssociatedDescGroup = If(descList.Count > 0, descList(0), Nothing)
                         Else
                             descGroup.AssociatedDescGroup = AssociatedDescGroup
                         End If
@@ -344,7 +344,7 @@ Partial Public Class NonCS_Description
 
                 'Set the associated descgroup 
                 If AssociatedDescGroup Is Nothing Then
-                    descGroup.AssociatedDescGroup = descList(0)
+                    descGroup.AssociatedDescGroup = If(descList.Count > 0, descList(0), Nothing)
                 Else
                     descGroup.AssociatedDescGroup = AssociatedDescGroup
                 End If
@@ -411,7 +411,7 @@ Partial Public Class NonCS_Description
                 ' Sub units are numbered from 1 within their parent, one tier deeper, and tied to
                 ' this window's first group. Passing "" makes each use its own SubUnitType. So a
                 ' grille section appears only where that type reads "Window".
-                descList.AddRange(BuildWindowDescList(window.SubUnits(i), i + 1, NewTeir, descList(0), ""))
+                descList.AddRange(BuildWindowDescList(window.SubUnits(i), i + 1, NewTeir, If(descList.Count > 0, descList(0), Nothing), ""))
             Next
         End If
 
