@@ -216,9 +216,10 @@ Partial Public Class NonCS_Description
                         'Not the first item, start on a new line if last item ended with a line break,
                         'else place a space after the comma
                         sSegmentDescription.Append(m_sItemDelimeter)
-                        sSegmentDescription.Append(Space(1))
                         If LastItemEndsLine Then
                             sSegmentDescription.AppendLine()
+                        Else
+                            sSegmentDescription.Append(Space(1))
                         End If
                     End If
 
