@@ -148,7 +148,9 @@ Partial Public Class NonCS_Description
             Dim Item As DescriptionItem = Nothing
             ' Looks up by KeyID, the key of this collection, even though the parameter is called a
             ' name.
-            Me.Dictionary.TryGetValue(Key, Item)
+            If Me.Dictionary IsNot Nothing Then
+                Me.Dictionary.TryGetValue(Key, Item)
+            End If
             Return Item
         End Function
 
