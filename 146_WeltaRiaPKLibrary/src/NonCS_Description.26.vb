@@ -502,7 +502,7 @@ Partial Public Class NonCS_Description
                         'Is currently selected word + total length of the current line > maxdesclength
                         TotalLength += s(i).Length
                         If TotalLength > mDescLength AndAlso sb.Length > 0 Then
-                            TotalLength = 0
+                            TotalLength = s(i).Length
                             'add a line return and a indent
                             sb.Append(LineIndent)
                         ElseIf sb.Length > 0 Then
