@@ -81,14 +81,15 @@ Partial Public Class NonCS_Description
             bIsNewUnit = True
             lOrder = oSection.Order
             Dim iOtherUnitNum As Integer = 1
-            ' Windowset-level targets are matched on the windowset's unit number, and all other
-            ' targets on the window's. Compare against the same key the segments were added with,
+            ' Windowset-level targets are matched on the window's unit number, as are all other
+            ' targets except grille pattern questions, which use their first glass unit number.
+            ' Compare against the same key the segments were added with,
             ' or every call will look like a new unit.
             Select Case TargetType
-                Case TARGET_TYPE_WINDOWSET_DIMENSION, TARGET_TYPE_LAYOUT_QUESTION
-                    iOtherUnitNum = GetWSProps(ws).UnitNumber
+                Case TARGET_TYPE_GRILLE_PATTERN_QUESTION
+                    iOtherUnitNum = 10 * (iUnitNum - 1) + 1
                 Case Else
-                    iOtherUnitNum = GetWinProps(win).UnitNumber
+                    iOtherUnitNum = iUnitNum
             End Select
             For Each oSeg As DescriptionSegment In oSection.Segments
                 If oSeg.UnitIndex = iOtherUnitNum Then
@@ -199,7 +200,7 @@ Partial Public Class NonCS_Description
                 ' Glass units are numbered in blocks of ten per window unit. Unit 3 gives 21, 22,
                 ' 23 and so on. The number only advances for glass that has the question, so
                 ' skipped glass leaves no gap.
-                iUnitNum = 10 * (oWinProps.UnitNumber - 1) + 1
+                iUnitNum = 10 * (iUnitNum - 1) + 1
                 For Each g As Glass In win.glass
                     Dim q As Question = g.Questions(QuestionName)
                     If q Is Nothing Then Continue For
