@@ -306,6 +306,10 @@ Partial Public Class NonCS_Description
         ' DetermineLineItemDescription flags descriptions on this same list.
         DefineDescriptions = descriptions
 
+        For Each attributeDescription As Description In DefineAttributeTableDescriptions(source, descDataAccess)
+            descriptions.Add(attributeDescription)
+        Next
+
         If FenmeroTrace.Descriptions.TraceInfo Then
             FenmeroTrace.WriteLineIf(True, String.Format("{0} Descriptions Created:", source.SourceType), "DefineDescriptions")
             descriptions.ToList.ForEach( _
