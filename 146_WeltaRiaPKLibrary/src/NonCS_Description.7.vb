@@ -117,7 +117,7 @@ Partial Public Class NonCS_Description
                             If vertBars IsNot Nothing Then
                                 horzBars = currentGlass.Questions(GRILLE_QUESTION_HORIZONTAL_BARS)
                                 If horzBars IsNot Nothing Then
-                                    If layoutValue.Length > 0 Then layoutList.Append(" ")
+                                    If layoutList.Length > 0 Then layoutList.Append(" ")
                                     ' Letters come from substring tests in the fixed order L,
                                     ' R, C, then T, B, C. An answer naming several positions
                                     ' yields several letters, e.g. left and right vertical
