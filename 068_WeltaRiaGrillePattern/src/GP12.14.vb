@@ -976,7 +976,7 @@ Partial Public Class GP12 : Inherits clsGrillePattern
                             LinePoint2 = GetConnectionLoc(CompRect, CompCircle, SegMultiple * CSettings.SillO, CSettings.HeadO)
                     End Select
                 ' A Head-oriented line matches neither side test and falls to the Else branches,
-                ' which use SideO and SideT.
+                ' which use SideO and SideT, except the angle PI miter, which uses HeadT.
                 Case CSOrientation.LeftSide, CSOrientation.Head, CSOrientation.RightSide
                     Select Case [CType]
                         Case ConstructionType.LapHeadThrough
@@ -1016,7 +1016,7 @@ Partial Public Class GP12 : Inherits clsGrillePattern
                                 ElseIf CompRect.Orientation = CSOrientation.RightSide Then
                                     LinePoint2.X = CSettings.RightSideT
                                 Else
-                                    LinePoint2.X = CSettings.SideT
+                                    LinePoint2.X = CSettings.HeadT
                                 End If
 
                                 LinePoint2.Y = 0
