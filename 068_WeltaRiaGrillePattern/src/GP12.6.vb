@@ -299,11 +299,11 @@ Partial Public Class GP12
             If CPs.Length > 0 Then
                 PivotRadius = CPs(0).OAHeight
                 CenterY = CPs(0).OAStartY
+                'Get the daylight detail
+                DOStartY = CenterY
+                DOHeight = PivotRadius
             End If
         End If
-        'Get the daylight detail
-        DOStartY = CenterY
-        DOHeight = PivotRadius
 
     End Function
 
