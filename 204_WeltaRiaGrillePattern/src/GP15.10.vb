@@ -180,14 +180,12 @@ Partial Public Class GP15
             If arrCompSegs.Length > 0 Then
                 OAHeight2 = arrCompSegs(0).OAHeight
                 OAStartY = arrCompSegs(0).OAStartY
+                ' With comp segments, both ByRef outputs end as the overall OA start and height
+                ' kept on the first comp segment; without them the shape cases above stand.
+                DOStartY = OAStartY
+                DOHeight = OAHeight2
             End If
         End If
-
-        ' Whatever the shape cases worked out above, both ByRef outputs end as the first comp
-        ' segment's OA start and OA height. With no comp segments, or an empty array, both become
-        ' 0.
-        DOStartY = OAStartY
-        DOHeight = OAHeight2
     End Function
     Public Function RoundNearest(ByVal Number As Single, ByVal RoundTolerance As Single) As Single
 
