@@ -275,11 +275,12 @@ Partial Public Class GP13
         If Not IsNothing(GlassLengths) AndAlso GlassLengths.Length > 0 Then LowerDOHeight = GlassLengths(0).OAHeight
         If Not IsNothing(GlassLengths) AndAlso GlassLengths.Length > 0 Then LowerDOStartY = GlassLengths(0).OAStartY
 
-        ' Whatever the shape branches above produced, the caller receives the overall start Y and
-        ' height of the first computed segment. When DOSegments is Nothing or yields no segments,
-        ' both outputs become zero.
-        DOStartY = LowerDOStartY
-        DOHeight = LowerDOHeight
+        ' With computed segments the caller receives the overall start Y and height kept on the
+        ' first one. When DOSegments is Nothing or yields no segments, the shape branches stand.
+        If Not IsNothing(GlassLengths) AndAlso GlassLengths.Length > 0 Then
+            DOStartY = LowerDOStartY
+            DOHeight = LowerDOHeight
+        End If
 
     End Function
 

@@ -72,6 +72,6 @@ Public Class GP13BringThroughTests
         Dim bars = gp.GrilleBars.Cast(Of GrilleBar)().ToList()
         Assert.Equal({GrilleBarTypes.Horizontal, GrilleBarTypes.Horizontal}, bars.Select(Function(b) b.GrilleBarType).ToArray())
         Assert.Equal({10.0F, 40.0F}, bars.Select(Function(b) b.DrawStartX).ToArray())
-        Assert.Equal({22.5F, 22.5F}, bars.Select(Function(b) b.DrawStartY).ToArray())
+        Assert.Equal({25.0F, 25.0F}, bars.Select(Function(b) b.DrawStartY).ToArray())
     End Sub
 End Class
