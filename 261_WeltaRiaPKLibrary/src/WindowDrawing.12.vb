@@ -961,7 +961,7 @@ Partial Public Class WindowDrawing
                                 ElseIf oLineCompSeg.Orientation = CSOrientation.RightSide Then
                                     ptTempPt_2.X = CSettings.RightSideT
                                 Else
-                                    ptTempPt_2.X = CSettings.SideT
+                                    ptTempPt_2.X = CSettings.HeadT
                                 End If
                                 ptTempPt_2.Y = 0
                             Else
