@@ -899,8 +899,8 @@ Partial Public Class GP15
                         Case ConstructionType.LapSillThrough
                         Case ConstructionType.Miter
                             ' This is an exact comparison with PI. The points are set directly
-                            ' so that their distance is the side's T, or SideT for a head. For
-                            ' a left or right side the acos below then gives 0.
+                            ' so that their distance is the side's T, or HeadT for a head. The
+                            ' acos below then gives 0.
                             If ang = Math.PI Then
                                 P1.X = 0
                                 P1.Y = 0
@@ -909,7 +909,7 @@ Partial Public Class GP15
                                 ElseIf oCompSeg.Orientation = CSOrientation.RightSide Then
                                     P2.X = CSettings.RightSideT
                                 Else
-                                    P2.X = CSettings.SideT
+                                    P2.X = CSettings.HeadT
                                 End If
                                 P2.Y = 0
                             Else
