@@ -921,7 +921,7 @@ Partial Public Class GP3
                                 ElseIf oCompSeg.Orientation = CSOrientation.RightSide Then
                                     p2.X = CSettings.RightSideT
                                 Else
-                                    p2.X = CSettings.SideT
+                                    p2.X = CSettings.HeadT
                                 End If
                                 p2.Y = 0
                             Else
