@@ -907,7 +907,7 @@ Partial Public Class GP25
                                 ElseIf oCompSegm.Orientation = CSOrientation.RightSide Then
                                     LocR.X = CSettings.RightSideT
                                 Else
-                                    LocR.X = CSettings.SideT
+                                    LocR.X = CSettings.HeadT
                                 End If
                                 LocR.Y = 0
                             ElseIf oCompSegm.Orientation = CSOrientation.LeftSide Then
