@@ -978,8 +978,8 @@ Partial Public Class GP13
                         Case ConstructionType.Miter
                             ' Exact comparison with PI. The two points are set directly to the
                             ' origin and to (T, 0), where T is the side's own T value. For a left
-                            ' or right side, dHypo then equals that same T, so Acos gives 0. For a
-                            ' Head segment the ratio is HeadT over SideT.
+                            ' or right side, dHypo then equals that same T, so Acos gives 0, and
+                            ' likewise HeadT for a Head segment.
                             If dJoineryAngle = PI Then
                                 CLoc.X = 0.0
                                 CLoc.Y = 0.0
@@ -988,7 +988,7 @@ Partial Public Class GP13
                                 ElseIf oCompSeg.Orientation = CSOrientation.RightSide Then
                                     Line1Loc.X = CSettings.RightSideT
                                 Else
-                                    Line1Loc.X = CSettings.SideT
+                                    Line1Loc.X = CSettings.HeadT
                                 End If
                                 Line1Loc.Y = 0.0
                             ElseIf oCompSeg.Orientation = CSOrientation.LeftSide Then
