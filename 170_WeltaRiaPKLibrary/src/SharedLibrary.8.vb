@@ -955,7 +955,7 @@ Partial Public Class SharedLibrary : Inherits VSAPKLibrary
                                     ElseIf oLineCompSeg.Orientation = Orientation.Right Then
                                         pntArcConn.X = CSettings.RightSideT
                                     Else
-                                        pntArcConn.X = CSettings.SideT
+                                        pntArcConn.X = CSettings.HeadT
                                     End If
                                     pntArcConn.Y = 0
                                 Else
