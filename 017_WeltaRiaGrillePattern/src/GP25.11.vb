@@ -261,6 +261,7 @@ Partial Public Class GP25
             Case 3
 
                 Dim blnLeftRight As Boolean = False
+                Dim blnRightLeft As Boolean = False
 
                 ' Check to see if they are all stacked
                 If FullGlassList(0).DOStartY + (FullGlassList(0).DOHeight / 2) < FullGlassList(1).DOStartY Then
@@ -273,18 +274,19 @@ Partial Public Class GP25
                         blnLeftRight = True
                     ElseIf FullGlassList(1).DOStartX + (FullGlassList(1).DOWidth / 2) < FullGlassList(0).DOStartX Then
                         blnLeftRight = True
+                        blnRightLeft = True
                     End If
                 End If
 
-                ' Labels follow list order, not position, so the list must already be sorted lower
-                ' to upper or left to right.
+                ' Labels follow list order, not position, so a stack must already be sorted lower
+                ' to upper; a row listed right to left has Left and Right swapped.
                 If blnLeftRight = True Then
                     If GlassCompare(oglass, FullGlassList(0)) = True Then
-                        descr = "Left"
+                        descr = IIf(blnRightLeft, "Right", "Left")
                     ElseIf GlassCompare(oglass, FullGlassList(1)) = True Then
                         descr = "Center"
                     ElseIf GlassCompare(oglass, FullGlassList(2)) = True Then
-                        descr = "Right"
+                        descr = IIf(blnRightLeft, "Left", "Right")
                     End If
                 Else
                     If GlassCompare(oglass, FullGlassList(0)) = True Then
