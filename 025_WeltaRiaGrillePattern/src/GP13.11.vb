@@ -378,10 +378,11 @@ Partial Public Class GP13
                     End If
                 End If
             ' Columns are chosen only when the first two panes are side by side. Otherwise the
-            ' labels are Lower, Center and Upper. In both cases labels follow list order, not
-            ' coordinates.
+            ' labels are Lower, Center and Upper. Labels follow list order, not coordinates,
+            ' except that columns listed right to left have Left and Right swapped.
             Case 3
                 Dim bThreeColumn As Boolean
+                Dim bRightToLeft As Boolean = False
                 If FullGlassList.Item(0).DOStartY + (FullGlassList.Item(0).DOHeight / 2) < FullGlassList.Item(1).DOStartY Then
                     'Do Nothing
                 ElseIf FullGlassList.Item(1).DOStartY + (FullGlassList.Item(1).DOHeight / 2) < FullGlassList.Item(0).DOStartY Then
@@ -394,14 +395,15 @@ Partial Public Class GP13
                        FullGlassList.Item(0).DOStartX Then
                     'Three Columns
                     bThreeColumn = True
+                    bRightToLeft = True
                 End If
                 If bThreeColumn = True Then
                     If GlassCompare(oglass, FullGlassList.Item(0)) Then
-                        sReturn = "Left"
+                        sReturn = IIf(bRightToLeft, "Right", "Left")
                     ElseIf GlassCompare(oglass, FullGlassList.Item(1)) Then
                         sReturn = "Center"
                     ElseIf GlassCompare(oglass, FullGlassList.Item(2)) Then
-                        sReturn = "Right"
+                        sReturn = IIf(bRightToLeft, "Left", "Right")
                     End If
                 Else
                     If GlassCompare(oglass, FullGlassList.Item(0)) Then
