@@ -402,26 +402,28 @@ Partial Public Class GP15
                     End If
                 End If
             ' Orientation is judged from the first two panes only, with vertical separation
-            ' checked first. The labels then follow list position, so the list must already run
-            ' from left to right or from bottom to top.
+            ' checked first. The labels then follow list position, so a stack must already run
+            ' from bottom to top; a row listed right to left has Left and Right swapped.
             Case 3
                 Dim bHorz As Boolean = False
+                Dim bRevHorz As Boolean = False
                 If FullGlassList(0).DOStartY + FullGlassList(0).DOHeight / 2 < FullGlassList(1).DOStartY Then
                 ElseIf FullGlassList(1).DOStartY + FullGlassList(1).DOHeight / 2 < FullGlassList(0).DOStartY Then
                 ElseIf FullGlassList(0).DOStartX + FullGlassList(0).DOWidth / 2 < FullGlassList(1).DOStartX Then
                     bHorz = True
                 ElseIf FullGlassList(1).DOStartX + FullGlassList(1).DOWidth / 2 < FullGlassList(0).DOStartX Then
                     bHorz = True
+                    bRevHorz = True
                 End If
 
 
                 If bHorz = True Then
                     If GlassCompare(oglass, FullGlassList(0)) = True Then
-                        Return "Left"
+                        Return IIf(bRevHorz, "Right", "Left")
                     ElseIf GlassCompare(oglass, FullGlassList(1)) = True Then
                         Return "Center"
                     ElseIf GlassCompare(oglass, FullGlassList(2)) = True Then
-                        Return "Right"
+                        Return IIf(bRevHorz, "Left", "Right")
                     End If
                 Else
                     If GlassCompare(oglass, FullGlassList(0)) = True Then
