@@ -336,8 +336,9 @@ Partial Public Class GP3
                 End If
             Case 3
                 Dim IsHorrizontalBars As Boolean = False
-                ' With three panes only the first two are measured, and only to decide between
-                ' a row and a stack. The labels below follow list order.
+                Dim IsRightToLeft As Boolean = False
+                ' With three panes only the first two are measured, to decide between a row and
+                ' a stack and the row's direction. The labels below follow list order.
                 If ((FullGlassList.Item(0).DOStartY + (FullGlassList.Item(0).DOHeight / 2)) < FullGlassList.Item(1).DOStartY) Then
                     'top-bottom
                 ElseIf ((FullGlassList.Item(1).DOStartY + (FullGlassList.Item(1).DOHeight / 2)) < FullGlassList.Item(0).DOStartY) Then
@@ -348,17 +349,18 @@ Partial Public Class GP3
                 ElseIf FullGlassList.Item(1).DOStartX + (FullGlassList.Item(1).DOWidth / 2) < FullGlassList.Item(0).DOStartX Then
                     'right-left
                     IsHorrizontalBars = True
+                    IsRightToLeft = True
                 End If
 
                 ' When neither pair of tests matches, IsHorrizontalBars stays False and the
                 ' panes are labelled as a stack.
                 If IsHorrizontalBars Then
                     If GlassCompare(oglass, FullGlassList.Item(0)) Then
-                        tempDescription = "Left"
+                        tempDescription = IIf(IsRightToLeft, "Right", "Left")
                     ElseIf GlassCompare(oglass, FullGlassList.Item(1)) Then
                         tempDescription = "Center"
                     ElseIf GlassCompare(oglass, FullGlassList.Item(2)) Then
-                        tempDescription = "Right"
+                        tempDescription = IIf(IsRightToLeft, "Left", "Right")
                     End If
                 Else
                     If GlassCompare(oglass, FullGlassList.Item(0)) Then
