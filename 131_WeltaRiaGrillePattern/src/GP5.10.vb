@@ -344,7 +344,7 @@ Partial Public Class GP5
                     Dim x As Single
                     LeftCount = 0 : RightCount = 0
                     oGlass.Questions("Vertical Bars").CurrentAnswer = oGlass.Questions("Vertical Bars").Answers("Left & Right")
-                    x = oGlass.Width / 2
+                    x = oGlass.DOWidth / 2
                     For Each gb As GrilleBar In PrevGrilleBarsV
 
                         If gb.DrawStartX - oGlass.DOStartX < x Then
@@ -402,7 +402,7 @@ Partial Public Class GP5
                 Next
 
                 ' Lower Specify questions are locked only when Lower Number Wide was locked above.
-                If oGlass.Questions("Lower Number Wide").Locked Then
+                If Not oGlass.Questions("Lower Number Wide") Is Nothing AndAlso oGlass.Questions("Lower Number Wide").Locked Then
                     For Index = 1 To CType(q.Answers, ZALDETIAArrayList3).Count
                         If Not oGlass.Questions("Lower Vertical Specify " & CType(Index, String)) Is Nothing Then
                             oGlass.Questions("Lower Vertical Specify " & CType(Index, String)).Locked = True
