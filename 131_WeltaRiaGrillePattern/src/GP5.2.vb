@@ -157,13 +157,13 @@ Partial Public Class GP5
                             NumGrilleBars += CInt(1 * dlo.Questions("Ladder Count Sill").CurrentFloatValue)
                         End If
                     Else
-                        ' Otherwise the count comes from Number High, one less unless the
+                        ' Otherwise the count comes from Number High, one more unless the
                         ' reference is the daylight opening. Number High 4 therefore checks
-                        ' entries 1 to 3, or 1 to 4.
+                        ' entries 1 to 5, or 1 to 4.
                         If JoineryI.NumberHighReference = WideHighReference.Daylight_Opening Then
                             NumGrilleBars = CInt(dlo.Questions("Number High").CurrentFloatValue)
                         Else
-                            NumGrilleBars = CInt(dlo.Questions("Number High").CurrentFloatValue) - 1
+                            NumGrilleBars = CInt(dlo.Questions("Number High").CurrentFloatValue) + 1
                         End If
                     End If
 
@@ -211,9 +211,9 @@ Partial Public Class GP5
                 ' Specify.
                 If SpecifyListEqual Then JoineryI.AlwaysUseCustomSpecify = True
 
-                Dim OffsetX() As Single
-                Dim OffsetY() As Single
-                Dim LineCoordinates() As Single
+                Dim OffsetX() As Single = Nothing
+                Dim OffsetY() As Single = Nothing
+                Dim LineCoordinates() As Single = Nothing
                 ' The custom coordinates feed the rows at 420, the columns at 592 and the
                 ' lower New England columns at 1030.
                 If InStr(dlo.Questions("Grille Division Type").CurrentStringValue, "Specify") > 0 _
@@ -874,7 +874,7 @@ Partial Public Class GP5
                             VertBarThikness(N) = BarThickness
                         Next
                         If JoineryI.CraftsmanCheckRail AndAlso JoineryI.CheckRailSetup = CheckRailSetups.SelectperBar Then
-                            VertBarThikness = getBarthickness(dlo, "Vertical", WidthDivisions, True)
+                            VertBarThikness = getBarthickness(dlo, "Vertical", HeightDivisions, True)
                         End If
                     End If
 
@@ -1498,13 +1498,13 @@ Partial Public Class GP5
                         Next C
                         Dim q As Question = dlo.Questions("Vertical Bars")
                         If q IsNot Nothing AndAlso q.Visible Then
-                            If vert = q.CurrentStringValue Then
+                            If vert <> q.CurrentStringValue Then
                                 MatchCounter = False
                             End If
                         End If
                         q = dlo.Questions("Horizontal Bars")
                         If q IsNot Nothing AndAlso q.Visible Then
-                            If Horiz = q.CurrentStringValue Then
+                            If Horiz <> q.CurrentStringValue Then
                                 MatchCounter = False
                             End If
                         End If
