@@ -220,13 +220,13 @@ Partial Public Class GP5
             Case 23 'Mixed Arch Top
                 If owindow.Facing = 0 Then 'Mirror
                     ' This requires a "Frame Major Radius" dimension; it is read without a check.
-                    AvailableHt = Sqrt((owindow.StartX + owindow.Width - StartX - Width) ^ 2 + (owindow.Dimensions.Item("Frame Major Radius").Value - owindow.Height + StartY + Height) ^ 2)
-                    DOHeight = Sqrt((AvailableHt - BripHeightOffset) ^ 2 - (owindow.StartX + owindow.Width - StartX - Width + BripWidthOffset) ^ 2) _
-                        - (owindow.Dimensions.Item("Frame Major Radius").Value - owindow.Height) - (StartY - owindow.StartY) - BripHeightOffset
+                    AvailableHt = Sqrt((owindow.Width - StartX - Width) ^ 2 + (owindow.Dimensions.Item("Frame Major Radius").Value - owindow.Height + StartY + Height) ^ 2)
+                    DOHeight = Sqrt((AvailableHt - BripHeightOffset) ^ 2 - (owindow.Width - StartX - Width + BripWidthOffset) ^ 2) _
+                        - (owindow.Dimensions.Item("Frame Major Radius").Value - owindow.Height) - StartY - BripHeightOffset
                 Else 'Standard
-                    AvailableHt = Sqrt((StartX - owindow.StartX) ^ 2 + (owindow.Dimensions.Item("Frame Major Radius").Value - owindow.Height + StartY + Height) ^ 2)
-                    DOHeight = Sqrt((AvailableHt - BripHeightOffset) ^ 2 - (StartX - owindow.StartX + BripWidthOffset) ^ 2) _
-                        - (owindow.Dimensions.Item("Frame Major Radius").Value - owindow.Height) - (StartY - owindow.StartY) - BripHeightOffset
+                    AvailableHt = Sqrt((StartX) ^ 2 + (owindow.Dimensions.Item("Frame Major Radius").Value - owindow.Height + StartY + Height) ^ 2)
+                    DOHeight = Sqrt((AvailableHt - BripHeightOffset) ^ 2 - (StartX + BripWidthOffset) ^ 2) _
+                        - (owindow.Dimensions.Item("Frame Major Radius").Value - owindow.Height) - StartY - BripHeightOffset
                 End If
 
             ' The peaked and notch tops share one formula that depends only on the XA and YA axis
@@ -247,16 +247,15 @@ Partial Public Class GP5
 
         DOStartY = DOStartY + owindow.StartY
         ' The first compensated segment's overall height and start replace every DOStartY and
-        ' DOHeight computed above; when Comps is Nothing or empty, both outputs end as 0.
+        ' DOHeight computed above; when Comps is Nothing or empty, the computed values are kept.
         If Not IsNothing(Comps) Then
             If Comps.Length > 0 Then
                 FinalHeight = Comps(0).OAHeight
                 FinalStartY = Comps(0).OAStartY
+                DOStartY = FinalStartY
+                DOHeight = FinalHeight
             End If
         End If
-
-        DOStartY = FinalStartY
-        DOHeight = FinalHeight
     End Function
 
 #End Region
