@@ -54,11 +54,10 @@ Inherits WeltaRia.PKLibrary.NonCS_BillOfMaterials
                                                     New String() {"Base Color", "Interior Aluminum Base Color"})
         End If
         oRule.SetMainProperties(72648, Nothing, 29, Nothing, Nothing, Nothing)
-        ' A series 1 interior aluminium answer of "White #141" yields W137 here, not W141.
         If winProps.iSeriesID = 1 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV14_BaseColor_InteriorAluminumBaseColorAnswer", RuleVariableTypes.Question, winProps.QV14_BaseColor_InteriorAluminumBaseColorAnswer, RuleSections.Main, "Base Color", "Interior Aluminum Base Color")) = "White #141" Then
-            sNewValue = "W137"
+            sNewValue = "W141"
             rc = sNewValue
-            AddHistoryLogEntryStandardValueRule(72648, rc, AssemblyID, InstructionID, -1, -1, BomHistoryActions.Assignment_heading, BomHistoryTargets.Any, "W137") ' Cream White Epoxy (EKARS-646)
+            AddHistoryLogEntryStandardValueRule(72648, rc, AssemblyID, InstructionID, -1, -1, BomHistoryActions.Assignment_heading, BomHistoryTargets.Any, "W141") ' White Epoxy (EKARS-646)
         End If
 
         'Interpretation #26
