@@ -405,7 +405,7 @@ Partial Public Class NonCS_DrawingLogic
                 Else
                     sashY = t2(0) - daylightOpeningHeadO(0)
                 End If
-                sashTop = unitH - sashHeadRelCut
+                sashTop = startY + unitH - sashHeadRelCut
             End If
 
             sashRight = b2(sash) + sashOffsetW(sash)
