@@ -494,7 +494,7 @@ Partial Public Class NonCS_DrawingLogic
                     ' 0.5 = 32.
                     proportion = (frameWidth - fixedGlassSideOffset(0) - fixedGlassInterlockOffset(0) - fixedGlassSideOffset(1) - fixedGlassInterlockOffset(1)) * proportion
                 Else
-                    proportion = frameWidth - fixedGlassSideOffset(0) - fixedGlassInterlockOffset(0) - fixedGlassSideOffset(1) - fixedGlassInterlockOffset(1) - proportion
+                    proportion = (frameWidth - fixedGlassSideOffset(0) - fixedGlassInterlockOffset(0) - fixedGlassSideOffset(1) - fixedGlassInterlockOffset(1)) * (1 - proportion)
                 End If
             Else
                 If InStr(proportionType, "Left") > 0 Then
