@@ -332,7 +332,6 @@ Public Class DoubleHungEyebrow
                 ' The lower sash outline goes into the same layer as the upper shape, as a
                 ' second region.
                 oLayer.AddPrime(oDR)
-                oALLayers.Add(oLayer)
 
             ElseIf bDrawGlassFirst Then
 
@@ -343,7 +342,6 @@ Public Class DoubleHungEyebrow
                     oDR.AddLine(cGlassSeg.StartX, cGlassSeg.StartY, cGlassSeg.EndX, cGlassSeg.EndY)
                 Next
                 oLayer.AddPrime(oDR)
-                oALLayers.Add(oLayer)
 
             End If
 
