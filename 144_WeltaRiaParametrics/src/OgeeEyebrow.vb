@@ -168,8 +168,8 @@ Public Class OgeeEyebrow
             End If
         ElseIf Not (InStr(sDiv, "French") <= 0) Then 'v8.0
             Dim sType As String
-            ' Only a first character of "O" selects the Operating keys. Anything else reads the
-            ' Fixed keys.
+            ' Only a first character of "O" selects the Operating keys for the left leaf, and a
+            ' second character of "O" for the right leaf. Anything else reads the Fixed keys.
             If Not InStr(1, Mid(sDiv, 1, 1), "O") <= 0 Then
                 sType = "Operating"
             Else
@@ -189,7 +189,7 @@ Public Class OgeeEyebrow
             Else
                 bGlassDefined = False
             End If
-            If Not InStr(1, Mid(sDiv, 1, 1), "O") <= 0 Then
+            If Not InStr(1, Mid(sDiv, 2, 1), "O") <= 0 Then
                 sType = "Operating"
             Else
                 sType = "Fixed"
@@ -240,6 +240,9 @@ Public Class OgeeEyebrow
                 ' Only indexes already present in the list are reused.
                 If glass.Count > iFLoop Then
                     oGlass(iFLoop) = glass.Item(iFLoop)
+                Else
+                    oGlass(iFLoop) = New Glass()
+                    glass.Add(oGlass(iFLoop))
                 End If
             Next
         End If
@@ -269,6 +272,7 @@ Public Class OgeeEyebrow
                     j = j - 1
                 Else
                     fSillOffset = 0
+                    fSideOffset = 0
                     FrameLinearOffset = 0
                 End If
             ElseIf Not IsNothing(m_AL("Additional Detail " & j & " Sill Offset")) Then
@@ -286,12 +290,12 @@ Public Class OgeeEyebrow
 
                     fInterlockX = OSStartX + fFrameWidth / 2
                     fInterlockWidth = m_AL("Additional Detail " & j & " Interlock Offset from Center of Interlock").f 'v8.0
-                    oPDO = New LayerContainer(sSection)
+                    oPDO = New LayerContainer("Additional Detail")
                     OSStartAngle = OSStartY + fSillOffset
-                    ' The tops of the interlock lines lie on a circle of radius Frame Radius minus
-                    ' the current head offset, centred Frame Radius below the frame top. Half the
-                    ' interlock width must not exceed that radius, or Sqrt yields NaN.
-                    fInterlockY = OSStartY + fFrameHeight - fFrameRadius + Sqrt((fFrameRadius - FrameLinearOffset) ^ 2 - (fInterlockWidth / 2) ^ 2)
+                    ' The tops of the interlock lines lie on a circle of radius Frame Major Radius
+                    ' minus the current head offset, centred Frame Major Radius below the frame top.
+                    ' Half the interlock width must not exceed that radius, or Sqrt yields NaN.
+                    fInterlockY = OSStartY + fFrameHeight - fArcHeight + Sqrt((fArcHeight - FrameLinearOffset) ^ 2 - (fInterlockWidth / 2) ^ 2)
                     oPDO.AddPrime(New DrawLine(fInterlockX - fInterlockWidth / 2, OSStartAngle, fInterlockX - fInterlockWidth / 2, fInterlockY, 0, Color.White, 0))
                     oPDO.AddPrime(New DrawLine(fInterlockX + fInterlockWidth / 2, OSStartAngle, fInterlockX + fInterlockWidth / 2, fInterlockY, 0, Color.White, 0))
                     oALLayers.Add(oPDO)
@@ -433,8 +437,8 @@ Public Class OgeeEyebrow
 
                 If OSAddDtlLength > 0 Then
                     oPLN.AddLine(OSStartX + fFrameWidth - fSideOffset, OSStartY + fSillOffset + OSAddDtlLength, OSStartX + fFrameWidth - fSideOffset, OSStartY + fSillOffset)
-                    ' Kept relative to StartY. The arrow code below reads it as it is.
-                    OSStartAngle = fSillOffset
+                    ' Includes StartY. The arrow code below reads it as it is.
+                    OSStartAngle = OSStartY + fSillOffset
                     If bDrawSecondGlass Then
                         oGlass(UBound(oGlass)).DOSegments.AddLineSegment(OSStartX + fFrameWidth - fSideOffset, OSStartY + fSillOffset + OSAddDtlLength, OSStartX + fFrameWidth - fSideOffset, OSStartY + fSillOffset)
                     ElseIf bDrawGlass Then
@@ -444,7 +448,7 @@ Public Class OgeeEyebrow
                 End If
                 If OSAddDtlLength > 0 Then
                     OSWidth = fFrameWidth - 2 * fSideOffset
-                    ToSideOffset = fSideOffset
+                    ToSideOffset = OSStartX + fSideOffset
                     oPLN.AddLine(OSStartX + fFrameWidth - fSideOffset, OSStartY + fSillOffset, OSStartX + fSideOffset, OSStartY + fSillOffset)
                     If bDrawSecondGlass Then
                         oGlass(UBound(oGlass)).DOSegments.AddLineSegment(OSStartX + fFrameWidth - fSideOffset, OSStartY + fSillOffset, OSStartX + fSideOffset, OSStartY + fSillOffset)
@@ -500,8 +504,7 @@ Public Class OgeeEyebrow
                     'these go to the CP
                     If GlassListEmpty Then
                         For GlassIndex = 0 To UBound(oGlass)
-                            ' Entries can stay Nothing when the list was not empty. They are
-                            ' skipped here.
+                            ' Entries that are Nothing are skipped here.
                             If oGlass(GlassIndex) IsNot Nothing Then
                                 glass.Add(oGlass(GlassIndex))
                             End If
