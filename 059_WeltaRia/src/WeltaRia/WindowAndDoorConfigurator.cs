@@ -521,11 +521,11 @@ namespace WeltaRia
             return (Lim != null);
         }
 
+        private readonly Random RandomNumber = new Random();
+
         private int GetRandomNumber(int Min, int Max)
         {
-            // A new time-seeded Random is created on each call, so calls made in quick succession
-            // can return the same number.
-            Random RandomNumber = new Random();
+            // One Random serves every call, so calls made in quick succession draw on.
             return RandomNumber.Next(Min, Max);
         }
 
