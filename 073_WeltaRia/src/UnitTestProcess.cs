@@ -1539,11 +1539,10 @@ namespace WeltaRia
 			AnswerList answers = q.GetVisibleAnswers();
 			// The caller only calls this after VisibleAnswerCount() > 0, so answers[0] exists.
 			// When there are two or more answers, one is drawn with Next(0, Count), whose upper
-			// bound is exclusive. This uses its own Random instance, not m_Random.
+			// bound is exclusive. It draws from the run's shared m_Random.
 			if (answers.Count > 1) 
 			{
-				Random ansran = new Random();
-				int Ansid = ansran.Next(0, answers.Count);
+				int Ansid = m_Random.Next(0, answers.Count);
 				w.TrackQuestionChange(q, answers[Ansid]);
 			} 
 			else 
