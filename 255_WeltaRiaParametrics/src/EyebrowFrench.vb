@@ -162,14 +162,14 @@ Public Class EyebrowFrench
             bGlassSeL = False
         End If
 
-        If InStr(1, Mid(sOptOp, 1, 1), "O") > 0 Then ' operating
+        If InStr(1, Mid(sOptOp, 2, 1), "O") > 0 Then ' operating
             bRadio = "Operating"
         Else
             bRadio = "Fixed"
         End If
 
-        ' Both leaves read the same Fixed or Operating keys, but the Side and Interlock values
-        ' trade places for the right leaf. Index 2/4 then always means the leaf's left edge,
+        ' The right leaf reads the Fixed or Operating keys of the second letter, with the Side and
+        ' Interlock values trading places. Index 2/4 then always means the leaf's left edge,
         ' and index 9/10 its right edge.
         If Not m_AL("Glass " & bRadio & " Sill Offset") Is Nothing Then
             dOffset1(1) = m_AL("Glass " & bRadio & " Sill Offset").f
