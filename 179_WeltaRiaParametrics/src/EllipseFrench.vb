@@ -122,8 +122,8 @@ Public Class EllipseFrench
         ReDim sgh(1)
 
         Dim sOperating As String
-        ' Only the first character decides which key family, Operating or Fixed, the offsets
-        ' are read from.
+        ' The first character decides which key family, Operating or Fixed, sash 0's offsets
+        ' are read from, and the second character sash 1's.
         If InStr(1, Mid(sToolType, 1, 1), "O") > 0 Then
             sOperating = "Operating"
         Else
@@ -134,7 +134,7 @@ Public Class EllipseFrench
         bLogicString3 = True
         bLogicString4 = True
 
-        ' Both sashes are drawn only when this key exists. Without it the flags below stay
+        ' A sash is drawn only when its family's key exists. Without it its flag below stays
         ' False, the sash loop skips that sash, and the operation markers fall back on
         ' interlock geometry.
         If Not m_AL("Glass " & sOperating & " Sill Offset") Is Nothing Then
@@ -150,7 +150,13 @@ Public Class EllipseFrench
             bLogicString3 = False
         End If
 
-        ' Sash 1 reads the same keys as sash 0 with side and interlock swapped. In every
+        If InStr(1, Mid(sToolType, 2, 1), "O") > 0 Then
+            sOperating = "Operating"
+        Else
+            sOperating = "Fixed"
+        End If
+
+        ' Sash 1 reads the keys of its family with side and interlock swapped. In every
         ' array, the s-side entry is the sash's left-edge offset and the d-side entry is its
         ' right-edge offset.
         If Not m_AL("Glass " & sOperating & " Sill Offset") Is Nothing Then
