@@ -669,6 +669,7 @@ Partial Public Class GP2
                 End If
             Case 3
                 Dim VerticalDesc As Boolean
+                Dim RightToLeft As Boolean = False
                 VerticalDesc = False
                 ' Only the first two panes decide the layout for three panes; the third is taken
                 ' to continue the same row or column.
@@ -684,17 +685,18 @@ Partial Public Class GP2
                     ElseIf FullGlassList(1).DOStartX + FullGlassList(1).DOWidth / 2 < FullGlassList(0).DOStartX Then
                         ' glasses are on same plane: vertical
                         VerticalDesc = True
+                        RightToLeft = True
                     End If
                 End If
 
                 If VerticalDesc = True Then
 
                     If GlassCompare(oglass, FullGlassList.Item(0)) = True Then
-                        GetGlassDescription = "Left"
+                        GetGlassDescription = IIf(RightToLeft, "Right", "Left")
                     ElseIf GlassCompare(oglass, FullGlassList.Item(1)) = True Then
                         GetGlassDescription = "Center"
                     ElseIf GlassCompare(oglass, FullGlassList.Item(2)) = True Then
-                        GetGlassDescription = "Right"
+                        GetGlassDescription = IIf(RightToLeft, "Left", "Right")
                     End If
 
                 Else
