@@ -179,8 +179,10 @@ Partial Public Class GP5
 
                 ' Only the first two panes are tested. If they are neither stacked nor side by
                 ' side, the names fall back to Lower, Center, Upper. In either case the names
-                ' follow list order, not each pane's own position.
+                ' follow list order, not each pane's own position, except that panes listed right
+                ' to left have Left and Right swapped.
                 Dim bLeftRightSame As Boolean = False
+                Dim bRightToLeft As Boolean = False
 
                 'Is is first checking up - Top Down?
                 If FullGlassList(0).DOStartY + FullGlassList(0).DOHeight / 2 < FullGlassList(1).DOStartY Then
@@ -191,15 +193,16 @@ Partial Public Class GP5
                         bLeftRightSame = True
                     ElseIf FullGlassList(1).DOStartX + FullGlassList(1).DOWidth / 2 < FullGlassList(0).DOStartX Then
                         bLeftRightSame = True
+                        bRightToLeft = True
                     End If
                 End If
                 If bLeftRightSame Then
                     If GlassCompare(oglass, FullGlassList(0)) Then
-                        Return "Left"
+                        Return IIf(bRightToLeft, "Right", "Left")
                     ElseIf GlassCompare(oglass, FullGlassList(1)) Then
                         Return "Center"
                     ElseIf GlassCompare(oglass, FullGlassList(2)) Then
-                        Return "Right"
+                        Return IIf(bRightToLeft, "Left", "Right")
                     End If
                 Else
                     If GlassCompare(oglass, FullGlassList(0)) Then
