@@ -67,9 +67,6 @@ Partial Public Class GP13
         End If
         Dim PitchAngle As Single
 
-        Dim LowerDOHeight As Single
-        Dim LowerDOStartY As Single
-
         ' With no pitch dimension the angle stays 0, so Cos is 1 and Tan is 0, and the pitched
         ' formulas reduce to plain offsets.
         If Not owindow.Dimensions("Frame Pitch Angle") Is Nothing Then
@@ -272,14 +269,11 @@ Partial Public Class GP13
         DOStartY = DOStartY + owindow.StartY
 
 
-        If Not IsNothing(GlassLengths) AndAlso GlassLengths.Length > 0 Then LowerDOHeight = GlassLengths(0).OAHeight
-        If Not IsNothing(GlassLengths) AndAlso GlassLengths.Length > 0 Then LowerDOStartY = GlassLengths(0).OAStartY
-
         ' With computed segments the caller receives the overall start Y and height kept on the
         ' first one. When DOSegments is Nothing or yields no segments, the shape branches stand.
         If Not IsNothing(GlassLengths) AndAlso GlassLengths.Length > 0 Then
-            DOStartY = LowerDOStartY
-            DOHeight = LowerDOHeight
+            DOStartY = GlassLengths(0).OAStartY
+            DOHeight = GlassLengths(0).OAHeight
         End If
 
     End Function
