@@ -382,13 +382,9 @@ Partial Public Class GP2
         If JoineryI.StandardBarToBarSpacing <= 0 Then JoineryI.StandardBarToBarSpacing = 2
 
         Select Case JoineryI.PatternType
-            Case PatternTypes.Ladder
-                For Each g In glass
-                    g.Questions("Grille Bar Spacing").CurrentFloatValue = JoineryI.StandardBarToBarSpacing
-                Next
-            ' For DblPrairie, the bar-to-bar spacing overwrites the Grille Bar Spacing set above
-            ' on every glass.
-            Case PatternTypes.DblPrairie
+            ' For Ladder and DblPrairie, the bar-to-bar spacing overwrites the Grille Bar Spacing
+            ' set above on every glass.
+            Case PatternTypes.Ladder, PatternTypes.DblPrairie
                 For Each g In glass
                     g.Questions("Grille Bar Spacing").CurrentFloatValue = JoineryI.StandardBarToBarSpacing
                 Next
