@@ -300,11 +300,11 @@ Partial Public Class NonCS_DrawingLogic
         Dim unitInfo As IList(Of DimensionDetailSectionInfo) = GetDimensionDetailInfo(sourceUnit)
         ' Units hidden underneath their parent get no detail dimensions.
         For Each oInfo As DimensionDetailSectionInfo In unitInfo.Where(Function(di) di.IsHiddenUnderneathParent = False)
-            If oInfo.Unit Is Nothing = False AndAlso oInfo.Unit.oPC.oLayers.Count > 0 Then
+            If oInfo.Unit Is Nothing Then Continue For
+            If oInfo.Unit.oPC.oLayers.Count > 0 Then
                 ' Primes are copied only when the unit has layers to copy.
                 drawSection.CopyPrimesFromUnit(oInfo.Unit, True, True)
             End If
-            If oInfo.Unit Is Nothing Then Continue For
             Dim settings = GetDimensionDrawingSettings(oInfo.Unit.ParentWrapping, drawSection)
             If Not settings.DimensionDetails.Draw Then Continue For
 
