@@ -68,16 +68,12 @@ namespace ZALDETIA.AutoloaderLib
                             ParadigmPerformanceData paradigmPerformanceData = new ParadigmPerformanceData();
                             ConfiguratorPerformanceData configuratorPerformanceData = new ConfiguratorPerformanceData();
 
-                            bool autoloaderFileToProcess = false;
-                            bool paradigmFileToProcess = false;
-                            bool configuratorFileToProcess = false;
                             List<string> loadedFiles = new List<string>();
 
                             //autoloader
                             if (File.Exists(subDirectory.FullName + "\\AutoloaderPerformanceData_" + suffix))
                             {
                                 autoloaderPerformanceData.LoadFromFile(subDirectory.FullName + "\\AutoloaderPerformanceData_" + suffix);
-                                autoloaderFileToProcess = true;
                                 loadedFiles.Add(subDirectory.FullName + "\\AutoloaderPerformanceData_" + suffix);
                             }
 
@@ -85,7 +81,6 @@ namespace ZALDETIA.AutoloaderLib
                             if (File.Exists(subDirectory.FullName + "\\ParadigmPlusPerformanceData_" + suffix))
                             {
                                 paradigmPerformanceData.LoadFromFile(subDirectory.FullName + "\\ParadigmPlusPerformanceData_" + suffix);
-                                paradigmFileToProcess = true;
                                 loadedFiles.Add(subDirectory.FullName + "\\ParadigmPlusPerformanceData_" + suffix);
                             }
 
@@ -94,12 +89,11 @@ namespace ZALDETIA.AutoloaderLib
                             if (File.Exists(subDirectory.FullName + "\\ConfiguratorPerformanceData_" + suffix))
                             {
                                 configuratorPerformanceData.LoadFromFile(subDirectory.FullName + "\\ConfiguratorPerformanceData_" + suffix);
-                                configuratorFileToProcess = true;
                                 loadedFiles.Add(subDirectory.FullName + "\\ConfiguratorPerformanceData_" + suffix);
                             }
 
 
-                            if (autoloaderFileToProcess || paradigmFileToProcess || configuratorFileToProcess)
+                            if (loadedFiles.Count > 0)
                             {
                                 PerformanceData performanceDataItem = new PerformanceData();
                                 performanceDataItem.ParadigmGuid = m_gParadigmGuid;
