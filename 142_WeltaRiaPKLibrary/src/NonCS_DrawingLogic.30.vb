@@ -715,7 +715,6 @@ Partial Public Class NonCS_DrawingLogic
         oPC = sourceWindow.oPC
 
         Dim boreHoleLayer As New LayerContainer
-        Dim boreHoleRegion As New DrawRegion
 
         boreHoleLayer.sLayerName = boreHoleProps.LayerName
 
@@ -724,7 +723,7 @@ Partial Public Class NonCS_DrawingLogic
             ' checks.
             If panel.BoreHoles.Count > 0 AndAlso panel.DrawBoreHoles Then
                 For Each bh As BoreHole In panel.BoreHoles
-                    boreHoleRegion = New DrawRegion
+                    Dim boreHoleRegion As New DrawRegion
                     boreHoleRegion.Fill = bh.FillColor
                     boreHoleRegion.LineColor = bh.LineColor
 
