@@ -109,8 +109,8 @@ Partial Public Class NonCS_DrawingLogic
             'Use the new Daylight Opening offsets from glass.  Should all be available from our drop down menu calculations
             Dim dayToSillOffset As Single
             Dim dayToHeadOffset As Single
-            Dim dayToHeadOffsetLeft As Single = dayToHeadOffset
-            Dim dayToHeadOffsetRight As Single = dayToHeadOffset
+            Dim dayToHeadOffsetLeft As Single
+            Dim dayToHeadOffsetRight As Single
 
             'Could not hit the centerline of the arc.  We just need to change the daylight opening from glass offset name to
             'the glass to daylight offset name
