@@ -785,7 +785,7 @@ Partial Public Class NonCS_Description
                             Integer.TryParse(Desc_OverrideValues("LineFeedCount", LineFeedCount.ToString(), DescGroup, SourceCommon, Nothing), LineFeedCount)
                         End If
                         ' Groups left out of the line item description add no separator either.
-                        If IsNumeric(LineFeedCount) AndAlso DescGroup.AddToLineItemShortDescription Then
+                        If DescGroup.AddToLineItemShortDescription Then
                             For LineFeedIndex = 1 To LineFeedCount
                                 DescriptionClass.FullLineItemDescription &= vbCrLf
                             Next
