@@ -63,9 +63,7 @@ namespace WeltaRia
             if (this.LineData != null)
             {
                 newNode = doc.CreateElement("LineData");
-                // This call's result is discarded and the next line calls it again. The element
-                // is written only when LineData is set.
-                this.LineData.GetSerialization();
+                // The element is written only when LineData is set.
                 newNode.InnerXml = this.LineData.GetSerialization();
                 doc.DocumentElement.AppendChild(newNode);
             }
