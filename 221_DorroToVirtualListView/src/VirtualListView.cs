@@ -179,14 +179,11 @@ namespace DorroTo.VirtualListView
                     // make it as ListViewItem
                     ListViewItem lvi = new ListViewItem();
                     ListViewItem.ListViewSubItemCollection subitems = lvi.SubItems;
-                    bool first = true;
-                    foreach (object obj in value)
+                    for (int i = 0; i < value.Length; i++)
                     {
-                        if (first)
-                        {
-                            first = false;
+                        object obj = value[i];
+                        if (i == 0)
                             lvi.Text = obj != null ? obj.ToString() : string.Empty;
-                        }
                         else if (obj != null)
                             subitems.Add(obj.ToString());
                         else
