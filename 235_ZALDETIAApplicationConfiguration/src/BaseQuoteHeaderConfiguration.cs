@@ -218,13 +218,11 @@ namespace ZALDETIA.ApplicationConfiguration
             m_oShippingFieldLength.Clear();
 
             XmlNode nodeFind = null;
-            string sField = "";
-            int nMaxLength = 0;
 
             foreach (System.Xml.XmlNode elNode in node.ChildNodes)
             {
-                sField = "";
-                nMaxLength = 0;
+                string sField = "";
+                int nMaxLength = 0;
 
                 nodeFind = elNode.SelectSingleNode("Field");
                 if (nodeFind != null)
