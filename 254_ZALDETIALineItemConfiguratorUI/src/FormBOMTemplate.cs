@@ -366,14 +366,7 @@ namespace ZALDETIA.LineItemConfigurator.UI
         {
             curBOM = (BOMTemplate)lstTemplate.SelectedItem;
             cmbProductType.SelectedIndex = -1;
-            for (int i = 0; i < cmbProductType.Items.Count; i ++)
-            {
-                if (((ProductType)cmbProductType.Items[i]).ID == curBOM.ProductType.ID)
-                {
-                    cmbProductType.SelectedIndex = i;
-                    break;
-                }
-            }
+            SelectProductTypeByID(curBOM.ProductType.ID);
             txtName.Text = curBOM.Name;
             txtDescription.Text = curBOM.Description;
             txtBOM.Text = curBOM.TemplateXML;
@@ -391,9 +384,21 @@ namespace ZALDETIA.LineItemConfigurator.UI
             frm.Dispose();
             PopulateCombo();
             lstTemplate.SelectedIndex = iCur;
-            for (int i = 0; ptCur != null && i < cmbProductType.Items.Count; i ++)
+            if (ptCur != null)
             {
-                if (((ProductType)cmbProductType.Items[i]).ID == ptCur.ID)
+                SelectProductTypeByID(ptCur.ID);
+            }
+        }
+
+        /// <summary>
+        /// Selects the first product type in the combo with the given ID; with none, the
+        /// selection is left as it is.
+        /// </summary>
+        private void SelectProductTypeByID(Guid gID)
+        {
+            for (int i = 0; i < cmbProductType.Items.Count; i ++)
+            {
+                if (((ProductType)cmbProductType.Items[i]).ID == gID)
                 {
                     cmbProductType.SelectedIndex = i;
                     break;
