@@ -8,12 +8,9 @@ using Moq;
 using TenTec.Windows.iGridLib;
 using Xunit;
 using ZALDETIA.AdministrativeUI;
-using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
-using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.IDataAccess;
 
 namespace Suite.Tests
@@ -26,12 +23,8 @@ namespace Suite.Tests
         public void SubmitGroupsTheRulesByBrandOnce()
         {
             string dir = Path.Combine(Path.GetTempPath(), "sv-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(dir);
-            new Encryption().Encrypt("<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:1/\"/></CONFIGURATION>", Path.Combine(dir, "Paradigm.config.enc"));
-            File.WriteAllText(Path.Combine(dir, "paradigmIP.config"), "<CONFIGURATION/>");
-            var app = new clsApplicationObject(new ApplicationObjectCreationParams
-                { AppPath = dir, AppConfig = new clsApplicationConfiguration(dir), SkipLocalDataAccessInitialization = true });
             var data = new Mock<ARemoteDataAccessSQL> { DefaultValue = DefaultValue.Mock };
+            var app = ServerLogsTests.App(dir, data.Object);
             Guid clientId = Guid.NewGuid();
             DataSet Clients()
             {
@@ -50,7 +43,6 @@ namespace Suite.Tests
             data.Setup(d => d.LoadCentralizedProductFilterRulesForClient(clientId, CentralizedProductFilterRulesSearchType.Clients))
                 .Returns(() => new List<CentralizedProductFilterRuleForStoreView> {
                     new CentralizedProductFilterRuleForStoreView { RuleID = 5, BrandID = 1, BrandName = "Northline", TargetActionDescription = "Hide grilles", ConditionDescription = "For Harbor Windows" } });
-            app.RemoteDataAccessSQL = data.Object;
 
             using (var form = new FormCentralizedFilteringRulesStoreView(app, null))
             {
