@@ -13,18 +13,8 @@ namespace MultiSite
         /// <summary>
         /// holds all client callback references
         /// </summary>
-        static Dictionary<string, RemotingCommEventHandler> m_dicCallbacks;
+        static readonly Dictionary<string, RemotingCommEventHandler> m_dicCallbacks = new Dictionary<string, RemotingCommEventHandler>();
         static readonly object m_oCallbacksLock = new object();
-        public CommClientToServer()
-        {
-            lock (m_oCallbacksLock)
-            {
-                if (m_dicCallbacks == null)
-                {
-                    m_dicCallbacks = new Dictionary<string, RemotingCommEventHandler>();
-                }
-            }
-        }
         /// <summary>
         /// add event to client -> server
         /// </summary>
