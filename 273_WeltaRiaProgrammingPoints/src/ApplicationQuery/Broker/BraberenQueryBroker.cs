@@ -111,6 +111,10 @@ namespace ApplicationQuery.Broker
                     graftTree.AddNode(parentChain.ToArray());
                 }
 
+                // Master and line item nodes are added, and removed again, only in a Quote, Line
+                // Item Master or Line Item context.
+                bool addItemNodes = request.Context.Domain == "Quote" || request.Context.Domain == "Line Item Master" || request.Context.Domain == "Line Item";
+
                 // Only Quote, Line Item Master and Line Item queries are answered here. Queries in
                 // other domains add nothing to the tree.
                 foreach (var query in request.Queries)
@@ -138,7 +142,7 @@ namespace ApplicationQuery.Broker
                                 var lineItemMaster = m_oQuote.LineItemMasters[i];
                                 // Master nodes are added when the context is Quote, Line Item
                                 // Master or Line Item, so line items stay under their own master.
-                                if (request.Context.Domain == "Quote" || request.Context.Domain == "Line Item Master" || request.Context.Domain == "Line Item")
+                                if (addItemNodes)
                                 {
                                     parentChain.Add(new KeyValuePair<string, int>("Line Item Master", i));
                                     graftTree.AddNode(parentChain.ToArray());
@@ -157,7 +161,7 @@ namespace ApplicationQuery.Broker
                                         // The cast assumes LineItems holds only clsLineItem; any
                                         // other item throws InvalidCastException.
                                         var lineItem = (clsLineItem)lineItemMaster.LineItems[j];
-                                        if (request.Context.Domain == "Quote" || request.Context.Domain == "Line Item Master" || request.Context.Domain == "Line Item")
+                                        if (addItemNodes)
                                         {
                                             parentChain.Add(new KeyValuePair<string, int>("Line Item", j));
                                             graftTree.AddNode(parentChain.ToArray());
@@ -170,14 +174,14 @@ namespace ApplicationQuery.Broker
 
                                         // Uses the same condition as the Add above, so the chain
                                         // goes back to its parent master.
-                                        if (request.Context.Domain == "Quote" || request.Context.Domain == "Line Item Master" || request.Context.Domain == "Line Item")
+                                        if (addItemNodes)
                                         {
                                             parentChain.RemoveAt(parentChain.Count - 1);
                                         }
                                     }
                                 }
 
-                                if (request.Context.Domain == "Quote" || request.Context.Domain == "Line Item Master" || request.Context.Domain == "Line Item")
+                                if (addItemNodes)
                                 {
                                     parentChain.RemoveAt(parentChain.Count - 1);
                                 }
