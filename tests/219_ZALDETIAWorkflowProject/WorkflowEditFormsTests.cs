@@ -5,10 +5,7 @@ using System.Reflection;
 using System.Windows.Forms;
 using Moq;
 using Xunit;
-using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.User;
 using ZALDETIA.WorkflowProject;
@@ -22,11 +19,6 @@ namespace Suite.Tests
             return form.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, args);
         }
 
-        static T Field<T>(object form, string name)
-        {
-            return (T)form.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
-        }
-
         // A task whose type the list does not offer (a new task is a CustomMessage, which only custom processes list)
         // opens with no type selected; accepting it keeps the task's type instead of crashing the dialog.
         [Fact]
@@ -35,8 +27,8 @@ namespace Suite.Tests
             var task = new ZALDETIA.CommonLibrary.Task();
             using (var form = new FormEditTask(task, false, false, false, false))
             {
-                Assert.Null(Field<ComboBox>(form, "cmbxType").SelectedItem);
-                Field<TextBox>(form, "txtName").Text = "Check measurements";
+                Assert.Null(ServerLogsTests.Field<ComboBox>(form, "cmbxType").SelectedItem);
+                ServerLogsTests.Field<TextBox>(form, "txtName").Text = "Check measurements";
 
                 Call(form, "btnAccept_Click", form, EventArgs.Empty);
 
@@ -52,15 +44,10 @@ namespace Suite.Tests
         public void CopyingFromAnotherWorkflowKeepsTheEditedWorkflowsID()
         {
             string dir = Path.Combine(Path.GetTempPath(), "wf-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(dir);
-            new Encryption().Encrypt("<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:1/\"/></CONFIGURATION>", Path.Combine(dir, "Paradigm.config.enc"));
-            File.WriteAllText(Path.Combine(dir, "paradigmIP.config"), "<CONFIGURATION/>");
-            var app = new clsApplicationObject(new ApplicationObjectCreationParams
-                { AppPath = dir, AppConfig = new clsApplicationConfiguration(dir), SkipLocalDataAccessInitialization = true });
             var data = new Mock<ARemoteDataAccessSQL> { DefaultValue = DefaultValue.Mock };
             data.Setup(d => d.GetAllTasks(false)).Returns(new TaskList());
             data.Setup(d => d.GetAllWorkflowGroups()).Returns(new WorkflowGroupList());
-            app.RemoteDataAccessSQL = data.Object;
+            var app = ServerLogsTests.App(dir, data.Object);
             app.DataAccess = data.Object;
             app.User = new clsUser { Manufacturer = true };
 
