@@ -1,5 +1,4 @@
 Imports System.Drawing
-Imports System.IO
 Imports WeltaRia
 Imports Xunit
 
@@ -7,15 +6,8 @@ Imports Xunit
 ''' Library.RunCustomPKFunction, loaded from library\PK200.dll by the configurator's class factory.</summary>
 Public Class SharedFunctionsTests
     Private Shared Function Run(functionName As String, ParamArray args As Object()) As Object
-        Dim bin = New DirectoryInfo(Path.GetDirectoryName(GetType(SharedFunctionsTests).Assembly.Location))
-        While Not File.Exists(Path.Combine(bin.FullName, "bin", "library", "PK200.dll"))
-            bin = bin.Parent
-        End While
-        Dim factory As New TelvoTia()
-        factory.Initialize(False, "", Path.Combine(bin.FullName, "bin"), "", Path.Combine(bin.FullName, "bin"), Nothing, CInt(CompiledPKDLLTypes.VBNET), Nothing, Nothing, -1,
-                           False, False, "", False, False, CType(0, ZALDETIA.CommonLibrary.PKCacheLogLevels), False)
         Dim library = DirectCast(GetType(WeltaRia.Library.Library).Assembly.CreateInstance("WeltaRia.Library.Library", True), MIREVELLibrary)
-        library.DataAccess = New FactoryDataAccess(factory).Access
+        library.DataAccess = New FactoryDataAccess(PkLibraryLoadingTests.NewFactory()).Access
         Return library.RunCustomPKFunction(New RunCustomPKFunctionParams With {.LibraryID = 200, .FunctionName = functionName, .Parameters = args})
     End Function
 

@@ -15,7 +15,7 @@ Public Class PkLibraryLoadingTests
     End Property
 
     ''' <summary>The class factory as the configurator sets it up for compiled (VB.NET) PK libraries in a test folder.</summary>
-    Private Shared Function NewFactory() As TelvoTia
+    Friend Shared Function NewFactory() As TelvoTia
         Dim factory As New TelvoTia()
         factory.Initialize(False, "", BinFolder, "", BinFolder, Nothing, CInt(CompiledPKDLLTypes.VBNET), Nothing, Nothing, -1,
                            False, False, "", False, False, CType(0, ZALDETIA.CommonLibrary.PKCacheLogLevels), False)
