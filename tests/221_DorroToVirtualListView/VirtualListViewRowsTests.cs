@@ -1,4 +1,3 @@
-using System.Linq;
 using System.Windows.Forms;
 using DorroTo.VirtualListView;
 using Xunit;
@@ -7,11 +6,6 @@ namespace Suite.Tests
 {
     public class VirtualListViewRowsTests
     {
-        static string[] Cells(ListViewItem row)
-        {
-            return row.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(s => s.Text).ToArray();
-        }
-
         // Removing a row moves the check marks of the rows below it up with their rows.
         [Fact]
         public void ChecksStayOnTheirRowsWhenARowAboveIsRemoved()
@@ -38,7 +32,7 @@ namespace Suite.Tests
             list.Items.Add("a");
             list.Items.Add(new object[] { "P7", null, 3 });
 
-            Assert.Equal(new[] { "P7", "", "3" }, Cells(list.Items[1]));
+            Assert.Equal(new[] { "P7", "", "3" }, VirtualListViewTests.Cells(list.Items[1]));
         }
     }
 }

@@ -13,7 +13,7 @@ namespace Suite.Tests
             public string Name { get; set; }
         }
 
-        static string[] Cells(ListViewItem row)
+        internal static string[] Cells(ListViewItem row)
         {
             return row.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(s => s.Text).ToArray();
         }
