@@ -20,7 +20,7 @@ namespace Suite.Tests
     {
         // The scheduler's model, kept in memory: work days Monday to Friday, each with a day and a night shift; the
         // selected work orders' schedules with their lead times; a saw and a glass station's capacity.
-        private class Model : ModelDataAccess
+        internal class Model : ModelDataAccess
         {
             public Model() : base(null, null, null) { }
             public List<MasterSchedule> Schedules;
@@ -103,7 +103,7 @@ namespace Suite.Tests
             typeof(Control).GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(control, new object[] { e });
         }
 
-        private static Form Host(ModelCalenderControl control)
+        internal static Form Host(ModelCalenderControl control)
         {
             Form form = new Form { ClientSize = new Size(488, 552) };
             control.Dock = DockStyle.Fill;
