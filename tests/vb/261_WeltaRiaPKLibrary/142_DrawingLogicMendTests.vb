@@ -42,7 +42,7 @@ Public Class DrawingLogic142MendTests
     Public Sub PK220_GetGlassCount_CountsOnePanePerSlabForAnEntryDoorGroupWithoutOffsets()
         Dim drawing As Object = PKChainTests.LoadPK(220, "WindowDrawing")
         Dim door As New Window() With {.ProductType = ProductTypes.DoubleEntryDoor, .EntryDoorGroupID = 3}
-        door.DataAccess = New EntryDoorDataAccess(New EntryDoorSlabGlassOffsetGroup() With {.ID = 3, .Offsets = New EntryDoorSlabGlassOffsetList()}).Access
+        door.DataAccess = New DoorDataAccess("GetEntryDoorSlabGlassOffsetGroup", New EntryDoorSlabGlassOffsetGroup() With {.ID = 3, .Offsets = New EntryDoorSlabGlassOffsetList()}).Access
 
         Dim info = RunWithInfo(drawing, "GetGlassCount", door, ProductTypes.DoubleEntryDoor, "Rectangle")
         ' two slabs, one pane each
@@ -80,35 +80,5 @@ Public Class DrawingLogic142MendTests
         line.EndPoint = Activator.CreateInstance(pointType, 30.0R, 5.0R)
         detail.DetectionComponent = line
         Return detail
-    End Function
-End Class
-
-''' <summary>A data layer with no data that hands out one entry door offset group.</summary>
-Friend Class EntryDoorDataAccess : Inherits System.Runtime.Remoting.Proxies.RealProxy
-    Private ReadOnly group As EntryDoorSlabGlassOffsetGroup
-
-    Public Sub New(group As EntryDoorSlabGlassOffsetGroup)
-        MyBase.New(GetType(WeltaRia.Data.IDataAccess))
-        Me.group = group
-    End Sub
-
-    Public ReadOnly Property Access As WeltaRia.Data.IDataAccess
-        Get
-            Return DirectCast(GetTransparentProxy(), WeltaRia.Data.IDataAccess)
-        End Get
-    End Property
-
-    Public Overrides Function Invoke(msg As System.Runtime.Remoting.Messaging.IMessage) As System.Runtime.Remoting.Messaging.IMessage
-        Dim c = DirectCast(msg, System.Runtime.Remoting.Messaging.IMethodCallMessage)
-        Dim returns = DirectCast(c.MethodBase, System.Reflection.MethodInfo).ReturnType
-        Dim value As Object = Nothing
-        If c.MethodName = "GetEntryDoorSlabGlassOffsetGroup" Then
-            value = group
-        ElseIf returns Is GetType(String) Then
-            value = ""
-        ElseIf returns.IsValueType AndAlso returns IsNot GetType(Void) Then
-            value = Activator.CreateInstance(returns)
-        End If
-        Return New System.Runtime.Remoting.Messaging.ReturnMessage(value, Nothing, 0, c.LogicalCallContext, c)
     End Function
 End Class

@@ -129,13 +129,19 @@ Friend Class RecordingParametric : Inherits Parametric
     End Function
 End Class
 
-''' <summary>A data layer with no data that hands out the door parametric.</summary>
+''' <summary>A data layer with no data that hands out the door parametric, or the one value given for the member named.</summary>
 Friend Class DoorDataAccess : Inherits System.Runtime.Remoting.Proxies.RealProxy
-    Private ReadOnly door As Parametric
+    Private ReadOnly member As String
+    Private ReadOnly answer As Object
 
     Public Sub New(door As Parametric)
+        Me.New("GetParametric", door)
+    End Sub
+
+    Public Sub New(member As String, answer As Object)
         MyBase.New(GetType(WeltaRia.Data.IDataAccess))
-        Me.door = door
+        Me.member = member
+        Me.answer = answer
     End Sub
 
     Public ReadOnly Property Access As WeltaRia.Data.IDataAccess
@@ -148,8 +154,8 @@ Friend Class DoorDataAccess : Inherits System.Runtime.Remoting.Proxies.RealProxy
         Dim c = DirectCast(msg, System.Runtime.Remoting.Messaging.IMethodCallMessage)
         Dim returns = DirectCast(c.MethodBase, System.Reflection.MethodInfo).ReturnType
         Dim value As Object = Nothing
-        If c.MethodName = "GetParametric" Then
-            value = door
+        If c.MethodName = member Then
+            value = answer
         ElseIf returns Is GetType(String) Then
             value = ""
         ElseIf returns.IsValueType AndAlso returns IsNot GetType(Void) Then
