@@ -5,12 +5,7 @@ Imports Xunit
 Public Class GP12MendTests
     ''' <summary>A list question whose answers carry the numbers 0 to 10, its first answer current.</summary>
     Private Shared Function Numbers(name As String) As Question
-        Dim qn As New Question() With {.BackendName = name, .DisplayName = name, .Visible = True, .QuestionType = QuestionTypes.MultiChoiceNumeric}
-        For n = 0 To 10
-            qn.Answers.Add(New Answer(CStr(n)) With {.BackendName = CStr(n), .DisplayName = CStr(n), .StringValue = CStr(n), .FloatValue = n, .Visible = True})
-        Next
-        qn.CurrentAnswer = qn.Answers(0)
-        Return qn
+        Return GP13BringThroughTests.Numbers(name, 10, 0)
     End Function
 
     Private Shared Function Q(name As String, value As Single, ParamArray answers As String()) As Question

@@ -5,7 +5,7 @@ Imports Xunit
 ' horizontal bars to bring through.
 Public Class GP13BringThroughTests
     ''' <summary>A list question whose answers carry the numbers 0 to count, its first answer current.</summary>
-    Private Shared Function Numbers(name As String, count As Integer, current As Integer) As Question
+    Friend Shared Function Numbers(name As String, count As Integer, current As Integer) As Question
         Dim qn As New Question() With {.BackendName = name, .DisplayName = name, .Visible = True, .QuestionType = QuestionTypes.MultiChoiceNumeric}
         For n = 0 To count
             qn.Answers.Add(New Answer(CStr(n)) With {.BackendName = CStr(n), .DisplayName = CStr(n), .StringValue = CStr(n), .FloatValue = n, .Visible = True})
