@@ -31,12 +31,16 @@ Public Class ParametricsTests
     End Function
 
     Private Shared Function Draw(p As Parametric, ParamArray sizes() As Object) As List(Of String)
+        Return DrawLayers(p, sizes).Select(Function(l) l.sLayerName).ToList()
+    End Function
+
+    Private Shared Function DrawLayers(p As Parametric, ParamArray sizes() As Object) As List(Of LayerContainer)
         For i = 0 To sizes.Length - 1 Step 2
             p.AddParameter(CStr(sizes(i)), CSng(sizes(i + 1)))
         Next
         Dim layers As New ArrayList
         p.DrawMeLayers(layers)
-        Return layers.Cast(Of LayerContainer)().Select(Function(l) l.sLayerName).ToList()
+        Return layers.Cast(Of LayerContainer)().ToList()
     End Function
 
     <Fact>

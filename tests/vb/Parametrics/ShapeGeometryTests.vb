@@ -9,16 +9,11 @@ Partial Public Class ParametricsTests
     <Fact>
     Public Sub StileRailDoor_WithNoTopRailShape_DrawsItsTopRowAsRectangles()
         Dim p = Load("StileRailDoor")
-        Dim sizes = New Object() {"StartX", 0, "StartY", 0, "Slab Width", 40, "Slab Height", 80, "Left Stile Width", 4,
-                                  "Right Stile Width", 4, "Bottom Rail Height", 10, "Top Rail Height", 5,
-                                  "Number of Rows High", 1, "Row 1 Wide", 2, "Row 1 Panel 1 Width", 12,
-                                  "Vertical Intermediate 1 Face Dimension", 3, "Panel Prefit", 0.125}
-        For i = 0 To sizes.Length - 1 Step 2
-            p.AddParameter(CStr(sizes(i)), CSng(sizes(i + 1)))
-        Next
-        Dim layers As New ArrayList
-        p.DrawMeLayers(layers)
-        Dim stile = layers.Cast(Of LayerContainer)().Single(Function(l) l.sLayerName = "Intermintent Stile 1")
+        Dim layers = DrawLayers(p, "StartX", 0, "StartY", 0, "Slab Width", 40, "Slab Height", 80, "Left Stile Width", 4,
+                                "Right Stile Width", 4, "Bottom Rail Height", 10, "Top Rail Height", 5,
+                                "Number of Rows High", 1, "Row 1 Wide", 2, "Row 1 Panel 1 Width", 12,
+                                "Vertical Intermediate 1 Face Dimension", 3, "Panel Prefit", 0.125)
+        Dim stile = layers.Single(Function(l) l.sLayerName = "Intermintent Stile 1")
         Dim r = stile.oPrimes.Cast(Of ADrawItems)().Single().GetThisPrimeRect()
         ' from the left stile's 4 plus the opening's 12, 3 wide, from the bottom rail's 10 to the top rail's 75
         Assert.Equal(New Single() {16, 10, 3, 65}, New Single() {r.X, r.Y, r.Width, r.Height})
