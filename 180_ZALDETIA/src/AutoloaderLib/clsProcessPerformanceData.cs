@@ -53,33 +53,27 @@ namespace ZALDETIA.AutoloaderLib
                         ParadigmPerformanceData ppd = new ParadigmPerformanceData();
                         ConfiguratorPerformanceData cpd = new ConfiguratorPerformanceData();
 
-                        bool bLoaded_APD = false;
-                        bool bLoaded_PPD = false;
-                        bool bLoaded_CPD = false;
                         List<string> loadedFiles = new List<string>();
 
                         if (File.Exists(subDirectory.FullName + "\\AutoloaderPerformanceData_" + dateString))
                         {
                             apd.LoadFromFile(subDirectory.FullName + "\\AutoloaderPerformanceData_" + dateString);
-                            bLoaded_APD = true;
                             loadedFiles.Add(subDirectory.FullName + "\\AutoloaderPerformanceData_" + dateString);
                         }
 
                         if (File.Exists(subDirectory.FullName + "\\ParadigmPlusPerformanceData_" + dateString))
                         {
                             ppd.LoadFromFile(subDirectory.FullName + "\\ParadigmPlusPerformanceData_" + dateString);
-                            bLoaded_PPD = true;
                             loadedFiles.Add(subDirectory.FullName + "\\ParadigmPlusPerformanceData_" + dateString);
                         }
 
                         if (File.Exists(subDirectory.FullName + "\\ConfiguratorPerformanceData_" + dateString))
                         {
                             cpd.LoadFromFile(subDirectory.FullName + "\\ConfiguratorPerformanceData_" + dateString);
-                            bLoaded_CPD = true;
                             loadedFiles.Add(subDirectory.FullName + "\\ConfiguratorPerformanceData_" + dateString);
                         }
 
-                        if (bLoaded_APD || bLoaded_PPD || bLoaded_CPD)
+                        if (loadedFiles.Count > 0)
                         {
                             PerformanceData data = new PerformanceData();
                             data.ParadigmGuid = m_gParadigmGuid;
