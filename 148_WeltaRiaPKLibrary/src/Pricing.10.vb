@@ -344,8 +344,8 @@ Partial Public Class Pricing
             Case "Pewter"
                 cGrilleColor = 500
         End Select
-        GAI = oW.Grilleapp.GAI
-        GPI = oW.Grillepattern.GPI
+        If oW.Grilleapp IsNot Nothing Then GAI = oW.Grilleapp.GAI
+        If oW.Grillepattern IsNot Nothing Then GPI = oW.Grillepattern.GPI
         ' Each glass overwrites these values, so the last glass in the collection decides the
         ' pattern.
         For Each g As ParadigmPlus.Glass In oW.glass
