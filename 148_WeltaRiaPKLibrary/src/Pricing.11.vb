@@ -192,7 +192,7 @@ Partial Public Class Pricing
                                 qGlassNameCompositeKey = "Trimlite Glass Quick Ship"
                             Case "Vitre-Art Quick Ship Glass"
                                 glassName = qDOORPANELGLASSVITREART
-                                qGlassNameCompositeKey = "Vitre-Art Glass"
+                                qGlassNameCompositeKey = "Vitre-Art Glass Quick Ship"
                             Case "Vitre-Art Complete Line Glass"
                                 glassName = qDOORPANELGLASSVITREART
                                 qGlassNameCompositeKey = "Vitre-Art Glass"
