@@ -108,6 +108,7 @@ Partial Public Class Pricing
                     Next
                 End If
             Catch ex As Exception
+                Throw
             End Try
             If iTempPriceLevels >= QtyMinOptions Then
                 bHasOneOption = True
@@ -254,7 +255,7 @@ Partial Public Class Pricing
                             iTotalWidth = fBaseJambDepth
                             fJambWidth = fBaseJambDepth
 
-                            If Not oQG.Questions("Custom Jamb Overall Width") Is Nothing And Not oQG.Questions(qFRAMEJAMBDEPTH) Is Nothing And (oQG.Questions(qFRAMEJAMBDEPTH).CurrentAnswerBackendName = "Other (Jamb Extension Included)") Then
+                            If Not oQG.Questions("Custom Jamb Overall Width") Is Nothing AndAlso Not oQG.Questions(qFRAMEJAMBDEPTH) Is Nothing AndAlso (oQG.Questions(qFRAMEJAMBDEPTH).CurrentAnswerBackendName = "Other (Jamb Extension Included)") Then
                                 fCustomJambWidth = oQG.Questions("Custom Jamb Overall Width").CurrentFloatValue
                                 iTotalWidth = fCustomJambWidth
                                 fJambWidth = iTotalWidth
@@ -262,7 +263,7 @@ Partial Public Class Pricing
 
                             fJambExtWidth = 0
                             fCustomJambWidth = 0
-                            If Not oQG.Questions("Custom Interior Jamb Extension Width") Is Nothing And Not oQG.Questions(qFRAMEJAMBDEPTH) Is Nothing And (oQG.Questions(qFRAMEJAMBDEPTH).CurrentAnswerBackendName = "Other (Jamb Extension Included)") Then
+                            If Not oQG.Questions("Custom Interior Jamb Extension Width") Is Nothing AndAlso Not oQG.Questions(qFRAMEJAMBDEPTH) Is Nothing AndAlso (oQG.Questions(qFRAMEJAMBDEPTH).CurrentAnswerBackendName = "Other (Jamb Extension Included)") Then
                                 fJambExtWidth = oQG.Questions("Custom Interior Jamb Extension Width").CurrentFloatValue
                                 ' fCustomJambWidth is reused here for the part of the overall
                                 ' custom width beyond the base depth and the interior extension.
@@ -270,6 +271,9 @@ Partial Public Class Pricing
                             End If
 
 
+                            If oQG.Questions(qFRAME_SILLDEPTH) Is Nothing OrElse oQG.Questions(qFRAME_SILLDEPTH).CurrentAnswer Is Nothing Then
+                                Return False
+                            End If
                             fSillDepth = oQG.Questions(qFRAME_SILLDEPTH).CurrentAnswer.FloatValue
 
                             If Not oW.QuestionGroups("Unit Type") Is Nothing Then
