@@ -61,10 +61,10 @@ Partial Public Class Pricing
                                 ' "Half moon triple glazed" is listed apart from "Half Moon". The
                                 ' longer arch phrases come before the bare " Right" and " Left" so
                                 ' those do not cut them apart first.
-                                glassSizeAnswerBackendName = Replace(glassSizeAnswerBackendName, " Round Top", "").Replace(" With Top Flower", "").Replace(" Left Arch", "").Replace(" Left/Right Arch", "").Replace(" Right Arch", "").Replace(" Right", "").Replace(" Left", "").Replace(" Left/Right", "").Replace(" - OVAL", "")
+                                glassSizeAnswerBackendName = If(glassSizeAnswerBackendName, "").Replace(" Round Top", "").Replace(" With Top Flower", "").Replace(" Left Arch", "").Replace(" Left/Right Arch", "").Replace(" Right Arch", "").Replace(" Right", "").Replace(" Left", "").Replace(" Left/Right", "").Replace(" - OVAL", "")
                                 ' "Half Moon Beveled" must be removed before "Half Moon", or "
                                 ' Beveled" would be left on the end.
-                                glassSizeAnswerBackendName = Replace(glassSizeAnswerBackendName, " Half moon triple glazed", "").Replace(" Half Moon Beveled", "").Replace(" Half Moon", "").Replace(" Camber Top", "").Replace(" Scroll Top", "").Replace(" Extended Arch", "")
+                                glassSizeAnswerBackendName = If(glassSizeAnswerBackendName, "").Replace(" Half moon triple glazed", "").Replace(" Half Moon Beveled", "").Replace(" Half Moon", "").Replace(" Camber Top", "").Replace(" Scroll Top", "").Replace(" Extended Arch", "")
                                 If Not glassSizeAnswerBackendName Is Nothing Then
                                     'this should be in the format of x y z / d 
                                     If glassSizeAnswerBackendName.Contains(" x ") Then
@@ -264,13 +264,12 @@ Partial Public Class Pricing
                 If Not ow.QuestionGroups("Unit Type").Questions("Operation / Venting") Is Nothing Then
                     If qOperation.CurrentAnswerBackendName = "Direct Set Sidelite" Then 'should be direct set
                         strGlassShape = "Rectangle"
-                    End If
-                Else
+                    Else
                     Dim qg As QuestionGroup = ow.QuestionGroups(qgSIDELITEPANEL)
                     If Not qg Is Nothing Then
                         Dim qGlassSize As Question = qg.Questions(qSIDELITEGLASSSIZE)
                         If Not qGlassSize Is Nothing Then
-                            Dim glassSizeAnswerBackendName As String = qGlassSize.CurrentAnswerBackendName.ToUpper()
+                            Dim glassSizeAnswerBackendName As String = If(qGlassSize.CurrentAnswerBackendName, "").ToUpper()
                             If Not glassSizeAnswerBackendName Is Nothing Then
                                 ' The answer is upper-cased so matching ignores case. The first
                                 ' keyword found decides the shape, so "ROUND TOP" outranks "ARCH"
@@ -289,6 +288,7 @@ Partial Public Class Pricing
                             End If
                         End If
                     End If
+                    End If
                 End If
             End If
 
@@ -299,7 +299,7 @@ Partial Public Class Pricing
                 'glass consumption units panel height and panel width question no 988
                 Dim qGlassSize As Question = qg.Questions(qDOORPANELGLASSSIZE)
                 If Not qGlassSize Is Nothing Then
-                    Dim glassSizeAnswerBackendName As String = qGlassSize.CurrentAnswerBackendName.ToUpper()
+                    Dim glassSizeAnswerBackendName As String = If(qGlassSize.CurrentAnswerBackendName, "").ToUpper()
                     If Not glassSizeAnswerBackendName Is Nothing Then
                         If Not glassSizeAnswerBackendName Is Nothing Then
                             ' These use the same keyword order as the sidelite branch. Answers
