@@ -113,6 +113,7 @@ Partial Public Class Pricing
                 Next
             End If
         Catch ex As Exception
+            Throw
         End Try
         GetCoverPricingGetSpecialPricing(dTHK_value_special, glTemper, glsMaxWH, glsSQFT)
         ' Adds one tempering price for each thickness. "NON-TEMPERED" was already renamed to
@@ -172,6 +173,7 @@ Partial Public Class Pricing
                     Next
                 End If
             Catch ex As Exception
+                Throw
             End Try
 
         End If
@@ -200,6 +202,7 @@ Partial Public Class Pricing
                     Next
                 End If
             Catch ex As Exception
+                Throw
             End Try
 
         End If
