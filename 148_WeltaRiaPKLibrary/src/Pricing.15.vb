@@ -98,7 +98,7 @@ Partial Public Class Pricing
                 'BOSSIG-18
                 ThermoThickness = 1
                 'IP-1131
-                GlassThickness = CInt(GlassThickness = GetIGPGlassPaneThickness(GlassWidth, GlassHeight))
+                GlassThickness = GetIGPGlassPaneThickness(GlassWidth, GlassHeight)
                 If (GlassWidth > 0 And GlassHeight > 0) Then
                     Dim AreaGT = GetIGPGlassPaneThickness(Val(GlassWidth), Val(GlassHeight))
                     If AreaGT > GlassThickness Then
@@ -563,7 +563,7 @@ Partial Public Class Pricing
             For Each oAns As Answer In oDWidth.Answers.GetVisibleAnswers
                 ' Backend names whose characters 2 to 4 are a quote, space and parenthesis are
                 ' never chosen.
-                If oAns.BackendName.Length > 3 AndAlso oAns.BackendName.Substring(2, 3) = """ (" Then
+                If oAns.BackendName.Length > 4 AndAlso oAns.BackendName.Substring(2, 3) = """ (" Then
                     'do nothing
                 ElseIf oWindow.ProductType = ProductTypes.SIDELITE And dTempDimForWidth <= 18.75 Then
                     ' Narrow sidelites, 18.75 or less, always resolve to this fixed answer key.
