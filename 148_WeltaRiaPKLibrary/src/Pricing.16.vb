@@ -127,7 +127,7 @@ Partial Public Class Pricing
             End Select
 
         Catch ex As Exception
-            Return strReturn = ""
+            strReturn = ""
         End Try
 
         Return strReturn
