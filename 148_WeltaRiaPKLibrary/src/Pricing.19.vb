@@ -275,7 +275,7 @@ Partial Public Class Pricing
                                                         End If
                                                     Next
                                                 End If
-                                                If matchesFilter AndAlso Not q.CurrentAnswerBackendName.ToUpper = "NO PAINT" AndAlso Not rList.Contains(q.CurrentAnswerBackendName.ToUpper) Then
+                                                If matchesFilter AndAlso Not String.IsNullOrEmpty(q.CurrentAnswerBackendName) AndAlso Not q.CurrentAnswerBackendName.ToUpper = "NO PAINT" AndAlso Not rList.Contains(q.CurrentAnswerBackendName.ToUpper) Then
                                                     rList.Add(q.CurrentAnswerBackendName.ToUpper)
                                                 End If
                                             End If
