@@ -329,7 +329,7 @@ Partial Public Class Pricing
             End If
         ElseIf FunctionName.Contains("IsPModNotDefined_") Then
             Dim strPModBackEndNamewithProduct As String = FunctionName.Replace("IsPModNotDefined_", "")
-            If m_lUnitPriceMods IsNot Nothing Then
+            If m_lUnitPriceMods IsNot Nothing AndAlso Params.Window IsNot Nothing Then
                 Dim aWin As Window = DirectCast(Params.Window, Window)
                 Dim strProdType As String = aWin.ProductType.ToString
                 ' SeqID is passed one-based and as text. A SeqID of 0 is looked up as "1".
