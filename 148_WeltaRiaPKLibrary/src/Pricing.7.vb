@@ -588,6 +588,7 @@ Partial Public Class Pricing
                 Case "3"
                     Select Case JambAnswer
                         Case "3 1/2"""
+                            Return_Value = True
                     End Select
                 Case "4"
                     Select Case JambAnswer
