@@ -150,7 +150,7 @@ Partial Public Class Pricing
                                     myResult = False
                                 End If
                             Else
-                                If Width_currentAnswerLeft Is Nothing Then
+                                If Width_currentAnswerLeft Is Nothing Or Width_currentAnswer Is Nothing Then
                                     myResult = False
                                 ElseIf Width_currentAnswer.FloatValue < 0 Then
                                     '**************** get greater the answer (first Number greater answer) by Frame (using for OVW tube SDLs) ********************************
@@ -189,7 +189,7 @@ Partial Public Class Pricing
                                     myResult = False
                                 End If
                             Else
-                                If Height_currentAnswerLeft Is Nothing Then
+                                If Height_currentAnswerLeft Is Nothing Or Height_currentAnswer Is Nothing Then
                                     myResult = False
                                 ElseIf Height_currentAnswer.FloatValue < 0 Then
                                     '**************** get greater the answer (first Number greater answer) by Frame (using for OVW tube SDLs)************
