@@ -103,7 +103,7 @@ Partial Public Class Pricing
         ' The trim always starts at index 0, so the marker text is expected at the start of
         ' the name. The rest of the name is used as the table name.
         If strTableName.Contains("CustomerPricingDimension") Then
-            strTableName = strTableName.Remove(0, "CustomerPricingDimension".Length - 1)
+            strTableName = strTableName.Remove(0, "CustomerPricingDimension".Length)
         End If
 
         'get the customer groups of this window's customer
@@ -244,6 +244,7 @@ Partial Public Class Pricing
             'Y = width up to the right side of the right-most unit
             For Each tempWindow In m_Common.Windows
                 If tempWindow.StartX < X Then
+                    Y = Y + X - tempWindow.StartX
                     X = tempWindow.StartX
                 End If
                 If tempWindow.StartX + tempWindow.Width > X + Y Then
