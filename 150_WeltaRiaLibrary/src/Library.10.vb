@@ -284,7 +284,7 @@ Partial Public Class Library
                                                 / Math.Sin(Math.Atan((w.Height - w.Dimensions("Frame Short Side").Value - w.Dimensions("Frame Minor Radius").Value) _
                                                 / (w.Width - w.Dimensions("Frame Minor Radius").Value)) * 2)
                         windowset.Dimensions("Overall Frame Major Radius").Value = w.Dimensions("Frame Major Radius").Value
-                        w.Dimensions("Frame Major Angle").Value = Math.Atan((w.Height - w.Dimensions("Frame Minor Radius").Value - w.Dimensions("Frame Minor Radius").Value) _
+                        w.Dimensions("Frame Major Angle").Value = Math.Atan((w.Height - w.Dimensions("Frame Short Side").Value - w.Dimensions("Frame Minor Radius").Value) _
                                                 / (w.Width - w.Dimensions("Frame Minor Radius").Value)) * 2
                         w.Dimensions("Frame Minor Angle").Value = Math.PI / 2 - w.Dimensions("Frame Major Angle").Value
 
@@ -533,7 +533,7 @@ Partial Public Class Library
                     radius.MullRadius = windowset.Width
                     highRad = Math.Acos((m.StartX + m.Width - radius.XCenter) / radius.MullRadius)
                     lowRad = Math.Acos((m.StartX - radius.XCenter) / radius.MullRadius)
-                    m.Height = Math.Sqrt(radius.MullRadius ^ 2 - (m.StartX + m.Width - windowset.StartX) ^ 2)
+                    m.Height = Math.Sqrt(radius.MullRadius ^ 2 - (windowset.StartX + windowset.Width - m.StartX - m.Width) ^ 2)
                 Else
                     radius.XCenter = windowset.StartX
                     radius.YCenter = windowset.StartY
