@@ -69,7 +69,7 @@ Partial Public Class Library
                     ' NaN.
                     MullStartAngle = Acos((myMull.StartX + myMull.Width - MullPoint.XCenter) / MullPoint.MullRadius)
                     MullEndAngle = Acos((myMull.StartX - MullPoint.XCenter) / MullPoint.MullRadius)
-                    myMull.Height = Sqrt(Pow(MullPoint.MullRadius, 2) - Pow((myMull.StartX + myMull.Width) - windowset.StartX, 2)) + windowset.Dimensions("Overall Frame Short Side").Value
+                    myMull.Height = Sqrt(Pow(MullPoint.MullRadius, 2) - Pow(MullPoint.XCenter - (myMull.StartX + myMull.Width), 2)) + windowset.Dimensions("Overall Frame Short Side").Value
                 Else
                     MullPoint.XCenter = windowset.StartX
                     MullPoint.YCenter = windowset.StartY + windowset.Dimensions("Overall Frame Short Side").Value
@@ -224,7 +224,7 @@ Partial Public Class Library
                         If i = 0 Then
                             GetGlassLocation = Library.Location.Bottom
                             Exit For
-                        ElseIf i = 1 And i = UBound(GlassYArray) Then
+                        ElseIf i = UBound(GlassYArray) Then
                             GetGlassLocation = Library.Location.Top
                             Exit For
                         Else
