@@ -77,6 +77,7 @@ Partial Public Class Library : Inherits VSALibrary
                         End If
 
                     Case "Venting Frame Proportion", "Custom Venting Frame Proportion"
+                        Dim oCurrentDimension As Dimension = oDimension
                         If Not IsNothing(oWindow.Dimensions("Venting Frame Proportion")) Then
                             Dim handing As String = GetQuestionCurrentAnswer(oWindow, "Unit Type", "Handing")
                             ' Venting proportions are only offered for single hung, double hung
@@ -106,7 +107,7 @@ Partial Public Class Library : Inherits VSALibrary
                             End If
 
                             'Reset oDimension
-                            oDimension = oWindow.Dimensions("Venting Frame Proportion")
+                            oDimension = oCurrentDimension
                         End If
 
                 End Select
@@ -208,7 +209,7 @@ Partial Public Class Library : Inherits VSALibrary
                                     ' The meeting rail is locked either way. A positive split
                                     ' fixes it to a set value, while no split lets it scale
                                     ' automatically.
-                                    If oWindow.Dimensions("Sash Split").Value > 0 Then
+                                    If oWindow.Dimensions("Sash Split") IsNot Nothing AndAlso oWindow.Dimensions("Sash Split").Value > 0 Then
                                         oDimension.Locked = True
                                         oDimension.CommonLocked = CommonLock.SetToValue
                                     Else
@@ -360,7 +361,7 @@ Partial Public Class Library : Inherits VSALibrary
         ' the result is always 0.
         Dim glassNum As Integer = 0
         If window.glass IsNot Nothing Then
-            Dim x(window.glass.Count) As Single, y(window.glass.Count) As Single, i As Integer, sOrientation As String
+            Dim x(window.glass.Count - 1) As Single, y(window.glass.Count - 1) As Single, i As Integer, sOrientation As String
 
             If window.glass.Count > 1 Then
                 'Sort
@@ -508,7 +509,7 @@ Partial Public Class Library : Inherits VSALibrary
     End Function
 
     Public Function GetOpeningWidthFromProjection(ByVal AngleOfDeflection As Single, ByVal Projection As Single) As Single
-        Return Tan(DegreesToRadians(AngleOfDeflection)) * Projection
+        Return Projection / Tan(DegreesToRadians(AngleOfDeflection))
     End Function
 
     ''' <summary>
