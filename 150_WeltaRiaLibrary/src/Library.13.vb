@@ -44,6 +44,9 @@ Partial Public Class Library
 
 		' A window with no group collection has nothing to validate.
 		If window.QuestionGroups Is Nothing Then
+			If Not IsNothing(performance) Then
+				performance.Stop()
+			End If
 			Exit Sub
 		End If
 
@@ -570,7 +573,7 @@ Partial Public Class Library
 			Return False
 		End Function
 
-		Public Shared Function QuestionGroupExists(ByVal window As AWindow, ByVal QuestionGroupName As String, ByVal oQuestionGroup As QuestionGroup) As Boolean
+		Public Shared Function QuestionGroupExists(ByVal window As AWindow, ByVal QuestionGroupName As String, ByRef oQuestionGroup As QuestionGroup) As Boolean
 			If QuestionGroupExists(window, QuestionGroupName) Then
 				oQuestionGroup = window.QuestionGroups(QuestionGroupName)
 				Return True
@@ -599,7 +602,7 @@ Partial Public Class Library
 			Return False
 		End Function
 
-		Public Shared Function QuestionExists(ByVal window As AWindow, ByVal QuestionGroupName As String, ByVal QuestionName As String, ByVal oQuestion As Question) As Boolean
+		Public Shared Function QuestionExists(ByVal window As AWindow, ByVal QuestionGroupName As String, ByVal QuestionName As String, ByRef oQuestion As Question) As Boolean
 			If QuestionExists(window, QuestionGroupName, QuestionName) Then
 				oQuestion = window.QuestionGroups(QuestionGroupName).Questions(QuestionName)
 				Return True
@@ -658,7 +661,7 @@ Partial Public Class Library
 			Return False
 		End Function
 
-		Public Shared Function AnswerExists(ByVal window As AWindow, ByVal QuestionGroupName As String, ByVal QuestionName As String, ByVal AnswerName As String, ByVal oAnswer As Answer) As Boolean
+		Public Shared Function AnswerExists(ByVal window As AWindow, ByVal QuestionGroupName As String, ByVal QuestionName As String, ByVal AnswerName As String, ByRef oAnswer As Answer) As Boolean
 			If AnswerExists(window, QuestionGroupName, QuestionName, AnswerName) Then
 				oAnswer = window.QuestionGroups(QuestionGroupName).Questions(QuestionName).Answers(AnswerName)
 				Return True
@@ -736,7 +739,7 @@ Partial Public Class Library
 			Return False
 		End Function
 
-		Public Shared Function DimensionExists(ByVal window As AWindow, ByVal DimensionName As String, ByVal oDimension As Dimension) As Boolean
+		Public Shared Function DimensionExists(ByVal window As AWindow, ByVal DimensionName As String, ByRef oDimension As Dimension) As Boolean
 			If DimensionExists(window, DimensionName) Then
 				oDimension = window.Dimensions(DimensionName)
 				Return True
