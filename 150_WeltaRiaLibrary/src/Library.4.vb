@@ -135,7 +135,7 @@ Partial Public Class Library
             If IsNothing(windowset.Dimensions("Overall Frame Width").Value) Then overallwidthverificationFailed = False
             If IsNothing(windowset.Dimensions("Angle Of Deflection").Value) Then overallwidthverificationFailed = False
             If Not windowset.GrowSize Then overallwidthverificationFailed = False
-            If windowset.Windows.Count <= 0 Then overallwidthverificationFailed = False
+            If windowset.Windows.Count < 2 Then overallwidthverificationFailed = False
             ' Every window must have a positive frame width and height. The loop stops at the
             ' first window that fails.
             For Each win As Window In windowset.Windows
