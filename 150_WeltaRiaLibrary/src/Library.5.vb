@@ -287,18 +287,18 @@ Partial Public Class Library
                                     Case 4
                                         ' For 4 and 5 wide, the remainder, less 0.5 or 1, is
                                         ' divided between 2 or 3 centre units.
-                                        returnVal = ((OverallFrameWidth - 0.5 - (((2 * (BottomSashWidth * Math.Cos(30 * DegreesToRadians))) - 3.722)) - 0.5) / 2)
+                                        returnVal = ((OverallFrameWidth - 0.5 - (((2 * (BottomSashWidth * Math.Cos(30 * DegreesToRadians))) + 3.722)) - 0.5) / 2)
                                     Case 5
-                                        returnVal = ((OverallFrameWidth - 0.5 - (((2 * (BottomSashWidth * Math.Cos(30 * DegreesToRadians))) - 3.722)) - 1) / 3)
+                                        returnVal = ((OverallFrameWidth - 0.5 - (((2 * (BottomSashWidth * Math.Cos(30 * DegreesToRadians))) + 3.722)) - 1) / 3)
                                 End Select
                             Case 45
                                 Select Case windowset.NumberWide
                                     Case 3
                                         returnVal = (OverallFrameWidth - 0.5 - (2 * (BottomSashWidth * Math.Cos(45 * DegreesToRadians))) - 5.047)
                                     Case 4
-                                        returnVal = ((OverallFrameWidth - 0.5 - (((2 * (BottomSashWidth * Math.Cos(45 * DegreesToRadians))) - 5.047)) - 0.5) / 2)
+                                        returnVal = ((OverallFrameWidth - 0.5 - (((2 * (BottomSashWidth * Math.Cos(45 * DegreesToRadians))) + 5.047)) - 0.5) / 2)
                                     Case 5
-                                        returnVal = ((OverallFrameWidth - 0.5 - (((2 * (BottomSashWidth * Math.Cos(45 * DegreesToRadians))) - 5.047)) - 1) / 3)
+                                        returnVal = ((OverallFrameWidth - 0.5 - (((2 * (BottomSashWidth * Math.Cos(45 * DegreesToRadians))) + 5.047)) - 1) / 3)
                                 End Select
                         End Select
                     Case 11030 'BayType91 '4091
@@ -410,18 +410,18 @@ Partial Public Class Library
                                     Case 3
                                         returnVal = (OverallFrameWidth - (2 * (BottomSashWidth * Math.Cos(30 * DegreesToRadians))) - 3.722) '0.5 hinge projection
                                     Case 4
-                                        returnVal = ((OverallFrameWidth - (((2 * (BottomSashWidth * Math.Cos(30 * DegreesToRadians))) - 3.722)) - 0.5) / 2)
+                                        returnVal = ((OverallFrameWidth - (((2 * (BottomSashWidth * Math.Cos(30 * DegreesToRadians))) + 3.722)) - 0.5) / 2)
                                     Case 5
-                                        returnVal = ((OverallFrameWidth - (((2 * (BottomSashWidth * Math.Cos(30 * DegreesToRadians))) - 3.722)) - 1) / 3)
+                                        returnVal = ((OverallFrameWidth - (((2 * (BottomSashWidth * Math.Cos(30 * DegreesToRadians))) + 3.722)) - 1) / 3)
                                 End Select
                             Case 45
                                 Select Case windowset.NumberWide
                                     Case 3
                                         returnVal = (OverallFrameWidth - (2 * (BottomSashWidth * Math.Cos(45 * DegreesToRadians))) - 5.047)
                                     Case 4
-                                        returnVal = ((OverallFrameWidth - (((2 * (BottomSashWidth * Math.Cos(45 * DegreesToRadians))) - 5.047)) - 0.5) / 2)
+                                        returnVal = ((OverallFrameWidth - (((2 * (BottomSashWidth * Math.Cos(45 * DegreesToRadians))) + 5.047)) - 0.5) / 2)
                                     Case 5
-                                        returnVal = ((OverallFrameWidth - (((2 * (BottomSashWidth * Math.Cos(45 * DegreesToRadians))) - 5.047)) - 1) / 3)
+                                        returnVal = ((OverallFrameWidth - (((2 * (BottomSashWidth * Math.Cos(45 * DegreesToRadians))) + 5.047)) - 1) / 3)
                                 End Select
                         End Select
                     Case 11030 'BayType91 '4091
@@ -498,6 +498,7 @@ Partial Public Class Library
                 End If
             Next
         Catch
+            arraycheck = False
         End Try
         If arraycheck = True Then
 
@@ -515,35 +516,35 @@ Partial Public Class Library
 
             Select Case windowset.WSID
                 Case 1030, 4030
-                    ' The angle is compared exactly, as a Single, with 30 or 40. Any other angle
+                    ' The angle is compared exactly, as a Single, with 30 or 45. Any other angle
                     ' leaves the projection at 0 for these WSIDs.
                     Dim phi As Single = (windowset.Dimensions("Angle Of Deflection").CurrentAnswer.FloatValue)
                     If phi = 30 Then
                         ' Side width × sin 30° gives the depth the angled side adds. For 1030 with
                         ' a side of 24 the projection is 12 + 2.4238 = 14.4238.
                         projection = (sideWidth * (1 / 2) + 2.4238)
-                    ElseIf phi = 40 Then
+                    ElseIf phi = 45 Then
                         projection = (sideWidth * 0.707106781 + 3.4595)
                     End If
                 Case 1240
                     Dim phi As Single = windowset.Dimensions("Angle Of Deflection").CurrentAnswer.FloatValue
                     If phi = 30 Then
                         projection = (sideWidth * (1 / 2) + 2.3144)
-                    ElseIf phi = 40 Then
+                    ElseIf phi = 45 Then
                         projection = (sideWidth * 0.707106781 + 3.3048)
                     End If
                 Case 2030, 3030, 2240, 3240
                     Dim phi As Single = windowset.Dimensions("Angle Of Deflection").CurrentAnswer.FloatValue
                     If phi = 30 Then
                         projection = (sideWidth * (1 / 2) + 2.2171)
-                    ElseIf phi = 40 Then
+                    ElseIf phi = 45 Then
                         projection = (sideWidth * 0.707106781 + 2.8787)
                     End If
                 Case 5240, 5030
                     Dim phi As Single = windowset.Dimensions("Angle Of Deflection").CurrentAnswer.FloatValue
                     If phi = 30 Then
-                        projection = ((sideWidth + 0.99949853) * (1 / 20) + 1.30125)
-                    ElseIf phi = 40 Then
+                        projection = ((sideWidth + 0.99949853) * (1 / 2) + 1.30125)
+                    ElseIf phi = 45 Then
                         projection = ((sideWidth + 1.83137714) * 0.707106781 + 1.30125)
                     End If
             End Select
@@ -689,7 +690,7 @@ Partial Public Class Library
         If Not IsNothing(windowset.Dimensions("Overall Frame Short Side")) Then
             ShortSide = windowset.Dimensions("Overall Frame Short Side").Value
         End If
-        If Not IsNothing(windowset.Dimensions("Overall Frame Height")) Then
+        If Not IsNothing(windowset.Dimensions("Overall Frame Radius")) Then
             Radius = windowset.Dimensions("Overall Frame Radius").Value
         End If
 
@@ -798,10 +799,10 @@ Partial Public Class Library
         If Not IsNothing(windowset.Dimensions("Overall Frame Width")) Then
             frameWidth = windowset.Dimensions("Overall Frame Width").Value
         End If
-        If Not IsNothing(windowset.Dimensions("Overall Frame Short Side")) Then
+        If Not IsNothing(windowset.Dimensions("Overall Frame Height")) Then
             height = windowset.Dimensions("Overall Frame Height").Value
         End If
-        If Not IsNothing(windowset.Dimensions("Overall Frame Height")) Then
+        If Not IsNothing(windowset.Dimensions("Overall Frame Radius")) Then
             Radius = windowset.Dimensions("Overall Frame Radius").Value
         End If
 
