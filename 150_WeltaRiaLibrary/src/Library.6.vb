@@ -27,7 +27,7 @@ Partial Public Class Library
                     Case Is < 60
                         GetShortSidefromWidth = 22.125
                     Case Is < 84
-                        GetShortSidefromWidth = 34.1258
+                        GetShortSidefromWidth = 34.125
                     Case Else
                         GetShortSidefromWidth = 58.125
                 End Select
@@ -77,7 +77,7 @@ Partial Public Class Library
                     Case Else
                         GetShortSidefromWidth = 47.75
                 End Select
-            Case Is < 41.3125
+            Case Is < 45.3125
                 Select Case windowset.Height
                     Case Is < 84
                         GetShortSidefromWidth = 19.875
