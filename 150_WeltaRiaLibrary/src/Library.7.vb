@@ -424,7 +424,7 @@ Partial Public Class Library
 		'Solve for the Height.  Transform the equation below to set frame height from width
 		'H = b/((1/(2Cos(a))) + Tan(a))
 
-		windowset.Dimensions("Overall Frame Height").Value = NewDimension.Value / ((1 / (2 * Cos(Math.PI / 6))) + Tan(Math.PI / 6))
+		windowset.Dimensions("Overall Frame Height").Value = windowset.Dimensions("Overall Frame Width").Value / ((1 / (2 * Cos(Math.PI / 6))) + Tan(Math.PI / 6))
 		windowset.Windows(0).Dimensions("Frame Height").Value = windowset.Dimensions("Overall Frame Height").Value
 
 	End Sub
