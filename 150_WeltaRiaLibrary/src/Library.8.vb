@@ -647,12 +647,16 @@ Partial Public Class Library
                     End If
                 Else
                     ' A height at or below the width is refused, then replaced by Width +
-                    ' Short Side when both are positive. This sum does not take off the point
-                    ' offset, even with one window wide.
+                    ' Short Side when both are positive. With one window wide, the point
+                    ' offset is taken off this sum.
                     NewDimension.Value = OldDimension.Value
                     If Not IsNothing(windowset.Dimensions("Overall Frame Width")) And Not IsNothing(windowset.Dimensions("Overall Frame Short Side")) Then
                         If windowset.Dimensions("Overall Frame Width").Value > 0 And windowset.Dimensions("Overall Frame Short Side").Value > 0 Then
-                            NewDimension.Value = windowset.Dimensions("Overall Frame Width").Value + windowset.Dimensions("Overall Frame Short Side").Value
+                            If windowset.NumberWide = 1 Then
+                                NewDimension.Value = windowset.Dimensions("Overall Frame Width").Value + windowset.Dimensions("Overall Frame Short Side").Value - windowset.Windows(0).Dimensions("Frame Radius Point Offset").Value
+                            Else
+                                NewDimension.Value = windowset.Dimensions("Overall Frame Width").Value + windowset.Dimensions("Overall Frame Short Side").Value
+                            End If
                         Else
                             NewDimension.Value = OldDimension.Value
                         End If
