@@ -109,6 +109,7 @@ Partial Public Class Library
 
                 Else
                     ' If Roof Pitch is not yes, re-lock the pitch prefix controls.
+                    windowset.Dimensions("Overall Frame Height").Locked = False
                     windowset.Dimensions("Roof Pitch Rise").Visible = False
                     windowset.Dimensions("Roof Pitch Run").Visible = False
                 End If
@@ -373,14 +374,14 @@ Partial Public Class Library
                         roofPitchSlope = windowset.Dimensions(RoofPitchEntryString).Value / NewDimension.Value
                         ' Apply the slope to the current width to get a new height
                         newVertLimit = Height.Value - Width.Value * roofPitchSlope
-                    End If
 
-                    If newVertLimit <= 0 Then
-                        ' Move the top side up to match the new height
-                        Height.Value = TopSide.Value + roofPitchSlope * windowset.Width
-                    Else
-                        ' otherwise, set the new height
-                        TopSide.Value = newVertLimit
+                        If newVertLimit <= 0 Then
+                            ' Move the top side up to match the new height
+                            Height.Value = TopSide.Value + roofPitchSlope * windowset.Width
+                        Else
+                            ' otherwise, set the new height
+                            TopSide.Value = newVertLimit
+                        End If
                     End If
                 End If
 
@@ -435,7 +436,9 @@ Partial Public Class Library
                     windowset.Dimensions("Roof Pitch Run").Value = 12
                     ' The rise is worked back from the current offset with run 12. For example,
                     ' offset 12 and width 48 give 12 * 12 / 48 = 3.
-                    windowset.Dimensions("Roof Pitch Rise").Value = windowset.Dimensions("Roof Pitch Run").Value * windowset.Dimensions("Overall Frame Pitch Offset").Value / windowset.Width
+                    If windowset.Width > 0 Then
+                        windowset.Dimensions("Roof Pitch Rise").Value = windowset.Dimensions("Roof Pitch Run").Value * windowset.Dimensions("Overall Frame Pitch Offset").Value / windowset.Width
+                    End If
 
                 Else
                     windowset.Dimensions("Roof Pitch Rise").Visible = False
@@ -484,7 +487,7 @@ Partial Public Class Library
 
                 ' Here a height equal to the offset is accepted. With no pitch, below, an equal
                 ' height is refused.
-                Case "Frame Height"
+                Case "Overall Frame Height"
                     ' Try to modify the slope if the new height is too short or long.
 
                     If NewDimension.Value < windowset.Dimensions("Overall Frame Pitch Offset").Value Then
@@ -549,7 +552,7 @@ Partial Public Class Library
                     ' In this case, do not allow modifications to the base.
                     Exit Sub
 
-                Case "Frame Height"
+                Case "Overall Frame Height"
 
                     ' In this case, adjust the offset if the frame height becomes too short.
                     If NewDimension.Value <= windowset.Dimensions("Overall Frame Pitch Offset").Value Then
@@ -559,7 +562,7 @@ Partial Public Class Library
 
                 ' The offset must stay below the frame height. Otherwise it is set back to the
                 ' stored Overall Frame Pitch Offset.
-                Case "Frame Pitch Offset"
+                Case "Overall Frame Pitch Offset"
                     ' In this case, adjust the pitch offset if the it becomes too large.
                     If NewDimension.Value >= windowset.Height Then
                         NewDimension.Value = windowset.Dimensions("Overall Frame Pitch Offset").Value
@@ -697,7 +700,7 @@ Partial Public Class Library
                     ' In this case, do not allow modifications to the base.
                     Exit Sub
 
-                Case "Frame Height"
+                Case "Overall Frame Height"
 
                     ' In this case, adjust the offset if the frame height becomes too short.
                     If NewDimension.Value <= windowset.Dimensions("Overall Frame Pitch Offset").Value Then
@@ -705,7 +708,7 @@ Partial Public Class Library
 
                     End If
 
-                Case "Frame Pitch Offset"
+                Case "Overall Frame Pitch Offset"
                     ' In this case, adjust the pitch offset if the it becomes too large.
                     If NewDimension.Value >= windowset.Height Then
                         NewDimension.Value = windowset.Dimensions("Overall Frame Pitch Offset").Value
@@ -901,7 +904,7 @@ Partial Public Class Library
 
                         ' For example, offset 24 and a sloped run of 24 give about 33.94.
                         window.Dimensions("Frame Pitched Head Length").Value _
-                           = Sqrt(windowOffset ^ 2 + (window.Width - window.Dimensions("Frame Head Length").Value) ^ 2)
+                           = Sqrt((slope * (window.Width - window.Dimensions("Frame Head Length").Value)) ^ 2 + (window.Width - window.Dimensions("Frame Head Length").Value) ^ 2)
 
                         window.Dimensions("Frame Pitch Angle").Value _
                            = Atan(windowOffset / (windowset.Dimensions("Overall Frame Width").Value - _
