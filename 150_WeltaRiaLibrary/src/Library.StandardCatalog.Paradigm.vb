@@ -164,7 +164,7 @@ Partial Public Class Library : Inherits VSALibrary
             If Not windowset.Windows.Item(0).Dimensions("Call Width") Is Nothing AndAlso windowset.Windows.Item(0).Dimensions("Call Width").Visible Then
                 If windowset.Windows.Item(0).Dimensions("Call Width").Value > 0 Then
                     If CSGetShortSidefromWidth(windowset) > 0 Then
-                        ShortSide = GetShortSidefromWidth(windowset)
+                        ShortSide = CSGetShortSidefromWidth(windowset)
                     Else
                         ShortSide = GetShortSidefromWidth(windowset)
                     End If
