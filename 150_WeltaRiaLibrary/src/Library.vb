@@ -153,7 +153,7 @@ Public Partial Class Library
 					' the divisor is 0 and the Single result is Infinity.
 					CenterWidth = TotalWindowOpenings / 2 / (windowset.NumberWide - 2)
 					CenterOpeningWidth = CenterWidth
-					FlankerOpeningWidth = (TotalWindowOpenings - CenterWidth) / 2
+					FlankerOpeningWidth = (TotalWindowOpenings - CenterWidth * (windowset.NumberWide - 2)) / 2
 					FrameWidth = GetFrameWidthFromOpeningWidth(AngleOfDeflection, FlankerOpeningWidth - FrameAdjustment)
 					ProjectionAtFW = GetProjectionFromFrameWidth(AngleOfDeflection, FrameWidth + FrameAdjustment)
 
@@ -228,7 +228,7 @@ Public Partial Class Library
 					End If
 					ProjectionAtFW = GetProjectionFromFrameWidth(AngleOfDeflection, FrameWidth + FrameAdjustment)
 					FlankerOpeningWidth = GetOpeningWidthFromFrameWidth(AngleOfDeflection, FrameWidth + FrameAdjustment)
-					CenterWidth = TotalWindowOpenings - (FlankerOpeningWidth * 2)
+					CenterWidth = (TotalWindowOpenings - (FlankerOpeningWidth * 2)) / (windowset.NumberWide - 2)
 					CenterOpeningWidth = CenterWidth
 
 			End Select
