@@ -82,7 +82,7 @@ Partial Public Class Library
                                     ' If both slopes fit inside the new width, the short side is
                                     ' kept and the head absorbs the change. Example: w = 12, width
                                     ' 48 gives head 24.
-                                    If (w < NewDimension.Value) Then
+                                    If (w < NewDimension.Value / 2) Then
                                         windowset.Dimensions("Overall Frame Head Length").Value = NewDimension.Value - (2 * w)
                                     Else
                                         windowset.Dimensions("Overall Frame Short Side").Value = windowset.Dimensions("Overall Frame Height").Value - H
@@ -179,7 +179,7 @@ Partial Public Class Library
                     ' Without a pitch, values that would make width not exceed head, or height not
                     ' exceed short side, are reset to the stored value.
                     Select Case NewDimension.BackendName
-                        Case "Overall  Frame Width"
+                        Case "Overall Frame Width"
                             If NewDimension.Value <= windowset.Dimensions("Overall Frame Head Length").Value Then : NewDimension.Value = windowset.Dimensions("Overall Frame Width").Value
                             End If
                         Case "Overall Frame Height"
