@@ -539,7 +539,6 @@ Public Class WRAP1 : Inherits VSAWrapping
                        xvalue, yvalue, xvalue + twidth, yvalue - temp, 0, _
                        MajorRadiusText, FontHeight, FontColor, font, 0, DorroTo.RenderControl.Primes.DimensionOrientation.Horizontal, False))
 
-                        oPC.AddLayer(DimensionsLayer)
                     End If
                     If dimH > 0 Then
                         Select Case CurrentStringType
@@ -556,7 +555,6 @@ Public Class WRAP1 : Inherits VSAWrapping
                         DimensionsLayer.AddPrime(New DorroTo.RenderControl.Primes.DrawDimensionLine( _
                         xvalue, yvalue, xvalue + twidth, yvalue - temp, 0, _
                         MajorRadiusText, FontHeight, FontColor, font, 0, DorroTo.RenderControl.Primes.DimensionOrientation.Horizontal, False))
-                        oPC.AddLayer(DimensionsLayer)
                     End If
                 End If
             End If
