@@ -394,6 +394,7 @@ Public Class WindowsetInitialSetup
 
         ' Every row is applied in turn to each top-level node's DisplayName as a case-sensitive
         ' substring replace. Later rows therefore see the result of earlier ones.
+        If DT IsNot Nothing Then
         For Each DR As DataRow In DT.Rows
             If DR Is Nothing = False Then
                 For i As Integer = 0 To tree.Count - 1
@@ -411,6 +412,7 @@ Public Class WindowsetInitialSetup
                 Next
             End If
         Next
+        End If
 
         Return tree
     End Function
