@@ -936,7 +936,7 @@ Partial Public Class GeneratedScript_Pricing
 		blnResult = blnResult AndAlso _
 			 winInfo.QV42_ColorFinish_PaintAnswer = "Yes (Exterior and Interior Same)"
 		blnResult = blnResult AndAlso _
-			 winInfo.QV110_ColorFinish_PaintColorAnswer <> "White #141"
+			 winInfo.QV110_ColorFinish_PaintColorAnswer <> "White #137"
 		If Not blnResult Then
 			blnResult = winInfo.iPConf = 0 AndAlso _
 				 winInfo.QV18_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside"
