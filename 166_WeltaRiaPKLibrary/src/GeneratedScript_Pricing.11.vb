@@ -250,8 +250,8 @@ Partial Public Class GeneratedScript_Pricing
             bTmpValue = bTmpValue OrElse ((winInfo.iPType = CType(31, ProductTypes)) AndAlso (winInfo.QV125_UnitType_CommodityDoorAnswer = "Commodity Door"))
             'UpcEqn: IF(iPType =28,1,0) AND IF(QV125_UnitType_CommodityDoorAnswer="Commodity Door",1,0)
             bTmpValue = bTmpValue OrElse ((winInfo.iPType = CType(28, ProductTypes)) AndAlso (winInfo.QV125_UnitType_CommodityDoorAnswer = "Commodity Door"))
-            'UpcEqn: IF(iPType =28,1,0) AND IF(QV125_UnitType_CommodityDoorAnswer="Promo Plus",1,0)
-            bTmpValue = bTmpValue OrElse ((winInfo.iPType = CType(28, ProductTypes)) AndAlso (winInfo.QV125_UnitType_CommodityDoorAnswer = "Promo Plus"))
+            'UpcEqn: IF(iPType =36,1,0) AND IF(QV125_UnitType_CommodityDoorAnswer="Promo Plus",1,0)
+            bTmpValue = bTmpValue OrElse ((winInfo.iPType = CType(36, ProductTypes)) AndAlso (winInfo.QV125_UnitType_CommodityDoorAnswer = "Promo Plus"))
             'UpcEqn: IF(iPType =31,1,0) AND IF(QV125_UnitType_CommodityDoorAnswer="Promo Plus",1,0)
             bTmpValue = bTmpValue OrElse ((winInfo.iPType = CType(31, ProductTypes)) AndAlso (winInfo.QV125_UnitType_CommodityDoorAnswer = "Promo Plus"))
             'UpcEqn: IF(iPType =28,1,0) AND IF(QV125_UnitType_CommodityDoorAnswer="Promo Plus",1,0)
@@ -318,19 +318,6 @@ Partial Public Class GeneratedScript_Pricing
                 oPriceModSet.SetPriceModValue("Contour Glass Moulding", tmpSingle)
                 AddPricingHistory("Contour Glass Moulding", tmpSingle, nWinIndex, -1, CType(-1, SubUnitTypes), -1, "=", 56354, tmpSingleLast, False)
             End If
-            'UpcEqn: IF(QV59_DoorPanel_GlassQuantityAnswer="2",1,0) AND Q59_DoorPanel_GlassQuantity  IsVisible
-            bTmpValue = (winInfo.QV59_DoorPanel_GlassQuantityAnswer = "2") AndAlso IsVisible(winInfo.Q59_DoorPanel_GlassQuantity)
-            ' When the rule just below also fires, its "=" replaces the value doubled here. The
-            ' doubling therefore only survives for units where the Contemporary PVC rule does not
-            ' fire. The quantity and product-type multipliers further down run after that rule.
-            If bTmpValue Then
-                tmpSingle = 0.0!
-                tmpSingle = tmpSingle + 2.0!
-                tmpSingleLast = tmpSingle
-                tmpSingle = tmpSingle * oPriceModSet.GetPriceModValue("Contemporary Glass Moulding")
-                oPriceModSet.SetPriceModValue("Contemporary Glass Moulding", tmpSingle)
-                AddPricingHistory("Contemporary Glass Moulding", tmpSingle, nWinIndex, -1, CType(-1, SubUnitTypes), -1, "x", 76733, tmpSingleLast, False)
-            End If
             'UpcEqn: IF(iPType <> 39,1,0) AND IF(QV37_DoorPanel_GlassMouldingAnswer="Contemporary PVC",1,0)
             bTmpValue = (winInfo.iPType <> CType(39, ProductTypes)) AndAlso (winInfo.QV37_DoorPanel_GlassMouldingAnswer = "Contemporary PVC")
             'UpcEqn: IF(iPType = 39,1,0) AND IF(QV40_SidelitePanel_SideliteGlassMouldingAnswer="Contemporary PVC",1,0)
@@ -354,12 +341,16 @@ Partial Public Class GeneratedScript_Pricing
                 tmpSingle = tmpSingle * oPriceModSet.GetPriceModValue("Contour Glass Moulding")
                 oPriceModSet.SetPriceModValue("Contour Glass Moulding", tmpSingle)
                 AddPricingHistory("Contour Glass Moulding", tmpSingle, nWinIndex, -1, CType(-1, SubUnitTypes), -1, "x", 56355, tmpSingleLast, False)
+                tmpSingle = 0.0!
+                tmpSingle = tmpSingle + 2.0!
+                tmpSingleLast = tmpSingle
+                tmpSingle = tmpSingle * oPriceModSet.GetPriceModValue("Contemporary Glass Moulding")
+                oPriceModSet.SetPriceModValue("Contemporary Glass Moulding", tmpSingle)
+                AddPricingHistory("Contemporary Glass Moulding", tmpSingle, nWinIndex, -1, CType(-1, SubUnitTypes), -1, "x", 76733, tmpSingleLast, False)
             End If
             'UpcEqn: IF(QV59_DoorPanel_GlassQuantityAnswer="3",1,0) AND Q59_DoorPanel_GlassQuantity  IsVisible
             bTmpValue = (winInfo.QV59_DoorPanel_GlassQuantityAnswer = "3") AndAlso IsVisible(winInfo.Q59_DoorPanel_GlassQuantity)
-            ' For quantities 3 and 4, both the contour and contemporary mouldings are multiplied.
-            ' For quantity 2, the contemporary multiplier is the one applied before the custom
-            ' value is set.
+            ' For quantities 2, 3 and 4, both the contour and contemporary mouldings are multiplied.
             If bTmpValue Then
                 tmpSingle = 0.0!
                 tmpSingle = tmpSingle + 3.0!
