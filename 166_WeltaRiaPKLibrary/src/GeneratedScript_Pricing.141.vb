@@ -499,14 +499,14 @@ ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUn
     End Sub
 
     ''' <summary>
-    ''' Shorter units in the 70.375–83.375 width band. Only a 5 3/8" depth sets 3521, so a 5 1/2"
-    ''' depth sets nothing here. 6 5/8" and 7 1/4" depths set 3655.
+    ''' Shorter units in the 70.375–83.375 width band. 5 1/2" and 5 3/8" depths set 3521, and
+    ''' 6 5/8" and 7 1/4" depths set 3655.
     ''' </summary>
     <JitInPKCaching()> _
 Private Sub GeneratePriceMods_PB7_R79428(ByVal wsProps As WindowSetInfo_PB7, ByVal winProps As WindowInfo_PB7, _
 ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
 
-        If (winProps.QV39_Frame_BaseJambDepthAnswer = "5 3/8""") OrElse _
+        If (winProps.QV39_Frame_BaseJambDepthAnswer = "5 1/2""") OrElse _
 (winProps.QV39_Frame_BaseJambDepthAnswer = "5 3/8""") Then
 
             Dim fNewValue As Single
