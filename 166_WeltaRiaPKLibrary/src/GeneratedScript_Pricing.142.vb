@@ -27,7 +27,7 @@ Partial Public Class GeneratedScript_Pricing
     Private Sub GeneratePriceMods_PB7_R79429(ByVal wsProps As WindowSetInfo_PB7, ByVal winProps As WindowInfo_PB7, ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Int32)
         Dim fltResult As Single
         Dim basePrice As Single
-        If winProps.QV39_Frame_BaseJambDepthAnswer = "5 3/8""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "5 3/8""" Then
+        If winProps.QV39_Frame_BaseJambDepthAnswer = "5 1/2""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "5 3/8""" Then
             basePrice = 0
             ' The price is reset to zero and then the rule amount is added, so the value
             ' written is exactly that amount. Whole-number prices like this one fit exactly in
