@@ -333,9 +333,9 @@ Partial Public Class GeneratedScript_Pricing
 		If ((winProps.DV5_FrameWidthValue <= 106.625!) AndAlso (Me.IsVisible(winProps.D5_FrameWidthFree))) AndAlso ((winProps.DV5_FrameWidthValue > 90.125!) AndAlso (Me.IsVisible(winProps.D5_FrameWidthFree))) Then
 			Me.GeneratePriceMods_PB7_R65342(wsProps, winProps, gaProps, winPMC, iUnit)
 		End If
-		' This band starts at 102.4375, below the previous band's top of 106.625. A width such as
-		' 104 therefore runs the previous router first and then this one.
-		If ((winProps.DV5_FrameWidthValue <= 121.9375!) AndAlso (Me.IsVisible(winProps.D5_FrameWidthFree))) AndAlso ((winProps.DV5_FrameWidthValue > 102.4375!) AndAlso (Me.IsVisible(winProps.D5_FrameWidthFree))) Then
+		' This band starts at the previous band's top of 106.625. A width such as 104 therefore
+		' runs only the previous router.
+		If ((winProps.DV5_FrameWidthValue <= 121.9375!) AndAlso (Me.IsVisible(winProps.D5_FrameWidthFree))) AndAlso ((winProps.DV5_FrameWidthValue > 106.625!) AndAlso (Me.IsVisible(winProps.D5_FrameWidthFree))) Then
 			Me.GeneratePriceMods_PB7_R65347(wsProps, winProps, gaProps, winPMC, iUnit)
 		End If
 		If ((winProps.DV5_FrameWidthValue <= 142.5!) AndAlso (Me.IsVisible(winProps.D5_FrameWidthFree))) AndAlso ((winProps.DV5_FrameWidthValue > 126.125!) AndAlso (Me.IsVisible(winProps.D5_FrameWidthFree))) Then
