@@ -260,7 +260,7 @@ Partial Public Class GeneratedScript_Pricing
     ''' <summary>
     ''' The same reduction pattern as GeneratePriceMods_PB7_R82976, but keyed on the
     ''' QV52_ColorFinish_PaintColor answer. The second block also admits a "Level 40 Handle"
-    ''' lock that is not "Color Match" when that colour is "A-19 gentek commercial brown".
+    ''' lock with "Color Match" when that colour is "A-19 gentek commercial brown".
     ''' </summary>
     <JitInPKCaching()> _
     Private Sub GeneratePriceMods_PB7_R82978(ByVal wsProps As WindowSetInfo_PB7, ByVal winProps As WindowInfo_PB7, ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
@@ -285,7 +285,7 @@ Partial Public Class GeneratedScript_Pricing
         
         '$KEY_PRICESECTION&price_type=pm_task&script_range=PrcTsk32-PrcTsk45,PrcTsk48-PrcTsk51,PrcTsk53-PrcTsk89,PrcTsk91-PrcTsk93&sync_date=08/23/99&line=1352
         If winProps.QV40_Hardware_LockTypeAnswer = "Level 40 Handle w/ ""D"" Backplate" AndAlso IsVisible(winProps.Q40_Hardware_LockType) AndAlso _
-               winProps.QV46_Hardware_LockColorAnswer <> "Color Match" AndAlso IsVisible(winProps.Q46_Hardware_LockColor) AndAlso _
+               winProps.QV46_Hardware_LockColorAnswer = "Color Match" AndAlso IsVisible(winProps.Q46_Hardware_LockColor) AndAlso _
                winProps.QV52_ColorFinish_PaintColorAnswer = "A-19 gentek commercial brown" AndAlso IsVisible(winProps.Q52_ColorFinish_PaintColor) OrElse _
                winProps.QV40_Hardware_LockTypeAnswer = "Level 40 Handle w/ ""D"" Backplate" AndAlso IsVisible(winProps.Q40_Hardware_LockType) AndAlso _
                winProps.QV46_Hardware_LockColorAnswer = "Color Match" AndAlso IsVisible(winProps.Q46_Hardware_LockColor) AndAlso _
