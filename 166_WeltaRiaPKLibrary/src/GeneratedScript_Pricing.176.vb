@@ -74,8 +74,8 @@ Partial Public Class GeneratedScript_Pricing
             ' follows. A price change there affects both.
             fRet = DataAccess.LookupPricingDim("Transom Half Moon Glass Bronze Or Grey", "0", fRet, 0, , m_iPriceBookID)
             fOldVal = fRet
-            winPMC.SetPriceModValue("Bronze Glass", fRet)
-            AddPricingHistory("Bronze Glass", fRet, iUnit, -1, -1, -1, "=", 64220, fOldVal, False)
+            winPMC.SetPriceModValue("Grey Glass", fRet)
+            AddPricingHistory("Grey Glass", fRet, iUnit, -1, -1, -1, "=", 64220, fOldVal, False)
         End If
     End Sub
 
@@ -143,8 +143,8 @@ Partial Public Class GeneratedScript_Pricing
             fRet = winPMC.ContainingUnit.Width
             fRet = DataAccess.LookupPricingDim("Transom Half Moon Glass Bronze Or Grey", "0", fRet, 0, , m_iPriceBookID)
             fOldVal = fRet
-            winPMC.SetPriceModValue("Grey Glass", fRet)
-            AddPricingHistory("Grey Glass", fRet, iUnit, -1, -1, -1, "=", 64224, fOldVal, False)
+            winPMC.SetPriceModValue("Bronze Glass", fRet)
+            AddPricingHistory("Bronze Glass", fRet, iUnit, -1, -1, -1, "=", 64224, fOldVal, False)
         End If
     End Sub
 
