@@ -250,7 +250,7 @@ Partial Public Class GeneratedScript_Pricing
         End If
         ' This test runs after the 4-5 test, so the 6-7 price wins when both groups match.
         ' Each answer must match one of the listed strings exactly to be counted.
-        If winProps.QV25_Frame_JambWidthAnswer = "6 5/8""" OrElse winProps.QV25_Frame_JambWidthAnswer = "7 1/4"" (Standard Jamb Width - No Extension)" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/2""" Then
+        If winProps.QV25_Frame_JambWidthAnswer = "6 5/8"" (Standard Jamb Width - No Extension)" OrElse winProps.QV25_Frame_JambWidthAnswer = "7 1/4"" (Standard Jamb Width - No Extension)" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/2""" Then
             modValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.Up, 0.01, RoundingDirections.Up, 0.01, "Frame Width")
             modValue = DataAccess.LookupPricingDim("Transom Rect Base Price 6-7 H28", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
