@@ -28,10 +28,10 @@ Partial Class GeneratedScript_Pricing
         If winProps.QV95_Frame_SillFinishAnswer = "Black Anodized" AndAlso IsVisible(winProps.Q95_Frame_SillFinish) Then GeneratePriceMods_PB8_R80842(wrapProps, wsProps, winProps, gaProps)
         If winProps.QV94_Frame_SillTypeAnswer = "Granite (7 1/4"" only)" AndAlso IsVisible(winProps.Q94_Frame_SillType) Then GeneratePriceMods_PB8_R74840(wrapProps, wsProps, winProps, gaProps)
         If winProps.QV94_Frame_SillTypeAnswer = "Handicapped" AndAlso IsVisible(winProps.Q94_Frame_SillType) Then GeneratePriceMods_PB8_R72308(wrapProps, wsProps, winProps, gaProps)
-        ' Unlike the branches above, this test does not check that the sill type question is
+        ' Like the branches above, this test checks that the sill type question is
         ' visible. It assigns -144 outright, so for a Plywood sill any amount added by the sill
         ' finish rules above is replaced.
-        If winProps.QV94_Frame_SillTypeAnswer = "Plywood Sill" Then
+        If winProps.QV94_Frame_SillTypeAnswer = "Plywood Sill" AndAlso IsVisible(winProps.Q94_Frame_SillType) Then
             varPrice = 0
             varPrice += -144
             ltPrice = varPrice
