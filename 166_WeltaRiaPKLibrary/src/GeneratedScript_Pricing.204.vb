@@ -73,8 +73,8 @@ Partial Public Class GeneratedScript_Pricing
         End If
         ' Exterior painted applies to a custom exterior slab colour (anything but "Unanswered",
         ' "Primed" or "White #141"), to an all-same exterior colour, or to the same paint on both
-        ' sides. The last clause tests only the paint answer, so it matches for every installation
-        ' side. If this block and the white block both match, this Set runs later and its price
+        ' sides. The last clause tests the paint answer for any installation except Interior Only.
+        ' If this block and the white block both match, this Set runs later and its price
         ' replaces the white one.
         If ((winProps.QV32_DoorPanel_SteelSlabStyleAnswer = "Dynastie Moulding Pattern") AndAlso _
         (winProps.QV134_DoorPanel_DynastieMouldingInstallationAnswer = "Both Sides") AndAlso _
@@ -95,6 +95,7 @@ Partial Public Class GeneratedScript_Pricing
         (winProps.QV134_DoorPanel_DynastieMouldingInstallationAnswer = "Exterior Only") AndAlso _
          (winProps.QV69_ColorFinish_ExteriorPaintColorAnswer = "Exterior painted all same color")) OrElse _
         ((winProps.QV32_DoorPanel_SteelSlabStyleAnswer = "Dynastie Moulding Pattern") AndAlso _
+        (winProps.QV134_DoorPanel_DynastieMouldingInstallationAnswer <> "Interior Only") AndAlso _
         (winProps.QV66_ColorFinish_PaintAnswer = "Yes (Exterior and Interior Same)")) Then
             material = winProps.QV135_DoorPanel_ExecutivePanelAnswer
             thickness = String.Empty
@@ -169,6 +170,7 @@ Partial Public Class GeneratedScript_Pricing
         (winProps.QV134_DoorPanel_DynastieMouldingInstallationAnswer = "Interior Only") AndAlso _
          (winProps.QV71_ColorFinish_InteriorPaintColorAnswer = "Interior painted all same color")) OrElse _
         ((winProps.QV32_DoorPanel_SteelSlabStyleAnswer = "Dynastie Moulding Pattern") AndAlso _
+        (winProps.QV134_DoorPanel_DynastieMouldingInstallationAnswer <> "Exterior Only") AndAlso _
         (winProps.QV66_ColorFinish_PaintAnswer = "Yes (Exterior and Interior Same)")) Then
             material = winProps.QV135_DoorPanel_ExecutivePanelAnswer
             thickness = String.Empty
