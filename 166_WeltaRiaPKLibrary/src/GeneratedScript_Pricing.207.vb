@@ -229,7 +229,7 @@ Dim bCondition As Boolean
 
 	
 	' Here the sidelite is checked before the door, which is the reverse of R73275.
-	bCondition = winProps.QV141_SidelitePanel_SidelitePrestigeMouldingInstallationAnswer <> "Interior Only"
+	bCondition = winProps.QV141_SidelitePanel_SidelitePrestigeMouldingInstallationAnswer <> "Exterior Only"
 	bCondition = bCondition AndAlso  winProps.QV139_SidelitePanel_SidelitePrestigeMouldingStyleAnswer <> "None"
 	If (bCondition = True) Then
 		GeneratePriceMods_PB8_R73283(wrapProps, wsProps, winProps, gaProps, winPMC, iUnit)
