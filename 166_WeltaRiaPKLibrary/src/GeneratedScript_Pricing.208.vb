@@ -221,7 +221,7 @@ Partial Public Class GeneratedScript_Pricing
         SpecialRuleProcessed = (winProps.QV90_DoorPanel_DecorativeShelfAnswer = "Interior Decorative Shelf" AndAlso IsVisible(winProps.Q90_DoorPanel_DecorativeShelf))
         SpecialRuleProcessed = (SpecialRuleProcessed AndAlso winProps.QV71_ColorFinish_InteriorPaintColorAnswer = "Interior painted all same color" AndAlso IsVisible(winProps.Q71_ColorFinish_InteriorPaintColor))
         If Not SpecialRuleProcessed Then
-            SpecialRuleProcessed = (winProps.QV90_DoorPanel_DecorativeShelfAnswer = "Exterior Decorative Shelf" AndAlso IsVisible(winProps.Q90_DoorPanel_DecorativeShelf))
+            SpecialRuleProcessed = (winProps.QV90_DoorPanel_DecorativeShelfAnswer = "Interior Decorative Shelf" AndAlso IsVisible(winProps.Q90_DoorPanel_DecorativeShelf))
             SpecialRuleProcessed = (SpecialRuleProcessed AndAlso winProps.QV76_ColorFinish_InteriorSlabColorAnswer <> "Unanswered" AndAlso IsVisible(winProps.Q76_ColorFinish_InteriorSlabColor))
             SpecialRuleProcessed = (SpecialRuleProcessed AndAlso winProps.QV76_ColorFinish_InteriorSlabColorAnswer <> "Primed" AndAlso IsVisible(winProps.Q76_ColorFinish_InteriorSlabColor))
             SpecialRuleProcessed = (SpecialRuleProcessed AndAlso winProps.QV76_ColorFinish_InteriorSlabColorAnswer <> "White #141" AndAlso IsVisible(winProps.Q76_ColorFinish_InteriorSlabColor))
