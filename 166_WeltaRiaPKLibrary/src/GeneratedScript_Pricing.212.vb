@@ -204,9 +204,9 @@ Partial Public Class GeneratedScript_Pricing
             AddPricingHistory("Lite Price", dblAnswer, iUnit, -1, -1, -1, "=", 71449, dblLookupAnswer, False)
         End If
 
-        ' This test depends on the glazing type answer alone, with no family or visibility check.
-        ' It can therefore apply, and overwrite an earlier match, whatever the family is.
-        If winProps.QV119_DoorPanel_StandardGlazingTypeAnswer = "Sandblast" Then
+        ' This test checks the family and glazing type answers, each only while its question is visible.
+        ' When it applies, it overwrites an earlier match.
+        If (winProps.QV108_DoorPanel_DoorGlassFamilyAnswer = "Standard Complete Line" AndAlso IsVisible(winProps.Q108_DoorPanel_DoorGlassFamily)) AndAlso (winProps.QV119_DoorPanel_StandardGlazingTypeAnswer = "Sandblast" AndAlso IsVisible(winProps.Q119_DoorPanel_StandardGlazingType)) Then
             dblAnswer = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.RectOnly, RoundingDirections.toCeil, 0.01, RoundingDirections.toCeil, 0.01, "Frame Width")
             dblAnswer = Me.DataAccess.LookupPricingDim("Transom Rect Wood Sandblast H06-14", "0", dblAnswer, 0, 0, m_iPriceBookID)
             dblLookupAnswer = dblAnswer
