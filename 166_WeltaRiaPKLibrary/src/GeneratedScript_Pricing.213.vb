@@ -29,10 +29,12 @@ Partial Public Class GeneratedScript_Pricing
     ' match. The Lite Price is therefore set once and never overwritten by a sibling rule.
     If ((winProps.QV108_DoorPanel_DoorGlassFamilyAnswer = "Standard Complete Line") _
                 AndAlso IsVisible(winProps.Q108_DoorPanel_DoorGlassFamily) _
-                AndAlso (winProps.QV119_DoorPanel_StandardGlazingTypeAnswer = "Grey")) _
+                AndAlso (winProps.QV119_DoorPanel_StandardGlazingTypeAnswer = "Grey") _
+                AndAlso IsVisible(winProps.Q119_DoorPanel_StandardGlazingType)) _
             OrElse ((winProps.QV108_DoorPanel_DoorGlassFamilyAnswer = "Standard Complete Line") _
                 AndAlso IsVisible(winProps.Q108_DoorPanel_DoorGlassFamily) _
-                AndAlso (winProps.QV119_DoorPanel_StandardGlazingTypeAnswer = "Bronze")) Then
+                AndAlso (winProps.QV119_DoorPanel_StandardGlazingTypeAnswer = "Bronze") _
+                AndAlso IsVisible(winProps.Q119_DoorPanel_StandardGlazingType)) Then
 
       ' Values are kept in Single, so prices and their sums carry about seven significant digits.
       Dim dblDimVal As Single
