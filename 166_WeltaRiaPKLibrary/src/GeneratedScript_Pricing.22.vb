@@ -18,7 +18,10 @@ Partial Public Class GeneratedScript_Pricing
         Dim fHistoryPrice As Single
 
         ' Transom Arch
-        bMatch = winProps.iShape = WindowTypes.Arch AndAlso winProps.QV32_Frame_BaseJambDepthAnswer = "4 9/16"""
+        bMatch = winProps.iShape = WindowTypes.Arch AndAlso winProps.QV17_Frame_JambWidthAnswer = "4 5/8"" (Standard Jamb Width - No Extension)" AndAlso IsVisible(winProps.Q17_Frame_JambWidth)
+        If Not bMatch Then
+            bMatch = winProps.iShape = WindowTypes.Arch AndAlso winProps.QV32_Frame_BaseJambDepthAnswer = "4 9/16""" AndAlso IsVisible(winProps.Q32_Frame_BaseJambDepth)
+        End If
         If bMatch Then
             ' fPrice first holds the unit width as the lookup key. The looked-up price then
             ' replaces it, and every lookup block below repeats this.
@@ -172,7 +175,7 @@ Partial Public Class GeneratedScript_Pricing
         End If
 
         ' Transom Ellipse
-        bMatch = winProps.iShape = WindowTypes.Ellipse AndAlso winProps.QV17_Frame_JambWidthAnswer = "4 5/8"" (Standard Jamb Width - No Extension)"
+        bMatch = winProps.iShape = WindowTypes.Ellipse AndAlso winProps.QV17_Frame_JambWidthAnswer = "4 5/8"" (Standard Jamb Width - No Extension)" AndAlso IsVisible(winProps.Q17_Frame_JambWidth)
         If Not bMatch Then
             bMatch = winProps.iShape = WindowTypes.Ellipse AndAlso winProps.QV32_Frame_BaseJambDepthAnswer = "4 9/16""" AndAlso IsVisible(winProps.Q32_Frame_BaseJambDepth)
         End If
