@@ -436,8 +436,8 @@ Partial Public Class GeneratedScript_Pricing
     End Sub
 
     ''' <summary>
-    ''' The first check reads the window's series, the second the window set's iWSSeries. The two
-    ''' tests use different objects, so both can run for one unit.
+    ''' Both checks read the window's series. The two tests cover different series, so at most
+    ''' one runs for one unit.
     ''' </summary>
     <JitInPKCaching()> Private Sub GeneratePriceMods_PB9_R89457(ByVal wsProps As WindowSetInfo_PB9, ByVal winProps As WindowInfo_PB9, ByVal gaProps As GrilleAppInfo_PB9, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
 
@@ -468,7 +468,7 @@ Partial Public Class GeneratedScript_Pricing
         'Rule ID: R89459
         'Rule Description: Grey Glass Window only
         'Begin Rule section  
-        If (wsProps.iWSSeries = 23 Or wsProps.iWSSeries = 24) Then
+        If (winProps.iSeriesID = 23 Or winProps.iSeriesID = 24) Then
             Call GeneratePriceMods_PB9_R89689(wsProps, winProps, gaProps, winPMC, iUnit)
 
         End If
@@ -553,7 +553,7 @@ Partial Public Class GeneratedScript_Pricing
     End Sub
 
     ''' <summary>
-    ''' Grey glass for window sets in series 23 and 24. Both height branches read the GreyBronze
+    ''' Grey glass for windows in series 23 and 24. Both height branches read the GreyBronze
     ''' table.
     ''' </summary>
     <JitInPKCaching()> Private Sub GeneratePriceMods_PB9_R89689(ByVal wsProps As WindowSetInfo_PB9, ByVal winProps As WindowInfo_PB9, ByVal gaProps As GrilleAppInfo_PB9, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
