@@ -519,7 +519,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.iPType <> ProductTypes.Europane Then
             GeneratePriceMods_PB9_R77195(wsProps, winProps, gaProps, winPMC, iUnit)
         End If
-        If winProps.iPType = ProductTypes.Europane AndAlso winProps.iPType = ProductTypes.Endura Then
+        If winProps.iPType = ProductTypes.Europane OrElse winProps.iPType = ProductTypes.Endura Then
             GeneratePriceMods_PB9_R77196(wsProps, winProps, gaProps, winPMC, iUnit)
         End If
     End Sub
