@@ -62,7 +62,7 @@ Partial Public Class GeneratedScript_Pricing
             ' value must happen before both calls.
             Call winPMC.SetPriceModValue("Clear Glass", dValue77580)
 
-            Call Me.AddPricingHistory("Clear Glass", dValue77580, iUnit, -1, CType(-1, SubUnitTypes), -1, "=", 79388, dTemp, False)
+            Call Me.AddPricingHistory("Clear Glass", dValue77580, iUnit, -1, CType(-1, SubUnitTypes), -1, "=", 77580, dTemp, False)
 
         End If
         Dim ruleResult78171 As Boolean
