@@ -332,7 +332,7 @@ Partial Public Class GeneratedScript_Pricing
       ' Above 81.5 the table named on the next line is read.
       If (winProps.DV3_FrameHeightValue > 81.5) Then
         dblBasePriceValue = winPMC.ContainingUnit.Width
-        dblValue = DataAccess.LookupPricingDim("2023 BVP Double Doors Base Price 5 80", "0", dblBasePriceValue, 0, dblLookup, m_iPriceBookID)
+        dblValue = DataAccess.LookupPricingDim("2023 BVP Triple Door Base Price OXO 5 80", "0", dblBasePriceValue, 0, dblLookup, m_iPriceBookID)
         dblBasePriceValue = dblValue
         winPMC.SetPriceModValue("Base Price", dblValue)
         Me.AddPricingHistory("Base Price", dblValue, iUnit, -1, -1, -1, "=", 89603, dblBasePriceValue, False)
