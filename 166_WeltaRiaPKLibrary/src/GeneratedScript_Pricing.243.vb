@@ -445,8 +445,8 @@ Partial Public Class GeneratedScript_Pricing
 
   End Sub
 	''' <summary>
-	''' Only the lower height band is handled. A non-PVC sill above 81.188 or a PVC sill above 81.5
-	''' gets no base price from this rule.
+	''' Uses the same height and sill split as R77480. R80394 prices the lower band and R80395 the
+	''' upper band.
 	''' </summary>
 	<JitInPKCachingAttribute()> _
 	Private Sub GeneratePriceMods_PB9_R80390(ByVal wsProps As WindowSetInfo_PB9, ByVal winProps As WindowInfo_PB9, ByVal gaProps As GrilleAppInfo_PB9, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
@@ -472,13 +472,35 @@ Partial Public Class GeneratedScript_Pricing
 			End If
 		End If
 
-		' Both rules run under the same condition, R80394 first and R80395 second. Each writes
-		' "Base Price" and adds its own history entry, so swapping them changes which call comes
-		' last.
+		' R80394 prices the lower band. R80395 prices the upper band below.
 		If (bApply) Then
 			GeneratePriceMods_PB9_R80394(wsProps, winProps, gaProps, winPMC, iUnit)
 
-			GeneratePriceMods_PB9_R80395(wsProps, winProps, gaProps, winPMC, iUnit)
+		End If
+
+
+		bApply = ((winProps.DV3_FrameHeightValue > 81.188!) AndAlso IsVisible(winProps.D3_FrameHeightFree))
+		If (bApply) Then
+			If (winProps.CFNotSet_IsAllPVCSill) Then
+				winProps.CF_IsAllPVCSill = CustomCondition("IsAllPVCSill", New CustomPricingConditionParam(winPMC, Me.m_iPriceBookID))
+				winProps.CFNotSet_IsAllPVCSill = False
+			End If
+			bApply = Not winProps.CF_IsAllPVCSill
+		End If
+
+		If (Not bApply) Then
+			bApply = ((winProps.DV3_FrameHeightValue > 81.5!) AndAlso IsVisible(winProps.D3_FrameHeightFree))
+			If (bApply) Then
+				If (winProps.CFNotSet_IsAllPVCSill) Then
+					winProps.CF_IsAllPVCSill = CustomCondition("IsAllPVCSill", New CustomPricingConditionParam(winPMC, Me.m_iPriceBookID))
+					winProps.CFNotSet_IsAllPVCSill = False
+				End If
+				bApply = winProps.CF_IsAllPVCSill
+			End If
+		End If
+
+		If (bApply) Then
+			Call GeneratePriceMods_PB9_R80395(wsProps, winProps, gaProps, winPMC, iUnit)
 
 		End If
 
