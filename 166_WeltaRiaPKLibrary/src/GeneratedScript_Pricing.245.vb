@@ -42,7 +42,7 @@ Partial Public Class GeneratedScript_Pricing
 
         ' The two jamb-depth groups share no answer, so only one of these blocks can run for a
         ' unit.
-        If (winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""") Then
+        If (winProps.QV11_Frame_BaseJambDepthAnswer = "5 3/8""") OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "5 1/2""") Then
 
             Dim dBaseValue As Single = 0
             dBaseValue += 5990
@@ -54,7 +54,7 @@ Partial Public Class GeneratedScript_Pricing
 
         End If
 
-        If (winProps.QV11_Frame_BaseJambDepthAnswer = "5 3/8""") OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "5 1/2""") Then
+        If (winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""") Then
 
             Dim dBaseValue As Single = 0
             dBaseValue += 6088
