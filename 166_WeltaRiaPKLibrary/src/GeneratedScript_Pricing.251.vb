@@ -296,8 +296,8 @@ Partial Public Class GeneratedScript_Pricing
     End Sub
 
     ''' <summary>
-    ''' The second width band uses the same sill-dependent height cut as R77521, shown in its
-    ''' simplest form.
+    ''' The second width band uses the same sill-dependent height split as R77521, routing to
+    ''' R82683 for the lower height band and to R82684 for the taller one.
     ''' </summary>
     <JitInPKCachingAttribute()> _
     Private Sub GeneratePriceMods_PB9_R77522(ByVal wsProps As WindowSetInfo_PB9, ByVal winProps As WindowInfo_PB9, ByVal gaProps As GrilleAppInfo_PB9, _
@@ -324,10 +324,32 @@ Partial Public Class GeneratedScript_Pricing
                 bCondition = winProps.CF_IsAllPVCSill
             End If
         End If
-        ' Both modifiers run, R82683 first. Each one sets the base price and writes its own
-        ' history entry, so swapping the calls changes the order of those entries.
+        ' R82683 takes the lower height band and R82684 the taller one. Each sets the base price
+        ' and writes its own history entry.
         If bCondition Then
             GeneratePriceMods_PB9_R82683(wsProps, winProps, gaProps, winPMC, iUnit) 'Add Price Modifier for: Window
+        End If
+
+        'Add input setting for Window.Height > 81.1875
+        bCondition = winProps.DV3_FrameHeightValue > 81.188F AndAlso IsVisible(winProps.D3_FrameHeightFree)
+        If bCondition Then
+            If winProps.CFNotSet_IsAllPVCSill Then
+                winProps.CF_IsAllPVCSill = CustomCondition("IsAllPVCSill", New NonCS_Pricing.CustomPricingConditionParam(winPMC, m_iPriceBookID))
+                winProps.CFNotSet_IsAllPVCSill = False
+            End If
+            bCondition = Not winProps.CF_IsAllPVCSill
+        End If
+        If Not bCondition Then
+            bCondition = winProps.DV3_FrameHeightValue > 81.5F AndAlso IsVisible(winProps.D3_FrameHeightFree)
+            If bCondition Then
+                If winProps.CFNotSet_IsAllPVCSill Then
+                    winProps.CF_IsAllPVCSill = CustomCondition("IsAllPVCSill", New NonCS_Pricing.CustomPricingConditionParam(winPMC, m_iPriceBookID))
+                    winProps.CFNotSet_IsAllPVCSill = False
+                End If
+                bCondition = winProps.CF_IsAllPVCSill
+            End If
+        End If
+        If bCondition Then
             GeneratePriceMods_PB9_R82684(wsProps, winProps, gaProps, winPMC, iUnit) 'Add Price Modifier for: Window
         End If
 
@@ -373,8 +395,7 @@ Partial Public Class GeneratedScript_Pricing
     End Sub
 
     ''' <summary>
-    ''' Second of the two modifiers for the lower height band of the second width band. It runs
-    ''' after R82683.
+    ''' Taller height band of the second width band. It keeps the same jamb-depth split.
     ''' </summary>
     <JitInPKCachingAttribute()> _
     Private Sub GeneratePriceMods_PB9_R82684(ByVal wsProps As WindowSetInfo_PB9, ByVal winProps As WindowInfo_PB9, ByVal gaProps As GrilleAppInfo_PB9, _
