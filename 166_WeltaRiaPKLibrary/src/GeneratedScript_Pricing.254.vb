@@ -36,56 +36,56 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.iPType = ProductTypes.PB_9_LITE AndAlso winProps.DV9_FrameWidthValue > 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 105.625 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer = "Left & Right Operating Panels" AndAlso IsVisible(winProps.Q6_UnitType_OperatingPanelExteriorView) OrElse winProps.iPType = ProductTypes.PB_9_LITE AndAlso winProps.DV9_FrameWidthValue > 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 105.625 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer = "Right Operating Panel (Exterior View 3LITE)" AndAlso IsVisible(winProps.Q6_UnitType_OperatingPanelExteriorView) OrElse winProps.iPType = ProductTypes.PB_9_LITE AndAlso winProps.DV9_FrameWidthValue > 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 105.625 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer = "Left Operating Panel (Exterior View 3LITE)" AndAlso IsVisible(winProps.Q6_UnitType_OperatingPanelExteriorView) Then
             GeneratePriceMods_PB9_R77260(wsProps, winProps, gaProps, winPMC, iUnit)
         End If
-        If winProps.DV9_FrameWidthValue = 0 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue = 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso gaProps.iGAI = 3 Then
+        If winProps.DV9_FrameWidthValue > 0 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso gaProps.iGAI = 3 Then
             fCalc = 0
             fCalc = fCalc + 110
             fPrice = fCalc
             winPMC.SetPriceModValue("Grille Price", fCalc)
             AddPricingHistory("Grille Price", fCalc, iUnit, -1, SubUnitTypes.NotDefined, -1, "=", 78183, fPrice, False)
         End If
-        If winProps.DV9_FrameWidthValue = 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue = 104.1875 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso gaProps.iGAI = 3 Then
+        If winProps.DV9_FrameWidthValue > 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 104.1875 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso gaProps.iGAI = 3 Then
             fCalc = 0
             fCalc = fCalc + 167
             fPrice = fCalc
             winPMC.SetPriceModValue("Grille Price", fCalc)
             AddPricingHistory("Grille Price", fCalc, iUnit, -1, SubUnitTypes.NotDefined, -1, "=", 78184, fPrice, False)
         End If
-        If winProps.DV9_FrameWidthValue = 0 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue = 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso gaProps.iGAI = 4 Then
+        If winProps.DV9_FrameWidthValue > 0 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso gaProps.iGAI = 4 Then
             fCalc = 0
             fCalc = fCalc + 159
             fPrice = fCalc
             winPMC.SetPriceModValue("Grille Price", fCalc)
             AddPricingHistory("Grille Price", fCalc, iUnit, -1, SubUnitTypes.NotDefined, -1, "=", 78185, fPrice, False)
         End If
-        If winProps.DV9_FrameWidthValue = 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue = 104.1875 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso gaProps.iGAI = 4 Then
+        If winProps.DV9_FrameWidthValue > 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 104.1875 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso gaProps.iGAI = 4 Then
             fCalc = 0
             fCalc = fCalc + 240
             fPrice = fCalc
             winPMC.SetPriceModValue("Grille Price", fCalc)
             AddPricingHistory("Grille Price", fCalc, iUnit, -1, SubUnitTypes.NotDefined, -1, "=", 78186, fPrice, False)
         End If
-        If winProps.DV9_FrameWidthValue = 0 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue = 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.QV22_BaseColor_BaseColorAnswer = "Tan" AndAlso IsVisible(winProps.Q22_BaseColor_BaseColor) Then
+        If winProps.DV9_FrameWidthValue > 0 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.QV22_BaseColor_BaseColorAnswer = "Tan" AndAlso IsVisible(winProps.Q22_BaseColor_BaseColor) Then
             fCalc = 0
             fCalc = fCalc + 809
             fPrice = fCalc
             winPMC.SetPriceModValue("Color Options", fCalc)
             AddPricingHistory("Color Options", fCalc, iUnit, -1, SubUnitTypes.NotDefined, -1, "=", 78187, fPrice, False)
         End If
-        If winProps.DV9_FrameWidthValue = 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue = 104.1875 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.QV22_BaseColor_BaseColorAnswer = "Tan" AndAlso IsVisible(winProps.Q22_BaseColor_BaseColor) Then
+        If winProps.DV9_FrameWidthValue > 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 104.1875 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.QV22_BaseColor_BaseColorAnswer = "Tan" AndAlso IsVisible(winProps.Q22_BaseColor_BaseColor) Then
             fCalc = 0
             fCalc = fCalc + 1213
             fPrice = fCalc
             winPMC.SetPriceModValue("Color Options", fCalc)
             AddPricingHistory("Color Options", fCalc, iUnit, -1, SubUnitTypes.NotDefined, -1, "=", 78188, fPrice, False)
         End If
-        If winProps.DV9_FrameWidthValue = 0 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue = 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.QV22_BaseColor_BaseColorAnswer = "Kaki" AndAlso IsVisible(winProps.Q22_BaseColor_BaseColor) Then
+        If winProps.DV9_FrameWidthValue > 0 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.QV22_BaseColor_BaseColorAnswer = "Kaki" AndAlso IsVisible(winProps.Q22_BaseColor_BaseColor) Then
             fCalc = 0
             fCalc = fCalc + 1073
             fPrice = fCalc
             winPMC.SetPriceModValue("Color Options", fCalc)
             AddPricingHistory("Color Options", fCalc, iUnit, -1, SubUnitTypes.NotDefined, -1, "=", 78189, fPrice, False)
         End If
-        If winProps.DV9_FrameWidthValue = 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue = 104.1875 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.QV22_BaseColor_BaseColorAnswer = "Kaki" AndAlso IsVisible(winProps.Q22_BaseColor_BaseColor) Then
+        If winProps.DV9_FrameWidthValue > 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 104.1875 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.QV22_BaseColor_BaseColorAnswer = "Kaki" AndAlso IsVisible(winProps.Q22_BaseColor_BaseColor) Then
             fCalc = 0
             fCalc = fCalc + 1617
             fPrice = fCalc
