@@ -324,7 +324,7 @@ Partial Public Class GeneratedScript_Pricing
         ' This rule runs after the two extension rules in this method. When it matches, its
         ' zero is the last 'Sill Extension' value set here, and the history logs 0 as both the
         ' modified and the base price.
-        If winProps.QV27_Frame_BrickmouldorNailFinAnswer = "*brickmould*" Then
+        If LCase(winProps.QV27_Frame_BrickmouldorNailFinAnswer) Like "*brickmould*" Then
             'Slider PVC Brickmould REG' Price Book #9, Rule 78154
             'Set 'Sill Extension' PriceModValue to 0
             fPriceModValue = 0
