@@ -394,7 +394,7 @@ Partial Public Class GeneratedScript_Pricing
         '   Price File: Transom Half Moon Glass Sandblast
         If (winProps.QV52_DoorPanel_StandardGlazingTypeAnswer = "Sandblast") Then
             ' LOOKUP [I] [transom half  glass - sandblast by width] = <att NAME="TRANSOM_HALF__GLASS___sandblast_by_width" LookupTable="Transom Half Moon Glass Sandblast" Prefix="0">Transom Half Moon Glass Sandblast</att> WHERE <att NAME="Size" LookupDimension="Width">61296</att> = (<att TABLE="THIS">Window Information</att> . <att NAME="WIDTH">2008</att>), <att NAME="Prefix">793738</att> = ("0")) {+ paradigm-based-pricing-rule +}
-            Me.GetPrice(400907, winProps.Height, 0, "0", 61296, 0, 793738)
+            Me.GetPrice(400907, winProps.Width, 0, "0", 61296, 0, 793738)
             winPMC.SetPriceModValue(GT_LITE_PRICE, G_PRICING_TEMP)
             AddPricingHistory(GT_LITE_PRICE, G_PRICING_TEMP, iUnit, NONE, , NONE, PRICING_OPERATOR_EQUAL, 40708)
             GENERATED_PRICING_RULE_IDS.Add(40708)
