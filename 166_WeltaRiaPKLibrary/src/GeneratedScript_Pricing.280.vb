@@ -304,8 +304,8 @@ Partial Public Class GeneratedScript_Pricing
 
 
     ' Each width band is its own If, so every band whose test passes runs, in this order: above 0
-    ' up to 90 1/8 calls R77378, above 90 1/8 up to 106 5/8 calls R77379, above 102 7/16 up to 121
-    ' 15/16 calls R77380, and above 126 1/8 up to 142 1/2 calls R77381. A width of zero or less, a
+    ' up to 90 1/8 calls R77378, above 90 1/8 up to 106 5/8 calls R77379, above 106 5/8 up to 126
+    ' 1/8 calls R77380, and above 126 1/8 up to 142 1/2 calls R77381. A width of zero or less, a
     ' width above 142 1/2, or a hidden width field calls nothing, and no base price is set here.
     If (winProps.DV9_FrameWidthValue <= 90.125 AndAlso IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.DV9_FrameWidthValue > 0.0) AndAlso IsVisible(winProps.D9_FrameWidthFree) Then GeneratePriceMods_PB9_R77378(wsProps, winProps, gaProps, winPMC, iUnit)
 
@@ -313,7 +313,7 @@ Partial Public Class GeneratedScript_Pricing
     If (winProps.DV9_FrameWidthValue <= 106.625 AndAlso IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.DV9_FrameWidthValue > 90.125 AndAlso IsVisible(winProps.D9_FrameWidthFree)) Then GeneratePriceMods_PB9_R77379(wsProps, winProps, gaProps, winPMC, iUnit)
 
 
-    If (winProps.DV9_FrameWidthValue <= 121.9375 AndAlso IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.DV9_FrameWidthValue > 102.4375 AndAlso IsVisible(winProps.D9_FrameWidthFree)) Then GeneratePriceMods_PB9_R77380(wsProps, winProps, gaProps, winPMC, iUnit)
+    If (winProps.DV9_FrameWidthValue <= 126.125 AndAlso IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.DV9_FrameWidthValue > 106.625 AndAlso IsVisible(winProps.D9_FrameWidthFree)) Then GeneratePriceMods_PB9_R77380(wsProps, winProps, gaProps, winPMC, iUnit)
 
 
     If (winProps.DV9_FrameWidthValue <= 142.5 AndAlso IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.DV9_FrameWidthValue > 126.125 AndAlso IsVisible(winProps.D9_FrameWidthFree)) Then GeneratePriceMods_PB9_R77381(wsProps, winProps, gaProps, winPMC, iUnit)
@@ -471,7 +471,7 @@ Partial Public Class GeneratedScript_Pricing
   End Sub
 
   ''' <summary>
-  ''' Third width band, above 102 7/16 up to 121 15/16, split on height into R77716 or R77717.
+  ''' Third width band, above 106 5/8 up to 126 1/8, split on height into R77716 or R77717.
   ''' </summary>
   <JitInPKCaching()> _
   Private Sub GeneratePriceMods_PB9_R77380(ByVal wsProps As WindowSetInfo_PB9, _
