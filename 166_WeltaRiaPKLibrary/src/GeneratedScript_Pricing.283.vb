@@ -68,14 +68,14 @@ Partial Public Class GeneratedScript_Pricing
 	End Sub
 	
     ''' <summary>
-    ''' Sets 5767 for a 5 3/8" or 5 1/2" jamb and 5640 for a 6 5/8" or 7 1/4" jamb.
+    ''' Sets 5640 for a 5 3/8" or 5 1/2" jamb and 5767 for a 6 5/8" or 7 1/4" jamb.
     ''' </summary>
     <JitInPKCachingAttribute()> Private Sub GeneratePriceMods_PB9_R77616(ByVal wsProps As WindowSetInfo_PB9, ByVal winProps As WindowInfo_PB9, ByVal gaProps As GrilleAppInfo_PB9, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
 		Dim price As Single
 		Dim startPrice As Single
 		If winProps.QV11_Frame_BaseJambDepthAnswer = "5 3/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "5 1/2""" Then
 			Dim price_RULE_PB9_79183 As Single = 0
-			price_RULE_PB9_79183 = price_RULE_PB9_79183 + 5767
+			price_RULE_PB9_79183 = price_RULE_PB9_79183 + 5640
 			price = price_RULE_PB9_79183
 			winPMC.SetPriceModValue("Base Price", price)
 			startPrice = price
@@ -83,7 +83,7 @@ Partial Public Class GeneratedScript_Pricing
         End If
 		If winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""" Then
 			Dim price_RULE_PB9_79184 As Single = 0
-			price_RULE_PB9_79184 = price_RULE_PB9_79184 + 5640
+			price_RULE_PB9_79184 = price_RULE_PB9_79184 + 5767
 			price = price_RULE_PB9_79184
 			winPMC.SetPriceModValue("Base Price", price)
 			startPrice = price
@@ -93,15 +93,15 @@ Partial Public Class GeneratedScript_Pricing
 	
     ''' <summary>
     ''' The 6 5/8" and 7 1/4" check comes first here. The two answer groups never overlap, so the
-    ''' order of the checks does not change which price is set. The prices are 9349 for 6 5/8" or 7
-    ''' 1/4" and 9477 for 5 3/8" or 5 1/2".
+    ''' order of the checks does not change which price is set. The prices are 9477 for 6 5/8" or 7
+    ''' 1/4" and 9349 for 5 3/8" or 5 1/2".
     ''' </summary>
     <JitInPKCachingAttribute()> Private Sub GeneratePriceMods_PB9_R77617(ByVal wsProps As WindowSetInfo_PB9, ByVal winProps As WindowInfo_PB9, ByVal gaProps As GrilleAppInfo_PB9, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
 		Dim price As Single
 		Dim startPrice As Single
 		If winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""" Then
 			Dim price_RULE_PB9_79185 As Single = 0
-			price_RULE_PB9_79185 = price_RULE_PB9_79185 + 9349
+			price_RULE_PB9_79185 = price_RULE_PB9_79185 + 9477
 			price = price_RULE_PB9_79185
 			winPMC.SetPriceModValue("Base Price", price)
 			startPrice = price
@@ -109,7 +109,7 @@ Partial Public Class GeneratedScript_Pricing
         End If
 		If winProps.QV11_Frame_BaseJambDepthAnswer = "5 3/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "5 1/2""" Then
 			Dim price_RULE_PB9_79186 As Single = 0
-			price_RULE_PB9_79186 = price_RULE_PB9_79186 + 9477
+			price_RULE_PB9_79186 = price_RULE_PB9_79186 + 9349
 			price = price_RULE_PB9_79186
 			winPMC.SetPriceModValue("Base Price", price)
 			startPrice = price
