@@ -313,8 +313,8 @@ Partial Public Class GeneratedScript_Pricing
             ' The table is named for both bronze and grey glass and is keyed on the unit's width.
             fBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon Glass Bronze Or Grey", "0", fBasePrice, 0.0!, CType(0, PricingReturnCodes), m_iPriceBookID)
             fStoredBasePrice = fBasePrice
-            winPMC.SetPriceModValue("Bronze Glass", fBasePrice)
-            AddPricingHistory("Bronze Glass", fBasePrice, iUnit, -1.0#, CType(-1, WeltaRia.SubUnitTypes), -1.0#, "=", 78220, fStoredBasePrice, False)
+            winPMC.SetPriceModValue("Grey Glass", fBasePrice)
+            AddPricingHistory("Grey Glass", fBasePrice, iUnit, -1.0#, CType(-1, WeltaRia.SubUnitTypes), -1.0#, "=", 78220, fStoredBasePrice, False)
         End If
     End Sub
 
