@@ -82,7 +82,7 @@ Partial Public Class GeneratedScript_Pricing
 	End Sub
 	
 	''' <summary>
-	''' Sets a fixed Bronze Glass value, then a Grey Glass price from the shared half moon bronze or
+	''' Sets a fixed Bronze Glass value, then sets it again from the shared half moon bronze or
 	''' grey table.
 	''' </summary>
 	<JitInPKCaching()>  _
@@ -106,8 +106,8 @@ Partial Public Class GeneratedScript_Pricing
 			dFinalPrice=dPrice
 			'$C$ Multiply
 			
-			winPMC.SetPriceModValue("Grey Glass", dPrice)
-			AddPricingHistory("Grey Glass", dPrice, iUnit, -1, -1, -1, "=", 78226, dFinalPrice, False)
+			winPMC.SetPriceModValue("Bronze Glass", dPrice)
+			AddPricingHistory("Bronze Glass", dPrice, iUnit, -1, -1, -1, "=", 78226, dFinalPrice, False)
 		End If
 	End Sub
 	
