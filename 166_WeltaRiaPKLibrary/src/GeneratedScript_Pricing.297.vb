@@ -131,7 +131,7 @@ Partial Public Class GeneratedScript_Pricing
     End If
 
     'Script 78258:  
-    If If(winProps.QV27_Frame_BrickmouldorNailFinAnswer = "Unanswered" AndAlso IsVisible(winProps.Q27_Frame_BrickmouldorNailFin), 1, 0) AndAlso If(winProps.QV27_Frame_BrickmouldorNailFinAnswer = "None" AndAlso IsVisible(winProps.Q27_Frame_BrickmouldorNailFin), 1, 0) AndAlso If(winProps.QV27_Frame_BrickmouldorNailFinAnswer = "Nail Fin Only" AndAlso IsVisible(winProps.Q27_Frame_BrickmouldorNailFin), 1, 0) Then 'If: 
+    If If(winProps.QV27_Frame_BrickmouldorNailFinAnswer <> "Unanswered" AndAlso IsVisible(winProps.Q27_Frame_BrickmouldorNailFin), 1, 0) AndAlso If(winProps.QV27_Frame_BrickmouldorNailFinAnswer <> "None" AndAlso IsVisible(winProps.Q27_Frame_BrickmouldorNailFin), 1, 0) AndAlso If(winProps.QV27_Frame_BrickmouldorNailFinAnswer <> "Nail Fin Only" AndAlso IsVisible(winProps.Q27_Frame_BrickmouldorNailFin), 1, 0) Then 'If: 
       If True Then
         Dim fTotalPrice As Single = 0.0
 
