@@ -398,9 +398,9 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Base Price", varValue)
             AddPricingHistory("Base Price", varValue, iUnit, , , , "=", 78996, varResult)
         End If
-        ' This width answer is compared without the parenthesised text used in the other 6-7
-        ' blocks, so only the bare 6 5/8" answer matches it here.
-        If winProps.QV29_Frame_JambWidthAnswer = "6 5/8""" OrElse _
+        ' This width answer is compared with the same parenthesised text used in the other 6-7
+        ' blocks.
+        If winProps.QV29_Frame_JambWidthAnswer = "6 5/8"" (Standard Jamb Width - No Extension)" OrElse _
                 winProps.QV29_Frame_JambWidthAnswer = "7 1/4"" (Standard Jamb Width - No Extension)" OrElse _
                 winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse _
                 winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""" OrElse _
