@@ -64,10 +64,10 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
 
         End If
 
-        ' Any call height other than exactly 10 qualifies, above or below. A value of 10 gives no
-        ' charge and 8 or 12 both do. If this and the block above both match, this 280 replaces
+        ' Only a call height below -10 qualifies, as in the block above. A standard height of 0
+        ' gives no charge. If this and the block above both match, this 280 replaces
         ' the 45, because the same price mod name is set again.
-        If oWInfo.DV1_CallHeightValue - 10 <> 0 AndAlso oWInfo.QV3_DoorPanel_CustomSlabMadeToOrderAnswer = "Custom Made Slab" OrElse oWInfo.DV1_CallHeightValue - 10 <> 0 AndAlso oWInfo.QV5_SidelitePanel_SideliteCustomSlabMadeToOrderAnswer = "Custom Made Slab" AndAlso IsVisible(oWInfo.Q5_SidelitePanel_SideliteCustomSlabMadeToOrder) Then
+        If oWInfo.DV1_CallHeightValue < -10 AndAlso oWInfo.QV3_DoorPanel_CustomSlabMadeToOrderAnswer = "Custom Made Slab" OrElse oWInfo.DV1_CallHeightValue < -10 AndAlso oWInfo.QV5_SidelitePanel_SideliteCustomSlabMadeToOrderAnswer = "Custom Made Slab" AndAlso IsVisible(oWInfo.Q5_SidelitePanel_SideliteCustomSlabMadeToOrder) Then
 
             fltCalcVal = 0.0!
             ' get the value
@@ -798,22 +798,22 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
 
     End If
 
-    bConditionMet = oWInfo.iPType = ProductTypes.Post AndAlso oWInfo.QV17_Frame_JambWidthAnswer = "Other (Jamb Extension Included)" AndAlso oWInfo.QV17_Frame_JambWidthAnswer = "Unanswered" AndAlso oWInfo.QV25_Frame_ExteriorFrameMaterialAnswer = "Aluminum Capped Outside" AndAlso IsVisible(oWInfo.Q25_Frame_ExteriorFrameMaterial)
+    bConditionMet = oWInfo.iPType <> ProductTypes.Post AndAlso oWInfo.QV17_Frame_JambWidthAnswer <> "Other (Jamb Extension Included)" AndAlso oWInfo.QV17_Frame_JambWidthAnswer <> "Unanswered" AndAlso oWInfo.QV25_Frame_ExteriorFrameMaterialAnswer = "Aluminum Capped Outside" AndAlso IsVisible(oWInfo.Q25_Frame_ExteriorFrameMaterial)
     If bConditionMet Then
         If wrapProps.CFNotSet_IsFrameExtended Then
             wrapProps.CF_IsFrameExtended = CustomCondition("IsFrameExtended", New CustomPricingConditionParam(m_CommonPriceMods, m_iPriceBookID))
             wrapProps.CFNotSet_IsFrameExtended = False
         End If
-        bConditionMet = wrapProps.CF_IsFrameExtended
+        bConditionMet = Not wrapProps.CF_IsFrameExtended
     End If
     If Not bConditionMet Then
-        bConditionMet = oWInfo.iPType = ProductTypes.Post AndAlso oWInfo.QV17_Frame_JambWidthAnswer = "Other (Jamb Extension Included)" AndAlso oWInfo.QV17_Frame_JambWidthAnswer = "Unanswered" AndAlso oWInfo.QV26_Frame_CustomExteriorJambExtensionDepthFloatValue <= 0 AndAlso oWInfo.QV25_Frame_ExteriorFrameMaterialAnswer = "Aluminum Capped Outside" AndAlso IsVisible(oWInfo.Q25_Frame_ExteriorFrameMaterial)
+        bConditionMet = oWInfo.iPType <> ProductTypes.Post AndAlso oWInfo.QV17_Frame_JambWidthAnswer = "Other (Jamb Extension Included)" AndAlso oWInfo.QV26_Frame_CustomExteriorJambExtensionDepthFloatValue <= 0 AndAlso oWInfo.QV25_Frame_ExteriorFrameMaterialAnswer = "Aluminum Capped Outside" AndAlso IsVisible(oWInfo.Q25_Frame_ExteriorFrameMaterial)
         If bConditionMet Then
             If wrapProps.CFNotSet_IsFrameExtended Then
                 wrapProps.CF_IsFrameExtended = CustomCondition("IsFrameExtended", New CustomPricingConditionParam(m_CommonPriceMods, m_iPriceBookID))
                 wrapProps.CFNotSet_IsFrameExtended = False
             End If
-            bConditionMet = wrapProps.CF_IsFrameExtended
+            bConditionMet = Not wrapProps.CF_IsFrameExtended
         End If
     End If
 
