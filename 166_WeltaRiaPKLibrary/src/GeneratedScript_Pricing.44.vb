@@ -236,15 +236,21 @@ Private Sub GeneratePriceMods_PB4_R59572(ByVal wsProps As WindowSetInfo_PB4, ByV
                 Me.AddPricingHistory("Base Price", fThisLogicPricing, CType(iUnit, Single), -1, CType(-1, SubUnitTypes), -1, "=", 59576, fPrevCalcVal)
             End If
         End If
-        If (((winProps.DV9_FrameWidthValue > 102.4375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)))) Then
+        If (((winProps.DV9_FrameWidthValue > 94.25) AndAlso (IsVisible(winProps.D9_FrameWidthFree)))) Then
             Dim fPrevCalcVal As Single
             Dim fThisLogicPricing As Single
-            If (((winProps.DV9_FrameWidthValue <= 121.9375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)))) Then
+            If (((winProps.DV9_FrameWidthValue <= 102.4375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)))) Then
                 fThisLogicPricing = 0
                 fThisLogicPricing = (fThisLogicPricing + 2399) '  <>UnitRule<>ORIX-PriceModGroup<>ORIXRule<>Price<>GeneratePriceMods<>And IsVisible/Enabled & FrameWidth Logic<>Price<>
                 fPrevCalcVal = fThisLogicPricing
                 winPMC.SetPriceModValue("Base Price", fThisLogicPricing)
                 Me.AddPricingHistory("Base Price", fThisLogicPricing, CType(iUnit, Single), -1, CType(-1, SubUnitTypes), -1, "=", 59571, fPrevCalcVal)
+            End If
+        End If
+        If (((winProps.DV9_FrameWidthValue > 102.4375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)))) Then
+            Dim fPrevCalcVal As Single
+            Dim fThisLogicPricing As Single
+            If (((winProps.DV9_FrameWidthValue <= 121.9375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)))) Then
                 fThisLogicPricing = 0
                 fThisLogicPricing = (fThisLogicPricing + 2683) '  <>UnitRule<>ORIX-PriceModGroup<>ORIXRule<>Price<>GeneratePriceMods<>And IsVisible/Enabled & FrameWidth Logic<>Price<>
                 fPrevCalcVal = fThisLogicPricing
