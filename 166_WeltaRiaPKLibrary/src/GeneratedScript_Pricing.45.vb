@@ -251,7 +251,7 @@ Partial Public Class GeneratedScript_Pricing
 
         End If
 
-        If winProps.DV9_FrameWidthValue > 38.125 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
+        If winProps.DV9_FrameWidthValue > 38.3125 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
             If winProps.DV9_FrameWidthValue <= 44.8125 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
                 Dim nOriginalPMValue As Single
                 Dim nPriceModValue As Single
@@ -333,7 +333,7 @@ Partial Public Class GeneratedScript_Pricing
 
         End If
 
-        If winProps.DV9_FrameWidthValue > 38.125 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
+        If winProps.DV9_FrameWidthValue > 38.3125 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
             If winProps.DV9_FrameWidthValue <= 44.8125 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
                 Dim nOriginalPMValue As Single
                 Dim nPriceModValue As Single
@@ -665,7 +665,7 @@ Partial Public Class GeneratedScript_Pricing
 
         End If
 
-        If winProps.DV9_FrameWidthValue = 38.3125 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV8_FrameHeightValue = 81.1875 AndAlso IsVisible(winProps.D8_FrameHeightFree) Then
+        If winProps.DV9_FrameWidthValue = 32.8125 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV8_FrameHeightValue = 81.1875 AndAlso IsVisible(winProps.D8_FrameHeightFree) Then
             Dim nOriginalPMValue As Single
             Dim nPriceModValue As Single
 
@@ -677,6 +677,12 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", nPriceModValue)
             AddPricingHistory("Base Price", nPriceModValue, iUnit, -1, -1, -1, "=", 60087, nOriginalPMValue, False)
+
+        End If
+
+        If winProps.DV9_FrameWidthValue = 38.3125 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV8_FrameHeightValue = 81.1875 AndAlso IsVisible(winProps.D8_FrameHeightFree) Then
+            Dim nOriginalPMValue As Single
+            Dim nPriceModValue As Single
 
             nPriceModValue = 0.0
 
