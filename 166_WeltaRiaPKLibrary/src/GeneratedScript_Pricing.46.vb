@@ -38,7 +38,7 @@ Partial Public Class GeneratedScript_Pricing
             ' The "=" sign records that Base Price was set to this amount, as opposed to the "-"
             ' used where an amount is subtracted. fBase and fPrice are equal here, so the mod
             ' value and the rule price in the history are the same number.
-            AddPricingHistory("Base Price", fBase, iUnit, , , , "=", 60089, fPrice)
+            AddPricingHistory("Base Price", fBase, iUnit, , , , "=", 60090, fPrice)
 
             'END OF SET RULE PRICE - Defect # 60090
             ' END USER ^^^^^^^^^^^^^ DO NOT MODIFY BELOW COMMENTS ^^^^^^^^^^^^^^^
