@@ -210,8 +210,8 @@ Partial Public Class GeneratedScript_Pricing
 
         End If
 
-        If wininfo.QV23_UnitType_SwingOrientationAnswer = "Outswing" AndAlso wininfo.QV34_Frame_SillExtensionAnswer = "Unanswered" AndAlso _
-            wininfo.QV34_Frame_SillExtensionAnswer = "None" Then
+        If wininfo.QV23_UnitType_SwingOrientationAnswer = "Outswing" AndAlso (wininfo.QV34_Frame_SillExtensionAnswer = "Unanswered" OrElse _
+            wininfo.QV34_Frame_SillExtensionAnswer = "None") Then
 
             sLookupValue = CStr(wininfo.iBasePType) & "||" & CStr(wininfo.iPConf)
             sLookupValue2 = wininfo.QV31_Frame_SillFinishAnswer
