@@ -259,9 +259,13 @@ Partial Public Class GeneratedScript_Pricing
         End If
 
         ' This must run after the two blocks above, because it adjusts whatever "Sill Finish"
-        ' holds at this point. It checks neither sill type nor finish. If neither block above ran,
-        ' it subtracts from the value that earlier rules left.
-        If (winProps.iSeriesID = WindowSeries_PB4.WoodGlideOut) Then
+        ' holds at this point. It runs only for an aluminum sill with an anodized finish, so one of
+        ' the two blocks above has set the value it adjusts.
+        If (winProps.iSeriesID = WindowSeries_PB4.WoodGlideOut) _
+        AndAlso (winProps.QV19_Frame_SillTypeAnswer = "Aluminum Sill") _
+        AndAlso (winProps.QV16_Frame_SillFinishAnswer = "Clear Annodized" _
+            OrElse winProps.QV16_Frame_SillFinishAnswer = "Champagne Anodized") _
+        Then
             fBU = winPMC.ContainingUnit.Width
             fCalcValue = DataAccess.LookupPricingDim("Slider PVC Sill Clear Anodized", "0", fBU, 0, , m_iPriceBookID)
             ' Example: Champagne at 120 and clear at 80 for this width gives a Sill Finish of 40.
