@@ -141,7 +141,7 @@ Partial Public Class GeneratedScript_Pricing
     End If
     If iFrameExtnWideHeight <> 0 Then
       fExtWidth = winPMC.ContainingUnit.Width
-      fPriceModValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Panel SL Ren S2 Int Ext 3-4 to 2 WD 3Sd", CStr(0), fExtWidth, CSng(0), Nothing, m_iPriceBookID)
+      fPriceModValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Panel SL Ren S2 Int Ext 2 to 12 3Sd", CStr(0), fExtWidth, CSng(0), Nothing, m_iPriceBookID)
       fExtWidth = fPriceModValue
       winPMC.SetPriceModValue("Interior Frame Extension", fPriceModValue)
       AddPricingHistory("Interior Frame Extension", fPriceModValue, iUnit, -1, CType(-1, SubUnitTypes), -1, "=", 60185, fExtWidth, False)
