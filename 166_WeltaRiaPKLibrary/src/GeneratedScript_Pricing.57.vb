@@ -124,10 +124,10 @@ Partial Public Class GeneratedScript_Pricing
                 AddPricingHistory("Base Price", CSng(dPrice), CSng(iUnit), -1, CType(-1, WeltaRia.SubUnitTypes), -1, "=", 59638, CSng(pmodPrice), False)
             End If
         End If
-        ' Unlike the bands above, this band and the two after it match on width alone, whether
-        ' or not IsVisible holds for D9_FrameWidthFree.
-        If winProps.DV9_FrameWidthValue > 83.375 Then
-            If winProps.DV9_FrameWidthValue <= 94.25 Then
+        ' Like the bands above, this band and the two after it match only when IsVisible
+        ' holds for D9_FrameWidthFree.
+        If winProps.DV9_FrameWidthValue > 83.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
+            If winProps.DV9_FrameWidthValue <= 94.25 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
                 Dim dPrice As Single
                 Dim pmodPrice As Single
                 dPrice = 0
@@ -138,8 +138,8 @@ Partial Public Class GeneratedScript_Pricing
                 AddPricingHistory("Base Price", CSng(dPrice), CSng(iUnit), -1, CType(-1, WeltaRia.SubUnitTypes), -1, "=", 59639, CSng(pmodPrice), False)
             End If
         End If
-        If winProps.DV9_FrameWidthValue > 94.25 Then
-            If winProps.DV9_FrameWidthValue <= 104.1875 Then
+        If winProps.DV9_FrameWidthValue > 94.25 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
+            If winProps.DV9_FrameWidthValue <= 104.1875 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
                 Dim dPrice As Single
                 Dim pmodPrice As Single
                 dPrice = 0
@@ -151,8 +151,8 @@ Partial Public Class GeneratedScript_Pricing
             End If
         End If
         ' &H91C is 2332, the highest base price in these tables.
-        If winProps.DV9_FrameWidthValue > 104.1875 Then
-            If winProps.DV9_FrameWidthValue <= 123.625 Then
+        If winProps.DV9_FrameWidthValue > 104.1875 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
+            If winProps.DV9_FrameWidthValue <= 123.625 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
                 Dim dPrice As Single
                 Dim pmodPrice As Single
                 dPrice = 0
