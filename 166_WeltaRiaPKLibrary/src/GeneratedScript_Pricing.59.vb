@@ -25,17 +25,16 @@ Partial Public Class GeneratedScript_Pricing
     ''' </summary>
     <JitInPKCaching>
     Private Sub GeneratePriceMods_PB4_R60220(ByVal wsProps As WindowSetInfo_PB4, ByVal winProps As WindowInfo_PB4, ByVal gaProps As GrilleAppInfo_PB4, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer) 'Script Date: 10/21/2015 5:58:20 AM
-        ' side is True unless the model answer contains "Garden" in any letter case. A null or
-        ' empty answer also counts as side.
+        ' side is True unless the model answer contains "Garden" in any letter case or is
+        ' "Embossed" or "Flat". A null or empty answer also counts as side.
         Dim side As Boolean
-        If (Not String.IsNullOrEmpty(winProps.QV2_Garden_DoorModelAnswer)) AndAlso (winProps.QV2_Garden_DoorModelAnswer.IndexOf("Garden", StringComparison.InvariantCultureIgnoreCase) >= 0) Then
+        If ((Not String.IsNullOrEmpty(winProps.QV2_Garden_DoorModelAnswer)) AndAlso (winProps.QV2_Garden_DoorModelAnswer.IndexOf("Garden", StringComparison.InvariantCultureIgnoreCase) >= 0)) OrElse winProps.QV2_Garden_DoorModelAnswer = "Embossed" OrElse winProps.QV2_Garden_DoorModelAnswer = "Flat" Then
             side = False
         Else
             side = True
         End If
-        ' An "Embossed" or "Flat" answer has no "Garden" in it, so side stays True. Both this
-        ' block and the garden block below then run. The garden block comes later, so it sets
-        ' "Color Options" last.
+        ' An "Embossed" or "Flat" answer sets side to False, so only the garden block below
+        ' sets "Color Options" for it.
         If side AndAlso winProps.QV27_BaseColor_BaseColorAnswer = "Tan" Then
             Dim mpValue As Single
             Dim lookupValue As Single = winPMC.ContainingUnit.Width
