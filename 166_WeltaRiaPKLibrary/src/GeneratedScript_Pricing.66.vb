@@ -218,7 +218,7 @@ Partial Public Class GeneratedScript_Pricing
 			End If
 		End If
 		If Not bGrilleCondition Then
-			bGrilleCondition = (winProps.DV9_FrameWidthValue <= 59.375! AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue > 59.375! AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso gaProps.iGAI = 2 AndAlso winProps.iGPI = 2)
+			bGrilleCondition = (winProps.DV9_FrameWidthValue <= 59.375! AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue > 0! AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso gaProps.iGAI = 2 AndAlso winProps.iGPI = 2)
 			If bGrilleCondition Then
 				If (winProps.CFNotSet_IsTypicalGrillePattern) Then
 					winProps.CF_IsTypicalGrillePattern = CustomCondition("IsTypicalGrillePattern", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
