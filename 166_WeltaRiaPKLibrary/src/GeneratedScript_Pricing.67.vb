@@ -193,10 +193,9 @@ Partial Public Class GeneratedScript_Pricing
     ''' 3/8" path.
     ''' </summary>
     <WeltaRia.JitInPKCaching()> Private Sub GeneratePriceMods_PB4_R61193(ByVal wsProps As GeneratedScript_Pricing.WindowSetInfo_PB4, ByVal winProps As GeneratedScript_Pricing.WindowInfo_PB4, ByVal gaProps As GeneratedScript_Pricing.GrilleAppInfo_PB4, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
-        ' Unlike the two bands below and every band on the 5 3/8" path, this band does not require
-        ' the free height field to be visible. A hidden height between 0 and 71.375 still reaches
-        ' the width table.
-        If winProps.DV8_FrameHeightValue > 0 AndAlso winProps.DV8_FrameHeightValue <= 71.375 Then
+        ' Like the two bands below and every band on the 5 3/8" path, this band requires
+        ' the free height field to be visible. A hidden height matches no band here.
+        If winProps.DV8_FrameHeightValue > 0 AndAlso IsVisible(winProps.D8_FrameHeightFree) AndAlso winProps.DV8_FrameHeightValue <= 71.375 AndAlso IsVisible(winProps.D8_FrameHeightFree) Then
             GeneratePriceMods_PB4_R61194(wsProps, winProps, gaProps, winPMC, iUnit)
         End If
         If winProps.DV8_FrameHeightValue > 71.375 AndAlso IsVisible(winProps.D8_FrameHeightFree) AndAlso winProps.DV8_FrameHeightValue <= 79.1875 AndAlso IsVisible(winProps.D8_FrameHeightFree) Then
