@@ -37,7 +37,7 @@ Partial Public Class GeneratedScript_Pricing
             ' has both steps recorded.
             AddPricingHistory("Pinhead Glass", dPMValue, iUnit, UNDEFINED_VALUE, , UNDEFINED_VALUE, "=", 62599, dLastPMValue)
         End If
-        ' The bands are [6,12), [12,20), [20,28) and [28,36), and none overlap. At most one lookup
+        ' The bands are [6,12), [12,20), [20,28) and [28,36], and none overlap. At most one lookup
         ' runs per call; for example, a height of 14.0 uses only the H12 table.
         If (winProps.DV8_FrameHeightValue >= 6.0# AndAlso winProps.DV8_FrameHeightValue < 12.0#) Then
             ' Add Price Mod for "Pinhead Glass"
@@ -67,9 +67,9 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Pinhead Glass", dPMValue)
             AddPricingHistory("Pinhead Glass", dPMValue, iUnit, UNDEFINED_VALUE, , UNDEFINED_VALUE, "=", 62673, dLastPMValue)
         End If
-        ' The upper bound is exclusive here. A frame height of exactly 36.0 matches no band, so
-        ' the 999999 placeholder stays as the Pinhead price.
-        If (winProps.DV8_FrameHeightValue >= 28.0# AndAlso winProps.DV8_FrameHeightValue < 36.0#) Then
+        ' This band includes 36.0. Only heights below 6.0 or above 36.0 leave the 999999
+        ' placeholder as the Pinhead price.
+        If (winProps.DV8_FrameHeightValue >= 28.0# AndAlso winProps.DV8_FrameHeightValue <= 36.0#) Then
             ' Add Price Mod for "Pinhead Glass"
             dPMValue = winPMC.ContainingUnit.Width
                 dPMValue = Me.DataAccess.LookupPricingDim("Transom Rect Pinhead Wood H28", "0", dPMValue, 0, Nothing, m_iPriceBookID)
@@ -125,9 +125,9 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Sandblast Glass", dPMValue)
             AddPricingHistory("Sandblast Glass", dPMValue, iUnit, UNDEFINED_VALUE, , UNDEFINED_VALUE, "=", 62507, dLastPMValue)
         End If
-        ' This upper bound is exclusive, as in the Pinhead rule. A height of exactly 36.0
-        ' therefore leaves the Sandblast placeholder in place.
-        If (winProps.DV8_FrameHeightValue >= 28.0# AndAlso winProps.DV8_FrameHeightValue < 36.0#) Then
+        ' This band includes 36.0, as in the Pinhead rule. Only heights below 6.0 or above 36.0
+        ' leave the Sandblast placeholder in place.
+        If (winProps.DV8_FrameHeightValue >= 28.0# AndAlso winProps.DV8_FrameHeightValue <= 36.0#) Then
             ' Add Price Mod for "Sandblast Glass"
             dPMValue = winPMC.ContainingUnit.Width
                 dPMValue = Me.DataAccess.LookupPricingDim("Transom Rect Sandblast Wood H28", "0", dPMValue, 0, Nothing, m_iPriceBookID)
@@ -182,7 +182,7 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Low E Argon Glass", dPMValue)
             AddPricingHistory("Low E Argon Glass", dPMValue, iUnit, UNDEFINED_VALUE, , UNDEFINED_VALUE, "=", 62499, dLastPMValue)
         End If
-        ' This last band includes 36.0, unlike the Pinhead and Sandblast rules. Heights below 6.0
+        ' This last band includes 36.0, like the Pinhead and Sandblast rules. Heights below 6.0
         ' or above 36.0 still keep the placeholder.
         If (winProps.DV8_FrameHeightValue >= 28.0# AndAlso winProps.DV8_FrameHeightValue <= 36.0#) Then
             ' Add Price Mod for "Low E Argon Glass"
