@@ -210,7 +210,7 @@ Partial Public Class GeneratedScript_Pricing
             'Series Selection = (668 Series) AND 
             'Assembly Q33 is equal to (Knocked Down (Frame Assembled, Handle Installed)) 
             'THEN Price Add 436 to Shipping and Handling
-            bEvalRules = oWindow.iPType = ProductTypes.pdtAESII _
+            bEvalRules = oWindow.iPType = ProductTypes.pdtAESIICurtainWall _
             AndAlso oWindow.iSeriesID = 1 _
             AndAlso oWindow.QV33_UnitType_AssemblyAnswer = "Knocked Down (Frame Assembled, Handle Installed)" _
             AndAlso IsVisible(oWindow.Q33_UnitType_Assembly)
