@@ -504,7 +504,8 @@ Partial Public Class GeneratedScript_Pricing
             bCondChk = (wi.iPType <> ProductTypes.prtROM_FFS) AndAlso _
                             (wi.DV1_CallHeightValue = 82.625F) AndAlso _
                             (IsVisible(wi.D1_CallHeightFree))
-            bCondChk = bCondChk AndAlso (wi.QV95_Hardware_BoreRequirementsAnswer = "Custom")
+            bCondChk = bCondChk AndAlso (wi.QV97_Hardware_BoreHeightAnswer = "Custom Height") AndAlso _
+                                (IsVisible(wi.Q97_Hardware_BoreHeight))
             If Not (bCondChk) Then
                 bCondChk = (wi.iPType <> ProductTypes.prtROM_FFS) AndAlso _
                                     (wi.DV96_CallHeightAnswer = "79""82.625") AndAlso _
