@@ -398,8 +398,7 @@ Partial Public Class GeneratedScript_Pricing
       If winProps.iPType <> 27 Then
          GeneratePriceMods_PB7_R62956(wsProps, winProps, gaProps, winPMC, iUnit)
       End If
-      If winProps.iPType = 27 AndAlso _
-         winProps.iPType = 1 Then
+      If winProps.iPType = 27 Then
          GeneratePriceMods_PB7_R62957(wsProps, winProps, gaProps, winPMC, iUnit)
       End If
    End Sub
