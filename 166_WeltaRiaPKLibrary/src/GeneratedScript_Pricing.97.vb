@@ -331,8 +331,8 @@ Partial Public Class GeneratedScript_Pricing
         End If
     End Sub
     ''' <summary>
-    ''' Narrowest center-panel band. The lower-height price of 757 matches
-    ''' GeneratePriceMods_PB7_R85890, but the taller band is 2205 here against 992 there. The
+    ''' Narrowest center-panel band. The lower-height price of 757 and the taller-band price
+    ''' of 992 match GeneratePriceMods_PB7_R85890. The
     ''' other three center-panel bands carry the same figures as their non-center-panel
     ''' counterparts.
     ''' </summary>
@@ -353,20 +353,20 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("LowE-Plus Glass - Non-Stock", fTotalPrice)
             AddPricingHistory("LowE-Plus Glass - Non-Stock", fTotalPrice, iUnit, -1, -1, -1, "=", 86593, fPreviousPrice, False)
         End If
-        ' For example, a center-panel unit 85 wide and 90 high lands here and is priced 2205
+        ' For example, a center-panel unit 85 wide and 90 high lands here and is priced 992
         ' for both stock and non-stock glass.
         If winProps.DV24_FrameHeightValue > 81.1875 AndAlso IsVisible(winProps.D24_FrameHeightFree) Then
             Dim fPreviousPrice As Single
             Dim fTotalPrice As Single
 
             fTotalPrice = 0
-            fTotalPrice += 2205
+            fTotalPrice += 992
             fPreviousPrice = fTotalPrice
             winPMC.SetPriceModValue("LowE-Plus Glass - Stock", fTotalPrice)
             AddPricingHistory("LowE-Plus Glass - Stock", fTotalPrice, iUnit, -1, -1, -1, "=", 86595, fPreviousPrice, False)
 
             fTotalPrice = 0
-            fTotalPrice += 2205
+            fTotalPrice += 992
             fPreviousPrice = fTotalPrice
             winPMC.SetPriceModValue("LowE-Plus Glass - Non-Stock", fTotalPrice)
             AddPricingHistory("LowE-Plus Glass - Non-Stock", fTotalPrice, iUnit, -1, -1, -1, "=", 86597, fPreviousPrice, False)
