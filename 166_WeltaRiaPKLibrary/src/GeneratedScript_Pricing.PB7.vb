@@ -405,9 +405,9 @@ Partial Public Class GeneratedScript_Pricing
             Dim wsProps As New WindowSetInfo_ChoosePB8(ws)
 
 
-            If (String.IsNullOrEmpty(winProps.sPType) OrElse winProps.sPType.IndexOf("Entry", StringComparison.InvariantCultureIgnoreCase) < 0) _
-                OrElse (String.IsNullOrEmpty(winProps.sPType) OrElse winProps.sPType.IndexOf("Swinging", StringComparison.InvariantCultureIgnoreCase) < 0) _
-                OrElse (String.IsNullOrEmpty(winProps.sPType) OrElse winProps.sPType.IndexOf("Garden", StringComparison.InvariantCultureIgnoreCase) < 0) _
+            If (Not String.IsNullOrEmpty(winProps.sPType) AndAlso winProps.sPType.IndexOf("Entry", StringComparison.InvariantCultureIgnoreCase) >= 0) _
+                OrElse (Not String.IsNullOrEmpty(winProps.sPType) AndAlso winProps.sPType.IndexOf("Swinging", StringComparison.InvariantCultureIgnoreCase) >= 0) _
+                OrElse (Not String.IsNullOrEmpty(winProps.sPType) AndAlso winProps.sPType.IndexOf("Garden", StringComparison.InvariantCultureIgnoreCase) >= 0) _
                 OrElse winProps.iSeriesID = 20 Then
                 Return 1
             End If
