@@ -29,8 +29,8 @@ Partial Public Class GeneratedScript_Pricing
                 GeneratePriceMods_PB9_R77417(wsProps, winProps, gaProps, winPMC, iUnit)
             End If
         End If
-        If winProps.DV9_FrameWidthValue > 102.4375 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
-            If winProps.DV9_FrameWidthValue <= 121.9375 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
+        If winProps.DV9_FrameWidthValue > 106.625 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
+            If winProps.DV9_FrameWidthValue <= 126.125 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
                 GeneratePriceMods_PB9_R77418(wsProps, winProps, gaProps, winPMC, iUnit)
             End If
         End If
