@@ -33,8 +33,8 @@ Partial Public Class GeneratedScript_Pricing
         winPMC.SetPriceModValue("Glass Moulding", fPrice)
         AddPricingHistory("Glass Moulding", fPrice, iUnit, -1, CType(-1, WeltaRia.SubUnitTypes), -1, "=", 71491, fPrice_raw, False)
     End If
-    ' This step also replaces rather than adds. When both the door and the sidelite are cut out,
-    ' the sidelite amount overwrites the door amount set just above.
+    ' This step adds to the stored value. When both the door and the sidelite are cut out,
+    ' the sidelite amount is added to the door amount set just above.
     If ((winProps.QV109_SidelitePanel_SideliteGlassFamilyAnswer = "Cut Out - No Glass, With Glass Moulding" AndAlso IsVisible(winProps.Q109_SidelitePanel_SideliteGlassFamily))) Then
         sZone = winProps.QV122_SidelitePanel_SideliteGlassSizeAnswer
     sZone2 = String.Empty
@@ -42,8 +42,9 @@ Partial Public Class GeneratedScript_Pricing
         fPrice = DataAccess.LookupPricingAttr(sFinePart, "0", sZone, sZone2, m_iPriceBookID)
         fPrice *= 2.0F
     fPrice_raw = fPrice
+        fPrice += winPMC.GetPriceModValue("Glass Moulding")
         winPMC.SetPriceModValue("Glass Moulding", fPrice)
-        AddPricingHistory("Glass Moulding", fPrice, iUnit, -1, CType(-1, WeltaRia.SubUnitTypes), -1, "=", 71492, fPrice_raw, False)
+        AddPricingHistory("Glass Moulding", fPrice, iUnit, -1, CType(-1, WeltaRia.SubUnitTypes), -1, "+", 71492, fPrice_raw, False)
     End If
     ' There is no visibility check here, and this lookup is not doubled.
     If ((winProps.QV108_DoorPanel_DoorGlassFamilyAnswer = "Cut Out - No Glass, With Glass Moulding" AndAlso winProps.QV123_DoorPanel_GlassMouldingAnswer = "PVC Interior / Aluminum Ext")) Then
