@@ -252,6 +252,8 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                                 LengthVector.GenerateFromMagnitudeAndDirection(OS.LeftSideOffset, LengthVector.Direction - (Math.PI / 2))
                             Case ComponentLocations.RightSide
                                 LengthVector.GenerateFromMagnitudeAndDirection(OS.RightSideOffset, LengthVector.Direction - (Math.PI / 2))
+                            Case Else
+                                LengthVector.GenerateFromMagnitudeAndDirection(0, LengthVector.Direction - (Math.PI / 2))
                         End Select
                         NewLineComp.StartPoint = LengthVector.GetDestinationPoint(NewLineComp.StartPoint)
                         NewLineComp.EndPoint = LengthVector.GetDestinationPoint(NewLineComp.EndPoint)
