@@ -355,7 +355,16 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                             returnGSP.Components.Add(NewLineComp)
                         Case ComponentTypes.Radius
                             Dim NewRadiusComp As New RadiusComponent(CType(CurrClocwiseComp, RadiusComponent))
-                            NewRadiusComp.CalculateFromStartPointEndPointRadius(NewRadiusComp.StartPoint, ClockwiseComp.StartPoint, NewRadiusComp.Radius)
+                            If NewRadiusComp.SweepAngle > 0 Then
+                                NewRadiusComp.CalculateFromStartPointEndPointRadius(NewRadiusComp.StartPoint, ClockwiseComp.StartPoint, NewRadiusComp.Radius)
+                            Else
+                                NewRadiusComp.CalculateFromStartPointEndPointRadius(ClockwiseComp.StartPoint, NewRadiusComp.StartPoint, NewRadiusComp.Radius)
+                            End If
+                            If (CType(CurrClocwiseComp, RadiusComponent).SweepAngle > 0) <> (NewRadiusComp.SweepAngle > 0) Then
+                                Dim EndAngle As Double = NewRadiusComp.EndAngle
+                                NewRadiusComp.EndAngle = NewRadiusComp.StartAngle
+                                NewRadiusComp.StartAngle = EndAngle
+                            End If
                             returnGSP.Components.Add(NewRadiusComp)
                     End Select
                     Continue Do
@@ -435,10 +444,16 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                                 Dim PairPointVector As New VectorComponent
                                 CenterPointVector.GenerateFromStartPointEndPoint(CType(LastComponent.Component, RadiusComponent).CenterPoint, LastPoint.SourcePoint)
                                 PairPointVector.GenerateFromStartPointEndPoint(CType(LastComponent.Component, RadiusComponent).CenterPoint, PairPoint.SourcePoint)
-                                ' This is the raw difference of center angles. Its sign must
+                                ' This is the difference of center angles, wrapped into the
+                                ' range -π to π. Its sign must
                                 ' agree with the arc's sweep for clockwise and oppose it for
                                 ' counterclockwise.
                                 Dim SweepAngle As Double = PairPointVector.Direction - CenterPointVector.Direction
+                                If SweepAngle > Math.PI Then
+                                    SweepAngle -= 2 * Math.PI
+                                ElseIf SweepAngle <= -Math.PI Then
+                                    SweepAngle += 2 * Math.PI
+                                End If
                                 If CType(LastComponent.Component, RadiusComponent).SweepAngle < 0 Then
                                     Select Case DrawingDirection
                                         Case DrawingDirections.Clockwise
