@@ -187,6 +187,15 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                             Dim oTestVector As New VectorComponent
                             Dim oSpecificRelativeVector As New VectorComponent
                             oSpecificRelativeVector.GenerateFromStartPointEndPoint(oRadComponent.CenterPoint, oNextPoint)
+                            ' Snap the center-to-point angle to whichever of 0 or 2π matches an
+                            ' end of the arc, as in the EndPoint branch below.
+                            If Math.Abs(oSpecificRelativeVector.AbsoluteDirection) < 0.0001 Or Math.Abs(oSpecificRelativeVector.AbsoluteDirection - (2 * Math.PI)) < 0.0001 Then
+                                If Math.Abs(oRadComponent.StartAngle) < 0.0001 Or Math.Abs(oRadComponent.EndAngle) < 0.0001 Then
+                                    oSpecificRelativeVector.Direction = 0.0#
+                                ElseIf Math.Abs(oRadComponent.StartAngle - (2 * Math.PI)) < 0.0001 Or Math.Abs(oRadComponent.EndAngle - (2 * Math.PI)) < 0.0001 Then
+                                    oSpecificRelativeVector.Direction = 2 * Math.PI
+                                End If
+                            End If
                             ' For an arc, the direction is taken from the chord to a point 1/16 of
                             ' the way from oNextPoint toward StartAngle. Example: point at angle 0
                             ' and StartAngle π/2 gives a sample at π/32, close enough to read as
