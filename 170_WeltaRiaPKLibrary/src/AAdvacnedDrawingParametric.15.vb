@@ -623,9 +623,9 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
     End Function
 
     Protected Sub SetMeasurementSizingMethod(ByVal SourceMeasurementType As ExtendedMeasurementTypes, ByVal SizingMethod As MeasurementSizingMethods, ByVal SetByUser As Boolean)
-        ' The info is rebuilt only when the sizing method actually changes. Setting the same
-        ' method again keeps the existing info and its user flag.
-        If MeasurementsInfo.ContainsKey(SourceMeasurementType) AndAlso MeasurementsInfo(SourceMeasurementType).SizingMethod <> SizingMethod Then
+        ' The info is rebuilt only when it is missing or the sizing method actually changes.
+        ' Setting the same method again keeps the existing info and its user flag.
+        If MeasurementsInfo.ContainsKey(SourceMeasurementType) AndAlso (MeasurementsInfo(SourceMeasurementType) Is Nothing OrElse MeasurementsInfo(SourceMeasurementType).SizingMethod <> SizingMethod) Then
             MeasurementsInfo(SourceMeasurementType) = AMeasurementInfo.GetMeasurementInfo(SizingMethod, SetByUser)
         End If
     End Sub
