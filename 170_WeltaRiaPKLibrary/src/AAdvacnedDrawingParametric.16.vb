@@ -602,6 +602,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                     For Each oCheckComponent As IComponent In Me.Components
                         If (oComponent Is oCheckComponent) Then Continue For 'the same component is being processed
                         If oCheckComponent.ComponentType <> ComponentTypes.Line Then Continue For 'not the same time of component
+                        If lNewComponents.Contains(oCheckComponent) Then Continue For 'already kept in the new list
                         Dim vSecondVector As New VectorComponent
                         vSecondVector = DirectCast(oCheckComponent, LineComponent).GetVector
 
@@ -712,6 +713,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
             'loop through, and adjust components as you go
             lTransPoints.Add(oComponent.GetTransformedComponent(oTransMatrix))
         Next
+        oTransMatrix.Dispose()
 
         Return lTransPoints.ToArray
     End Function
