@@ -17,9 +17,9 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
             Return SharedLibrary.DrawingHelpers.GetLeftBottomPoint(Me.GetAllVerticies).Y
         End Get
         Set(ByVal value As Double)
-            ' Setting 10 with a lowest-left Y of 4 and StartY 2 gives a new StartY of 10 - 4 - 2 =
-            ' 4.
-            Me.StartY = CDbl(value) - SharedLibrary.DrawingHelpers.GetLeftBottomPoint(Me.GetAllVerticies).Y - Me.StartY
+            ' Setting 10 with a lowest-left Y of 4 and StartY 2 gives a new StartY of 10 - 4 + 2 =
+            ' 8.
+            Me.StartY = CDbl(value) - SharedLibrary.DrawingHelpers.GetLeftBottomPoint(Me.GetAllVerticies).Y + Me.StartY
             OnPropertyChanged("FaceLocation")
         End Set
     End Property
