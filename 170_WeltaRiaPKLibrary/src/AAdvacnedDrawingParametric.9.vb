@@ -114,6 +114,10 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         Dim HeadArc, SillArc As RadiusComponent
         Dim ReturnValue As Boolean = False
 
+        If Radius <= 0 OrElse Radius < Width / 2 Then
+            Return ReturnValue
+        End If
+
         ' The center is Radius above StartY, so the circle's lowest point is at StartY.
         ArcCenter = New PointD(StartX + Width / 2, StartY + Radius)
         HeadArc = New RadiusComponent(ComponentLocations.Head)
@@ -228,6 +232,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
             RightSillArc.CalculateFromStartPointEndPointRadius(BottomPoint, RightArc.EndPoint, RightArc.Radius)
             RightSillArc = RightSillArc.GenerateReverseLine
             LeftSillArc.CalculateFromStartPointEndPointRadius(LeftArc.EndPoint, BottomPoint, LeftArc.Radius)
+            LeftSillArc = LeftSillArc.GenerateReverseLine
         End If
 
         ' This add order sets the outline order: left side, head arcs, right side, then sill arcs.
