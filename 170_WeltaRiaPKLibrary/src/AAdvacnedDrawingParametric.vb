@@ -615,8 +615,8 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         Set(ByVal value As Double)
             If InsideFaceDimension <> value Then
                 dInsideFaceDimension = value
-                OnDimensionChanged("FaceDimension")
-                OnPropertyChanged("FaceDimension")
+                OnDimensionChanged("InsideFaceDimension")
+                OnPropertyChanged("InsideFaceDimension")
             End If
         End Set
     End Property
