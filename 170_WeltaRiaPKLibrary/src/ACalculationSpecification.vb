@@ -66,7 +66,7 @@ Public MustInherit Class ACalculationSpecification
             ' Unlike the dimension setters, the setters in these specification classes raise
             ' PropertyChanged even when the value is unchanged.
             oParallelingRadiusDrawingType = value
-            OnPropertyChanged("RadiusRailDrawingType")
+            OnPropertyChanged("ParallelingRadiusDrawingType")
         End Set
     End Property
 
