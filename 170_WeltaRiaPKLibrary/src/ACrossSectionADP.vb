@@ -158,7 +158,7 @@ Public MustInherit Class ACrossSectionADP
 
         vLinePerp = SelectionLine.GetVector
         vLinePerp.Magnitude = 99999
-        vLine = New LineComponent(SelectionLine.EndPoint, vParentSelection.GetDestinationPoint(SelectionLine.EndPoint))
+        vLine = New LineComponent(SelectionLine.EndPoint, vLinePerp.GetDestinationPoint(SelectionLine.EndPoint))
         Dim oADP As AAdvacnedDrawingParametric
         Dim oLineComp As LineComponent
 
@@ -167,11 +167,10 @@ Public MustInherit Class ACrossSectionADP
         Dim vVectDist As VectorComponent
 
         For Each oADP In SelectionADPs
-            For Each oLineComp In oADP.Components
-                mvarAllComponents.Add(oLineComp)
-                ' Add throws if the same component belongs to two selection ADPs. Every component
-                ' must also be a LineComponent to fit the loop variable.
-                mvarADPDict.Add(oLineComp, oADP)
+            For Each oComp In oADP.Components
+                mvarAllComponents.Add(oComp)
+                ' Add throws if the same component belongs to two selection ADPs.
+                mvarADPDict.Add(oComp, oADP)
             Next
         Next
 
@@ -249,11 +248,11 @@ Public MustInherit Class ACrossSectionADP
         Next
 
         For intCount As Integer = 0 To (mvarSPIntPoint.Count - 1)
-            Dim PKOrigfromcode As AAdvacnedDrawingParametric = mvarADPDict(mvarPointCompDict(mvarSPIntPoint(intCount)))
+            Dim PKOrigfromcode As AAdvacnedDrawingParametric = mvarADPDict(mvarPointCompDict(mvarSPIntPoint(intCount))(0))
             If intCount > 0 Then
 
-                For lpcount As Integer = intCount - 1 To 0 Step -1
-                    If PKOrigfromcode Is mvarADPDict(mvarPointCompDict(mvarSpIntPoint2(intCount))) Then
+                For lpcount As Integer = Math.Min(intCount, mvarSpIntPoint2.Count) - 1 To 0 Step -1
+                    If PKOrigfromcode Is mvarADPDict(mvarPointCompDict(mvarSpIntPoint2(lpcount))(0)) Then
 
                     End If
                 Next
