@@ -54,7 +54,7 @@ Public MustInherit Class ADimensionComponent
         Set(ByVal value As DimensionReportingTypes)
             If oReportType <> value Then
                 oReportType = value
-                OnPropertyChanged("Orientation")
+                OnPropertyChanged("ReportType")
             End If
         End Set
     End Property
