@@ -568,13 +568,15 @@ Public MustInherit Class AGlassParametric
             End If
         End If
 
-        ' This text layer is added on every draw, whatever the lite state, at the DLO start
-        ' point.
-        Dim oLC As New DorroTo.RenderControl.Primes.LayerContainer("Test Text")
-        Dim oDT As New DorroTo.RenderControl.Primes.DrawText(DLO.StartX, DLO.StartY, 1, Drawing.Color.Green, "Shape: " & Me.Shape.ToString, "Arial", 0, 0)
-        oDT.ScaleSize = True
-        oLC.AddPrime(oDT)
-        oReturn.Add(oLC)
+        ' This text layer is added on every draw that has a DLO, whatever the lite state, at
+        ' the DLO start point.
+        If Not Me.DLO Is Nothing Then
+            Dim oLC As New DorroTo.RenderControl.Primes.LayerContainer("Test Text")
+            Dim oDT As New DorroTo.RenderControl.Primes.DrawText(DLO.StartX, DLO.StartY, 1, Drawing.Color.Green, "Shape: " & Me.Shape.ToString, "Arial", 0, 0)
+            oDT.ScaleSize = True
+            oLC.AddPrime(oDT)
+            oReturn.Add(oLC)
+        End If
 
         Return oReturn
     End Function
