@@ -74,7 +74,7 @@ Public Class BowCalculationProperties
 
     ''' <summary>
     ''' Must be given a set with the same windows, in the same order, as the one this was built
-    ''' from. Unit frame heights are not written back.
+    ''' from.
     ''' </summary>
     Public Sub ApplyPropertiesToWindowset(ByVal SourceWindowset As AWindowset)
         'Apply the new dimensions to the windowset
@@ -86,6 +86,7 @@ Public Class BowCalculationProperties
         SourceWindowset.Dimensions.SetDimensionValue("Projection", dProjection)
         For Each oWindow As Window In SourceWindowset.Windows
             oWindow.Dimensions.SetDimensionValue("Frame Width", dUnitFrameWidth(SourceWindowset.Windows.IndexOf(oWindow)))
+            oWindow.Dimensions.SetDimensionValue("Frame Height", dUnitFrameHeight(SourceWindowset.Windows.IndexOf(oWindow)))
             oWindow.Dimensions.SetDimensionValue("Opening Width", dUnitOpeningWidth(SourceWindowset.Windows.IndexOf(oWindow)))
             oWindow.Dimensions.SetDimensionValue("Opening Height", dUnitOpeningHeight(SourceWindowset.Windows.IndexOf(oWindow)))
         Next
@@ -166,11 +167,21 @@ Public Class BowCalculationProperties
                         iUnitProjection = 0
                     End If
                     dUnitOpeningWidth(i) = MathHelpers.SolvePythagorian(Double.Epsilon, iUnitProjection, dUnitFrameWidth(i))
-                    ' This bound is half a unit further than in the opening width case. For 5
-                    ' wide it still sums indices 0 to 2.
-                    If i < NumberWide / 2 + 0.5 Then
+                    ' This bound matches the opening width case. For 5 wide it sums indices
+                    ' 0 to 2.
+                    If i < NumberWide / 2 Then
                         dProjection += iUnitProjection
                     End If
+                Next
+
+            Case StandardBowProperties.OverallOpeningHeight
+                For i As Integer = 0 To UBound(dUnitOpeningHeight)
+                    dUnitOpeningHeight(i) = dOverallOpeningHeight
+                Next
+
+            Case StandardBowProperties.OverallFrameHeight
+                For i As Integer = 0 To UBound(dUnitFrameHeight)
+                    dUnitFrameHeight(i) = dOverallFrameHeight
                 Next
         End Select
 
@@ -180,10 +191,12 @@ Public Class BowCalculationProperties
             dOverallFrameWidth += dUnitFrameValue
         Next
 
-        'Set unit opening heights to unit frame heights
-        For i As Integer = 0 To UBound(dUnitOpeningHeight)
-            dUnitOpeningHeight(i) = dUnitFrameHeight(i)
-        Next
+        'Set unit opening heights to unit frame heights, unless opening heights were given
+        If ModifiedProperty <> StandardBowProperties.UnitOpeningHeight AndAlso ModifiedProperty <> StandardBowProperties.OverallOpeningHeight Then
+            For i As Integer = 0 To UBound(dUnitOpeningHeight)
+                dUnitOpeningHeight(i) = dUnitFrameHeight(i)
+            Next
+        End If
         ' Taken from the first unit. This throws if the arrays are empty.
         dOverallOpeningHeight = dUnitOpeningHeight(0)
 
