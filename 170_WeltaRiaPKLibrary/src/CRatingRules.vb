@@ -187,9 +187,12 @@ Public Class PKDataAccess
             ' between calls. An empty connection string skips the query and returns a DataSet with
             ' no tables.
             m_SQLConn.Open()
-            m_SQLDA = New SqlClient.SqlDataAdapter(Command, m_SQLConn)
-            m_SQLDA.Fill(ds)
-            m_SQLConn.Close()
+            Try
+                m_SQLDA = New SqlClient.SqlDataAdapter(Command, m_SQLConn)
+                m_SQLDA.Fill(ds)
+            Finally
+                m_SQLConn.Close()
+            End Try
 
         End If
         Return ds
@@ -204,9 +207,12 @@ Public Class PKDataAccess
         ' the connection string is empty.
         If m_OleDbConnStr.Length > 0 Then
             m_OleDbConn.Open()
-            m_OleDbDA = New OleDb.OleDbDataAdapter(Command, m_OleDbConn)
-            m_OleDbDA.Fill(ds)
-            m_OleDbConn.Close()
+            Try
+                m_OleDbDA = New OleDb.OleDbDataAdapter(Command, m_OleDbConn)
+                m_OleDbDA.Fill(ds)
+            Finally
+                m_OleDbConn.Close()
+            End Try
         End If
         Return ds
 
@@ -339,7 +345,7 @@ Public Class RatingHelperRoutines
                 fTestValue = RequiredQuestion.CurrentFloatValue
                 ' Decimal answers must be exactly equal, with no tolerance, so 2.5 matches only an
                 ' answer that converts to exactly 2.5.
-                If fTestValue <> RuleRequirement.AnswerName Then
+                If fTestValue <> CSng(RuleRequirement.AnswerName) Then
                     bApplied = False
                 End If
             Case QuestionTypes.STRING
@@ -433,21 +439,21 @@ Public Class RatingHelperRoutines
             sb.Append(" AND ")
             sb.Append("RatingGroups.RatingGroupName = '" & Replace(.RatingGroupName, "'", "''") & "'")
             sb.Append(" AND ")
-            ' Each minimum goes through CInt before it reaches the SQL, so fractional minimums
-            ' round half to even. MinimumOverallRating 2.5 filters on >= 2, and 3.5 on >= 4.
+            ' Each minimum is written in invariant culture format before it reaches the SQL, so
+            ' fractional minimums are kept as given. MinimumOverallRating 2.5 filters on >= 2.5.
             sb.Append("RatingTypes.DimensionType = " & CInt(.DimensionType))
             'This criteria determines whether we accept the rule, based on its overall score.
             sb.Append(" AND ")
-            sb.Append("RatingRules.OverallRating >= " & CInt(.MinimumOverallRating))
+            sb.Append("RatingRules.OverallRating >= " & .MinimumOverallRating.ToString(System.Globalization.CultureInfo.InvariantCulture))
             'This criteria determines whether we accept the rule based on the its positive score.
             sb.Append(" AND ")
-            sb.Append("RatingRules.PositiveValue >= " & CInt(.MinimumPositiveRating))
+            sb.Append("RatingRules.PositiveValue >= " & .MinimumPositiveRating.ToString(System.Globalization.CultureInfo.InvariantCulture))
             'This criteria determines whether we accept the rule based on the its negative score.
             sb.Append(" AND ")
             ' These score filters run in the database. The size filter below runs in code after
             ' the rows come back, because the unit's width and height are compared against each
             ' rule's range.
-            sb.Append("RatingRules.NegativeValue >= " & CInt(.MinimumNegativeRating))
+            sb.Append("RatingRules.NegativeValue >= " & .MinimumNegativeRating.ToString(System.Globalization.CultureInfo.InvariantCulture))
             'Sort the rules (designed here so that larger negative numbers roll up top).
             'the responsibility 
             'to determine whether to "flag" that negative value as a liability stays with
@@ -485,6 +491,7 @@ Public Class RatingHelperRoutines
                 Dim oDataAccess As New PKDataAccess(.SourceWindow.LibraryObject)
                 Dim ds As DataSet
                 ds = oDataAccess.ExecuteQuery(sb.ToString)
+                oDataAccess.Dispose()
                 'Examine the rule results, validating the window against it.
                 Dim dt As DataTable
                 Dim dr As DataRow
@@ -534,6 +541,7 @@ Public Class RatingHelperRoutines
             "AND RatingRules.RatingGroupID = RatingGroups.RatingGroupID " & _
             "AND RatingGroups.RatingGroupName = '" & Replace(RuleName, "'", "''") & "'"
         ds = oDataAccess.ExecuteQuery(sCommand)
+        oDataAccess.Dispose()
         If ds IsNot Nothing AndAlso ds.Tables.Count > 0 Then
             Dim dr As DataRow
             For Each dr In ds.Tables(0).Rows
@@ -705,6 +713,7 @@ Public Class RatingType
                 oLibrary.PropertyBag.Add(sCommand, dt)
             End If
         End If
+        oDataAccess.Dispose()
         'Load the first record found.
         If dt IsNot Nothing Then
             Dim dr As DataRow
@@ -742,6 +751,7 @@ Public Class RatingType
                 oLibrary.PropertyBag.Add(sCommand, dt)
             End If
         End If
+        oDataAccess.Dispose()
         'Load the first record found.
         If dt IsNot Nothing Then
             Dim dr As DataRow
@@ -1090,6 +1100,7 @@ Public Class RatingRule
                 oLibrary.PropertyBag.Add(sCommand, dt)
             End If
         End If
+        oDataAccess.Dispose()
         If dt IsNot Nothing Then
             For Each dr As DataRow In dt.Rows
                 ' Requirements are appended to whatever the list already holds, because the list
