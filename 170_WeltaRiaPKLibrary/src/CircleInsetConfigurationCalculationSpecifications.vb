@@ -58,7 +58,7 @@ Public Class CircleInsetConfigurationCalculationSpecifications
 #Region "Methods"
 
     ''' <summary>
-    ''' Disposes the base first, then the glass specification, then removes this instance from
+    ''' Disposes the base first, then the glass and wood panel specifications, then removes this instance from
     ''' RegisteredInstances. List.Remove does nothing if the instance is absent.
     ''' </summary>
     Public Overrides Sub Dispose()
@@ -66,6 +66,8 @@ Public Class CircleInsetConfigurationCalculationSpecifications
         MyBase.Dispose()
 
         Me.InsideGlassCalculationSpecifications.Dispose()
+
+        Me.WoodPanelSpecifications.Dispose()
 
         CircleInsetConfigurationCalculationSpecifications.RegisteredInstances.Remove(Me)
 
