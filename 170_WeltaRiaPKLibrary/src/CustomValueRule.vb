@@ -15,9 +15,11 @@ Public Class CustomValueRule
     End Sub
 
     Public Sub New(ByVal NewCustomHook As CustomHookDelegate)
+        Me.New()
         Me.CustomHook = NewCustomHook
     End Sub
     Public Sub New(ByVal NewCustomHook As CustomHookDelegate, ByVal NewHookIdentifier As String)
+        Me.New()
         Me.CustomHook = NewCustomHook
         Me.HookIdentifier = NewHookIdentifier
     End Sub
