@@ -258,7 +258,7 @@ Partial Public Class SharedLibrary
       ' radius. That ratio must stay within -1 to 1. A RadiiOffset that makes the radius smaller
       ' than the gap gives NaN.
       StartAngle = Acos(tOrthoStartX / (Sqrt((tOrthoStartPow) + (CenterPoints(0).Y - ReferenceLine.StartY) ^ 2) + RadiiOffset))
-      EndAngle = Acos(tOrthoEndX / (Sqrt((tOrthoEndPow + (CenterPoints(CenterPoints.Count - 1).Y - ReferenceLine.StartY) ^ 2)) + RadiiOffset))
+      EndAngle = Acos(tOrthoEndX / (Sqrt((tOrthoEndPow + (CenterPoints(CenterPoints.Count - 1).Y - ReferenceLine.StartY) ^ 2)) + If(Frequency Mod 2 = 0, -RadiiOffset, RadiiOffset)))
 
       ' The last centre's side depends on whether Frequency is odd or even. The end angle is
       ' therefore mirrored through 2π or left as it is, and InvertCurve reverses that choice.
