@@ -47,6 +47,7 @@ Public Class GarageDoorPanelParametric
 #Region " Methods "
   Public Overloads Sub CopyFromExisting(ByVal SourceObject As GarageDoorPanelParametric)
     MyBase.CopyFromExisting(SourceObject)
+    Me.FillProportion = SourceObject.FillProportion
   End Sub
 
   Public Function Clone() As GarageDoorPanelParametric
