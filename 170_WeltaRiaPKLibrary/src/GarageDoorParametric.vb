@@ -160,6 +160,8 @@ Public Class GarageDoorParametric
 
   Public Overloads Sub CopyFromExisting(ByVal SourceObject As GarageDoorParametric)
     MyBase.CopyFromExisting(SourceObject)
+    Me.FrameToPanelOffsets = SourceObject.FrameToPanelOffsets
+    Me.SpaceBetweenPanels = SourceObject.SpaceBetweenPanels
 
     ' The copy holds the same panel instances as the source. Their ParentDoor is not changed.
     Me.oPanels.Clear()
