@@ -272,6 +272,9 @@ Public Class IntermediateItemContainerParametric
                 If Me.ConfigurationOrientationComponent.IsPointOnLine(oTParametricForDealing.FaceLocationReferencePoint) Then
                     bolHadLocOnConfigObject = True
 
+                    ptTIntersectionPoint = oTParametricForDealing.FaceLocationReferencePoint
+                    bolHasLoc = True
+
                     'We have a point that falls on the configuration line, and 
                     'hence, that point's current location does not need to change
 
