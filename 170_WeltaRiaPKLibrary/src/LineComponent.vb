@@ -376,6 +376,7 @@ Public Class LineComponent
     ''' <remarks></remarks>
     Public ReadOnly Property XIntercept() As Double
         Get
+            If SlopeValue = 0 Then Return Me.StartPoint.X
             Return (-1 * YIntercept) / SlopeValue
         End Get
     End Property
@@ -903,7 +904,8 @@ Public Class LineComponent
             If Math.Abs(pointVector.AbsoluteDirection - componentVector.AbsoluteDirection) < 0.0015 Then
                 'The Point is on the line
                 Return True
-            ElseIf Math.Abs(pointVector.AbsoluteDirection - Math.PI * 2.0R) < 0.0001 AndAlso componentVector.AbsoluteDirection - 0.0R < 0.0001 Then
+            ElseIf (Math.Abs(pointVector.AbsoluteDirection - Math.PI * 2.0R) < 0.0001 AndAlso componentVector.AbsoluteDirection - 0.0R < 0.0001) OrElse _
+                   (Math.Abs(componentVector.AbsoluteDirection - Math.PI * 2.0R) < 0.0001 AndAlso pointVector.AbsoluteDirection - 0.0R < 0.0001) Then
                 'The Point is on the line since the vector's direction can be 0 and 2 PI due to the fact it is a circle and can be the same
                 '   point with the difference of 2 PI
                 Return True
