@@ -41,13 +41,12 @@ Partial Public Class SharedLibrary
         Public Shared Function Round(ByVal SourceValue As Double, ByVal Tolerance As Double, ByVal RoundingDirection As GeneralMath.RoundDirection, ByVal NegativeValueRoundingOption As NegativeNumberRoundingOptions) As Double
 
             Dim ValueToReturn As Double = SourceValue
-            Dim Modulas As Double = SourceValue / Tolerance
+            Dim Modulas As Double = System.Math.Round(SourceValue / Tolerance, 9)
             Dim Up As Double
             Dim Down As Double
 
-            ' Exact multiples skip rounding. Binary division can still leave a tiny fraction,
-            ' though: 0.3 / 0.1 is 2.9999999999999996, which sends such values through
-            ' rounding.
+            ' Exact multiples skip rounding. The step count drops the binary division's
+            ' noise, so a decimal multiple such as 0.3 at 0.1 gives exactly 3 steps.
             If (Modulas Mod 1) <> 0 Then
 
                 If Modulas < 0 Then
