@@ -684,10 +684,10 @@ Public Class RadiusComponent
         ' the second chord is used instead.
         If (m1 = 0) Then
             d2 = -1.0 / m2
-            yc = d2 * (2 * xc - SourceMidPoint.X - SourceEndPoint.X) / (SourceMidPoint.Y + SourceEndPoint.Y)
+            yc = d2 * (2 * xc - SourceMidPoint.X - SourceEndPoint.X) / 2 + (SourceMidPoint.Y + SourceEndPoint.Y) / 2
         Else
             d1 = -1.0 / m1
-            yc = d1 * (2 * xc - SourceStartPoint.X - SourceMidPoint.X) / (SourceStartPoint.Y + SourceMidPoint.Y)
+            yc = d1 * (2 * xc - SourceStartPoint.X - SourceMidPoint.X) / 2 + (SourceStartPoint.Y + SourceMidPoint.Y) / 2
         End If
         TempVect.GenerateFromStartPointEndPoint(SourceStartPoint, New PointD(xc, yc))
         Me.CalculateFromStartPointEndPointRadius(SourceStartPoint, SourceEndPoint, TempVect.Magnitude)
