@@ -66,9 +66,14 @@ Public Class RatingRuleRequirement
     ''' </summary>
     Public Function LoadDataRow(ByVal oRatingRuleRecord As System.Data.DataRow) As Boolean
         If oRatingRuleRecord Is Nothing = False Then
-            ' The ID is parsed as Single and then rounded by CInt. A non-numeric value throws
+            ' The ID is parsed as Double and then rounded by CInt. A non-numeric value throws
             ' InvalidCastException.
-            _iRatingRequirementGroupID = CInt(Me.ConvertToNumber(oRatingRuleRecord, "RatingRequirementGroupID"))
+            Dim sGroupID As String = Me.ConvertToString(oRatingRuleRecord, "RatingRequirementGroupID")
+            If Len(sGroupID) > 0 Then
+                _iRatingRequirementGroupID = CInt(CType(sGroupID, Double))
+            Else
+                _iRatingRequirementGroupID = 0
+            End If
             _sQuestionGroup = Me.ConvertToString(oRatingRuleRecord, "QuestionGroupBackendName")
             _sQuestion = Me.ConvertToString(oRatingRuleRecord, "QuestionBackendName")
             _sAnswer = Me.ConvertToString(oRatingRuleRecord, "AnswerBackendName")
