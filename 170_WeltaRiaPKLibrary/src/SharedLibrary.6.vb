@@ -131,10 +131,19 @@ Partial Public Class SharedLibrary
                         ' Since this segment is in the clockwise direction the outside is to the left.
                         TempComp(i).Orientation = Orientation.Left
                     Catch ex As Exception
-                        ReDim Preserve TempComp(i - 1)
+                        ' Neither a line nor an arc: Seg stays Nothing and the entry is dropped below.
                     End Try
                 End Try
             Next i
+
+            Dim cKept As Integer = 0
+            For i = 0 To UBound(TempComp)
+                If Not TempComp(i).Seg Is Nothing Then
+                    TempComp(cKept) = TempComp(i)
+                    cKept += 1
+                End If
+            Next i
+            ReDim Preserve TempComp(cKept - 1)
 
             Dim TPrime(1) As LineSegment
             Dim TAngle(1) As Double
