@@ -373,14 +373,14 @@ Partial Public Class SharedLibrary
             EndAngle = StartAngle + ArcAngle
 
             ' A negative start is shifted up by 2*PI so both ends are non-negative. This is why
-            ' the axis checks below also test the angles past 2*PI (5*PI/2 and 7*PI/2).
+            ' the axis checks below also test the angles past 2*PI (5*PI/2, 3*PI and 7*PI/2).
             If StartAngle < 0 Then
                 StartAngle += PI * 2
                 EndAngle += PI * 2
             End If
 
             'check for min x value -- left to right -- smallest
-            If (StartAngle <= PI And EndAngle >= PI) Or (StartAngle <= PI * 2 And EndAngle >= PI * 2) Then
+            If (StartAngle <= PI And EndAngle >= PI) Or (StartAngle <= PI * 3 And EndAngle >= PI * 3) Then
                 MinX = CenterX - Radius
             Else
                 iAngleLs = Abs(PI - StartAngle)
