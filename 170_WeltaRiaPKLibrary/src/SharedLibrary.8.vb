@@ -392,8 +392,8 @@ Partial Public Class SharedLibrary : Inherits VSAPKLibrary
                                     Else
                                         ConType = CSettings.PolyTrapSSide
                                     End If
-                                    If oCompSeg1.Seg.SegmentType = SegmentTypes.ptEllipticalArcSegment Or _
-                                            oCompSeg2.Seg.SegmentType = SegmentTypes.ptEllipticalArcSegment And _
+                                    If (oCompSeg1.Seg.SegmentType = SegmentTypes.ptEllipticalArcSegment Or _
+                                            oCompSeg2.Seg.SegmentType = SegmentTypes.ptEllipticalArcSegment) And _
                                             InnerJoineryAngle + 0.03125 > PI And _
                                             InnerJoineryAngle - 0.03125 < PI Then
                                         ConType = ConstructionType.HeadHead
@@ -943,7 +943,7 @@ Partial Public Class SharedLibrary : Inherits VSAPKLibrary
                             Case ConstructionType.HeadHead
                                 ' An angle of exactly PI means the line and the arc continue
                                 ' straight on. The two points then lie one thickness apart on the
-                                ' X axis. For a Left or Right line that distance equals the
+                                ' X axis. For a Left, Right or Top line that distance equals the
                                 ' thickness used below, so the cut angle is Acos(1) = 0, a square
                                 ' cut. Example: LeftSideT 1.5 gives points (0, 0) and (1.5, 0),
                                 ' which are 1.5 apart.
@@ -955,7 +955,7 @@ Partial Public Class SharedLibrary : Inherits VSAPKLibrary
                                     ElseIf oLineCompSeg.Orientation = Orientation.Right Then
                                         pntArcConn.X = CSettings.RightSideT
                                     Else
-                                        pntArcConn.X = CSettings.HeadT
+                                        pntArcConn.X = CSettings.SideT
                                     End If
                                     pntArcConn.Y = 0
                                 Else
@@ -1026,13 +1026,15 @@ Partial Public Class SharedLibrary : Inherits VSAPKLibrary
                     ' An orientation not listed here, for example Other, leaves InnerJoineryAngle
                     ' at the joinery angle found in the first step.
                     Select Case oLineCompSeg.Orientation
-                        Case Orientation.Top, Orientation.Head, Orientation.Ext
+                        Case Orientation.Head, Orientation.Ext
                             ' The cut angle is the angle whose cosine is thickness over distance,
                             ' so the distance has to be at least the thickness. Example: HeadT 2.5
                             ' with a distance of 5 gives Acos(0.5) = 1.0472 rad, which is 60
                             ' degrees. A thickness equal to the distance gives 0. A larger
                             ' thickness gives a ratio above 1, and Math.Acos returns NaN for that.
                             InnerJoineryAngle = Acos(CSettings.HeadT / sngJambLength)
+                        Case Orientation.Top
+                            InnerJoineryAngle = Acos(CSettings.SideT / sngJambLength)
                         Case Orientation.Left
                             InnerJoineryAngle = Acos(CSettings.LeftSideT / sngJambLength)
                         Case Orientation.Right
