@@ -359,7 +359,7 @@ Partial Public Class SharedLibrary
                             retval = oAllGlass(2)
                     End Select
                 End If
-            Case 15, 17, 24, 31, 36, 41, 60, 65, 71 '2x1, 2x5mull, 2x5stack, 2x6h, 2x12hmull, 2x12hstack, 3x5mull, 3x5stack
+            Case 15, 17, 23, 24, 31, 36, 41, 60, 64, 65, 71 '2x1, 2x5mull, 2x5stack, 2x6h, 2x12hmull, 2x12hstack, 3x5mull, 3x5stack
                 If oAllGlass.Length = 2 Then
                     Select Case TargetLocation
                         Case GlassLocations.Left
