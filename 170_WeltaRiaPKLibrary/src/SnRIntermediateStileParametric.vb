@@ -91,7 +91,7 @@ Public Class SnRIntermediateStileParametric
         ' An intermediate stile always reports a vertical rectangle. Any rectangle form from
         ' the base becomes StandardVerticalRect, and every other shape becomes NotSpecified.
         Select Case retExtendedShape
-            Case ExtendedShapes.Rectangle, ExtendedShapes.StandardRect, ExtendedShapes.StandardHorizontalRect
+            Case ExtendedShapes.Rectangle, ExtendedShapes.StandardRect, ExtendedShapes.StandardHorizontalRect, ExtendedShapes.StandardVerticalRect
                 retExtendedShape = ExtendedShapes.StandardVerticalRect
             Case Else
                 retExtendedShape = ExtendedShapes.NotSpecified
