@@ -143,11 +143,12 @@ Public Class SpecialConfigurationParametric
     Public Overrides Function DrawComponentBreakout(ByRef XLocation As Double, ByRef YLocation As Double, ByVal DrawReporting As Boolean, ByVal ReportingSettings As StandardDimensionReportingLocations) As System.Collections.ArrayList
         Dim oDrawLayers As New System.Collections.ArrayList
         ' Drawing happens on a copy so that Translate does not move this parametric. The copy
-        ' still shares ChildParametrics with it.
+        ' gets its own empty ChildParametrics so that only its own layers are drawn from it.
         Dim oSP As New SpecialConfigurationParametric
 
         ''Create the special parametric but don't draw it.
         oSP.CopyFromExisting(Me)
+        oSP.ChildParametrics = New List(Of AAdvacnedDrawingParametric)
         oSP.Translate(New PointD(oSP.StartX, oSP.StartY), New PointD(XLocation, YLocation))
 
         ''I need to increment the X location by my width before I draw my children
