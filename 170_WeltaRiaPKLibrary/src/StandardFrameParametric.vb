@@ -56,10 +56,13 @@ Public Class StandardFrameParametric
             End If
         End Get
         Set(ByVal value As GeneralShapeParametric)
-            ' The stored inside component is replaced only when one already exists. The value is
-            ' copied onto the frame itself in either case.
-            If Not IsNothing(oInsideFrameComponent) Then oInsideFrameComponent = value
-            CopyFromExisting(value)
+            ' The stored inside component is replaced when one already exists. Otherwise the value is
+            ' copied onto the frame itself.
+            If Not IsNothing(oInsideFrameComponent) Then
+                oInsideFrameComponent = value
+            Else
+                CopyFromExisting(value)
+            End If
         End Set
     End Property
 
