@@ -34,11 +34,13 @@ Public Class StandardGlassParametric
             Return oDLOComponent
         End Get
         Set(ByVal value As GeneralShapeParametric)
-            ' The value must not be Nothing because it is dereferenced right after being
-            ' stored. Setting this also forces the component to a closed, solid-filled shape.
+            ' The value may be Nothing, which clears the component. Setting a component also
+            ' forces it to a closed, solid-filled shape.
             oDLOComponent = value
-            oDLOComponent.CloseShape = True
-            oDLOComponent.FillStyle = Primes.PrimeFill.Solid
+            If Not IsNothing(oDLOComponent) Then
+                oDLOComponent.CloseShape = True
+                oDLOComponent.FillStyle = Primes.PrimeFill.Solid
+            End If
             MyBase.OnPropertyChanged("DaylightOpeningComponent")
         End Set
     End Property
@@ -84,7 +86,7 @@ Public Class StandardGlassParametric
     End Property
 
     ''' <summary>
-    ''' The setter replaces the daylight opening only if one already exists. In every case,
+    ''' The setter replaces the daylight opening only if one already exists. Otherwise,
     ''' value's properties are copied onto this glass.
     ''' </summary>
     Public Overrides Property InsideComponent() As GeneralShapeParametric
@@ -98,9 +100,9 @@ Public Class StandardGlassParametric
         Set(ByVal value As GeneralShapeParametric)
             If Not IsNothing(oDLOComponent) Then
                 oDLOComponent = value
+            Else
+                MyBase.CopyFromExisting(value)
             End If
-
-            MyBase.CopyFromExisting(value)
         End Set
     End Property
 
@@ -168,7 +170,7 @@ Public Class StandardGlassParametric
         MyBase.CopyFromExisting(DirectCast(SourceObject, AAdvacnedDrawingParametric))
 
         ' The copy shares the source's daylight opening object rather than a clone of it. A
-        ' source without one throws inside the setter.
+        ' source without one leaves this glass without one.
         Me.DaylightOpeningComponent = SourceObject.DaylightOpeningComponent
     End Sub
 
