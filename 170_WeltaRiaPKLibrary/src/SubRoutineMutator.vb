@@ -12,6 +12,7 @@ Public Class SubRoutineMutator
         SetType(MutatorRuleTypes.SubRoutineMutator)
     End Sub
     Public Sub New(ByVal NewAssignedFunction As IFunctionDefinition)
+        Me.New()
         Me.AssignedFunction = NewAssignedFunction
     End Sub
 
