@@ -610,7 +610,7 @@ Partial Public Class Library
 			Return False
 		End Function
 
-		Public Shared Function QuestionExists(ByVal QuestionGroup As QuestionGroup, ByVal QuestionName As String, ByVal oQuestion As Question) As Boolean
+		Public Shared Function QuestionExists(ByVal QuestionGroup As QuestionGroup, ByVal QuestionName As String, ByRef oQuestion As Question) As Boolean
 			If QuestionExists(QuestionGroup, QuestionName) Then
 				oQuestion = QuestionGroup.Questions(QuestionName)
 				Return True
@@ -669,7 +669,7 @@ Partial Public Class Library
 			Return False
 		End Function
 
-		Public Shared Function AnswerExists(ByVal QuestionGroup As QuestionGroup, ByVal QuestionName As String, ByVal AnswerName As String, ByVal oAnswer As Answer) As Boolean
+		Public Shared Function AnswerExists(ByVal QuestionGroup As QuestionGroup, ByVal QuestionName As String, ByVal AnswerName As String, ByRef oAnswer As Answer) As Boolean
 			If AnswerExists(QuestionGroup, QuestionName, AnswerName) Then
 				oAnswer = QuestionGroup.Questions(QuestionName).Answers(AnswerName)
 				Return True
@@ -677,7 +677,7 @@ Partial Public Class Library
 			Return False
 		End Function
 
-		Public Shared Function AnswerExists(ByVal Question As Question, ByVal AnswerName As String, ByVal oAnswer As Answer) As Boolean
+		Public Shared Function AnswerExists(ByVal Question As Question, ByVal AnswerName As String, ByRef oAnswer As Answer) As Boolean
 			If AnswerExists(Question, AnswerName) Then
 				oAnswer = Question.Answers(AnswerName)
 				Return True
@@ -685,7 +685,7 @@ Partial Public Class Library
 			Return False
 		End Function
 
-		Public Shared Function AnswerExists(ByVal window As AWindow, ByVal DimensionName As String, ByVal AnswerName As String, ByVal oAnswer As Answer) As Boolean
+		Public Shared Function AnswerExists(ByVal window As AWindow, ByVal DimensionName As String, ByVal AnswerName As String, ByRef oAnswer As Answer) As Boolean
 			If AnswerExists(window, DimensionName, AnswerName) Then
 				oAnswer = window.Dimensions(DimensionName).Answers(AnswerName)
 				Return True
@@ -693,7 +693,7 @@ Partial Public Class Library
 			Return False
 		End Function
 
-		Public Shared Function AnswerExists(ByVal Dimension As Dimension, ByVal AnswerName As String, ByVal oAnswer As Answer) As Boolean
+		Public Shared Function AnswerExists(ByVal Dimension As Dimension, ByVal AnswerName As String, ByRef oAnswer As Answer) As Boolean
 			If AnswerExists(Dimension, AnswerName) Then
 				oAnswer = Dimension.Answers(AnswerName)
 				Return True
