@@ -890,7 +890,7 @@ Partial Public Class Library
                     Radius = 36
                 Case Is < 43.3125
                     Radius = 42
-                Case Is < 41.3125
+                Case Is < 45.3125
                     Radius = 48
                 Case Is < 65
                     Radius = 60
