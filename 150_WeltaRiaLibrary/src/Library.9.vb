@@ -596,7 +596,9 @@ Partial Public Class Library
 
                     ' Set the run such that the ratio will match the present offset ratio
                     windowset.Dimensions("Roof Pitch Run").Value = 12
-                    windowset.Dimensions("Roof Pitch Rise").Value = windowset.Dimensions("Roof Pitch Run").Value * windowset.Dimensions("Overall Frame Pitch Offset").Value / windowset.Width
+                    If windowset.Width > 0 Then
+                        windowset.Dimensions("Roof Pitch Rise").Value = windowset.Dimensions("Roof Pitch Run").Value * windowset.Dimensions("Overall Frame Pitch Offset").Value / windowset.Width
+                    End If
 
                 Else
                     windowset.Dimensions("Roof Pitch Rise").Visible = False
@@ -639,7 +641,7 @@ Partial Public Class Library
                         windowset.Dimensions("Overall Frame Pitch Offset").Value = roofHeight
                     End If
 
-                Case "Frame Height"
+                Case "Overall Frame Height"
                     ' Try to modify the slope if the new height is too short or long.
 
                     If NewDimension.Value < windowset.Dimensions("Overall Frame Pitch Offset").Value Then
