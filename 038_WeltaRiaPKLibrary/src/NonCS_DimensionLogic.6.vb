@@ -78,7 +78,7 @@ Partial Public Class NonCS_DimensionLogic
                     Case Else
                         Return 47.75
                 End Select
-            Case Is < 41.3125
+            Case Is < 45.3125
                 Select Case windowset.Height
                     Case Is < 84
                         Return 19.875
