@@ -25,7 +25,9 @@ Partial Public Class NonCS_DimensionLogic
                     windowset.Dimensions("Overall Frame Pitch Offset").Locked = True
                     PermissibleRun = True
                     windowset.Dimensions("Roof Pitch Run").SetValueAndAnsweredBy(12, AnsweredBy.System)
-                    windowset.Dimensions("Roof Pitch Rise").SetValueAndAnsweredBy(windowset.Dimensions("Roof Pitch Run").Value * windowset.Dimensions("Overall Frame Pitch Offset").Value / windowset.Width, AnsweredBy.System)
+                    If windowset.Width > 0 Then
+                        windowset.Dimensions("Roof Pitch Rise").SetValueAndAnsweredBy(windowset.Dimensions("Roof Pitch Run").Value * windowset.Dimensions("Overall Frame Pitch Offset").Value / windowset.Width, AnsweredBy.System)
+                    End If
                 Else
                     windowset.Dimensions("Overall Frame Pitch Offset").Locked = False
                     PermissibleRun = False
@@ -51,7 +53,7 @@ Partial Public Class NonCS_DimensionLogic
                     Else
                         windowset.Dimensions("Overall Frame Pitch Offset").SetValueAndAnsweredBy(RiseAdjust, AnsweredBy.System)
                     End If
-                Case "Frame Height"
+                Case "Overall Frame Height"
                     ' With a pitch, a height below the offset is replaced by windowset.Height.
                     If NewDimension.Value < windowset.Dimensions("Overall Frame Pitch Offset").Value Then
                         NewDimension.SetValueAndAnsweredBy(windowset.Height, AnsweredBy.System)
@@ -79,13 +81,13 @@ Partial Public Class NonCS_DimensionLogic
         End If
         Select Case NewDimension.BackendName
             Case "Overall Frame Width"
-            Case "Frame Height"
+            Case "Overall Frame Height"
                 ' Without a pitch, a height at or below the offset is rejected. The pitched branch
                 ' rejects only heights strictly below it.
                 If (NewDimension.Value <= windowset.Dimensions("Overall Frame Pitch Offset").Value) Then
                     NewDimension.SetValueAndAnsweredBy(windowset.Height, AnsweredBy.System)
                 End If
-            Case "Frame Pitch Offset"
+            Case "Overall Frame Pitch Offset"
                 ' An offset at or above the frame height is replaced by the current overall
                 ' offset.
                 If NewDimension.Value >= windowset.Height Then
@@ -106,7 +108,9 @@ Partial Public Class NonCS_DimensionLogic
                     windowset.Dimensions("Overall Frame Pitch Offset").Locked = True
                     PermissibleRun = True
                     windowset.Dimensions("Roof Pitch Run").SetValueAndAnsweredBy(12, AnsweredBy.System)
-                    windowset.Dimensions("Roof Pitch Rise").SetValueAndAnsweredBy(windowset.Dimensions("Roof Pitch Run").Value * windowset.Dimensions("Overall Frame Pitch Offset").Value / windowset.Width, AnsweredBy.System)
+                    If windowset.Width > 0 Then
+                        windowset.Dimensions("Roof Pitch Rise").SetValueAndAnsweredBy(windowset.Dimensions("Roof Pitch Run").Value * windowset.Dimensions("Overall Frame Pitch Offset").Value / windowset.Width, AnsweredBy.System)
+                    End If
                 Else
                     windowset.Dimensions("Overall Frame Pitch Offset").Locked = False
                     PermissibleRun = False
@@ -129,7 +133,7 @@ Partial Public Class NonCS_DimensionLogic
                     Else
                         windowset.Dimensions("Overall Frame Pitch Offset").SetValueAndAnsweredBy(RiseAdjust, AnsweredBy.System)
                     End If
-                Case "Frame Height"
+                Case "Overall Frame Height"
                     If NewDimension.Value < windowset.Dimensions("Overall Frame Pitch Offset").Value Then
                         NewDimension.SetValueAndAnsweredBy(windowset.Height, AnsweredBy.System)
                     End If
@@ -152,11 +156,11 @@ Partial Public Class NonCS_DimensionLogic
 
         Select Case NewDimension.BackendName
             Case "Overall Frame Width"
-            Case "Frame Height"
+            Case "Overall Frame Height"
                 If (NewDimension.Value <= windowset.Dimensions("Overall Frame Pitch Offset").Value) Then
                     NewDimension.SetValueAndAnsweredBy(windowset.Height, AnsweredBy.System)
                 End If
-            Case "Frame Pitch Offset"
+            Case "Overall Frame Pitch Offset"
                 If NewDimension.Value >= windowset.Height Then
                     NewDimension.SetValueAndAnsweredBy(windowset.Dimensions("Overall Frame Pitch Offset").Value, AnsweredBy.System)
                 End If
