@@ -107,8 +107,8 @@ Partial Public Class GeneratedScript_Pricing
             PM_OVERRIDE = winPMC.ContainingUnit.Width
             PM_RAWCALC = DataAccess.LookupPricingDim("Transom Half Moon Glass Bronze Or Grey", "0", PM_OVERRIDE, 0, CType(0, PricingReturnCodes), m_iPriceBookID)
             PM_OVERRIDE = PM_RAWCALC
-            winPMC.SetPriceModValue("Bronze Glass", PM_OVERRIDE)
-            Me.AddPricingHistory("Bronze Glass", PM_OVERRIDE, iUnit, -1, CType(-1, SubUnitTypes), -1, "=", 62612, PM_RAWCALC, False)
+            winPMC.SetPriceModValue("Grey Glass", PM_OVERRIDE)
+            Me.AddPricingHistory("Grey Glass", PM_OVERRIDE, iUnit, -1, CType(-1, SubUnitTypes), -1, "=", 62612, PM_RAWCALC, False)
             pri_ciExpr_58311_58_total = pri_ciExpr_58311_58_total + PM_OVERRIDE '!!SR:Bronze_Glass_Price
         End If
     End Sub
@@ -196,8 +196,8 @@ Partial Public Class GeneratedScript_Pricing
             PM_OVERRIDE = winPMC.ContainingUnit.Width
             PM_RAWCALC = DataAccess.LookupPricingDim("Transom Half Moon Glass Bronze Or Grey", "0", PM_OVERRIDE, 0, CType(0, PricingReturnCodes), m_iPriceBookID)
             PM_OVERRIDE = PM_RAWCALC
-            winPMC.SetPriceModValue("Grey Glass", PM_OVERRIDE)
-            Me.AddPricingHistory("Grey Glass", PM_OVERRIDE, iUnit, -1, CType(-1, SubUnitTypes), -1, "=", 62611, PM_RAWCALC, False)
+            winPMC.SetPriceModValue("Bronze Glass", PM_OVERRIDE)
+            Me.AddPricingHistory("Bronze Glass", PM_OVERRIDE, iUnit, -1, CType(-1, SubUnitTypes), -1, "=", 62611, PM_RAWCALC, False)
             pri_ciExpr_58311_58_total = pri_ciExpr_58311_58_total + PM_OVERRIDE '!!SR:Bronze_Glass_Price
         End If
     End Sub
