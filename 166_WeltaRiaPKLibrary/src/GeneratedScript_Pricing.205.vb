@@ -53,13 +53,13 @@ Inherits WeltaRia.PKLibrary.NonCS_Pricing
 
 
  	' Exterior moulding with a painted finish. An "Unanswered" slab colour is excluded like the
- 	' white colours, so it gets no painted price from this branch. The last alternative does not
- 	' test the installation option at all.
+ 	' white colours, so it gets no painted price from this branch. The last alternative excludes
+ 	' only an "Interior Only" installation.
  	If ((winProps.QV33_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern") AndAlso (winProps.QV136_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer = "Both Sides") AndAlso (winProps.QV69_ColorFinish_ExteriorPaintColorAnswer = "Exterior painted different colors") AndAlso (winProps.QV78_ColorFinish_ExteriorSlabStandardColorAnswer <> "Unanswered") AndAlso (winProps.QV78_ColorFinish_ExteriorSlabStandardColorAnswer <> "Primed") AndAlso (winProps.QV78_ColorFinish_ExteriorSlabStandardColorAnswer <> "White #141")) _
   OrElse ((winProps.QV33_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern") AndAlso (winProps.QV136_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer = "Both Sides") AndAlso (winProps.QV69_ColorFinish_ExteriorPaintColorAnswer = "Exterior painted all same color")) _
   OrElse ((winProps.QV33_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern") AndAlso (winProps.QV136_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer = "Exterior Only") AndAlso (winProps.QV69_ColorFinish_ExteriorPaintColorAnswer = "Exterior painted different colors") AndAlso (winProps.QV78_ColorFinish_ExteriorSlabStandardColorAnswer <> "White #141") AndAlso (winProps.QV78_ColorFinish_ExteriorSlabStandardColorAnswer <> "Unanswered") AndAlso (winProps.QV78_ColorFinish_ExteriorSlabStandardColorAnswer <> "Primed")) _
   OrElse ((winProps.QV33_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern") AndAlso (winProps.QV136_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer = "Exterior Only") AndAlso (winProps.QV69_ColorFinish_ExteriorPaintColorAnswer = "Exterior painted all same color")) _
-  OrElse ((winProps.QV33_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern") AndAlso (winProps.QV66_ColorFinish_PaintAnswer = "Yes (Exterior and Interior Same)")) Then
+  OrElse ((winProps.QV33_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern") AndAlso (winProps.QV136_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer <> "Interior Only") AndAlso (winProps.QV66_ColorFinish_PaintAnswer = "Yes (Exterior and Interior Same)")) Then
             sAttribute = winProps.QV137_SidelitePanel_SideliteExecutivePanelAnswer
             sAttribute2 = String.Empty
             sTable = "Dynastie Painted Sidelites"
@@ -99,13 +99,13 @@ Inherits WeltaRia.PKLibrary.NonCS_Pricing
 
  	' Interior moulding with a painted finish. "Unanswered" is excluded here as in the exterior
  	' painted block. The last alternative matches the same "Yes (Exterior and Interior Same)"
- 	' answer as the exterior painted block, so for that answer both blocks fire. Example: painted
+ 	' answer as the exterior painted block, so for Both Sides both blocks fire. Example: painted
  	' price 40 is set to 40, then 40 is added, giving 80.
  	If ((winProps.QV33_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern") AndAlso (winProps.QV136_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer = "Both Sides") AndAlso (winProps.QV71_ColorFinish_InteriorPaintColorAnswer = "Interior painted different colors") AndAlso (winProps.QV76_ColorFinish_InteriorSlabColorAnswer <> "Unanswered") AndAlso (winProps.QV76_ColorFinish_InteriorSlabColorAnswer <> "Primed") AndAlso (winProps.QV76_ColorFinish_InteriorSlabColorAnswer <> "White #141")) _
   OrElse ((winProps.QV33_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern") AndAlso (winProps.QV136_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer = "Both Sides") AndAlso (winProps.QV71_ColorFinish_InteriorPaintColorAnswer = "Interior painted all same color")) _
   OrElse ((winProps.QV33_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern") AndAlso (winProps.QV136_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer = "Interior Only") AndAlso (winProps.QV71_ColorFinish_InteriorPaintColorAnswer = "Interior painted different colors") AndAlso (winProps.QV76_ColorFinish_InteriorSlabColorAnswer <> "White #141") AndAlso (winProps.QV76_ColorFinish_InteriorSlabColorAnswer <> "Primed") AndAlso (winProps.QV76_ColorFinish_InteriorSlabColorAnswer <> "Unanswered")) _
   OrElse ((winProps.QV33_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern") AndAlso (winProps.QV136_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer = "Interior Only") AndAlso (winProps.QV71_ColorFinish_InteriorPaintColorAnswer = "Interior painted all same color")) _
-  OrElse ((winProps.QV33_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern") AndAlso (winProps.QV66_ColorFinish_PaintAnswer = "Yes (Exterior and Interior Same)")) Then
+  OrElse ((winProps.QV33_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern") AndAlso (winProps.QV136_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer <> "Exterior Only") AndAlso (winProps.QV66_ColorFinish_PaintAnswer = "Yes (Exterior and Interior Same)")) Then
             sAttribute = winProps.QV137_SidelitePanel_SideliteExecutivePanelAnswer
             sAttribute2 = String.Empty
             sTable = "Dynastie Painted Sidelites"
