@@ -425,7 +425,7 @@ Partial Public Class GeneratedScript_Pricing
                     wininfo.QV35_DoorPanel_SteelSlabStyleAnswer = "Dynastie Moulding Pattern" AndAlso wininfo.QV43_DoorPanel_DynastieMouldingInstallationAnswer = "Both Sides" AndAlso wininfo.QV44_ColorFinish_ExteriorPaintColorAnswer = "Exterior painted all same color" OrElse _
                      wininfo.QV35_DoorPanel_SteelSlabStyleAnswer = "Dynastie Moulding Pattern" AndAlso wininfo.QV43_DoorPanel_DynastieMouldingInstallationAnswer = "Exterior Only" AndAlso wininfo.QV44_ColorFinish_ExteriorPaintColorAnswer = "Exterior painted different colors" AndAlso Not wininfo.QV45_ColorFinish_ExteriorSlabStandardColorAnswer = "White #141" AndAlso Not wininfo.QV45_ColorFinish_ExteriorSlabStandardColorAnswer = "Unanswered" AndAlso Not wininfo.QV45_ColorFinish_ExteriorSlabStandardColorAnswer = "Primed" OrElse _
                      wininfo.QV35_DoorPanel_SteelSlabStyleAnswer = "Dynastie Moulding Pattern" AndAlso wininfo.QV43_DoorPanel_DynastieMouldingInstallationAnswer = "Exterior Only" AndAlso wininfo.QV44_ColorFinish_ExteriorPaintColorAnswer = "Exterior painted all same color" OrElse _
-                      wininfo.QV35_DoorPanel_SteelSlabStyleAnswer = "Dynastie Moulding Pattern" AndAlso wininfo.QV42_ColorFinish_PaintAnswer = "Yes (Exterior and Interior Same)" Then
+                      wininfo.QV35_DoorPanel_SteelSlabStyleAnswer = "Dynastie Moulding Pattern" AndAlso wininfo.QV43_DoorPanel_DynastieMouldingInstallationAnswer <> "Interior Only" AndAlso wininfo.QV42_ColorFinish_PaintAnswer = "Yes (Exterior and Interior Same)" Then
                 sLookupValue = wininfo.QV36_DoorPanel_ExecutivePanelAnswer
                 sLookupValue2 = String.Empty
                 sLookupField = "Dynastie Painted"
@@ -468,7 +468,7 @@ Partial Public Class GeneratedScript_Pricing
                     wininfo.QV35_DoorPanel_SteelSlabStyleAnswer = "Dynastie Moulding Pattern" AndAlso wininfo.QV43_DoorPanel_DynastieMouldingInstallationAnswer = "Both Sides" AndAlso wininfo.QV46_ColorFinish_InteriorPaintColorAnswer = "Interior painted all same color" OrElse _
                     wininfo.QV35_DoorPanel_SteelSlabStyleAnswer = "Dynastie Moulding Pattern" AndAlso wininfo.QV43_DoorPanel_DynastieMouldingInstallationAnswer = "Interior Only" AndAlso wininfo.QV46_ColorFinish_InteriorPaintColorAnswer = "Interior painted different colors" AndAlso Not wininfo.QV47_ColorFinish_InteriorSlabColorAnswer = "White #141" AndAlso Not wininfo.QV47_ColorFinish_InteriorSlabColorAnswer = "Primed" AndAlso Not wininfo.QV47_ColorFinish_InteriorSlabColorAnswer = "Unanswered" OrElse _
                     wininfo.QV35_DoorPanel_SteelSlabStyleAnswer = "Dynastie Moulding Pattern" AndAlso wininfo.QV43_DoorPanel_DynastieMouldingInstallationAnswer = "Interior Only" AndAlso wininfo.QV46_ColorFinish_InteriorPaintColorAnswer = "Interior painted all same color" OrElse _
-                     wininfo.QV35_DoorPanel_SteelSlabStyleAnswer = "Dynastie Moulding Pattern" AndAlso wininfo.QV42_ColorFinish_PaintAnswer = "Yes (Exterior and Interior Same)" Then
+                     wininfo.QV35_DoorPanel_SteelSlabStyleAnswer = "Dynastie Moulding Pattern" AndAlso wininfo.QV43_DoorPanel_DynastieMouldingInstallationAnswer <> "Exterior Only" AndAlso wininfo.QV42_ColorFinish_PaintAnswer = "Yes (Exterior and Interior Same)" Then
                 sLookupValue = wininfo.QV36_DoorPanel_ExecutivePanelAnswer
                 sLookupValue2 = String.Empty
                 sLookupField = "Dynastie Painted"
@@ -559,6 +559,7 @@ Partial Public Class GeneratedScript_Pricing
                 wininfo.QV38_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern" AndAlso wininfo.QV48_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer = "Exterior Only" AndAlso _
                 wininfo.QV44_ColorFinish_ExteriorPaintColorAnswer = "Exterior painted all same color" OrElse _
                 wininfo.QV38_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern" AndAlso _
+                wininfo.QV48_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer <> "Interior Only" AndAlso _
                 wininfo.QV42_ColorFinish_PaintAnswer = "Yes (Exterior and Interior Same)" Then
                 ' The sidelite lookups key on the sidelite executive panel answer.
                 sLookupValue = wininfo.QV39_SidelitePanel_SideliteExecutivePanelAnswer
