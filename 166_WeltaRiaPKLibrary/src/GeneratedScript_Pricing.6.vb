@@ -112,7 +112,7 @@ Partial Public Class GeneratedScript_Pricing
                 bConditionMet = (woInfo.QV38_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern" AndAlso woInfo.QV48_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer = "Interior Only" AndAlso woInfo.QV46_ColorFinish_InteriorPaintColorAnswer = "Interior painted all same color")
             End If
             If Not (bConditionMet) Then
-                bConditionMet = (woInfo.QV38_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern" AndAlso woInfo.QV42_ColorFinish_PaintAnswer = "Yes (Exterior and Interior Same)")
+                bConditionMet = (woInfo.QV38_SidelitePanel_SteelSideliteStyleAnswer = "Dynastie Moulding Pattern" AndAlso woInfo.QV48_SidelitePanel_SideliteDynastieMouldingInstallationOptionAnswer <> "Exterior Only" AndAlso woInfo.QV42_ColorFinish_PaintAnswer = "Yes (Exterior and Interior Same)")
             End If
             If (bConditionMet) Then
 
