@@ -20,13 +20,12 @@ Inherits NonCS_Pricing
         Dim fltWindowGroupWidth_In As Single
 
         'Transom Arch 4 9-16
-        If winProps.iShape = WindowTypes.R_71059 AndAlso winProps.QV3_Frame_BaseJambDepthAnswer = "4 9/16""" Then
+        If winProps.iShape = WindowTypes.R_71059 AndAlso winProps.QV4_Frame_JambWidthAnswer = "4 5/8"" (Standard Jamb Width - No Extension)" AndAlso Me.IsVisible(winProps.Q4_Frame_JambWidth) OrElse winProps.iShape = WindowTypes.R_71059 AndAlso winProps.QV3_Frame_BaseJambDepthAnswer = "4 9/16""" AndAlso Me.IsVisible(winProps.Q3_Frame_BaseJambDepth) Then
 
             'J: Set Base Price from Pricing table 
             fltWindowGroupWidth_In = winPMC.ContainingUnit.Width
 
-            ' Only the base depth answer is tested for this shape, without IsVisible. The doubled
-            ' quote in "4 9/16""" is one inch mark, and the answer has to equal that text exactly.
+            ' The doubled quote in "4 9/16""" is one inch mark, and the answer has to equal that text exactly.
             ' The price is looked up by the width of the whole containing unit, not of this window
             ' alone.
             fltBasePrice = Me.DataAccess.LookupPricingDim("Transom Arch 4 9-16", "0", fltWindowGroupWidth_In, 0, prrc, Me.m_iPriceBookID)
@@ -168,12 +167,10 @@ Inherits NonCS_Pricing
         End If
 
         'Transom Ellipse 4 9-16
-        If winProps.iShape = WindowTypes.R_71061 AndAlso winProps.QV4_Frame_JambWidthAnswer = "4 5/8"" (Standard Jamb Width - No Extension)" OrElse winProps.iShape = WindowTypes.R_71061 AndAlso winProps.QV3_Frame_BaseJambDepthAnswer = "4 9/16""" AndAlso Me.IsVisible(winProps.Q3_Frame_BaseJambDepth) Then
+        If winProps.iShape = WindowTypes.R_71061 AndAlso winProps.QV4_Frame_JambWidthAnswer = "4 5/8"" (Standard Jamb Width - No Extension)" AndAlso Me.IsVisible(winProps.Q4_Frame_JambWidth) OrElse winProps.iShape = WindowTypes.R_71061 AndAlso winProps.QV3_Frame_BaseJambDepthAnswer = "4 9/16""" AndAlso Me.IsVisible(winProps.Q3_Frame_BaseJambDepth) Then
             'J: Set Base Price from Pricing table 
             fltWindowGroupWidth_In = winPMC.ContainingUnit.Width
 
-            ' For the ellipse, the standard-width alternative is tested without IsVisible; only
-            ' the base-depth alternative checks visibility.
             fltBasePrice = Me.DataAccess.LookupPricingDim("Transom Ellipse 4 9-16", "0", fltWindowGroupWidth_In, 0, prrc, Me.m_iPriceBookID)
             dblOldBasePrice = fltBasePrice
             winPMC.SetPriceModValue("Base Price", fltBasePrice)
