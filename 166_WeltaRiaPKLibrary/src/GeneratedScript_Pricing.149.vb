@@ -335,7 +335,7 @@ Partial Public Class GeneratedScript_Pricing
 		End If
 		' This band starts at the previous band's top of 106.625. A width such as 104 therefore
 		' runs only the previous router.
-		If ((winProps.DV5_FrameWidthValue <= 121.9375!) AndAlso (Me.IsVisible(winProps.D5_FrameWidthFree))) AndAlso ((winProps.DV5_FrameWidthValue > 106.625!) AndAlso (Me.IsVisible(winProps.D5_FrameWidthFree))) Then
+		If ((winProps.DV5_FrameWidthValue <= 126.125!) AndAlso (Me.IsVisible(winProps.D5_FrameWidthFree))) AndAlso ((winProps.DV5_FrameWidthValue > 106.625!) AndAlso (Me.IsVisible(winProps.D5_FrameWidthFree))) Then
 			Me.GeneratePriceMods_PB7_R65347(wsProps, winProps, gaProps, winPMC, iUnit)
 		End If
 		If ((winProps.DV5_FrameWidthValue <= 142.5!) AndAlso (Me.IsVisible(winProps.D5_FrameWidthFree))) AndAlso ((winProps.DV5_FrameWidthValue > 126.125!) AndAlso (Me.IsVisible(winProps.D5_FrameWidthFree))) Then
