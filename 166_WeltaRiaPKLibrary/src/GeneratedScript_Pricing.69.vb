@@ -14,9 +14,9 @@ Partial Public Class GeneratedScript_Pricing
                                              ByVal winPMC As PriceModContainer, _
                                              ByVal iUnit As Integer)
 
-        ' Only this lowest band skips the IsVisible check on D8_FrameHeightFree. The > 0 test is
+        ' Like the two bands below, this band needs IsVisible on D8_FrameHeightFree. The > 0 test is
         ' what keeps a zero or negative height out of R60991, which tests only the width.
-        If winProps.DV8_FrameHeightValue <= 71.375 AndAlso _
+        If winProps.DV8_FrameHeightValue <= 71.375 AndAlso IsVisible(winProps.D8_FrameHeightFree) AndAlso _
            winProps.DV8_FrameHeightValue > 0 Then
 
             GeneratePriceMods_PB4_R60991(wsProps, winProps, gaProps, winPMC, iUnit)
