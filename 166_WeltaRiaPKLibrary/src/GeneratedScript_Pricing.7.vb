@@ -276,7 +276,7 @@ Partial Public Class GeneratedScript_Pricing
                       -1, SubUnitTypes.oNA, -1, "=", 15150, dCustPrice, False)
             End If
 
-            ' This uses "=" on the same Glass Moulding key, so a sidelite PVC amount replaces the
+            ' This adds to the same Glass Moulding key, so a sidelite PVC amount is added to the
             ' door amount.
             bFormula = ((winInfo.QV50_SidelitePanel_SideliteGlassFamilyAnswer = "Cut Out - No Glass, With Glass Moulding") AndAlso _
                         IsVisible(winInfo.Q50_SidelitePanel_SideliteGlassFamily))
@@ -287,9 +287,10 @@ Partial Public Class GeneratedScript_Pricing
                 dBasePrice = DataAccess.LookupPricingAttr(sRuleName, "0", sPVS, sDepValue, m_iPriceBookId)
                 dBasePrice = dBasePrice * 2
                 dCustPrice = dBasePrice
+                dBasePrice = dBasePrice + oPMContainer.GetPriceModValue("Glass Moulding")
                 oPMContainer.SetPriceModValue("Glass Moulding", dBasePrice)
                 AddPricingHistory("Glass Moulding", dBasePrice, iWindow, _
-                      -1, SubUnitTypes.oNA, -1, "=", 35197, dCustPrice, False)
+                      -1, SubUnitTypes.oNA, -1, "+", 35197, dCustPrice, False)
             End If
 
             ' The aluminum exterior amount is added to whatever Glass Moulding holds, usually the
