@@ -613,11 +613,11 @@ Partial Public Class GeneratedScript_Pricing
             bDoAct = wi.iPType <> ProductTypes.eDoor _
                 AndAlso wi.DV5_CallHeightValue = 82.625F AndAlso _
                     IsVisible(wi.D5_CallHeightFree)
-            ' The first path needs the free call height to equal exactly 82.625 while visible,
-            ' with bore requirement "Custom". Each later path is tried only if the earlier ones
-            ' failed, using the listed call height answer together with a visible "Custom Height"
-            ' bore height.
-            bDoAct = bDoAct AndAlso wi.QV50_Hardware_BoreRequirementsAnswer = "Custom"
+            ' The first path needs the free call height to equal exactly 82.625 while visible.
+            ' Each later path is tried only if the earlier ones failed, using the listed call
+            ' height answer. Every path needs a visible "Custom Height" bore height.
+            bDoAct = bDoAct AndAlso wi.QV52_Hardware_BoreHeightAnswer = "Custom Height" AndAlso _
+                                    IsVisible(wi.Q52_Hardware_BoreHeight)
 
             If Not bDoAct Then
                 bDoAct = wi.iPType <> ProductTypes.eDoor _
