@@ -809,7 +809,7 @@ Partial Public Class SharedLibrary
             Dim dblRoundingFactor As Double = SourceValue / Tolerance
 
             'If the rounding factor is equal to the rounding factor Truncated down
-            If Math.Abs(dblRoundingFactor - Math.Abs(Math.Round(dblRoundingFactor))) < 0.0001F Then
+            If Math.Abs(dblRoundingFactor - Math.Round(dblRoundingFactor)) < 0.0001F Then
                 dblRoundingFactor = Math.Round(dblRoundingFactor)
                 dblRoundedValue = (dblRoundingFactor * Tolerance)
             End If
