@@ -457,10 +457,11 @@ Partial Public Class SharedLibrary
                 CenterList.Add(New PointD(CurrentX, CurrentY))
             Next
 
-            ' The end angles come from the horizontal distance over the distance plus offset. If
-            ' the offset pushes that ratio outside [-1, 1], Math.Acos returns NaN.
+            ' The end angles come from the horizontal distance over the end arc's radius: the
+            ' distance plus offset, minus it for the last arc of an even Frequency, as radii
+            ' alternate. If the offset pushes that ratio outside [-1, 1], Math.Acos returns NaN.
             StartAngle = Acos((CenterList(0).X - ReferenceLine.StartX) / (Math.Sqrt((CenterList(0).X - ReferenceLine.StartX) ^ 2 + (CenterList(0).Y - ReferenceLine.StartY) ^ 2) + RadiiOffset))
-            EndAngle = Acos(((ReferenceLine.StartX + ReferenceLine.Length) - CenterList(CenterList.Count - 1).X) / (Math.Sqrt(((ReferenceLine.StartX + ReferenceLine.Length) - CenterList(CenterList.Count - 1).X) ^ 2 + (CenterList(CenterList.Count - 1).Y - ReferenceLine.StartY) ^ 2) + RadiiOffset))
+            EndAngle = Acos(((ReferenceLine.StartX + ReferenceLine.Length) - CenterList(CenterList.Count - 1).X) / (Math.Sqrt(((ReferenceLine.StartX + ReferenceLine.Length) - CenterList(CenterList.Count - 1).X) ^ 2 + (CenterList(CenterList.Count - 1).Y - ReferenceLine.StartY) ^ 2) + If(Frequency Mod 2 = 0, -RadiiOffset, RadiiOffset)))
 
             If InvertCurve = True Then
                 StartAngle = PI - StartAngle
