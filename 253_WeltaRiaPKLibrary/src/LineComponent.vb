@@ -191,8 +191,8 @@ Public Class LineComponent
     End Property
     Public ReadOnly Property XIntercept() As Double
         Get
-            ' A slope of 0 makes this a division by zero, giving Infinity or NaN for
-            ' horizontal and vertical lines.
+            ' Horizontal and vertical lines have slope 0 here; they return the start's X.
+            If Me.SlopeValue = 0 Then Return Me.StartPoint.X
             Return -Me.YIntercept / Me.SlopeValue
         End Get
     End Property
