@@ -487,9 +487,9 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
     Public Sub SetMeasurementSizingMethod(ByVal SourceMeasurementType As WeltaRia.PKLibrary.ExtendedMeasurementTypes, ByVal SizingMethod As WeltaRia.PKLibrary.MeasurementSizingMethods, ByVal Reason As WeltaRia.PKLibrary.MeasurementSizingMethodReasons) Implements IAdvancedDrawingParametric.SetMeasurementSizingMethod
         ' Unknown measurement types are ignored, and entries are never added here.
         If Me.MeasurementsInfo.ContainsKey(SourceMeasurementType) Then
-            If Me.MeasurementsInfo(SourceMeasurementType).SizingMethod <> SizingMethod Then
-                ' A different method replaces the whole info object. Reason flags from the old
-                ' entry are dropped and only Reason remains.
+            If Me.MeasurementsInfo(SourceMeasurementType) Is Nothing OrElse Me.MeasurementsInfo(SourceMeasurementType).SizingMethod <> SizingMethod Then
+                ' A missing info or a different method replaces the whole info object. Reason
+                ' flags from the old entry are dropped and only Reason remains.
                 SetMeasurementInfo(SourceMeasurementType, AMeasurementInfo.GetMeasurementInfo(SizingMethod, Reason))
             Else
                 ' With the same method, reason flags are OR-merged. For example, an existing
@@ -502,7 +502,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 
     ' Method to get the measurement sizing information.
     Public Function GetMeasurementSizingMethod(ByVal SourceMeasurementType As ExtendedMeasurementTypes) As MeasurementSizingMethods Implements IAdvancedDrawingParametric.GetMeasurementSizingMethod
-        If Me.MeasurementsInfo.ContainsKey(SourceMeasurementType) Then Return Me.MeasurementsInfo(SourceMeasurementType).SizingMethod
+        If Me.MeasurementsInfo.ContainsKey(SourceMeasurementType) AndAlso Me.MeasurementsInfo(SourceMeasurementType) IsNot Nothing Then Return Me.MeasurementsInfo(SourceMeasurementType).SizingMethod
         Return MeasurementSizingMethods.NotSpecified
     End Function
 
@@ -517,7 +517,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
     Public Function TrySetMeasurementSizingMethod(ByVal SourceMeasurementType As ExtendedMeasurementTypes, ByVal SizingMethod As WeltaRia.PKLibrary.MeasurementSizingMethods, ByVal Reason As WeltaRia.PKLibrary.MeasurementSizingMethodReasons) As Boolean
         If Me.MeasurementsInfo.ContainsKey(SourceMeasurementType) Then
             Dim TempADPs As New List(Of AAdvacnedDrawingParametric)
-            If Me.MeasurementsInfo(SourceMeasurementType).SizingMethod <> SizingMethod Then
+            If Me.MeasurementsInfo(SourceMeasurementType) Is Nothing OrElse Me.MeasurementsInfo(SourceMeasurementType).SizingMethod <> SizingMethod Then
                 'try to set measurement info for current measurement from top to bottom
                 If Me.ParentADP IsNot Nothing AndAlso Me.ParentADP.AllowChildSizingMethodChange(Me, Me, SourceMeasurementType, SizingMethod, True, TempADPs) = False Then Return False
                 If Not Me.AllowParentChangeMySizingMethod(Me, Me, SourceMeasurementType, SizingMethod, True, TempADPs) Then Return False
