@@ -526,13 +526,13 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
             End If
         End Set
     End Property
-    <Obsolete("FaceLocation is no longer supported and is not used in standard code. The setter does not behave as expected, and the getter is misleading since the left-bottom most point is not the start of the face for all possible rail shapes.")>
+    <Obsolete("FaceLocation is no longer supported and is not used in standard code. The getter is misleading since the left-bottom most point is not the start of the face for all possible rail shapes.")>
     Public Overridable Property FaceLocation() As Double Implements IAdvancedDrawingParametric.FaceLocation
         Get
             Return SharedLibrary.DrawingHelpers.GetLeftBottomPoint(Me.GetAllVerticies).Y
         End Get
         Set(ByVal value As Double)
-            Me.StartY = value - SharedLibrary.DrawingHelpers.GetLeftBottomPoint(Me.GetAllVerticies).Y - Me.StartY
+            Me.StartY = value - SharedLibrary.DrawingHelpers.GetLeftBottomPoint(Me.GetAllVerticies).Y + Me.StartY
             OnPropertyChanged("FaceLocation")
         End Set
     End Property
