@@ -421,12 +421,14 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
     ''' StartX and StartX + Width. a = acos(Width / (2·Radius)) is the angle where a side meets
     ''' the circle. Example: Radius 5 and Width 8 give a ≈ 0.644; the sides meet the circle 3
     ''' above and 3 below the center, so each side is 6 long. Width must not exceed 2·Radius, or
-    ''' Acos returns NaN.
+    ''' Acos would return NaN; nothing is added then and False is returned.
     ''' </summary>
     Private Function GC_TrueCircleRail() As Boolean
 
         'Initializing the return value.
         Dim bIsSuccess As Boolean = False
+
+        If Radius <= 0 OrElse Radius < Width / 2 Then Return bIsSuccess
 
         Dim oPoint As New PointD(StartX + (Width / 2), StartY + Radius)
         Dim oHead As New RadiusComponent(ComponentLocations.Head)
