@@ -107,9 +107,8 @@ Public MustInherit Class ACrossSectionADP
 
         For Each oADP In Me.SelectionADPs
 
-            ' Every component must be a LineComponent, or the loop throws on conversion. A
-            ' component shared by two selected drawings makes the dictionary Add throw.
-            For Each oComponent As LineComponent In oADP.Components
+            ' A component shared by two selected drawings makes the dictionary Add throw.
+            For Each oComponent As IComponent In oADP.Components
                 oComponents.Add(oComponent)
                 oComponentToParent.Add(oComponent, oADP)
             Next
