@@ -516,6 +516,7 @@ Public Class BowCalculationProperties
         Dim wdwINdex As WeltaRia.Window
         For Each wdwINdex In SourceWindowset.Windows
             wdwINdex.Dimensions.SetDimensionValue("Frame Width", Convert.ToSingle(Me.dUnitFrameWidth(SourceWindowset.Windows.IndexOf(wdwINdex))))
+            wdwINdex.Dimensions.SetDimensionValue("Frame Height", Convert.ToSingle(Me.dUnitFrameHeight(SourceWindowset.Windows.IndexOf(wdwINdex))))
             wdwINdex.Dimensions.SetDimensionValue("Opening Width", Convert.ToSingle(Me.dUnitOpeningWidth(SourceWindowset.Windows.IndexOf(wdwINdex))))
             wdwINdex.Dimensions.SetDimensionValue("Opening Height", Convert.ToSingle(Me.dUnitOpeningHeight(SourceWindowset.Windows.IndexOf(wdwINdex))))
         Next
@@ -623,6 +624,16 @@ Public Class BowCalculationProperties
                     End If
                 Next
 
+            Case StandardBowProperties.OverallOpeningHeight
+                For i = 0 To UBound(Me.dUnitOpeningHeight)
+                    Me.dUnitOpeningHeight(i) = Me.dOverallOpeningHeight
+                Next
+
+            Case StandardBowProperties.OverallFrameHeight
+                For i = 0 To UBound(Me.dUnitFrameHeight)
+                    Me.dUnitFrameHeight(i) = Me.dOverallFrameHeight
+                Next
+
         End Select
 
         'after all is said and done, add up all the new units into the OverallFrameWidth value
@@ -631,10 +642,12 @@ Public Class BowCalculationProperties
             Me.dOverallFrameWidth += dblWidth
         Next
 
-        'update the height projection values
-        For i = 0 To UBound(Me.dUnitOpeningHeight)
-            Me.dUnitOpeningHeight(i) = Me.dUnitFrameHeight(i)
-        Next
+        'update the height projection values, unless opening heights were given
+        If ModifiedProperty <> StandardBowProperties.UnitOpeningHeight AndAlso ModifiedProperty <> StandardBowProperties.OverallOpeningHeight Then
+            For i = 0 To UBound(Me.dUnitOpeningHeight)
+                Me.dUnitOpeningHeight(i) = Me.dUnitFrameHeight(i)
+            Next
+        End If
         ' The overall opening height comes from the first unit only; with no windows the arrays
         ' are empty and this index throws.
         Me.dOverallOpeningHeight = Me.dUnitOpeningHeight(0)
