@@ -252,6 +252,7 @@ Public Class RatingRule
                     oLibrary.PropertyBag.Add(sSQL, oTable)
                 End If
             End If
+            oAccess.Dispose()
             If oTable Is Nothing = False Then
                 ' Rows are appended to any requirements already held, so calling this again
                 ' adds them a second time.

@@ -485,6 +485,7 @@ Public Class RatingHelperRoutines
                             End Using
                         End If
                     End If
+                    oPKDA.Dispose()
 
 
                     'Save off to the Cache for performance        
@@ -664,6 +665,7 @@ Public Class RatingHelperRoutines
         Else
             Dim oDataAccess As PKDataAccess = New PKDataAccess(oLibrary)
             Dim oDataSet As DataSet = oDataAccess.ExecuteQuery(sSQLQuery)
+            oDataAccess.Dispose()
             If (Not (oDataSet Is Nothing)) AndAlso (oDataSet.Tables.Count > 0) Then
                 oDataTable = oDataSet.Tables(0)
                 oLibrary.PropertyBag.Add(sSQLQuery, oDataTable)
