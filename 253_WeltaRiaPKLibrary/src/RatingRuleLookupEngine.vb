@@ -171,16 +171,16 @@ Public Class RatingHelperRoutines
                         oTextBuff.Append(SQLHelper.MakeSQLStatementSafeQuotesAllowed(.RatingGroupName))
                         oTextBuff.Append("') AND OverallRating >= ")
 
-                        'Make parameter value safe by converting to value (int)
-                        oTextBuff.Append(CInt(.MinimumOverallRating).ToString)
+                        'Make parameter value safe by converting to value (number, invariant culture)
+                        oTextBuff.Append(.MinimumOverallRating.ToString(System.Globalization.CultureInfo.InvariantCulture))
                         oTextBuff.Append(" AND PositiveValue >= ")
 
-                        'Make parameter value safe by converting to value (int)
-                        oTextBuff.Append(CInt(.MinimumPositiveRating).ToString)
+                        'Make parameter value safe by converting to value (number, invariant culture)
+                        oTextBuff.Append(.MinimumPositiveRating.ToString(System.Globalization.CultureInfo.InvariantCulture))
                         oTextBuff.Append(" AND NegativeValue >= ")
 
-                        'Make parameter value safe by converting to value (int)
-                        oTextBuff.Append(CInt(.MinimumNegativeRating).ToString)
+                        'Make parameter value safe by converting to value (number, invariant culture)
+                        oTextBuff.Append(.MinimumNegativeRating.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
                         Dim oParameters As List(Of PKDataAccessParameterInfo) = New List(Of PKDataAccessParameterInfo)
 
