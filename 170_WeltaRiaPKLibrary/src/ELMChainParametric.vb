@@ -274,6 +274,8 @@ Public Class ELMChainParametric : Inherits AELMParametric
             oELM.FlipVertically(ReferencePoint)
         Next
         Me.LengthReferenceLine.FlipVertically(ReferencePoint)
+        Me.ThicknessReferenceLine.FlipVertically(ReferencePoint)
+        Me.VirtualLengthReferenceLine.FlipVertically(ReferencePoint)
         Me.RecalcuatePropertiesFromComponents()
     End Sub
     Public Overrides Sub FlipHorizontally(ByVal ReferencePoint As PointD)
@@ -281,6 +283,8 @@ Public Class ELMChainParametric : Inherits AELMParametric
             oELM.FlipHorizontally(ReferencePoint)
         Next
         Me.LengthReferenceLine.FlipHorizontally(ReferencePoint)
+        Me.ThicknessReferenceLine.FlipHorizontally(ReferencePoint)
+        Me.VirtualLengthReferenceLine.FlipHorizontally(ReferencePoint)
         Me.RecalcuatePropertiesFromComponents()
     End Sub
 
