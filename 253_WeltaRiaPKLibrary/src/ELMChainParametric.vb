@@ -258,6 +258,8 @@ Public Class ELMChainParametric
             oELM.FlipVertically(ReferencePoint)
         Next
         LengthReferenceLine.FlipVertically(ReferencePoint)
+        ThicknessReferenceLine.FlipVertically(ReferencePoint)
+        VirtualLengthReferenceLine.FlipVertically(ReferencePoint)
         RecalcuatePropertiesFromComponents()
     End Sub
 
@@ -266,6 +268,8 @@ Public Class ELMChainParametric
             oELM.FlipHorizontally(ReferencePoint)
         Next
         LengthReferenceLine.FlipHorizontally(ReferencePoint)
+        ThicknessReferenceLine.FlipHorizontally(ReferencePoint)
+        VirtualLengthReferenceLine.FlipHorizontally(ReferencePoint)
         RecalcuatePropertiesFromComponents()
     End Sub
 
