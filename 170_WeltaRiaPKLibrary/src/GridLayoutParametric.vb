@@ -271,6 +271,17 @@ Public Class GridLayoutParametric
                     oGridItems(iRowIndex, iColumnIndex) = oGridItem
                 Next
             Next
+
+            If Not IsNothing(oOldGridItems) Then
+                For iRowIndex = 0 To UBound(oOldGridItems, 1)
+                    For iColumnIndex = 0 To UBound(oOldGridItems, 2)
+                        If (iRowIndex > UBound(oGridItems, 1) Or iColumnIndex > UBound(oGridItems, 2)) AndAlso _
+                            Not oOldGridItems(iRowIndex, iColumnIndex) Is Nothing Then
+                            oOldGridItems(iRowIndex, iColumnIndex).Dispose()
+                        End If
+                    Next
+                Next
+            End If
         End If
 
     End Sub
