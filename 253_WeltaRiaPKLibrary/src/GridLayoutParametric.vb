@@ -275,6 +275,16 @@ Public Class GridLayoutParametric
                     Me.oGridItems(r, c) = oGridItem
                 Next
             Next
+
+            If Not IsNothing(oPrevGridItems) Then
+                For r As Integer = 0 To UBound(oPrevGridItems, 1)
+                    For c As Integer = 0 To UBound(oPrevGridItems, 2)
+                        If (r > UBound(oGridItems, 1) Or c > UBound(oGridItems, 2)) AndAlso oPrevGridItems(r, c) IsNot Nothing Then
+                            oPrevGridItems(r, c).Dispose()
+                        End If
+                    Next
+                Next
+            End If
         End If
 
     End Sub
