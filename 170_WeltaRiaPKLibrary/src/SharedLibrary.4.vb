@@ -228,9 +228,9 @@ Partial Public Class SharedLibrary
                                                                                     End If
                                                                                     If myOffsetCache.Count = 0 Then
                                                                                         'no need to go deeper
-                                                                                        myOffsetCache = lDefaultSeries.SubSet(drafDefault, Default1, Default3, Default2, myConfig)
+                                                                                        myOffsetCache = lDefaultProducTypes.SubSet(drafDefault, Default1, Default3, Default2, myConfig)
                                                                                         If myOffsetCache.Count = 0 Then
-                                                                                            myOffsetCache = lDefaultSeries.SubSet(drafDefault, Default1, Default3, Default2, Default4)
+                                                                                            myOffsetCache = lDefaultProducTypes.SubSet(drafDefault, Default1, Default3, Default2, Default4)
                                                                                         End If
                                                                                     End If
                                                                                 End If
