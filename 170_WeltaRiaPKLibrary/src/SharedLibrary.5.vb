@@ -207,8 +207,8 @@ Partial Public Class SharedLibrary
         End Function
         ''' <summary>
         ''' Sets ComponentLocation on the components in place and always returns True. A line's
-        ''' direction is assumed to lie between 0 and 2π; a direction outside that range, or exactly
-        ''' 2π, matches no branch and keeps its old location.
+        ''' direction is assumed to lie between 0 and 2π; a direction outside that range matches no
+        ''' branch and keeps its old location.
         ''' </summary>
         Public Shared Function AssignGenericComponentLocations(ByVal SourceComponents As IComponent(), ByVal UseGenericRadiusCalculation As Boolean) As Boolean
             For Each SourceComponent As IComponent In SourceComponents
@@ -218,7 +218,7 @@ Partial Public Class SharedLibrary
                         Dim LineVector As VectorComponent = TrueComponent.GetVector
                         ' Directions within 0.0001 of an exact angle get a pure location. Angles
                         ' strictly between those go into the four diagonal bands that follow.
-                        If Math.Abs(LineVector.Direction) < 0.0001 Or Math.Abs(LineVector.Direction - (Math.PI / 2)) < 0.0001 Then
+                        If Math.Abs(LineVector.Direction) < 0.0001 Or Math.Abs(LineVector.Direction - (2 * Math.PI)) < 0.0001 Then
                             TrueComponent.ComponentLocation = ComponentLocations.Head
                         ElseIf Math.Abs(LineVector.Direction - Math.PI) < 0.0001 Then
                             TrueComponent.ComponentLocation = ComponentLocations.Sill
@@ -238,8 +238,9 @@ Partial Public Class SharedLibrary
                     Case ComponentTypes.Radius
                         If UseGenericRadiusCalculation = True Then
                             Dim TrueComponent As New LineComponent(SourceComponent.StartPoint, SourceComponent.EndPoint)
+                            TrueComponent.ComponentLocation = DirectCast(SourceComponent, RadiusComponent).ComponentLocation
                             Dim LineVector As VectorComponent = TrueComponent.GetVector
-                            If Math.Abs(LineVector.Direction) < 0.0001 Or Math.Abs(LineVector.Direction - (Math.PI / 2)) < 0.0001 Then
+                            If Math.Abs(LineVector.Direction) < 0.0001 Or Math.Abs(LineVector.Direction - (2 * Math.PI)) < 0.0001 Then
                                 TrueComponent.ComponentLocation = ComponentLocations.Head
                             ElseIf Math.Abs(LineVector.Direction - Math.PI) < 0.0001 Then
                                 TrueComponent.ComponentLocation = ComponentLocations.Sill
@@ -256,6 +257,7 @@ Partial Public Class SharedLibrary
                             ElseIf LineVector.Direction > (3 * Math.PI / 2) And LineVector.Direction < (2 * Math.PI) Then
                                 TrueComponent.ComponentLocation = ComponentLocations.RightHead
                             End If
+                            DirectCast(SourceComponent, RadiusComponent).ComponentLocation = TrueComponent.ComponentLocation
                         Else
                             Dim TrueComponent As RadiusComponent = SourceComponent
                             ' Without the generic calculation, an arc is placed by its quadrant
@@ -368,12 +370,12 @@ Partial Public Class SharedLibrary
                                 Case RadiusComponent.RadiusComponentOrientations.RightHalfCircle, RadiusComponent.RadiusComponentOrientations.BR_TR_QuadrantSegment
                                     Dim StartDiff As Double
                                     Dim EndDiff As Double
-                                    ' Distances are measured to 2π, not to 0. An end at 0.1 rad
-                                    ' therefore has a distance of about 6.18, while an end at 6.2
+                                    ' Distances are measured to the nearer of 0 and 2π. An end at
+                                    ' 0.1 rad therefore has a distance of 0.1, while an end at 6.2
                                     ' rad has about 0.08.
                                     Dim StraightAngle As Double = 2 * Math.PI
-                                    StartDiff = Math.Abs(TrueComponent.StartAngle - StraightAngle)
-                                    EndDiff = Math.Abs(TrueComponent.EndAngle - StraightAngle)
+                                    StartDiff = Math.Min(Math.Abs(TrueComponent.StartAngle - StraightAngle), Math.Abs(TrueComponent.StartAngle))
+                                    EndDiff = Math.Min(Math.Abs(TrueComponent.EndAngle - StraightAngle), Math.Abs(TrueComponent.EndAngle))
                                     If TrueComponent.SweepAngle > 0 Then
                                         If StartDiff = EndDiff Then
                                             TrueComponent.ComponentLocation = ComponentLocations.RightSide
