@@ -652,14 +652,14 @@ Partial Public Class SharedLibrary
                                         End If
                                     End If
 
-                                ' Distances are measured from 2 pi, and equal distances give
-                                ' RightSide. Otherwise, with a positive sweep, a start farther
-                                ' from 2 pi than the end gives Sill and the reverse gives Head; a
-                                ' negative sweep swaps those.
+                                ' Distances are measured from the nearer of 0 and 2 pi, and equal
+                                ' distances give RightSide. Otherwise, with a positive sweep, a
+                                ' start farther from that than the end gives Sill and the reverse
+                                ' gives Head; a negative sweep swaps those.
                                 Case RadiusComponent.RadiusComponentOrientations.RightHalfCircle, RadiusComponent.RadiusComponentOrientations.BR_TR_QuadrantSegment
                                     Dim HalfCircleAngle As Double = 2 * Math.PI
-                                    Dim DistanceFromStartHalfCircle As Double = Math.Abs(RadiusComponent.StartAngle - HalfCircleAngle)
-                                    Dim DistanceFromEndHalfCircle As Double = Math.Abs(RadiusComponent.EndAngle - HalfCircleAngle)
+                                    Dim DistanceFromStartHalfCircle As Double = Math.Min(Math.Abs(RadiusComponent.StartAngle - HalfCircleAngle), Math.Abs(RadiusComponent.StartAngle))
+                                    Dim DistanceFromEndHalfCircle As Double = Math.Min(Math.Abs(RadiusComponent.EndAngle - HalfCircleAngle), Math.Abs(RadiusComponent.EndAngle))
 
                                     If RadiusComponent.SweepAngle > 0 Then
                                         If DistanceFromStartHalfCircle = DistanceFromEndHalfCircle Then
