@@ -801,7 +801,7 @@ Public Class SnRConfigurationPanelParametric
                     End Select
                 End If
                 If Not IsNothing(oAssignedPanelParametric) Then
-                    oAssignedPanelParametric.LoadSerialization(SourceNode.FirstChild, CheckPKUpdate)
+                    strError &= oAssignedPanelParametric.LoadSerialization(SourceNode.FirstChild, CheckPKUpdate)
                 End If
             Case "RecalculateFromParent"
                 If FoundStandardValue.Length > 0 Then
