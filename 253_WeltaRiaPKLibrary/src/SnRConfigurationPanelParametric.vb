@@ -939,7 +939,7 @@ Public Class SnRConfigurationPanelParametric
                 End If
                 If Not IsNothing(oAssignedPanelParametric) Then
                     oAssignedPanelParametric.ParentParametric = Me
-                    oAssignedPanelParametric.LoadSerialization(SourceNode.FirstChild, CheckPKUpdate)
+                    ReturnString &= oAssignedPanelParametric.LoadSerialization(SourceNode.FirstChild, CheckPKUpdate)
 
                 End If
             Case "RecalculateFromParent"
