@@ -310,9 +310,11 @@ Public Class SnRIntermediateRailParametric
         RailConfigurationType = SourceObject.RailConfigurationType
         RailConfigurationItems.Clear()
         For Each kvpItem As KeyValuePair(Of String, AAdvacnedDrawingParametric) In SourceObject.RailConfigurationItems
-            ' Items are added by reference, so the copy and the source share the same insert
-            ' objects. A change made to an item through either rail shows in both.
-            RailConfigurationItems.Add(kvpItem.Key, kvpItem.Value)
+            ' Each item is copied into a new instance of its own type, so the copy and the
+            ' source do not share insert objects.
+            Dim oItem As AAdvacnedDrawingParametric = CType(Activator.CreateInstance(kvpItem.Value.GetType()), AAdvacnedDrawingParametric)
+            oItem.CopyFromExisting(kvpItem.Value)
+            RailConfigurationItems.Add(kvpItem.Key, oItem)
         Next
 
         ' This runs after the base copy because the setter reads Height and FaceDimension,
@@ -621,10 +623,9 @@ Public Class SnRIntermediateRailParametric
                 oRightScallop.Components.Add(oC0)
                 oRightScallop.Recalculate()
             Case Else
-                ' Stored items are cleared only when neither scallop is present. If either
-                ' scallop exists, the whole dictionary is kept.
-                If Not RailConfigurationItems.ContainsKey("Left Scallop") And Not RailConfigurationItems.ContainsKey("Right Scallop") Then
-                    'clear the scallops if they are not present
+                ' Stored items are cleared when either scallop is present.
+                If RailConfigurationItems.ContainsKey("Left Scallop") Or RailConfigurationItems.ContainsKey("Right Scallop") Then
+                    'clear the scallops if they are present
                     RailConfigurationItems.Clear()
                 End If
         End Select
@@ -634,8 +635,9 @@ Public Class SnRIntermediateRailParametric
             If RailConfigurationItems.ContainsKey("Left Scallop") Then
                 RailConfigurationItems("Left Scallop").CopyFromExisting(oLeftScallop)
             Else
-                ' The scallop is added next to whatever entries are already stored; nothing in
-                ' this method removes other keys.
+                ' Stored entries are cleared before the scallop is added, so only scallops
+                ' remain in the rail configuration.
+                RailConfigurationItems.Clear()
                 RailConfigurationItems.Add("Left Scallop", oLeftScallop)
             End If
         End If
@@ -782,8 +784,6 @@ Public Class SnRContinuousIntermediateRailParametric
             ' back into it.
             ParentDoorSystem.Recalculate()
         End If
-
-        Me.OnRecalculated(RecalculationSource, LastRecalculationSource, RecalculationDirection)
     End Sub
 
     Public Overloads Property CalculationSpecifications() As StileAndRailContinuousRailCalculationSpecifications
