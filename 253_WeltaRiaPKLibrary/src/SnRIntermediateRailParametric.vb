@@ -203,9 +203,11 @@ Public Class SnRIntermediateRailParametric
       dConfigurationFace = SourceParametric.dConfigurationFace
       RailConfigurationItems.Clear()
       For Each ke In SourceParametric.RailConfigurationItems
-        ' The items are copied by reference, so the copy and the source share the same bullet
-        ' panel and window objects. Recalculating either one changes both.
-        RailConfigurationItems.Add(ke.Key, ke.Value)
+        ' Each item is copied into a new instance of its own type, so the copy and the source do
+        ' not share bullet panel and window objects.
+        Dim oItem As AAdvacnedDrawingParametric = CType(Activator.CreateInstance(ke.Value.GetType()), AAdvacnedDrawingParametric)
+        oItem.CopyFromExisting(ke.Value)
+        RailConfigurationItems.Add(ke.Key, oItem)
       Next
       RailLocation = SourceParametric.RailLocation
 
