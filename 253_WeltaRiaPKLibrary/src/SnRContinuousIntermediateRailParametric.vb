@@ -133,9 +133,6 @@ Public Class SnRContinuousIntermediateRailParametric
             Me.ParentDoorSystem.Recalculate()
         End If
 
-        'Set the change of state to true
-        Me.OnRecalculated(RecalculationSource, LastRecalculationSource, RecalculationDirection)
-
     End Sub
 
 #End Region
