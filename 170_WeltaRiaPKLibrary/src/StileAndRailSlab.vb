@@ -439,7 +439,7 @@ Public Class StileAndRailSlab
                 Case ComponentTypes.Line
                     Dim oLine As LineComponent = oTestComponent
                     ' A tolerance of 0.001 decides the member type. The list chosen further down
-                    ' uses exact coordinate equality instead.
+                    ' uses the same tolerance for stiles and exact coordinate equality for rails.
                     If Math.Abs(oTestComponent.StartPoint.X - oTestComponent.EndPoint.X) < 0.001 Then
                         'vertical line generate a stile
                         oNewRecparm = New StileAndRailStile
@@ -466,7 +466,7 @@ Public Class StileAndRailSlab
                     oNewRecparm.Components.Add(New LineComponent(oNewRecparm.Components(oNewRecparm.Components.Count - 1).EndPoint, oChildVector.GetDestinationPoint(oLine.StartPoint)))
                     oNewRecparm.Components.Add(New LineComponent(oNewRecparm.Components(oNewRecparm.Components.Count - 1).EndPoint, oLine.StartPoint))
                     oNewRecparm.RecalcuatePropertiesFromComponents()
-                    If oTestComponent.StartPoint.X = oTestComponent.EndPoint.X Then
+                    If Math.Abs(oTestComponent.StartPoint.X - oTestComponent.EndPoint.X) < 0.001 Then
                         oGeneratedVerticalStiles.Add(oNewRecparm)
                     ElseIf oTestComponent.StartPoint.Y = oTestComponent.EndPoint.Y Then
                         oGeneratedHorizontalRails.Add(oNewRecparm)
