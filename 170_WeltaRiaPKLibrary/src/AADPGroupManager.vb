@@ -23,8 +23,8 @@ Public MustInherit Class AADPGroupManager
     Private oSizingManager As PKLibrary.AADPGridManager = Nothing
     Private oRawADPs As New List(Of PKLibrary.AAdvacnedDrawingParametric)
     ''' <summary>
-    ''' In this class entries are added only when loading. The dictionary is passed to
-    ''' AADPGridManager.GenerateFromRawADPs when the grid is built.
+    ''' In this class entries are added by AddADP for a locked member and when loading. The
+    ''' dictionary is passed to AADPGridManager.GenerateFromRawADPs when the grid is built.
     ''' </summary>
     Private oADPLockedStates As New Dictionary(Of PKLibrary.AAdvacnedDrawingParametric, Boolean)
     ''' <summary>
@@ -147,6 +147,7 @@ Public MustInherit Class AADPGroupManager
         If Not RawADPs.Contains(SourceADP) Then
             RawADPs.Add(SourceADP)                      'Raw ADPs managing the group
             SourceADP.ParentADP = Me                    'Set Parent ADP
+            If [Locked] Then ADPLockedStates(SourceADP) = True
             AssignedADPsChanged = True
             Return True
         End If
