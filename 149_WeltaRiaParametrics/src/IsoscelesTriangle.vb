@@ -371,7 +371,7 @@ Public Class IsoscelesTriangle
         oGlass.DOStartY = fFramePtY + fSillOffset
         oGlass.DOWidth = dOFsFifteenPtX
         If sOperation = "DoubleHung" Then
-          oGlass.DOHeight = fFrameShortSide - fHeadOffsetY - fSillOffset - fHeadOffset - fProportion
+          oGlass.DOHeight = fFrameShortSide - fHeadOffsetY - fSillOffset - fHeadOffset
         Else : oGlass.DOHeight = fFrameHeight - fHeadOffsetY - fSillOffset
         End If
       ElseIf bGlass Then
@@ -423,9 +423,10 @@ Public Class IsoscelesTriangle
 
       ' The outline is traced as one chain from the lower-left corner, up, over the apex, down and
       ' back along the sill, so each segment starts where the previous one ended.
+      Dim fLeftCornerPtX As Single = fMiterLeftPtX
       fMiterLeftPtX = fStartPtX
       fEndPtY = fStartPtY
-      fStartPtX = fMiterLeftPtX + dOFsFifteenPtX / 2
+      fStartPtX = fLeftCornerPtX + dOFsFifteenPtX
       fStartPtY = fFramePtY + fSillOffset + dEndPtY
       oDrawRegion.AddLine(fMiterLeftPtX, fEndPtY, fStartPtX, fStartPtY)
       If bDO Then
