@@ -302,7 +302,7 @@ Public Class DoubleClipCorner
                 myGlass.DOStartY = fStartY + golY
                 myGlass.DOWidth = fWidth
                 If sOperationType = "DoubleHung" Then
-                    myGlass.DOHeight = fFrameShortSide - golY - gowY - fProportion
+                    myGlass.DOHeight = fFrameShortSide - golY - gowY
 
                 Else
                     myGlass.DOHeight = fHeight
