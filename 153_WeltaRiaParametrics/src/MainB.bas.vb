@@ -56,7 +56,7 @@ Public Class MultiBifoldDoor
         Dim nPanelUBound As Single = nNumPanels - 1
 
         ' Glass records are reused by index only when the list already holds at least one per
-        ' panel. Otherwise new records are made and appended to the list.
+        ' panel. Otherwise a new list is made and filled with new records.
         If glass Is Nothing Then
             glass = New GlassList
             bCreateGlass = True
