@@ -185,7 +185,7 @@ temp_Value = winPMC.ContainingUnit.Width
 End If
 ' This runs after both lookups above. When it matches, it overwrites any Sill Extension value they
 ' set with 0 and adds a second history entry for the same price mod.
-If (InStr(1, winProps.QV12_Frame_BrickmouldorNailFinAnswer, "brickmould", CompareMethod.Text) > 0) Then
+If (LCase(winProps.QV12_Frame_BrickmouldorNailFinAnswer) Like "*brickmould*") Then
 	' R63130 - N CO
 	Dim dblPDValue As Single
 	lookupValue = 0
