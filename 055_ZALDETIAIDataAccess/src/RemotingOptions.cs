@@ -118,9 +118,7 @@ namespace ZALDETIA.IDataAccess
         LOCKED_BY_3PP = 22, LOCKED_UPDATE_PENDING = 23,
         // Named by 009 (Form1).
         GeneralLockFailed = 25, ProcessingControl, ProcessingControlEngineering, ReadOnly, UserOpened,
-        // appended for 078 MasterControlQoute (h078b)
         New = 30,
-        // appended for 078 MasterControlQoute (h078b)
         QuoteSave = 31,
         CachedQuote = 32,
     } // End of enum LockReason

@@ -246,7 +246,6 @@ namespace ZALDETIA.CommonLibrary
         CertificationStop,
         OrderingStop,
         Warnings,
-        // appended for 078 MasterControlQoute (h078b)
         Unknown = 75,
         // Named by 269 (PK testing: sizing grids).
         HardStopIgnorableAccessory = 76,
@@ -320,7 +319,6 @@ namespace ZALDETIA.CommonLibrary
         // Named by 009 (WeltaRia.ClientApplication).
         SiteMeasurement = 32,
         Requote,
-        // appended for 078 MasterControlQoute (h078b)
         SpecifierFirst = 34,
     }
 
@@ -408,7 +406,6 @@ namespace ZALDETIA.CommonLibrary
         SalesPerson = 21, Service,
         // Named by 078 (new quote: service orders).
         Retail = 23,
-        // appended for 078 MasterControlQoute (h078b)
         ZALDETIAUser = 24,
         // Named by 091 (the XML EDI import) (appended).
         QuickQuote = 25,
@@ -473,7 +470,6 @@ namespace ZALDETIA.CommonLibrary
         ConfiguratorUIChangeWorkflow = 64,
         // Named by 009 (WeltaRia.ClientApplication).
         Assessments = 128, LineItem = 256,
-        // appended for 078 MasterControlQoute (h078b)
         Quoting = 512,
         // Named by the configurator's screens (132).
         AssessmentModeFinish = 1024, RollOver = 2048,

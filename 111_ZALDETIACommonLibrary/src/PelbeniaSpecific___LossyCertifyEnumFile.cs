@@ -335,7 +335,6 @@ namespace ZALDETIA.CommonLibrary
 		CopyAndEditLine = 11,
 		// Named by 009 (Form1).
 		Configure = 12, DeleteMove, GlobalChange, LineMasterLabourChange, ProductConfigurator,
-		// appended for 078 MasterControlQoute (h078b)
 		ChangeLevel = 17,
 		EditQuoteHeader = 18,
 		RefreshLineItemMasters = 19,
@@ -416,7 +415,6 @@ namespace ZALDETIA.CommonLibrary
 		// Named by 232: the splitter column kind (its own value: the header's column list holds each value once), and no column.
 		SplitterWidth,
 		None,
-		// appended for 078 MasterControlQoute (h078b)
 		UDF1 = 51,
 	}
 
@@ -1347,7 +1345,6 @@ namespace ZALDETIA.CommonLibrary
 		Code = ReasonCode,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
 		Replace = 7,
-		// appended for 078 MasterControlQoute (h078b)
 		Customer = 8,
 		// Named by 070 (LineItemInfo: a reason code discount).
 		Discuda = 9,
@@ -1627,7 +1624,6 @@ namespace ZALDETIA.CommonLibrary
 		HeaderTaxes = 6,
 		// Named by 078 (MasterControl: a change in the header's tabs, the dealer field).
 		HeaderTabControl = 7, Dealer = 8,
-		// appended for 078 MasterControlQoute (h078b)
 		QuoteName = 9,
 	}
 

@@ -14,7 +14,6 @@ namespace DorroTo.LineItemControl
         /// Error
         /// </summary>
         Error,
-        // appended for 078 MasterControlQoute (h078b)
         Collapsed = 2,
         Older = 3,
     }

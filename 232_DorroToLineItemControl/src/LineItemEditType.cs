@@ -49,7 +49,6 @@ namespace DorroTo.LineItemControl
         /// SKU Identifier edited
         /// </summary>
         SKUIdentifier,
-        // appended for 078 MasterControlQoute (h078b)
         ChildQuantityChanged = 9,
         RoomChanged = 10,
         SKUIdentityChanged = 11,

@@ -30,7 +30,6 @@ namespace WeltaRia.ProgrammingPoints
         UpdateMarginForChildLineItem = 35,
         // Named by 078 (FormSpecialOrder: a special order line's price).
         QuoteSpecialOrder = 36,
-        // appended for 078 MasterControlQoute (h078b)
         CtrCustomPricing = 37,
         GlobalPricingChanges = 38,
         LinePriceChanged = 39,

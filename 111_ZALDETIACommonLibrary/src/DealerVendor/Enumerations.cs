@@ -26,7 +26,6 @@ namespace ZALDETIA.CommonLibrary.DealerVendor
         Service = 8,
         Vendor = 9,
         WorkTalk = 10,
-        // appended for 078 MasterControlQoute (h078b)
         DealerQuote = 11,
     }
 }

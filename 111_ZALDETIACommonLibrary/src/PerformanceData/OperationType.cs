@@ -133,14 +133,12 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
                 AssessmentsRequestingAdditionalConfigurations = 10164,
                 // Named by 009 (Form1).
                 APReportOption = 10165, Copy, NewQuote, OpenQuote, Order, ServiceChargesReset,
-                // appended for 078 MasterControlQoute (h078b)
                 AddLine = 10171,
                 AttributeDisplayActivated = 10172,
                 BuildAllActivated = 10173,
                 BuildAllLinesCreated = 10174,
                 ConfiguratorOperation_GlobalMargin = 10175,
                 PreferenceSelected = 10176,
-                // appended for 078 MasterControlQoute (h078b)
                 InstallationCharge = 10177,
                 // Named by the configurator's drawing (132).
                 IsometricViewsPerUserSession = 10178,

@@ -110,7 +110,6 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 		Copy = 10175,
 		// Named by 009 (Form1.CreateAlternateAndCopy, Form1.HotkeysAndAdminMenus).
 		CreateAlternateBeforeClone = 10176, CreateAlternate = 10177, OrderPKRules = 10178,
-		// appended for 078 MasterControlQoute (h078b)
 		BuildANumberOfVariationsOnALinesSeriesInMs = 10179,
 		CloseConfiguratorSelectLineType = 10180,
 		ConfigurationSessionEnvironmentCleanUp = 10181,

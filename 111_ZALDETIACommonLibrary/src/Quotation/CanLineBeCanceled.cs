@@ -15,7 +15,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		CanBeUncanceled = 5,
 		// Named by 009 (WeltaRia.ClientApplication).
 		Canceled = 12, CanceledByUnit = 13, IsVendorPO = 14, Uncanceled = 15,
-		// appended for 078 MasterControlQoute (h078b)
 		CanUncancel = CanBeUncanceled,
 		Error = 16,
 	}

@@ -30,7 +30,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Pad = 20,
 		// Named by 009 (Form1).
 		ChangeOrder = 23, Complaint, LinearProduct = 26, Parent = 28, PrimaryQuote, PurchaseOrder, Reorder, Service, Source, StdQuote,
-		// appended for 078 MasterControlQoute (h078b)
 		CommercialCentralServiceChild = 35,
 		ReturnService = 37,
 		SelectCareQuote = 38,

@@ -145,7 +145,6 @@ namespace ZALDETIA.CommonLibrary
         Task,
         // Named by 062 (a scheduler component starts as not configured).
         NonConfigured,
-        // appended for 078 MasterControlQoute (h078b)
         ClientMarkup = 457,
         Cnt = 458,
         Configurable = 459,

@@ -29,7 +29,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Yes,
 		// Named by 194 (ResourceScheduling's service detail: install lines apart from installable ones).
 		Choice = 19,
-		// appended for 078 MasterControlQoute (h078b)
 		Included = 20,
 		InstallationLine = 21,
 		UserOptional = 22,

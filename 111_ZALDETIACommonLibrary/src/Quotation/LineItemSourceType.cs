@@ -9,7 +9,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		CIMDealer,
 		// Named by 232 (a line from outside the quote: its row shows no number or expander).
 		External,
-		// appended for 078 MasterControlQoute (h078b)
 		Stock = 6,
 	}
 }

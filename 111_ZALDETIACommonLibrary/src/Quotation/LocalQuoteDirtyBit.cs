@@ -23,9 +23,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		CacheQuoteFailed = 42,
 		// Named by 009 (Form1.CreateAlternateAndCopy).
 		DeleteSave = 43, Save = 44,
-		// appended for 078 MasterControlQoute (h078b)
 		QuoteStructureDirty = 45,
-		// appended for 078 MasterControlQoute (h078b)
 		Unknown = 46,
 	} 
 }

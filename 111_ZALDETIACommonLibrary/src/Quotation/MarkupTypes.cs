@@ -31,7 +31,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		DisplayCustomerPrice,
 		// Named by 232 (line item master container: a quote priced by sale price).
 		SalePrice,
-		// appended for 078 MasterControlQoute (h078b)
 		Flat = 28,
 		Percentage = 29,
 		Pricing_Omega = 30,

@@ -144,7 +144,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         InProgress = 524,
         // Named by 006 (special order screens: direct entry while the ordered quote is in engineering).
         EngineeringOnOrder,
-        // appended for 078 MasterControlQoute (h078b)
         CounterSign = 527,
         Drop_Ship_Order = 528,
         OrderAccepted = 529,
@@ -155,7 +154,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         ProductionBuilder_SKU = 534,
         Registered = 535,
         SalesOrder = 536,
-        // appended for 078 MasterControlQoute (h078b)
         Locked = 537,
         // Named by 070 (LineItemInfo).
         EditedForComputerPricing = 538,

@@ -21,7 +21,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         SalesOrder = 13,
         // Named by 232 (pricing worksheet).
         StandardToConvert = 14,
-        // appended for 078 MasterControlQoute (h078b)
         ContractDocument = 15,
         // Named by 070 (LineItemInfo).
         CostBasedPricing = 16,

@@ -18,7 +18,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 009 (Form1).
         AddedForReturn = 8, ExistingLIMReferencedForReturn,
         Yes,
-        // appended for 078 MasterControlQoute (h078b)
         CreditLineReturningPrevious = 11,
         ReturnAllowed = 12,
         ReturnNoAllowed = 13,

@@ -14,7 +14,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	    // Members the business logic names (appended).
 	    Outright = 6,
 		Completion,
-		// appended for 078 MasterControlQoute (h078b)
 		RetailService = 8,
 	}
 
