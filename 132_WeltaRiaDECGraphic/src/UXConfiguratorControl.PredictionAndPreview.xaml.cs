@@ -575,21 +575,21 @@ namespace WeltaRia.DECGraphic
                 Grid.SetColumnSpan(UnitIsCompleteDisplayControl, 2);
             }
 
-            string currentCondos = string.Empty;
+            string currentRoomComment = string.Empty;
 
-            bool condosLocked = false;
+            bool showRoomComment = false;
 
             // The room comment is prefilled only for a single mull window group. Otherwise it
             // starts empty.
             if (Configuration.WindowGroup.aMullWindowGroups.Count == 1)
             {
-                QuestionControlWPF condoQuestion = EnumerateQuestionsPrevious(null).FirstOrDefault(x => x.QuestionInfo.QuestionClass == QuestionClass.RoomComment);
-                if (condoQuestion != null)
+                QuestionControlWPF roomCommentQuestion = EnumerateQuestionsPrevious(null).FirstOrDefault(x => x.QuestionInfo.QuestionClass == QuestionClass.RoomComment);
+                if (roomCommentQuestion != null)
                 {
-                    currentCondos = condoQuestion.QuestionInfo.AnswerText;
+                    currentRoomComment = roomCommentQuestion.QuestionInfo.AnswerText;
                     // This is the negation of IsLocked, so the flag is true when the question is
                     // not locked.
-                    condosLocked = !condoQuestion.QuestionInfo.IsLocked;
+                    showRoomComment = !roomCommentQuestion.QuestionInfo.IsLocked;
                 }
             }
 
@@ -603,9 +603,9 @@ namespace WeltaRia.DECGraphic
                                                        this.SubconfiguratorContextInformation != null,
                                                        EnableAssessmentMulling,
                                                        Configuration.ConfiguratorAppConfig.CommentRoomFieldTitle,
-                                                       condosLocked,
+                                                       showRoomComment,
                                                        Configuration.ConfiguratorAppConfig.CommentRoomFieldLength,
-                                                       currentCondos);
+                                                       currentRoomComment);
 
             UnitIsCompleteDisplayControl.SetDisplayImage(CurrentStyles, EnableAssessmentMulling);
             UnitIsCompleteDisplayControl.Visibility = Visibility.Visible;
