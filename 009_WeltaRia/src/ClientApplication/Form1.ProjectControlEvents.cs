@@ -724,9 +724,9 @@ namespace WeltaRia.ClientApplication
 						// tab are skipped.
 						if (quoteLimitedInfo[key].QuoteShell && !quotesNotDeleted.Contains(key))
 						{
-							clsQuotation brief = this.oSQO.LoadQuote(key, false, false, AppObject.AppConfig.ApplicationName, false);
-							brief.QuoteShell = false;
-							this.oSQO.SaveQuote(brief, true, true);
+							clsQuotation oShellQuote = this.oSQO.LoadQuote(key, false, false, AppObject.AppConfig.ApplicationName, false);
+							oShellQuote.QuoteShell = false;
+							this.oSQO.SaveQuote(oShellQuote, true, true);
 
 							this.AppObject.LocalDataAccess.MarkQuoteForDeletion(key);
 							sanitizedQuotesNotDeleted.Add(key);
