@@ -356,14 +356,14 @@ namespace WeltaRia.TouchQuote
                 DateTime? Value = Project.AppointmentTime;
                 // The original version supported other data types but this is a product decision to only count on the appointment time.
 
-                string Former = string.Empty;
+                string Result = string.Empty;
 
                 if (Value.HasValue)
-                    Former = Value.Value.ToString("t"); // This will yield something like 4:20 PM or 11:20 AM depending on localization.
+                    Result = Value.Value.ToString("t"); // This will yield something like 4:20 PM or 11:20 AM depending on localization.
                 else
-                    Former = " ";
+                    Result = " ";
 
-                return Former;
+                return Result;
             }
         } // AppointmentButton.TimeValue
 
@@ -375,18 +375,18 @@ namespace WeltaRia.TouchQuote
                 DateTime? Value = Project.AppointmentTime;
                 // The original version supported other data types but this is a product decision to only count on the appointment time.
 
-                string Former = string.Empty;
+                string Result = string.Empty;
 
                 if (Value.HasValue)
                 {
-                    Former = GetDateStringForDisplay(Value.Value);
+                    Result = GetDateStringForDisplay(Value.Value);
                 }
                 else
                 {
-                    Former = " ";
+                    Result = " ";
                 }
 
-                return Former;
+                return Result;
             }
         } // AppointmentButton.DateValue
 
