@@ -556,9 +556,9 @@ namespace WeltaRia.Data
             //Write the count of items in the list
             writer.WriteOptimized(input.Count);
 
-            foreach (SystemSetting finding in input)
+            foreach (SystemSetting item in input)
             {
-                SystemSettingBinarySerializer.GetBinarySerialization(writer, true, finding, pkTag);
+                SystemSettingBinarySerializer.GetBinarySerialization(writer, true, item, pkTag);
             }
 
             // Returns the bytes only when this is the outermost call. Nested calls leave the
@@ -607,10 +607,10 @@ namespace WeltaRia.Data
             //Write the count of items in the list
             writer.WriteOptimized(input.Count);
 
-            foreach (Dimension finding in input)
+            foreach (Dimension item in input)
             {
                 // Each dimension shares the list's tag and the open writer.
-                DimensionBinarySerializer.GetBinarySerialization(writer, true, finding, pkTag);
+                DimensionBinarySerializer.GetBinarySerialization(writer, true, item, pkTag);
             }
 
             return SerializationWriter.ReturnData(writer, CalledFromParent);
@@ -655,9 +655,9 @@ namespace WeltaRia.Data
             //Write the count of items in the list
             writer.WriteOptimized(input.Count);
 
-            foreach (Answer finding in input)
+            foreach (Answer item in input)
             {
-                AnswerBinarySerializer.GetBinarySerialization(writer, true, finding, pkTag);
+                AnswerBinarySerializer.GetBinarySerialization(writer, true, item, pkTag);
             }
 
             return SerializationWriter.ReturnData(writer, CalledFromParent);
@@ -703,9 +703,9 @@ namespace WeltaRia.Data
             //Write the count of items in the list
             writer.WriteOptimized(input.Count);
 
-            foreach (Question finding in input)
+            foreach (Question item in input)
             {
-                QuestionBinarySerializer.GetBinarySerialization(writer, true, finding, pkTag);
+                QuestionBinarySerializer.GetBinarySerialization(writer, true, item, pkTag);
             }
 
             return SerializationWriter.ReturnData(writer, CalledFromParent);
@@ -750,9 +750,9 @@ namespace WeltaRia.Data
             //Write the count of items in the list
             writer.WriteOptimized(input.Count);
 
-            foreach (DetachedAnswer finding in input)
+            foreach (DetachedAnswer item in input)
             {
-                DetachedAnswerBinarySerializer.GetBinarySerialization(writer, true, finding, pkTag);
+                DetachedAnswerBinarySerializer.GetBinarySerialization(writer, true, item, pkTag);
             }
 
             return SerializationWriter.ReturnData(writer, CalledFromParent);
@@ -798,9 +798,9 @@ namespace WeltaRia.Data
             //Write the count of items in the list
             writer.WriteOptimized(group.Count);
 
-            foreach (QuestionGroup finding in group)
+            foreach (QuestionGroup item in group)
             {
-                QuestionGroupBinarySerializer.GetBinarySerialization(writer, true, finding, pkTag);
+                QuestionGroupBinarySerializer.GetBinarySerialization(writer, true, item, pkTag);
             }
 
             return SerializationWriter.ReturnData(writer, CalledFromParent);
