@@ -851,7 +851,7 @@ namespace WeltaRia.Data
                 DataAccessTraceHelper.AddDebugTrace(m_oAppConfig, m_cTracePrefix, fname);
 
                 DataSet ds;
-                int OrderGraceEndPoint = 0;
+                int leadTime = 0;
 
                 //Get the Leadtime from Common.
                 string cmdString = "select leadtime from common";
@@ -865,12 +865,12 @@ namespace WeltaRia.Data
                         // With no row in common, the lead time is 0. Only the first row is read.
                         if (ds.Tables[0].Rows.Count > 0)
                         {
-                            OrderGraceEndPoint = Convert.ToInt32(ds.Tables[0].Rows[0]["LeadTime"]);
+                            leadTime = Convert.ToInt32(ds.Tables[0].Rows[0]["LeadTime"]);
                         }
                     }
                 }
                 DataAccessTraceHelper.EndDebugTrace(m_oAppConfig);
-                return OrderGraceEndPoint;
+                return leadTime;
             }
         }
 
