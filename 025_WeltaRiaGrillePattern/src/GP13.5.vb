@@ -27,7 +27,7 @@ Partial Public Class GP13
         Dim BarThickness As Single, Phantom As Boolean, oQuestion As Question
         Dim sg_TopY As Single, sg_EndX As Single, sg_width As Single, sg_height As Single
         Dim uc_X1 As Single, uc_Y1 As Single, distance As Single, pp1 As Single
-        Dim pp4 As Single, startX As Single, volt As Single
+        Dim pp4 As Single, startX As Single, totalWidth As Single
         Dim NewGrilleBarList As New GrilleBarList, DuplicatesFound As Boolean
         Dim OtherGrillebar As GrilleBar, aLineGrillebar As GrilleBar
         Dim counter As Integer, counter2 As Integer
@@ -239,13 +239,13 @@ Partial Public Class GP13
                         Case "CL Coordinates from OS Glass (Continuous)"
                             pp4 = oGlass.StartX
                             pp5 = oGlass.StartY
-                            volt = oGlass.Width
+                            totalWidth = oGlass.Width
                             startX = oGlass.Height
 
                         Case "CL Coordinates from OS Unit (Continuous)"
                             pp4 = Window.StartX
                             pp5 = Window.StartY
-                            volt = Window.Width
+                            totalWidth = Window.Width
                             startX = Window.Height
                     End Select
 
@@ -265,7 +265,7 @@ Partial Public Class GP13
                         End If
 
                         If icon = UBound(SpecifyTop) Then
-                            oGlass.Questions("Vertical Specify " & icon2 + 1).CurrentFloatValue = pp4 + volt - SpecifyTop(icon)
+                            oGlass.Questions("Vertical Specify " & icon2 + 1).CurrentFloatValue = pp4 + totalWidth - SpecifyTop(icon)
                         End If
 
                         pp1 = SpecifyTop(icon)
