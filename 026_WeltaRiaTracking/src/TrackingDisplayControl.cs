@@ -88,10 +88,10 @@ namespace WeltaRia.Tracking
             this.trackingDisplaySalesOrderControl1.LaunchAttributes += new LaunchAttributesFormEvent(trackingDisplaySalesOrderControl1_LaunchAttributes);
 
 
-            this.trackingDisplayLineItemControl1.ClimbUp += new DrillUpDownEvent(this.OnDrillUpDown);
+            this.trackingDisplayLineItemControl1.DrillUp += new DrillUpDownEvent(this.OnDrillUpDown);
             this.trackingDisplayLineItemControl1.DrillDown += new DrillUpDownEvent(this.OnDrillUpDown);
 
-            this.trackingDisplayWorkOrderControl1.ClimbUp += new DrillUpDownEvent(this.OnDrillUpDown);
+            this.trackingDisplayWorkOrderControl1.DrillUp += new DrillUpDownEvent(this.OnDrillUpDown);
 
             this.trackingDisplayShipmentControl1.DrillDown += new DrillUpDownEvent(this.OnDrillUpDown);
         }
@@ -594,10 +594,10 @@ namespace WeltaRia.Tracking
             this.trackingDisplaySalesOrderControl1.LaunchAttributes -= new LaunchAttributesFormEvent(trackingDisplaySalesOrderControl1_LaunchAttributes);
 
 
-            this.trackingDisplayLineItemControl1.ClimbUp -= new DrillUpDownEvent(this.OnDrillUpDown);
+            this.trackingDisplayLineItemControl1.DrillUp -= new DrillUpDownEvent(this.OnDrillUpDown);
             this.trackingDisplayLineItemControl1.DrillDown -= new DrillUpDownEvent(this.OnDrillUpDown);
 
-            this.trackingDisplayWorkOrderControl1.ClimbUp -= new DrillUpDownEvent(this.OnDrillUpDown);
+            this.trackingDisplayWorkOrderControl1.DrillUp -= new DrillUpDownEvent(this.OnDrillUpDown);
            
             this.trackingDisplayShipmentControl1.DrillDown -= new DrillUpDownEvent(this.OnDrillUpDown);
 

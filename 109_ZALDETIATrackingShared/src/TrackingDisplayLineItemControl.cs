@@ -37,7 +37,7 @@ namespace ZALDETIA.TrackingShared
         private List<int> m_alWorkOrderIDs = new List<int>();
         private bool m_AllowEditWO;
         #region Events
-        public event DrillUpDownEvent ClimbUp;
+        public event DrillUpDownEvent DrillUp;
         public event DrillUpDownEvent DrillDown;
         public event MarkWorkOrderRushOrRemoveRush MarkWorkOrderRushOrRemoveRush;
         public event ChangeStatus ChangeWOStatus;
@@ -775,9 +775,9 @@ namespace ZALDETIA.TrackingShared
         {
             // The sales order link climbs to the explorer view by quote ID. It does nothing before
             // a line item is shown.
-            if (ClimbUp != null && m_oLineItem != null)
+            if (DrillUp != null && m_oLineItem != null)
             {
-                ClimbUp(DisplayOptions.Explorer, m_oLineItem.QuoteID.ToString());
+                DrillUp(DisplayOptions.Explorer, m_oLineItem.QuoteID.ToString());
             }
         }
 

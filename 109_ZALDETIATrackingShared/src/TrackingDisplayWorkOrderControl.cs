@@ -15,7 +15,7 @@ namespace ZALDETIA.TrackingShared
         private readonly HistoryListViewControl historyListViewControl1 = new HistoryListViewControl { Dock = DockStyle.Fill };
         private WorkOrder m_oWorkOrder;
 
-        public event DrillUpDownEvent ClimbUp;
+        public event DrillUpDownEvent DrillUp;
 
         public TrackingDisplayWorkOrderControl()
         {
@@ -24,8 +24,8 @@ namespace ZALDETIA.TrackingShared
             Controls.Add(llLineItem);
             llLineItem.LinkClicked += (s, e) =>
             {
-                if (ClimbUp != null && m_oWorkOrder != null)
-                    ClimbUp(DisplayOptions.LineItem, m_oWorkOrder.LineItemID.ToString());
+                if (DrillUp != null && m_oWorkOrder != null)
+                    DrillUp(DisplayOptions.LineItem, m_oWorkOrder.LineItemID.ToString());
             };
         }
 
