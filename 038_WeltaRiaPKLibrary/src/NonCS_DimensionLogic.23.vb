@@ -149,11 +149,11 @@ Partial Public Class NonCS_DimensionLogic
         Next
 
         'Fix the current answer for height
-        Dim bSyndicateHeight As Boolean = SharedLibrary.QnAHelpers.ValidateCurrentAnswerShared(oHeightDimension, bIsNomenclatureBrand)
+        Dim bHeightChanged As Boolean = SharedLibrary.QnAHelpers.ValidateCurrentAnswerShared(oHeightDimension, bIsNomenclatureBrand)
         ' The height is pushed to the other units only when validation returns True and the
         ' dimension requires all units selected. It is never pushed for system upgrade
         ' configurations.
-        If bSyndicateHeight AndAlso oHeightDimension.RequireAllUnitsInWindowSetSelected Then
+        If bHeightChanged AndAlso oHeightDimension.RequireAllUnitsInWindowSetSelected Then
             If SourceWindowset.ProductConfiguration <> ProductConfigurations.systemupgrade Then
                 SharedLibrary.QnAHelpers.SyncDimensionAcrossWindowSet(SourceWindow, SourceWindowset, oHeightDimension)
             End If
