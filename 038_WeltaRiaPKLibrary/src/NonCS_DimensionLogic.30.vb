@@ -162,18 +162,18 @@ Partial Public Class NonCS_DimensionLogic : Inherits VSAPKLibrary
     Public Sub AddAdpDimensionLogicHandlers(ByVal adp As AAdvacnedDrawingParametric)
 
         ' Only EdsSystemAdp drawings raise these events; other drawing types get no handlers.
-        Dim BathtubDrawingParametric As EdsSystemAdp = TryCast(adp, EdsSystemAdp)
+        Dim systemAdp As EdsSystemAdp = TryCast(adp, EdsSystemAdp)
 
-        If BathtubDrawingParametric IsNot Nothing Then
+        If systemAdp IsNot Nothing Then
 
             ' Removing before adding keeps repeated calls from attaching the handler twice, which
             ' would run the calculation more than once per event. Removing a handler that is not
             ' attached does nothing.
-            RemoveHandler BathtubDrawingParametric.CalculateTipToTip, AddressOf RunTipToTipCalculation
-            AddHandler BathtubDrawingParametric.CalculateTipToTip, AddressOf RunTipToTipCalculation
+            RemoveHandler systemAdp.CalculateTipToTip, AddressOf RunTipToTipCalculation
+            AddHandler systemAdp.CalculateTipToTip, AddressOf RunTipToTipCalculation
 
-            RemoveHandler BathtubDrawingParametric.RequestTipToTipSettings, AddressOf RequestTipToTipSettingsHandler
-            AddHandler BathtubDrawingParametric.RequestTipToTipSettings, AddressOf RequestTipToTipSettingsHandler
+            RemoveHandler systemAdp.RequestTipToTipSettings, AddressOf RequestTipToTipSettingsHandler
+            AddHandler systemAdp.RequestTipToTipSettings, AddressOf RequestTipToTipSettingsHandler
 
         End If
 
