@@ -362,8 +362,8 @@ namespace FileUtilities
             {
                 return ("The ftp client run failed and produced no output.");
             }
-            string sCessationLogMessage = sMessage.ToLower();
-            if (sCessationLogMessage.Contains(m_sTransferOkayOnDownload) || sCessationLogMessage.Contains(m_sTransferOkayOnDownload2))
+            string sLowerResult = sMessage.ToLower();
+            if (sLowerResult.Contains(m_sTransferOkayOnDownload) || sLowerResult.Contains(m_sTransferOkayOnDownload2))
             {
                 return (string.Empty);
             }
@@ -399,8 +399,8 @@ namespace FileUtilities
             {
                 sCommand = "asc" + Environment.NewLine + "mget " + CheckScriptArgument(RemoteFileMask, false);
             }
-            string sCessationLogMessage = RunFTPCommand(RemoteDirectory, sCommand, LocalDirectory, 1440, false).ToLower();
-            if (sCessationLogMessage.Contains(m_sTransferOkayOnDownload) || sCessationLogMessage.Contains(m_sTransferOkayOnDownload2))
+            string sLowerResult = RunFTPCommand(RemoteDirectory, sCommand, LocalDirectory, 1440, false).ToLower();
+            if (sLowerResult.Contains(m_sTransferOkayOnDownload) || sLowerResult.Contains(m_sTransferOkayOnDownload2))
             {
                 return (true);
             }
@@ -429,14 +429,14 @@ namespace FileUtilities
                 sCommand = "asc" + Environment.NewLine + @"put """ + CheckScriptArgument(LocalDirectory + LocalFile, true) + @""" """ + CheckScriptArgument(RemoteFile, true) + "\"";
             }
             //First try the upload without the server responses
-            string sCessationLogMessage = RunFTPCommand(RemoteDirectory, sCommand, System.Environment.CurrentDirectory, 480, false).ToLower();
-            if (sCessationLogMessage.Contains(m_sTransferOkayOnDownload) || sCessationLogMessage.Contains(m_sTransferOkayOnDownload2))
+            string sLowerResult = RunFTPCommand(RemoteDirectory, sCommand, System.Environment.CurrentDirectory, 480, false).ToLower();
+            if (sLowerResult.Contains(m_sTransferOkayOnDownload) || sLowerResult.Contains(m_sTransferOkayOnDownload2))
             {
                 return true;
             }
             //Then try it with the server responses
-            sCessationLogMessage = RunFTPCommand(RemoteDirectory, sCommand, System.Environment.CurrentDirectory, 480, true).ToLower();
-            if (sCessationLogMessage.Contains(m_sTransferOkayOnDownload) || sCessationLogMessage.Contains(m_sTransferOkayOnDownload2))
+            sLowerResult = RunFTPCommand(RemoteDirectory, sCommand, System.Environment.CurrentDirectory, 480, true).ToLower();
+            if (sLowerResult.Contains(m_sTransferOkayOnDownload) || sLowerResult.Contains(m_sTransferOkayOnDownload2))
             {
                 return true;
             }
