@@ -58,9 +58,9 @@ namespace ZALDETIA.CommonLibrary
                 oXMLWriter.WriteStartElement("GlobalSettings");
                 // Settings are written in dictionary enumeration order, which is not guaranteed to
                 // follow insertion order.
-                foreach (GlobalSetting oAnonLookup in this.Values)
+                foreach (GlobalSetting oGlobalSetting in this.Values)
                 {
-                    oAnonLookup.GetSerialization(oXMLWriter);
+                    oGlobalSetting.GetSerialization(oXMLWriter);
                 }
                 oXMLWriter.WriteEndElement();
             }
