@@ -309,7 +309,7 @@ namespace ZALDETIA.CommonLibrary.Purchasing
                     () => !(Group1.Status == PurchasedPartStatusEnum.Cancelled ^ Group2.Status == PurchasedPartStatusEnum.Cancelled),
                     () => (Group1.Description.Trim() == Group2.Description.Trim()) | IsStock,
                     () => Group1.LineItemID == Group2.LineItemID
-                }.All(bedrock => bedrock() == true);
+                }.All(predicate => predicate() == true);
         }
 
 
