@@ -233,10 +233,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
 			XmlNode node = xmlDoc.DocumentElement;
             // Every child node of the root is taken as one question, including text or whitespace
             // nodes, which have no "name" child and would fail.
-            foreach (XmlNode spellNode in node.ChildNodes)
+            foreach (XmlNode questionNode in node.ChildNodes)
             {
                 EDIQuestionData Item = new EDIQuestionData();
-                Item.LoadSerialization(spellNode);
+                Item.LoadSerialization(questionNode);
                 Add(Item);
             }
         }
