@@ -225,7 +225,7 @@ namespace ZALDETIA.AutoloaderLib
 
                 // Set main PK folder for PK version
                 var mainPKFolder = this.RootDirectory + "\\" + workingPath + "\\PK" + pkVersion.ToString();
-                var rallyPKFolder = mainPKFolder;
+                var pkFolderToDelete = mainPKFolder;
                 var versions = new List<string>();
 
                 // If the Brand name is provided, modify the path to point to
@@ -240,7 +240,7 @@ namespace ZALDETIA.AutoloaderLib
                 // Append the Brand value if it was provided.
                 else
                 {
-                    rallyPKFolder = rallyPKFolder + "\\" + brandName;
+                    pkFolderToDelete = pkFolderToDelete + "\\" + brandName;
                 }
 
                 // The PK Version was deleted and should not
@@ -250,9 +250,9 @@ namespace ZALDETIA.AutoloaderLib
                 bool brandDeleted = false;
 
                 // Verify the brand directory exists.
-                if (Directory.Exists(rallyPKFolder))
+                if (Directory.Exists(pkFolderToDelete))
                 {
-                    var directory = new DirectoryInfo(rallyPKFolder);
+                    var directory = new DirectoryInfo(pkFolderToDelete);
                     // If a brand was not provided, the entire directory
                     // pkVersion directory needs to be removed.
                     if (string.IsNullOrEmpty(brandName))
@@ -261,7 +261,7 @@ namespace ZALDETIA.AutoloaderLib
                         if (versions.Count == 0)
                         {
                             PostMessageToLogFile(string.Format("Successfully deleted version {0}, this includes Main PK and any other brands that may have been released.", pkVersion), "Autoloader.DeletePK", false);
-                            Directory.Delete(rallyPKFolder, true);
+                            Directory.Delete(pkFolderToDelete, true);
                             pkDeleted = true;
                         }
                         else
@@ -289,7 +289,7 @@ namespace ZALDETIA.AutoloaderLib
                             // in the directory. Remove this directory.
                             if (orphanedDirectory)
                             {
-                                Directory.Delete(rallyPKFolder, true);
+                                Directory.Delete(pkFolderToDelete, true);
                                 pkDeleted = true;
 
                                 PostMessageToLogFile("Successfully deleted Main PK for version: " + pkVersion, "Autoloader.DeletePK", false);
@@ -304,7 +304,7 @@ namespace ZALDETIA.AutoloaderLib
                     // Delete the brand provided
                     else
                     {
-                        Directory.Delete(rallyPKFolder, true);
+                        Directory.Delete(pkFolderToDelete, true);
                         brandDeleted = true;
                         PostMessageToLogFile(string.Format("Successfully deleted brand: {0} for version: {1}", brandName, pkVersion), "Autoloader.DeletePK", false);
                     }
