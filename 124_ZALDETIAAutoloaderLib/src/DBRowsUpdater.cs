@@ -15,10 +15,10 @@ namespace ZALDETIA.AutoloaderLib
             XmlDocument xdocDocument = new XmlDocument();
             xdocDocument.XmlResolver = null;
             xdocDocument.Load(xmlSource);
-            XmlNode xhtmlPublication = xdocDocument.DocumentElement.SelectSingleNode("Database");
-            XmlNode xhtmlVersions = xhtmlPublication.SelectSingleNode("Versions");
+            XmlNode xhtmlDatabase = xdocDocument.DocumentElement.SelectSingleNode("Database");
+            XmlNode xhtmlVersions = xhtmlDatabase.SelectSingleNode("Versions");
             XmlNode xhtmlTables = null;
-            XmlNamedNodeMap nodeAttr = xhtmlPublication.Attributes;
+            XmlNamedNodeMap nodeAttr = xhtmlDatabase.Attributes;
             if (VerifyDBVersion(version, xhtmlVersions, ref xhtmlTables))
                 return true;
             return false;
@@ -75,10 +75,10 @@ namespace ZALDETIA.AutoloaderLib
                     XmlDocument xdocDocument = new XmlDocument();
                     xdocDocument.XmlResolver = null;
                     xdocDocument.Load(xmlSource);
-                    XmlNode xhtmlPublication = xdocDocument.DocumentElement.SelectSingleNode("Database");
-                    XmlNode xhtmlVersions = xhtmlPublication.SelectSingleNode("Versions");
+                    XmlNode xhtmlDatabase = xdocDocument.DocumentElement.SelectSingleNode("Database");
+                    XmlNode xhtmlVersions = xhtmlDatabase.SelectSingleNode("Versions");
                     XmlNode xhtmlTables = null;
-                    XmlNamedNodeMap nodeAttr = xhtmlPublication.Attributes;
+                    XmlNamedNodeMap nodeAttr = xhtmlDatabase.Attributes;
                     // Attribute 1 of the Database node, taken by position, is the target database
                     // file name. VerifyDB throws rather than returning false when the names
                     // differ.
@@ -191,10 +191,10 @@ namespace ZALDETIA.AutoloaderLib
                     XmlDocument xdocDocument = new XmlDocument();
                     xdocDocument.XmlResolver = null;
                     xdocDocument.LoadXml(XMLUpdates);
-                    XmlNode xhtmlPublication = xdocDocument.DocumentElement.SelectSingleNode("Database");
-                    XmlNode xhtmlVersions = xhtmlPublication.SelectSingleNode("Versions");
+                    XmlNode xhtmlDatabase = xdocDocument.DocumentElement.SelectSingleNode("Database");
+                    XmlNode xhtmlVersions = xhtmlDatabase.SelectSingleNode("Versions");
                     XmlNode xhtmlTables = null;
-                    XmlNamedNodeMap nodeAttr = xhtmlPublication.Attributes;
+                    XmlNamedNodeMap nodeAttr = xhtmlDatabase.Attributes;
                     // Unlike UpdateDatabaseRows2, this method does not call VerifyDBVersion, so
                     // every version listed is applied.
                     if (VerifyDB(nodeAttr.Item(1).Value, databaseLocation))
