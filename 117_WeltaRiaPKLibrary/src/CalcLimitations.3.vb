@@ -75,7 +75,7 @@ Partial Public Class CalcLimitations
         Return strCode
     End Function
     Private Function GetExteriorComponentColor(ByVal oW As Window, ByRef oQ As Question, ByVal strOrientation As String) As String
-        Dim strSphereExteriorPaint As String = ""
+        Dim strExteriorPaintColor As String = ""
         ' The Paint answer picks the source. Same colour on both sides uses Paint Color;
         ' exterior-only or different sides use the exterior questions.
         If (GetQuestionCurrentBackendName(oW, qgCOLORFINISH, "Paint") = "Yes (Exterior and Interior Same)") Then
@@ -84,10 +84,10 @@ Partial Public Class CalcLimitations
             ' The ByRef argument captures this answer, so the ElseIf compares it without a second
             ' lookup, and visibility is not checked. oQ is set only in the two branches below;
             ' otherwise the caller's oQ is left as it was.
-            If GetQuestionCurrentBackendName(oW, qgCOLORFINISH, "Exterior Paint Color", False, strSphereExteriorPaint) = "Exterior painted all same color" Then
+            If GetQuestionCurrentBackendName(oW, qgCOLORFINISH, "Exterior Paint Color", False, strExteriorPaintColor) = "Exterior painted all same color" Then
                 oQ = oW.QuestionGroups(qgCOLORFINISH).Questions("Exterior Color")
                 Return GetQuestionCurrentBackendName(oW, qgCOLORFINISH, "Exterior Color")
-            ElseIf strSphereExteriorPaint = "Exterior painted different colors" Then
+            ElseIf strExteriorPaintColor = "Exterior painted different colors" Then
                 ' The question name is built from strOrientation, e.g. "Exterior " &
                 ' strOrientation & " Paint Colors".
                 oQ = oW.QuestionGroups(qgCOLORFINISH).Questions("Exterior " & strOrientation & " Paint Colors")
