@@ -56,7 +56,7 @@ namespace WeltaRia.DaltaRix
 			string msg;
 			string quoteNumber = "Unknown";
 			string quoteName = "Unknown";
-			string bankroll = string.Format(IxnoLin.Strings.UploadQuoteFailed, appConfig.SystemNameRetailQuoteSingularCaps);
+			string uploadFailedHeader = string.Format(IxnoLin.Strings.UploadQuoteFailed, appConfig.SystemNameRetailQuoteSingularCaps);
 			try
 			{
 				m_oLocalDataAccess.GetQuoteNameAndNumber(quoteID, ref quoteName, ref quoteNumber);
@@ -100,7 +100,7 @@ namespace WeltaRia.DaltaRix
                     }
 
                     strQuoteErrorDetails = string.Format(IxnoLin.Strings.QuoteErrorInfo, appConfig.SystemNameRetailQuoteSingularCaps, quoteID, quoteNumber, quoteName, msg);
-                    this.WriteMessage(bankroll + System.Environment.NewLine + strQuoteErrorDetails, trackErrors, ref errorMessages);
+                    this.WriteMessage(uploadFailedHeader + System.Environment.NewLine + strQuoteErrorDetails, trackErrors, ref errorMessages);
                     // If the quote cannot be loaded, the dirty bit and the queue entry are both
                     // cleared so the quote is not picked up again. The upload count is still
                     // increased so the failure is recorded.
@@ -124,7 +124,7 @@ namespace WeltaRia.DaltaRix
                     // POSMESSAGE
                     msg = string.Format(IxnoLin.Strings.UploadQuoteFailedUnableToGetTheQuotesLastModifiedTimestampFromTheServer, appConfig.SystemNameRetailQuotePlural);
                     strQuoteErrorDetails = string.Format(IxnoLin.Strings.QuoteErrorInfo, appConfig.SystemNameRetailQuoteSingularCaps, oQuote.QuotationID, oQuote.QuotationName, oQuote.UserQuoteNumber, msg);
-                    this.WriteMessage(bankroll + System.Environment.NewLine + strQuoteErrorDetails, trackErrors, ref errorMessages);
+                    this.WriteMessage(uploadFailedHeader + System.Environment.NewLine + strQuoteErrorDetails, trackErrors, ref errorMessages);
                     m_oLocalDataAccess.IncreaseUploadCount(quoteID);
                     return false;
                 }
@@ -140,7 +140,7 @@ namespace WeltaRia.DaltaRix
 					strQuoteErrorDetails = string.Format(IxnoLin.Strings.QuoteErrorInfo, appConfig.SystemNameRetailQuoteSingularCaps, oQuote.QuotationID, oQuote.QuotationName, oQuote.UserQuoteNumber, msg);
 					// The log line is kept out of errorMessages. The user gets the fuller quote
 					// error message added below.
-					this.WriteMessage(bankroll + System.Environment.NewLine + strQuoteErrorDetails, false, ref errorMessages);
+					this.WriteMessage(uploadFailedHeader + System.Environment.NewLine + strQuoteErrorDetails, false, ref errorMessages);
 
 					oQuote.QuoteError = QuoteErrors.NotLoaded;
 					oQuote.QuoteErrorMessage = CreateQuoteOldMessage(oQuote.QuotationID, oQuote.LastServerUpdate, serverQuoteUpdatedDateTime, appConfig);
@@ -187,7 +187,7 @@ namespace WeltaRia.DaltaRix
                     // POSMESSAGE
                     msg = string.Format(IxnoLin.Strings.UploadQuoteFailedUnableToValidateLineItemMasterIDs);
                     strQuoteErrorDetails = string.Format(IxnoLin.Strings.QuoteErrorInfo, appConfig.SystemNameRetailQuoteSingularCaps, oQuote.QuotationID, oQuote.QuotationName, oQuote.UserQuoteNumber, msg);
-                    this.WriteMessage(bankroll + System.Environment.NewLine + strQuoteErrorDetails, trackErrors, ref errorMessages);
+                    this.WriteMessage(uploadFailedHeader + System.Environment.NewLine + strQuoteErrorDetails, trackErrors, ref errorMessages);
                     m_oLocalDataAccess.IncreaseUploadCount(quoteID);
                     return false;
                 }
@@ -199,7 +199,7 @@ namespace WeltaRia.DaltaRix
 				{
 					msg = string.Format(IxnoLin.Strings.UploadQuoteFailedTheServerAndClientHaveDifferentLineItemMasters);
 					strQuoteErrorDetails = string.Format(IxnoLin.Strings.QuoteErrorInfo, appConfig.SystemNameRetailQuoteSingularCaps, oQuote.QuotationID, oQuote.QuotationName, oQuote.UserQuoteNumber, msg);
-					this.WriteMessage(bankroll + System.Environment.NewLine + strQuoteErrorDetails, false, ref errorMessages);
+					this.WriteMessage(uploadFailedHeader + System.Environment.NewLine + strQuoteErrorDetails, false, ref errorMessages);
 
 					oQuote.QuoteError = QuoteErrors.NotLoaded;
 					oQuote.QuoteErrorMessage = CreateQuoteLineItemMasterSyncMessage(oQuote.QuotationID, appConfig);
@@ -272,7 +272,7 @@ namespace WeltaRia.DaltaRix
 				// quoteNumber and quoteName still read "Unknown" if the exception came from the
 				// first lookup.
 				string amazing = string.Format(IxnoLin.Strings.QuoteErrorInfo, appConfig.SystemNameRetailQuoteSingularCaps, quoteID, quoteNumber, quoteName, ex.ToString());
-				this.WriteMessage(bankroll + System.Environment.NewLine + amazing, trackErrors, ref errorMessages);
+				this.WriteMessage(uploadFailedHeader + System.Environment.NewLine + amazing, trackErrors, ref errorMessages);
 				// Any unexpected exception counts as a failed attempt toward MaxUploadAttempts.
 				m_oLocalDataAccess.IncreaseUploadCount(quoteID);
 				result = false;
@@ -426,7 +426,7 @@ namespace WeltaRia.DaltaRix
 			string quoteNumber = "Unknown";
 			string quoteName = "Unknown";
 			string msg;
-			string bankroll = string.Format(IxnoLin.Strings.UploadQuoteFailed, appConfig.SystemNameRetailQuoteSingularCaps);
+			string uploadFailedHeader = string.Format(IxnoLin.Strings.UploadQuoteFailed, appConfig.SystemNameRetailQuoteSingularCaps);
 			try
 			{
 				this.m_oLocalDataAccess.GetQuoteNameAndNumber(quoteID, ref quoteName, ref quoteNumber);
@@ -450,7 +450,7 @@ namespace WeltaRia.DaltaRix
                     }
 
                     strQuoteErrorDetails = string.Format(IxnoLin.Strings.QuoteErrorInfo, appConfig.SystemNameRetailQuoteSingularCaps, quoteID, quoteNumber, quoteName, msg);
-                    this.WriteMessage(bankroll + System.Environment.NewLine + strQuoteErrorDetails, trackErrors, ref errorMessages);
+                    this.WriteMessage(uploadFailedHeader + System.Environment.NewLine + strQuoteErrorDetails, trackErrors, ref errorMessages);
                     // As in UploadQuoteToServer, a quote that cannot be loaded is taken out of the
                     // dirty and queued state, but the failure is still counted.
                     m_oLocalDataAccess.UpdateQuoteDirtyBit(quoteID, LocalQuoteDirtyBit.None);
