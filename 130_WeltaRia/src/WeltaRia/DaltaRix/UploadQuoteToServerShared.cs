@@ -271,8 +271,8 @@ namespace WeltaRia.DaltaRix
 			{
 				// quoteNumber and quoteName still read "Unknown" if the exception came from the
 				// first lookup.
-				string amazing = string.Format(IxnoLin.Strings.QuoteErrorInfo, appConfig.SystemNameRetailQuoteSingularCaps, quoteID, quoteNumber, quoteName, ex.ToString());
-				this.WriteMessage(uploadFailedHeader + System.Environment.NewLine + amazing, trackErrors, ref errorMessages);
+				string quoteErrorInfo = string.Format(IxnoLin.Strings.QuoteErrorInfo, appConfig.SystemNameRetailQuoteSingularCaps, quoteID, quoteNumber, quoteName, ex.ToString());
+				this.WriteMessage(uploadFailedHeader + System.Environment.NewLine + quoteErrorInfo, trackErrors, ref errorMessages);
 				// Any unexpected exception counts as a failed attempt toward MaxUploadAttempts.
 				m_oLocalDataAccess.IncreaseUploadCount(quoteID);
 				result = false;
