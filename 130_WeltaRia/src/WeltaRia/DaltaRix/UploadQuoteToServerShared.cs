@@ -67,7 +67,7 @@ namespace WeltaRia.DaltaRix
 				{
 					msg = string.Format(IxnoLin.Strings.QuoteQuoteIdIsNoLongerDirtyOrQueuedForBackgroundProcess, appConfig.SystemNameRetailQuoteSingularCaps, quoteID.ToString());
 					WriteMessage(msg);
-					return true; // pone 037
+					return true;
 				}
 
 				// A quote queued for background processing is saved under the user who queued it.
@@ -86,7 +86,6 @@ namespace WeltaRia.DaltaRix
                 string strQuoteErrorDetails = string.Empty;
                 bool internalCanNotLoadQuoteFile = false;
                 clsQuotation oQuote = m_oLocalDataAccess.LoadQuote(quoteID, true, false, true, ref internalCanNotLoadQuoteFile);
-                // pone 115
                 // offline quote message problem
                 if (oQuote == null)
                 {
@@ -109,7 +108,7 @@ namespace WeltaRia.DaltaRix
                     m_oLocalDataAccess.IncreaseUploadCount(quoteID);
                     return false;
 
-                } // end pone 115
+                }
 
 				if (BeforeQuoteUpload != null)
 					BeforeQuoteUpload(oQuote);
@@ -436,7 +435,6 @@ namespace WeltaRia.DaltaRix
                 string strQuoteErrorDetails = string.Empty;
                 bool internalCanNotLoadQuoteFile = false;
                 clsQuotation oQuote = m_oLocalDataAccess.LoadQuote(quoteID, true, false, true, ref internalCanNotLoadQuoteFile);
-                // pone 115
                 // offline quote message problem
                 if (oQuote == null)
                 {
@@ -458,7 +456,7 @@ namespace WeltaRia.DaltaRix
                     m_oLocalDataAccess.IncreaseUploadCount(quoteID);
                     return false;
 
-                } // end pone 115
+                }
 
 				result = this.m_oRemoteDataAccess.UpdateChildQuoteFlag(quoteID, oQuote.ChildQuotes.Count) == w.ReturnCodes.Success;
 				if (result)
