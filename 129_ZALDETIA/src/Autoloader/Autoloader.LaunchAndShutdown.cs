@@ -556,25 +556,25 @@ namespace ZALDETIA.Autoloader
                     directoryList.Add(serviceAppPath);
                 }
 
-                Process[] getProcShoot = Process.GetProcesses();
+                Process[] allProcesses = Process.GetProcesses();
 
                 // Count above 1 because this process itself matches the Autoloader name in its own
                 // directory. Any other CP or updater process, even a single one, is a conflict.
                 // The checks stop at the first match, so conflictingProcessName reports only that
                 // one.
-                if (bResult == false && AutoloaderUpdaterLib.GetProcessesByNameAndDirectory("Autoloader", getProcShoot, directoryList).Count > 1)
+                if (bResult == false && AutoloaderUpdaterLib.GetProcessesByNameAndDirectory("Autoloader", allProcesses, directoryList).Count > 1)
                 {
                     conflictingProcessName = "Autoloader.exe";
                     bResult = true;
                 }
 
-                if (bResult == false && AutoloaderUpdaterLib.GetProcessesByNameAndDirectory("ParadigmPlus", getProcShoot, directoryList).Count > 0)
+                if (bResult == false && AutoloaderUpdaterLib.GetProcessesByNameAndDirectory("ParadigmPlus", allProcesses, directoryList).Count > 0)
                 {
                     conflictingProcessName = "ParadigmPlus.exe";
                     bResult = true;
                 }
 
-                if (bResult == false && AutoloaderUpdaterLib.GetProcessesByNameAndDirectory("AutoloaderUpdater", getProcShoot, directoryList).Count > 0)
+                if (bResult == false && AutoloaderUpdaterLib.GetProcessesByNameAndDirectory("AutoloaderUpdater", allProcesses, directoryList).Count > 0)
                 {
                     conflictingProcessName = "AutoloaderUpdater.exe";
                     bResult = true;
