@@ -366,7 +366,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     {
                         WorkOrder oWorkOrder = m_oDataAccess.GetWorkOrderByWorkOrderID(strWorkOrderID);
 
-                        DateTime dateShipDateWithBearings = oWorkOrder.PlanShipDate;
+                        DateTime dateShipDateWithBuffer = oWorkOrder.PlanShipDate;
 
                         // Ship dates at MinValue or MaxValue skip the check entirely. This also
                         // keeps AddDays off MinValue, which would throw.
@@ -375,7 +375,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                             // The threshold is the ship date less the buffer, e.g. ship on the
                             // 20th with 2 buffer days gives the 18th. A start date on or after it
                             // triggers the warning.
-                            dateShipDateWithBearings = oWorkOrder.PlanShipDate.AddDays(-m_oSchedConfig.ShipDateBufferDays);
+                            dateShipDateWithBuffer = oWorkOrder.PlanShipDate.AddDays(-m_oSchedConfig.ShipDateBufferDays);
                             if (m_bIsWorkOrderViewTag)
                             {
                                 DateTime dateOriginalStartDate = DateTime.MinValue;
@@ -398,7 +398,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                     curAssemblyDate = dateAssemblyStartDate.AddDays(Convert.ToDouble(iNumDaysChanged.ToString()));
                                 }
 
-                                if (curAssemblyDate.Date >= dateShipDateWithBearings.Date)
+                                if (curAssemblyDate.Date >= dateShipDateWithBuffer.Date)
                                 {
                                     boolErrorTriggered = true;
                                     // This leaves the work order loop; one hit is enough to warn.
@@ -416,7 +416,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                         curStartDate = dateAssemblyStartDate.AddDays(Convert.ToDouble(dcNumDaysChangedByWO[strWorkOrderID].ToString()));
                                     }
 
-                                    if (curStartDate.Date >= dateShipDateWithBearings.Date)
+                                    if (curStartDate.Date >= dateShipDateWithBuffer.Date)
                                     {
                                         boolErrorTriggered = true;
                                         // This only stops scanning this work order's start dates.
