@@ -112,13 +112,13 @@ Partial Public Class GeneratedScript_BillOfMaterials
     Private Function GetWindowPartValue_Case331(ByVal SourceWindow As AWindow, ByVal AssemblyID As Integer, ByVal PartID As Integer) As String
         Dim retVal As String = String.Empty
         Dim aWin As AWindow = SourceWindow
-        Dim aPour As MIREVELWrapping = Nothing
+        Dim aWrap As MIREVELWrapping = Nothing
         Dim aGrille As AGrilleApp = Nothing
-        aPour = aWin.ParentWrapping
+        aWrap = aWin.ParentWrapping
         aGrille = aWin.Grilleapp
         ' One BOMRule instance is reused by every rule check this call reaches. Each check changes
         ' its main properties before use.
-        Dim oRule As BOMRule = New BOMRule() With {.Window = aWin, .Wrapping = aPour, .GrilleApp = aGrille}
+        Dim oRule As BOMRule = New BOMRule() With {.Window = aWin, .Wrapping = aWrap, .GrilleApp = aGrille}
         Dim sVal As String = String.Empty
 
         Dim WI As New WindowInfo_WNPV331(aWin)
