@@ -480,7 +480,7 @@ namespace WeltaRia.DECGraphic.Steps
             // Whether the question was unanswered is taken before the answer is applied.
             // Afterwards it would always read as answered. It decides whether auto advance may
             // jump to the end.
-            bool extremitiesWereUnanswered = question.IsUnanswered();
+            bool questionWasUnanswered = question.IsUnanswered();
             try
             {
                 // This snapshot lets auto advance find the question again after the update
@@ -525,7 +525,7 @@ namespace WeltaRia.DECGraphic.Steps
     
                     // Auto advance also runs when the text was not accepted. It is skipped only if
                     // an exception is thrown.
-                    AutoAdvanceNextQuestion(extremitiesWereUnanswered, _questionBeingAnswered);
+                    AutoAdvanceNextQuestion(questionWasUnanswered, _questionBeingAnswered);
 
                     //see if we need to track how long it took on the db
                     if (CanRecordPerformanceData && boTimedInfoOperation != ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.noop)
@@ -633,7 +633,7 @@ namespace WeltaRia.DECGraphic.Steps
                     startingUnits = BusinessLogicQandA.GetSelectableUnits(WindowGroup, CurrentSelectedUnits, false);
                 }
 
-                bool extremitiesWereUnanswered = question.IsUnanswered();
+                bool questionWasUnanswered = question.IsUnanswered();
 
                 _questionBeingAnswered = new QuestionInformationForReselection(question, _questionSectionInformationListForEndUserDisplay);
 
@@ -779,7 +779,7 @@ namespace WeltaRia.DECGraphic.Steps
                 }
 
                 //If auto advance is enabled, advance to the next question.
-                AutoAdvanceNextQuestion(extremitiesWereUnanswered, _questionBeingAnswered);
+                AutoAdvanceNextQuestion(questionWasUnanswered, _questionBeingAnswered);
 
                 // The counter is stopped after auto advance, so it covers that time as well.
                 if (pp != null)
