@@ -636,7 +636,7 @@ Public Class WindowsetInitialSetup
         Dim AttrTableGroupID As String
         Dim ResultString() As String
         Dim myInteger As Integer
-        Dim Judge As Boolean
+        Dim IsInternal As Boolean
 
         ClientID = ""
         GroupName = ""
@@ -663,7 +663,7 @@ Public Class WindowsetInitialSetup
         End If
 
         ' Check the UserType for Internal.
-        Judge = ProductTreeIsInternalUser()
+        IsInternal = ProductTreeIsInternalUser()
         AttrTableGroupID = ProductTreeFilter_GetAttributeTableGroupID(ListType)
 
         ' French cultures read attribute group 258 instead of the ListType group.
@@ -689,7 +689,7 @@ Public Class WindowsetInitialSetup
                     myAttr2 = "All"
 
                 Case 2      ' Try to find access for all Extrernal
-                    If Judge = False Then           'External Only
+                    If IsInternal = False Then           'External Only
                         myAttr1 = "External All"
                         myAttr2 = "All"
                     End If
@@ -703,7 +703,7 @@ Public Class WindowsetInitialSetup
                 Case 4      ' try to find access for Client External Only
                     ' ClientID is not checked here. An empty ClientID still skips the level,
                     ' through the Len(myAttr2) test below.
-                    If Judge = False Then
+                    If IsInternal = False Then
                         myAttr1 = "Client External"
                         myAttr2 = ClientID
                     End If
@@ -727,7 +727,7 @@ Public Class WindowsetInitialSetup
                     End If
 
                 Case 8      ' try to find access for Client group external
-                    If Len(GroupName) > 0 AndAlso Judge = False Then
+                    If Len(GroupName) > 0 AndAlso IsInternal = False Then
                         myAttr1 = "Client Group External"
                         myAttr2 = GroupName
                     End If
