@@ -1095,7 +1095,7 @@ namespace ZALDETIA.AutoloaderLib
         private static List<string> GetAddresses(string list)
         {
             List<string> result = new List<string>();
-            string authority = "";
+            string address = "";
 
             // Addresses are separated by semicolons. Blank pieces are dropped, so "a@x; ;b@x;"
             // yields two addresses.
@@ -1103,9 +1103,9 @@ namespace ZALDETIA.AutoloaderLib
             
             foreach (String Str in Strings)
             {
-                authority = Str.Trim();
-                if ( authority.Length > 0 )
-                    result.Add( authority );
+                address = Str.Trim();
+                if ( address.Length > 0 )
+                    result.Add( address );
             }
             return result;
         }
