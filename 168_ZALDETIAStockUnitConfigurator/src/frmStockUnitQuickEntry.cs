@@ -502,7 +502,7 @@ namespace ZALDETIA.StockUnitConfigurator
                 int iLineNumber = this.m_oQuote.NextLineItemMasterNumber;
                 this.CreatedLines = new LineItemMasterList();
                 string sLinesWithError = string.Empty;
-                string sLinesWithHolidays = string.Empty;
+                string sLinesWithWarning = string.Empty;
                 
                 foreach (DataGridViewRow row in dgvStockUnits.Rows)
                 {
@@ -565,7 +565,7 @@ namespace ZALDETIA.StockUnitConfigurator
                         }
                         else if (lim.ClientSKUID != su.SKUID)
                         {
-                            sLinesWithHolidays = sLinesWithHolidays + string.Format(su.ToString() + Resources.Strings.CreatedALineItemButDidNotApplyTheStockUnitOverrides, this.m_oAppObject.AppConfig.SystemNameStockUnit.ToLower()) + Environment.NewLine;
+                            sLinesWithWarning = sLinesWithWarning + string.Format(su.ToString() + Resources.Strings.CreatedALineItemButDidNotApplyTheStockUnitOverrides, this.m_oAppObject.AppConfig.SystemNameStockUnit.ToLower()) + Environment.NewLine;
 
                             if (AddPerformanceDataStatic.AddPerformanceDataObject != null)
                             {
@@ -599,9 +599,9 @@ namespace ZALDETIA.StockUnitConfigurator
                 }
                 else
                 {
-                    if (!string.IsNullOrEmpty(sLinesWithHolidays))
+                    if (!string.IsNullOrEmpty(sLinesWithWarning))
                     {
-                        MessageBox.Show(this, sLinesWithHolidays, this.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning);
+                        MessageBox.Show(this, sLinesWithWarning, this.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning);
                     }
                     
                     // The full-text choice is stored only on a successful accept.
