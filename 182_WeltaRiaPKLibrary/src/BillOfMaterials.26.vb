@@ -281,13 +281,13 @@ Partial Public Class BillOfMaterials
         Dim glassHeight As Single = 0.0!
         Dim glassType As String = ""
         Dim glassEnergy As Object = ""
-        Dim glasscities As Object = ""
+        Dim glassTempering As Object = ""
         Dim glasstint As Object = ""
         Dim thickness As Integer = 3
         Dim Factor As Single = 0.0!
         Dim RockLocation As String = ""
 
-        Call Me.FillGlassDataByWindow(ow, glassType, glassEnergy, glasscities, glasstint, glassWidth, glassHeight, thickness, Factor, RockLocation, BillOfMaterials.GlassPricingSupplier.Robover, "")
+        Call Me.FillGlassDataByWindow(ow, glassType, glassEnergy, glassTempering, glasstint, glassWidth, glassHeight, thickness, Factor, RockLocation, BillOfMaterials.GlassPricingSupplier.Robover, "")
 
         Dim Cost As Single = 999999.0!
         Dim Shape As Boolean = False
@@ -336,7 +336,7 @@ Partial Public Class BillOfMaterials
         End If
 
         Dim STD_or_NONSTD As CSSharedFunctions.Robover_Glass_Type
-        STD_or_NONSTD = CSSharedFunctions.GetROBOVER_Glass_Type(glassType, glassEnergy, glasscities, glasstint)
+        STD_or_NONSTD = CSSharedFunctions.GetROBOVER_Glass_Type(glassType, glassEnergy, glassTempering, glasstint)
 
 
         Dim LBCCost As Single = 0.0
@@ -423,7 +423,7 @@ Partial Public Class BillOfMaterials
             End Select
         End If
 
-        Dim ThermoPaneCode As String = CSSharedFunctions.Generate_Robover_ThermoCode(glassWidth, glassHeight, glassType, glassEnergy, glasscities, glasstint, 0.75!)
+        Dim ThermoPaneCode As String = CSSharedFunctions.Generate_Robover_ThermoCode(glassWidth, glassHeight, glassType, glassEnergy, glassTempering, glasstint, 0.75!)
         If Shape = True Then
             ThermoPaneCode = "SHAPE-" & ThermoPaneCode
         End If
