@@ -111,12 +111,12 @@ namespace ZALDETIA.AdministrativeUI
             // checking whether Items[0] is a string. TrimEnd('s') strips every trailing 's', so
             // "Stores" becomes "store".
             cboClients.Items.Add(string.Format(AdministrativeUIresources.Strings.SelectAClient, m_oAppObject.AppConfig.SystemNameClientSingular.ToLower().TrimEnd('s')));
-            System.Data.DataSet conceptJointureClients = m_oAppObject.RemoteDataAccessSQL.GetAllClients(true, ClientFilter.ShowActive);
+            System.Data.DataSet clientsDS = m_oAppObject.RemoteDataAccessSQL.GetAllClients(true, ClientFilter.ShowActive);
 
             ClientsList clientsFilteredList = new ClientsList();
-            if (conceptJointureClients != null && conceptJointureClients.Tables.Count > 0)
+            if (clientsDS != null && clientsDS.Tables.Count > 0)
             {
-                foreach (System.Data.DataRow rowItem in conceptJointureClients.Tables[0].Rows)
+                foreach (System.Data.DataRow rowItem in clientsDS.Tables[0].Rows)
                 {
                     // Rows with a null ClientName are skipped. ClientID is cast straight to Guid,
                     // so it must be non-null in the rows that are kept.
