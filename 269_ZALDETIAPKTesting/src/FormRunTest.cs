@@ -442,9 +442,9 @@ namespace ZALDETIA.PKTesting
 			if (chklstConformanceRules.CheckedListBox.CheckedItems != null
 				&& chklstConformanceRules.CheckedListBox.CheckedItems.Count > 0)
 			{
-				foreach (PKConformanceRule digest in chklstConformanceRules.CheckedListBox.CheckedItems)
+				foreach (PKConformanceRule conformanceRule in chklstConformanceRules.CheckedListBox.CheckedItems)
 				{
-					oTestClass.ConformanceRules.Add(digest);
+					oTestClass.ConformanceRules.Add(conformanceRule);
 				}
 			}
 
@@ -691,8 +691,8 @@ namespace ZALDETIA.PKTesting
 			chklstConformanceRules.CheckedListBox.BeginUpdate();
 
 
-			foreach (var digest in m_oAppObject.RemoteDataAccessSQL.GetPKConformanceRules(true, AvailableRuleContexts.PricingCompare))
-				chklstConformanceRules.AddItem(digest);
+			foreach (var conformanceRule in m_oAppObject.RemoteDataAccessSQL.GetPKConformanceRules(true, AvailableRuleContexts.PricingCompare))
+				chklstConformanceRules.AddItem(conformanceRule);
 
 			chklstConformanceRules.CheckedListBox.EndUpdate();
 		}
