@@ -242,12 +242,12 @@ Partial Public Class SharedLibrary
                 ' The placeholder runs from -10000 to 10000 on X, so a vertex of B is only taken
                 ' when it is nearer than that span. If none is, the placeholder itself is added.
                 Dim BestLink As New LineComponent(New PointD(-10000, 0), New PointD(10000, 0), False)
-                For Each SNapeBVertex In ShapeB.GetAllVerticies
+                For Each ShapeBVertex In ShapeB.GetAllVerticies
                     Dim CurrentLink As New VectorComponent
-                    CurrentLink.GenerateFromStartPointEndPoint(ShapeAVertex, SNapeBVertex)
+                    CurrentLink.GenerateFromStartPointEndPoint(ShapeAVertex, ShapeBVertex)
                     If CurrentLink.Magnitude < BestLink.Length Then
                         BestLink.StartPoint = New PointD(ShapeAVertex.X, ShapeAVertex.Y)
-                        BestLink.EndPoint = New PointD(SNapeBVertex.X, SNapeBVertex.Y)
+                        BestLink.EndPoint = New PointD(ShapeBVertex.X, ShapeBVertex.Y)
                     End If
                 Next
                 ResultingLinks.Add(BestLink)
