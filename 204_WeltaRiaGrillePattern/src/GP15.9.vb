@@ -27,7 +27,7 @@ Partial Public Class GP15
 
         Dim SprBarDepth, lightspeedsquareradius, lightspeedsquareheight As Single
         Dim WinFrameWidth As Single
-        Dim Yang, GetTravelToSprBarY, Height, GlassTop As Single
+        Dim PaneStartY, GetTravelToSprBarY, Height, GlassTop As Single
         Dim areaterms As Single
         Dim jlongestline As LineSegment
 
@@ -201,10 +201,10 @@ Partial Public Class GP15
         End If
 
         Dim phgdiff As Single
-        Yang = FirstY1
+        PaneStartY = FirstY1
         ' Pane height per row above the spring bar: the span less (n - 1) bar thicknesses, split
         ' over n rows. With numhigh = 0 the Single division gives infinity rather than an error.
-        tmpos = (SprBarStartX - Yang - (SprBarCount - 1) * Grilleapp.BarThickness) / SprBarCount
+        tmpos = (SprBarStartX - PaneStartY - (SprBarCount - 1) * Grilleapp.BarThickness) / SprBarCount
 
         Select Case shape
             Case WindowTypes.Eyebrow, WindowTypes.HalfEyebrow
