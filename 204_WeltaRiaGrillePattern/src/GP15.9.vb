@@ -27,7 +27,7 @@ Partial Public Class GP15
 
         Dim SprBarDepth, lightspeedsquareradius, lightspeedsquareheight As Single
         Dim WinFrameWidth As Single
-        Dim PaneStartY, GetTravelToSprBarY, Height, GlassTop As Single
+        Dim PaneStartY, RadiusBarCount, Height, GlassTop As Single
         Dim areaterms As Single
         Dim jlongestline As LineSegment
 
@@ -221,15 +221,15 @@ Partial Public Class GP15
                 ' Rectangular windows were already placed by the even split above.
                 If window.WindowType <> WindowTypes.Rectangle Then
                     'check the row in radius just before the a.r bar
-                    GetTravelToSprBarY = CInt(oGlass.Questions("Number of Radius Bars").CurrentFloatValue)
+                    RadiusBarCount = CInt(oGlass.Questions("Number of Radius Bars").CurrentFloatValue)
                     ' Pane height per row below the spring bar: r radius bars make r + 1 rows.
-                    SprBarDepth = (window.StartY + FirstY1 + Height - SprBarStartX - Grilleapp.BarThickness - Grilleapp.BarThickness * GetTravelToSprBarY) / (GetTravelToSprBarY + 1)
+                    SprBarDepth = (window.StartY + FirstY1 + Height - SprBarStartX - Grilleapp.BarThickness - Grilleapp.BarThickness * RadiusBarCount) / (RadiusBarCount + 1)
                     ' When the scaled upper pane is taller than a lower pane, all rows are
                     ' refitted over the full height. Example: Height 100, n = 2, r = 1, bar 1,
                     ' multiplier 1 gives (100 - 3) / (2 + 2) = 24.25 per pane.
                     If tmpos * areaterms > SprBarDepth Then
                         SprBarStartX = FirstY1 + Height
-                        tmpos = (Height - (SprBarCount + GetTravelToSprBarY) * Grilleapp.BarThickness) / (SprBarCount + (GetTravelToSprBarY + 1) * areaterms)
+                        tmpos = (Height - (SprBarCount + RadiusBarCount) * Grilleapp.BarThickness) / (SprBarCount + (RadiusBarCount + 1) * areaterms)
                         phgdiff = (FirstY1 + tmpos * SprBarCount + Grilleapp.BarThickness * (SprBarCount - 1) + Grilleapp.BarThickness / 2 - window.StartY)
                         ' The refit can only lower the bar, never raise it.
                         If phgdiff < jpslopetangle Then jpslopetangle = phgdiff
