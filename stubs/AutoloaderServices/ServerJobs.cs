@@ -333,7 +333,6 @@ namespace AutoloaderServices
             return File.Exists(QuoteFile(gQuote)) ? Value(XElement.Load(QuoteFile(gQuote)), sField) : null;
         }
 
-        /// <summary>The server's time of a quote as the client reads it, the earliest time when the server holds none.</summary>
         /// <summary>A field as the client serializes most: the Value of its element.</summary>
         private static string Value(XElement oRecord, string sField)
         {
@@ -349,6 +348,7 @@ namespace AutoloaderServices
             return oField == null ? "" : (string)oField.Attribute("Value") ?? oField.Value;
         }
 
+        /// <summary>The server's time of a quote as the client reads it, the earliest time when the server holds none.</summary>
         private static string ServerTime(string sTime)
         {
             return sTime ?? DateTime.MinValue.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture);
