@@ -48,7 +48,7 @@ namespace AutoloaderServices
 
         private static void AddServerJobHandlers()
         {
-            Handlers.Add("IsQuoteLocked", a => new object[] { "Success", "LockedStatus", 0 });
+            Handlers.Add("IsQuoteLocked", a => new object[] { "Success", "LockedStatus", NotLocked });
             Handlers.Add("UnlockQuote", a => new object[] { "Success" });
             Handlers.Add("SeperateCallsForEachLine", a => new object[] { true });
             Handlers.Add("GetQuoteLastUpdated", a => new object[] { "Success", "QuoteLastUpdated", ServerTime(QuoteField(new Guid(a["QuoteID"]), "lastserverupdate")) });
