@@ -486,11 +486,11 @@ namespace AutoloaderServices
         /// An order, certify or booking request: the quote is stored as sent and answered as pending; the server accepts it a
         /// second later, when the quote moves to the status, which comes to the user as a message.
         /// </summary>
-        private static object[] Request(Dictionary<string, string> a, string sKeys, string sQuote, string sAnswer, string sPending, string sDone, int iStatus, string sText)
+        private static object[] Request(Dictionary<string, string> a, string sKeysArgument, string sQuote, string sAnswer, string sPending, string sDone, int iStatus, string sText)
         {
             Guid gQuote = new Guid(a[sQuote]);
             DateTime dtNow = DateTime.Now;
-            XElement oPending = Reply(sPending, StoreQuote(a[sKeys], gQuote, null, dtNow), sText, null);
+            XElement oPending = Reply(sPending, StoreQuote(a[sKeysArgument], gQuote, null, dtNow), sText, null);
             XElement oDone = XElement.Parse(File.ReadAllText(QuoteFile(gQuote)));
             SetField(oDone, "lastserverupdate", dtNow.AddSeconds(1).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture));
             SetField(oDone, "status", iStatus.ToString());
