@@ -486,9 +486,9 @@ namespace AutoloaderServices
         /// An order, certify or booking request: the quote is stored as sent and answered as pending; the server accepts it a
         /// second later, when the quote moves to the status, which comes to the user as a message.
         /// </summary>
-        private static object[] Request(Dictionary<string, string> a, string sKeysArgument, string sQuote, string sAnswer, string sPending, string sDone, int iStatus, string sText)
+        private static object[] Request(Dictionary<string, string> a, string sKeysArgument, string sQuoteIDArgument, string sAnswer, string sPending, string sDone, int iStatus, string sText)
         {
-            Guid gQuote = new Guid(a[sQuote]);
+            Guid gQuote = new Guid(a[sQuoteIDArgument]);
             DateTime dtNow = DateTime.Now;
             XElement oPending = Reply(sPending, StoreQuote(a[sKeysArgument], gQuote, null, dtNow), sText, null);
             XElement oDone = XElement.Parse(File.ReadAllText(QuoteFile(gQuote)));
