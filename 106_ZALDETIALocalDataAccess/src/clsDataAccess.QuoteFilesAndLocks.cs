@@ -406,17 +406,17 @@ namespace ZALDETIA.LocalDataAccess
 
         private bool SaveQuoteSerializationToFileSystem(ZALDETIA.CommonLibrary.Quotation.clsQuotation oQuote, string FileNameAndPath)
         {
-            string sPhoney = oQuote.GetSerialization(null);
+            string sSerializedQuote = oQuote.GetSerialization(null);
             using (MemoryStream memoryStream = new MemoryStream())
             {
                 byte[] aPreamble = Encoding.UTF8.GetPreamble();
                 memoryStream.Write(aPreamble, 0, aPreamble.Length);
-                byte[] bytes = Encoding.UTF8.GetBytes(sPhoney);
+                byte[] bytes = Encoding.UTF8.GetBytes(sSerializedQuote);
                 memoryStream.Write(bytes, 0, bytes.Length);
                 // Layout: UTF-8 BOM plus the text, deflate-compressed, then base64, then encrypted
                 // into the target file.
-                sPhoney = Convert.ToBase64String(DeflateStream.CompressBuffer(memoryStream.ToArray()));
-                new Encryption().Encrypt(sPhoney, FileNameAndPath);
+                sSerializedQuote = Convert.ToBase64String(DeflateStream.CompressBuffer(memoryStream.ToArray()));
+                new Encryption().Encrypt(sSerializedQuote, FileNameAndPath);
             }
 
             return true;
@@ -425,7 +425,7 @@ namespace ZALDETIA.LocalDataAccess
 
         private bool SaveQuoteToFileSystem(clsQuotation oQuote, bool DeleteMissingLines, bool SavingToCache)
         {
-            string sPhoney;
+            string sSerializedQuote;
             bool bReturnValue = true;
 
             Guid truth = oQuote.QuotationID;
@@ -451,9 +451,9 @@ namespace ZALDETIA.LocalDataAccess
                 sFullDrawingFilesPath = sFullQuoteMainFilesPath + sQuotePath + @"LineItemDrawings\";
             }
 
-            sPhoney = oQuote.GetSerialization(false, true, true, false);
+            sSerializedQuote = oQuote.GetSerialization(false, true, true, false);
 
-            byte[] aSaveData = Zip.ZipData(sPhoney, cPassword);
+            byte[] aSaveData = Zip.ZipData(sSerializedQuote, cPassword);
 
             if (!Directory.Exists(sFullQuoteMainFilesPath + sQuotePath))
                 Directory.CreateDirectory(sFullQuoteMainFilesPath + sQuotePath);
@@ -467,15 +467,15 @@ namespace ZALDETIA.LocalDataAccess
 
             if (this.m_oAppConfig != null)
             {
-                sPhoney = oQuote.GetSearchXML(m_oAppConfig.ForceUseOfQuoteContactName);
+                sSerializedQuote = oQuote.GetSearchXML(m_oAppConfig.ForceUseOfQuoteContactName);
             }
             else
             {
-                sPhoney = oQuote.GetSearchXML(false);
+                sSerializedQuote = oQuote.GetSearchXML(false);
             }
             if (File.Exists((sFullQuoteMainFilesPath + sQuotePath + sSearchPath)) && File.Exists((sFullQuoteMainFilesPath + sQuotePath + sSearchPath + sBakExt)))
                 File.Delete(sFullQuoteMainFilesPath + sQuotePath + sSearchPath + sBakExt);
-            SaveFile(sFullQuoteMainFilesPath + sQuotePath + sSearchPath, sPhoney);
+            SaveFile(sFullQuoteMainFilesPath + sQuotePath + sSearchPath, sSerializedQuote);
 
 
             //start the attachments...
