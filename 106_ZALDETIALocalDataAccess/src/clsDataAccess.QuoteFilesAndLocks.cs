@@ -428,11 +428,11 @@ namespace ZALDETIA.LocalDataAccess
             string sSerializedQuote;
             bool bReturnValue = true;
 
-            Guid truth = oQuote.QuotationID;
-            string sFolderName = truth.ToString();
+            Guid gID = oQuote.QuotationID;
+            string sFolderName = gID.ToString();
             string sQuotePath = sFolderName + @"-D\";
-            truth = oQuote.QuotationID;
-            string sSearchPath = truth.ToString() + sSearchExt;
+            gID = oQuote.QuotationID;
+            string sSearchPath = gID.ToString() + sSearchExt;
 
             string sFullQuoteMainFilesPath = msSavePath;
 
@@ -482,11 +482,11 @@ namespace ZALDETIA.LocalDataAccess
             string pyro = @"Attachments\";
             foreach (QuoteAttachmentBase oAttachment in (List<QuoteAttachmentBase>)oQuote.QuoteAttachments)
             {
-                truth = oAttachment.AttachmentID;
+                gID = oAttachment.AttachmentID;
                 // The name includes the attachment hash, so changed content gets a new file; files
                 // under older names are not removed here. Attachments with null data are not
                 // written.
-                string fileNameField = truth.ToString() + @"-" + oAttachment.AttachmentHashCode;
+                string fileNameField = gID.ToString() + @"-" + oAttachment.AttachmentHashCode;
 
                 if (!Directory.Exists(sFullQuoteMainFilesPath + sQuotePath + pyro))
                     Directory.CreateDirectory(sFullQuoteMainFilesPath + sQuotePath + pyro);
