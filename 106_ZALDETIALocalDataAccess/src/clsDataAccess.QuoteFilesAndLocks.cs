@@ -479,7 +479,7 @@ namespace ZALDETIA.LocalDataAccess
 
 
             //start the attachments...
-            string pyro = @"Attachments\";
+            string sAttachmentsPath = @"Attachments\";
             foreach (QuoteAttachmentBase oAttachment in (List<QuoteAttachmentBase>)oQuote.QuoteAttachments)
             {
                 gID = oAttachment.AttachmentID;
@@ -488,14 +488,14 @@ namespace ZALDETIA.LocalDataAccess
                 // written.
                 string fileNameField = gID.ToString() + @"-" + oAttachment.AttachmentHashCode;
 
-                if (!Directory.Exists(sFullQuoteMainFilesPath + sQuotePath + pyro))
-                    Directory.CreateDirectory(sFullQuoteMainFilesPath + sQuotePath + pyro);
+                if (!Directory.Exists(sFullQuoteMainFilesPath + sQuotePath + sAttachmentsPath))
+                    Directory.CreateDirectory(sFullQuoteMainFilesPath + sQuotePath + sAttachmentsPath);
 
                 if (oAttachment.AttachmentData != null)
                 {
-                    if (File.Exists(sFullQuoteMainFilesPath + sQuotePath + pyro + fileNameField))
-                        File.Delete(sFullQuoteMainFilesPath + sQuotePath + pyro + fileNameField);
-                    SaveFile((sFullQuoteMainFilesPath + sQuotePath + pyro + fileNameField), oAttachment.AttachmentData);
+                    if (File.Exists(sFullQuoteMainFilesPath + sQuotePath + sAttachmentsPath + fileNameField))
+                        File.Delete(sFullQuoteMainFilesPath + sQuotePath + sAttachmentsPath + fileNameField);
+                    SaveFile((sFullQuoteMainFilesPath + sQuotePath + sAttachmentsPath + fileNameField), oAttachment.AttachmentData);
                 }
             }
 
