@@ -775,23 +775,23 @@ namespace ZALDETIA.RemoteDataAccess
             sParadigmPlus.SecureServices serviceInterface;
             // The value starts as string.Empty so machineName is never null when the service
             // cannot be reached.
-            string settlementValue = string.Empty;
+            string machineNameValue = string.Empty;
             int? serviceVersion;
             if (GetSecureServices(out serviceInterface, out serviceVersion, out retCode))
             {
-                retCode = serviceInterface.GetMachineName(machineID, out settlementValue);
+                retCode = serviceInterface.GetMachineName(machineID, out machineNameValue);
                 if (retCode == ReturnCodes.InvalidSessionID)
                 {
                     retCode = LoginUser();
                     if (retCode == ReturnCodes.Success)
                     {
-                        retCode = serviceInterface.GetMachineName(machineID, out settlementValue);
+                        retCode = serviceInterface.GetMachineName(machineID, out machineNameValue);
                     }
                 }
             }
             // The out parameter is assigned once, after all attempts, so callers see the result of
             // the last attempt.
-            machineName = settlementValue;
+            machineName = machineNameValue;
 
             return retCode;
         }
