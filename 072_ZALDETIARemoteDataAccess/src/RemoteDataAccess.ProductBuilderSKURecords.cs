@@ -21,16 +21,16 @@ namespace ZALDETIA.RemoteDataAccess
             ReturnCodes rc;
 
             QuoteService qs;
-            int? SiliconVersion;
+            int? serviceVersion;
 
             // When GetQuoteService fails, rc comes from its out parameter and is returned
             // unchanged, without calling the service.
-            if (this.GetQuoteService(out qs, out SiliconVersion, out rc, null))
+            if (this.GetQuoteService(out qs, out serviceVersion, out rc, null))
             {
 
                 // A null version passes this check: `>=` on a null int? is false, so only the
                 // HasValue test lets an unknown version through and the call is still attempted.
-                if (SiliconVersion >= 15 || !SiliconVersion.HasValue)
+                if (serviceVersion >= 15 || !serviceVersion.HasValue)
                 {
                     // The line items are serialized and sent together with the quote's client and
                     // company IDs.
@@ -94,13 +94,13 @@ namespace ZALDETIA.RemoteDataAccess
             ReturnCodes rc;
             QuoteService qs;
             string Result = string.Empty;
-            int? SiliconVersion;
+            int? serviceVersion;
 
-            if (GetQuoteService(out qs, out SiliconVersion, out rc, null))
+            if (GetQuoteService(out qs, out serviceVersion, out rc, null))
             {
 
 
-                if (SiliconVersion >= 15 || !SiliconVersion.HasValue)
+                if (serviceVersion >= 15 || !serviceVersion.HasValue)
                 {
 
                     rc = qs.FindProductBuilderSKURecords(ClientID, CompanyID, SKUIdentifier, FilterOption1, FilterOption2, FilterOption3, FilterOption4, Description, out Result);
