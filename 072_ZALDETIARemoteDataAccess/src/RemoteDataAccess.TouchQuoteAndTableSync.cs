@@ -24,7 +24,7 @@ namespace ZALDETIA.RemoteDataAccess
 
     public partial class RemoteDataAccess : IRemoteDataAccess, ZALDETIA.IDataAccess.IPKTestDataAccess, ZALDETIA.IDataAccess.IResourceSchedulingDataAccess
     {
-        #region ITemperatureDataAccess Members
+        #region IRemoteDataAccess Members
 
         /// <summary>
         /// Outputs an empty list, never null, when the call fails or returns no data. The rules XML
