@@ -1748,10 +1748,10 @@ namespace ZALDETIA.PartsConfigurator
             // master and may reset quantities.
             float quantity = oLIM.Quantity;
 
-            int bizarrePartsChecksum;
+            int ichecksum;
             // Copy and load-from-unit-config are both set: the part comes from the stock unit's
             // configuration, and the number lock is cleared as it is for a copy.
-            bool bRetVal = UpdateLIM(ref oLIM, true, true, false, out bizarrePartsChecksum);
+            bool bRetVal = UpdateLIM(ref oLIM, true, true, false, out ichecksum);
 
             // Restore the quantity.
             oLIM.Quantity = quantity;
