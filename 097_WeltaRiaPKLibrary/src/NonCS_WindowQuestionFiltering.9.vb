@@ -611,8 +611,8 @@ Partial Public Class NonCS_WindowQuestionFiltering
     ''' </summary>
     Public Sub ADPRecalculateEventHandler(ByVal sender As Object, ByVal e As AAdvacnedDrawingParametric.RecalculatedEventArgs)
         StatusLogging.WriteSimpleLogMessage("[Stile & Rail Door Logging]:  <ADPRecalculateEventHandler> - Start")
-        Dim oPrism As AAdvacnedDrawingParametric = TryCast(sender, AAdvacnedDrawingParametric)
-        UpdateWindow(oPrism.AssignedWindow)
+        Dim oADP As AAdvacnedDrawingParametric = TryCast(sender, AAdvacnedDrawingParametric)
+        UpdateWindow(oADP.AssignedWindow)
         StatusLogging.WriteSimpleLogMessage("[Stile & Rail Door Logging]:  <ADPRecalculateEventHandler> - End")
     End Sub
     ''' <summary>
