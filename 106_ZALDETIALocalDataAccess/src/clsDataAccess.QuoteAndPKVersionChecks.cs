@@ -573,7 +573,7 @@ namespace ZALDETIA.LocalDataAccess
                         && (GetConfiguratorType(ConfiguratorID, false, Connection) == ConfiguratorTypes.Type1))
                     {
                         // Add the main version to PKDependencies as well
-                        PKBrandDependencies mainVersionGate = new PKBrandDependencies(PKVersion);
+                        PKBrandDependencies mainVersionDependencies = new PKBrandDependencies(PKVersion);
 
                         foreach (ZALDETIA.CommonLibrary.Brands.CPBrand cpBrand in GetBrandLimitedInfo(0, PKVersion, Connection))
                         {
@@ -595,12 +595,12 @@ namespace ZALDETIA.LocalDataAccess
 
                             if (toBeChecked)
                             {
-                                mainVersionGate.Brands.Add(cpBrand.BrandID);
+                                mainVersionDependencies.Brands.Add(cpBrand.BrandID);
                             }
                         }
                         // This changes the local dependency list only, after the version check has
                         // already used its own copy of the numbers.
-                        dependencies.Add(mainVersionGate);
+                        dependencies.Add(mainVersionDependencies);
 
                         success = CheckForAllPKVersionFolders(ConfiguratorID, dependencies, RespectUserBrandAccess, ValidatingVersionFilteringRules, out MissingBrands, Connection);
                     }
