@@ -745,7 +745,7 @@ namespace DorroTo.RenderControl.Primes
             {
                 ArrayList alKeyWords = new ArrayList();
                 Regex rHoleCling = new Regex("cluster", RegexOptions.IgnoreCase | RegexOptions.IgnorePatternWhitespace);
-                Regex rCamber = new Regex("caming", RegexOptions.IgnoreCase | RegexOptions.IgnorePatternWhitespace);
+                Regex rCaming = new Regex("caming", RegexOptions.IgnoreCase | RegexOptions.IgnorePatternWhitespace);
                 Regex rText = new Regex(@"text", RegexOptions.IgnoreCase | RegexOptions.IgnorePatternWhitespace);
                 Regex rBox = new Regex(@"box", RegexOptions.IgnoreCase | RegexOptions.IgnorePatternWhitespace);
                 Regex rChannel = new Regex(@"channel", RegexOptions.IgnoreCase | RegexOptions.IgnorePatternWhitespace);
@@ -756,7 +756,7 @@ namespace DorroTo.RenderControl.Primes
                 Regex rSingle = new Regex(@"single", RegexOptions.IgnoreCase | RegexOptions.IgnorePatternWhitespace);
                 alKeyWords.Add(rGlass);
                 alKeyWords.Add(rHoleCling);
-                alKeyWords.Add(rCamber);
+                alKeyWords.Add(rCaming);
                 alKeyWords.Add(rConstruction);
                 alKeyWords.Add(rBox);
                 alKeyWords.Add(rChannel);
