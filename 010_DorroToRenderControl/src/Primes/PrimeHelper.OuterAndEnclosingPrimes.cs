@@ -744,7 +744,7 @@ namespace DorroTo.RenderControl.Primes
             if (SortSGPars)
             {
                 ArrayList alKeyWords = new ArrayList();
-                Regex rHoleCling = new Regex("cluster", RegexOptions.IgnoreCase | RegexOptions.IgnorePatternWhitespace);
+                Regex rCluster = new Regex("cluster", RegexOptions.IgnoreCase | RegexOptions.IgnorePatternWhitespace);
                 Regex rCaming = new Regex("caming", RegexOptions.IgnoreCase | RegexOptions.IgnorePatternWhitespace);
                 Regex rText = new Regex(@"text", RegexOptions.IgnoreCase | RegexOptions.IgnorePatternWhitespace);
                 Regex rBox = new Regex(@"box", RegexOptions.IgnoreCase | RegexOptions.IgnorePatternWhitespace);
@@ -755,7 +755,7 @@ namespace DorroTo.RenderControl.Primes
                 Regex rConstruction = new Regex(@"construction", RegexOptions.IgnoreCase | RegexOptions.IgnorePatternWhitespace);
                 Regex rSingle = new Regex(@"single", RegexOptions.IgnoreCase | RegexOptions.IgnorePatternWhitespace);
                 alKeyWords.Add(rGlass);
-                alKeyWords.Add(rHoleCling);
+                alKeyWords.Add(rCluster);
                 alKeyWords.Add(rCaming);
                 alKeyWords.Add(rConstruction);
                 alKeyWords.Add(rBox);
