@@ -299,16 +299,16 @@ namespace WeltaRia.ClientApplication
                     {
                         // There is one source file per user per day, named with month, day and
                         // four-digit year and no separators. Only today's file is exported.
-                        string filedNameAncestorDateOut = $"{sAppPath}\\BaseCampFiles\\{AppObject.User.UserID}\\ConfiguratorPerformanceDataForExport_" + DateTime.Now.ToString("MMddyyyy", CultureInfo.InvariantCulture);
+                        string fileNameWithDate = $"{sAppPath}\\BaseCampFiles\\{AppObject.User.UserID}\\ConfiguratorPerformanceDataForExport_" + DateTime.Now.ToString("MMddyyyy", CultureInfo.InvariantCulture);
                         // Any failure in the export is written to PerformanceExport.log and does
                         // not stop the close. The source file is deleted only after the CSV is
                         // written, so a failed export leaves the data in place for the next close.
                         try
                         {
-                            if (File.Exists(filedNameAncestorDateOut))
+                            if (File.Exists(fileNameWithDate))
                             {
                                 ConfiguratorPerformanceData oLocalPerformanceData = new ConfiguratorPerformanceData();
-                                oLocalPerformanceData.LoadFromFile(filedNameAncestorDateOut);
+                                oLocalPerformanceData.LoadFromFile(fileNameWithDate);
                                 // sort  by Session + operation, as this is what's exported and will be used to create indices
                                 oLocalPerformanceData.TimedInfo.Sort((TimedInfo a, TimedInfo b) =>
                                     {
@@ -398,11 +398,11 @@ namespace WeltaRia.ClientApplication
                                 sw.Close();
                                 sw.Dispose();
                                 // clean up it's done
-                                if (File.Exists(filedNameAncestorDateOut))
+                                if (File.Exists(fileNameWithDate))
                                 {
                                     try
                                     {
-                                        File.Delete(filedNameAncestorDateOut);
+                                        File.Delete(fileNameWithDate);
                                     }
                                     catch
                                     {
