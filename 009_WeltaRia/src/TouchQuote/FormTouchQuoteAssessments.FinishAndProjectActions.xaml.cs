@@ -676,21 +676,21 @@ namespace WeltaRia.TouchQuote {
         }
 
         private List<Quotation.QuoteAttachmentBase> LoadAvailableSignedDocuments( Quotation.clsQuotation Quote ) {
-            List<Quotation.QuoteAttachmentBase> lassData = new List<Quotation.QuoteAttachmentBase>();
+            List<Quotation.QuoteAttachmentBase> signedDocuments = new List<Quotation.QuoteAttachmentBase>();
             // Get the Quote Attachment Documents
             if ( !( Quote.QuoteAttachments is null ) ) {
                 foreach ( Quotation.QuoteAttachmentBase SignedDocument in (List<Quotation.QuoteAttachmentBase>)Quote.QuoteAttachments ) {
                     if ( SignedDocument.AttachmentType == QuoteAttachmentType.SignedDocument ) {
-                        lassData.Add( SignedDocument );
+                        signedDocuments.Add( SignedDocument );
                     }
                 }
-                lassData.Sort( delegate ( Quotation.QuoteAttachmentBase a, Quotation.QuoteAttachmentBase b ) {
+                signedDocuments.Sort( delegate ( Quotation.QuoteAttachmentBase a, Quotation.QuoteAttachmentBase b ) {
                     // Descending sort order: https://msdn.microsoft.com/en-us/library/kshb9fta(v=vs.110).aspx
                     return b.AttachmentCreatedDate.CompareTo( a.AttachmentCreatedDate );
                 } );
-                return lassData;
+                return signedDocuments;
             } else {
-                return lassData;
+                return signedDocuments;
             }
         }
 
