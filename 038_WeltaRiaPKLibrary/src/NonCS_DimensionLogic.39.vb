@@ -207,10 +207,10 @@ Partial Public Class NonCS_DimensionLogic
     Private Function HasHardLimitationsDuringProductSearch(ByVal windowGroup As ParadigmPlus.AWindowGroup) As Boolean
         Dim hardStop As Boolean = False
 
-        For Each directional As AMullWindowGroup In windowGroup.mullWindowGroups
+        For Each mullWindowGroup As AMullWindowGroup In windowGroup.mullWindowGroups
             ' Stale errors from an earlier calculation are cleared so only the current sizes
             ' are judged.
-            directional.CommonDLL.LimitationErrors.Clear()
+            mullWindowGroup.CommonDLL.LimitationErrors.Clear()
         Next
 
         ' The flag is set only for this calculation and removed right after, so later
