@@ -114,7 +114,7 @@ namespace ZALDETIA.RemoteDataAccess
                 return;
 			
 			CultureInfo stringCulture = CultureInfo.InvariantCulture;
-            Int32 leanInt32;
+            Int32 parsedInt32;
             Boolean parsedBoolean;
             foreach (XmlNode node in rootNode.ChildNodes)
             {
@@ -136,9 +136,9 @@ namespace ZALDETIA.RemoteDataAccess
                             }
                             break;
                         case "Type":
-                            if (Int32.TryParse(node.InnerText, out leanInt32))
+                            if (Int32.TryParse(node.InnerText, out parsedInt32))
                             {
-                                this.Type = (LockTypes)leanInt32;
+                                this.Type = (LockTypes)parsedInt32;
                             }
                             break;
                         case "UserID":
@@ -182,9 +182,9 @@ namespace ZALDETIA.RemoteDataAccess
                                     // default, but the Guid is still required.
                                     string[] record = records[recordsIndex].Split(':');
                                     LockToRecord oLockToRecord = new LockToRecord();
-                                    if (int.TryParse(record[0], out leanInt32))
+                                    if (int.TryParse(record[0], out parsedInt32))
                                     {
-                                        oLockToRecord.RecordID = leanInt32;
+                                        oLockToRecord.RecordID = parsedInt32;
                                     }
                                     oLockToRecord.RecordGuid = new Guid(record[1]);
                                     this.LockToRecords.Add(oLockToRecord);
