@@ -92,7 +92,7 @@ namespace ZALDETIA.RemoteDataAccess
                 return;
 
             CultureInfo stringCulture = CultureInfo.InvariantCulture;
-            Int32 leanInt32;
+            Int32 parsedInt32;
             Boolean parsedBoolean;
             DateTime parsedDate;
             foreach (XmlNode node in rootNode.ChildNodes)
@@ -108,17 +108,17 @@ namespace ZALDETIA.RemoteDataAccess
                             }
                             break;
                         case "ID":
-                            if (Int32.TryParse(node.InnerText, out leanInt32))
+                            if (Int32.TryParse(node.InnerText, out parsedInt32))
                             {
-                                this.ID = leanInt32;
+                                this.ID = parsedInt32;
                             }
                             break;
                         case "Type":
-                            if (Int32.TryParse(node.InnerText, out leanInt32))
+                            if (Int32.TryParse(node.InnerText, out parsedInt32))
                             {
                                 // Any integer is accepted. A value with no named LockTypes member
                                 // still becomes that enum value.
-                                this.Type = (LockTypes)leanInt32;
+                                this.Type = (LockTypes)parsedInt32;
                             }
                             break;
                         case "UserID":
