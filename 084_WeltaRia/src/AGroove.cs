@@ -584,13 +584,13 @@ namespace WeltaRia
                 // whole material token as one field. Example: "12_ AL_ {3_ Steel}" is masked to
                 // "12_ AL_ {3|| Steel}", split into "12", "AL" and "{3|| Steel}", and the last is
                 // restored to "{3_ Steel}".
-                int iClosingBracket = sInner.IndexOf("{");
-                while (iClosingBracket >= 0)
+                int iOpeningBracket = sInner.IndexOf("{");
+                while (iOpeningBracket >= 0)
                 {
-                    String VeryInner = sInner.Substring(iClosingBracket+1, (sInner.IndexOf("}") - iClosingBracket) - 1);
+                    String VeryInner = sInner.Substring(iOpeningBracket+1, (sInner.IndexOf("}") - iOpeningBracket) - 1);
                     sInner = sInner.Replace(VeryInner, VeryInner.Replace(sDelimeter, "||"));
 
-                    iClosingBracket = sInner.IndexOf("{", iClosingBracket + 1);
+                    iOpeningBracket = sInner.IndexOf("{", iOpeningBracket + 1);
                 }
 
                 string[] substrs = sInner.Split(new string[] { sDelimeter }, StringSplitOptions.None);
