@@ -517,9 +517,9 @@ namespace ZALDETIA.LocalDataAccess
                 pplusAdap.Fill(ds, "ShippingBranch");
             }
             ZALDETIA.CommonLibrary.ShippingBranchList shippingBranchList = new ZALDETIA.CommonLibrary.ShippingBranchList();
-            foreach (DataRow activityRow in ds.Tables[0].Rows)
+            foreach (DataRow shippingBranchRow in ds.Tables[0].Rows)
             {
-                shippingBranchList.Add(new ZALDETIA.CommonLibrary.ShippingBranch(activityRow));
+                shippingBranchList.Add(new ZALDETIA.CommonLibrary.ShippingBranch(shippingBranchRow));
             }
 
             return shippingBranchList;
