@@ -1349,9 +1349,9 @@ namespace ZALDETIA.CommonLibrary
         /// </summary>
         public void LoadSerialization(string sXML)
         {
-            XmlDocument monoPreferences = new XmlDocument();
-            monoPreferences.LoadXml(sXML);
-            foreach (XmlNode xn in monoPreferences.DocumentElement.SelectSingleNode("AttributeDisplayRows").ChildNodes)
+            XmlDocument xmlDoc = new XmlDocument();
+            xmlDoc.LoadXml(sXML);
+            foreach (XmlNode xn in xmlDoc.DocumentElement.SelectSingleNode("AttributeDisplayRows").ChildNodes)
             {
                 if (xn.NodeType == XmlNodeType.Element)
                 {
