@@ -1646,10 +1646,10 @@ namespace ZALDETIA.Tools.Testing
 			try
 			{
 				SqlSearchParameters ssp = new SqlSearchParameters();
-				DateTime dtStale = DateTime.Today;
+				DateTime dtToday = DateTime.Today;
 				// Both dates are built from DateTime.Today, so the cutoff falls at midnight rather
 				// than at the current time of day.
-				DateTime dtOneDayAgo = dtStale.AddDays(-1);
+				DateTime dtOneDayAgo = dtToday.AddDays(-1);
 				ssp.MaxNumberOfResults = 1;
 				// Only quotes not updated on the server within the last day qualify. With today at
 				// midnight, the cutoff is midnight yesterday. The date is put into the SQL text in
