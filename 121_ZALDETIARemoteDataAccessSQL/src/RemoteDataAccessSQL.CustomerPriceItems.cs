@@ -23,7 +23,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // connection; the lambda must therefore be safe to run again from the start.
             return m_oRetry.ExecuteWithRetry(conn =>
             {
-                LoginSynchronizationCategories rtnListenerFlags = 0;
+                LoginSynchronizationCategories rtnCategories = 0;
                 using (SqlCommand oCmd = new SqlCommand("GetLoginSynchronizationCategories", conn))
                 {
                     oCmd.CommandType = System.Data.CommandType.StoredProcedure;
@@ -51,10 +51,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // The cast unboxes the returned value directly to the enum. This needs the
                     // value to be a non-null Int64 and the enum's underlying type to be long; a
                     // DBNull or a different underlying type throws InvalidCastException.
-                    rtnListenerFlags = (LoginSynchronizationCategories) oParam.Value;
+                    rtnCategories = (LoginSynchronizationCategories) oParam.Value;
                 }
 
-                return rtnListenerFlags;
+                return rtnCategories;
             });  
         }
 
