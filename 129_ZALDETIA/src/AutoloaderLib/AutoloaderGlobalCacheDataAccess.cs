@@ -46,13 +46,13 @@ namespace ZALDETIA.AutoloaderLib
 
             try
             {
-                WebDAVServerInfo runnerInfo = m_oGlobalDataCacheServerInfo;
+                WebDAVServerInfo oWebDAVServerInfo = m_oGlobalDataCacheServerInfo;
                 string sRelativePath = AUTOLOADER_FILES + fileName;
                 string sMsg = string.Empty;
 
                 //download the file from the global cache server
                 byte[] chunkBits = null;
-                if (!WebDavHelper.Download(runnerInfo, sRelativePath, true, out chunkBits))
+                if (!WebDavHelper.Download(oWebDAVServerInfo, sRelativePath, true, out chunkBits))
                 {
                     sMsg = "Error: File {0} could not be downloaded from the global cache server.";
                 }
@@ -110,7 +110,7 @@ namespace ZALDETIA.AutoloaderLib
 
 			try
 			{
-				WebDAVServerInfo runnerInfo = m_oGlobalDataCacheServerInfo;
+				WebDAVServerInfo oWebDAVServerInfo = m_oGlobalDataCacheServerInfo;
 
 				//if the relativePath has a | in it, we can use
 				//the second half to build the extension so the subfiles all have a different extension (if configured to do so)
@@ -184,7 +184,7 @@ namespace ZALDETIA.AutoloaderLib
 				foreach (KeyValuePair<int, string> attempt in attempts)
 				{
 					byte[] chunkBits;
-					if (WebDavHelper.Download(runnerInfo, attempt.Value, true, out chunkBits))
+					if (WebDavHelper.Download(oWebDAVServerInfo, attempt.Value, true, out chunkBits))
 					{
 						processed = true;
 						// fileZipType is passed by ref so the caller learns which form was
