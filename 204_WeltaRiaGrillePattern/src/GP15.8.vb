@@ -567,7 +567,7 @@ Partial Public Class GP15
         Dim sidebarindex As Integer
 
         Dim GlassShapeTmp As WindowTypes
-        Dim coupleLocation As Single
+        Dim SprBarYLoc As Single
 
         GetGlassShape(oglass, GlassShapeTmp)
 
@@ -582,12 +582,12 @@ Partial Public Class GP15
                     ' The Number High index selects the springline bar at the top of the lower
                     ' rectangle.
                     sidebarindex = oglass.Questions("Number High").CurrentFloatValue
-                    coupleLocation = GetSprBarYLoc(oglass, window, joinerytype, sidebarindex)
+                    SprBarYLoc = GetSprBarYLoc(oglass, window, joinerytype, sidebarindex)
                 End If
 
         End Select
         ' Returns 0 for shapes not listed or when there is no lower rectangle.
-        Return coupleLocation
+        Return SprBarYLoc
     End Function
 
 End Class
