@@ -471,10 +471,10 @@ namespace ZALDETIA.PKTesting {
                 sName = columnNames[i];
                 sColName = sName.Substring(0, sName.LastIndexOf('[')).Trim();
                 sNameID = sName.Substring(sName.LastIndexOf('[') + 1, sName.LastIndexOf(']') - sName.LastIndexOf('[') - 1);
-                NameID oPower = new NameID();
-                oPower.Name = sColName;
-                oPower.ID = Convert.ToInt32(sNameID);
-                m_lWindowSetData.Add(oPower);
+                NameID oWindowSet = new NameID();
+                oWindowSet.Name = sColName;
+                oWindowSet.ID = Convert.ToInt32(sNameID);
+                m_lWindowSetData.Add(oWindowSet);
             }
         }
         /// <summary>
@@ -668,11 +668,11 @@ namespace ZALDETIA.PKTesting {
                 oWriter.Write("Group Backend Name");
                 oWriter.Write(",Question Backend Name");
                 oWriter.Write(",Answer Backend Name");
-                foreach (NameID oPower in m_lWindowSetData) {
+                foreach (NameID oWindowSet in m_lWindowSetData) {
                     oWriter.Write(",\"");
-                    oWriter.Write(oPower.Name.Replace("\"", "\"\""));
+                    oWriter.Write(oWindowSet.Name.Replace("\"", "\"\""));
                     oWriter.Write(" [");
-                    oWriter.Write(oPower.ID);
+                    oWriter.Write(oWindowSet.ID);
                     oWriter.Write("]\"");
                 }
                 oWriter.WriteLine();
