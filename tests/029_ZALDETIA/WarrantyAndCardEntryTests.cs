@@ -8,7 +8,7 @@ using ZALDETIA.GeneralUI;
 
 namespace Suite.Tests
 {
-    public class Mends74Tests
+    public class WarrantyAndCardEntryTests
     {
         // A client edited where no warranties are set up (the editor hides its warranty list) is saved with the
         // warranties it already had.
