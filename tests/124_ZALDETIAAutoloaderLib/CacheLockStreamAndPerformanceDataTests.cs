@@ -8,7 +8,7 @@ using ZALDETIA.AutoloaderLib.Credentials;
 
 namespace Suite.Tests
 {
-    public class AutoloaderLibMendTests
+    public class CacheLockStreamAndPerformanceDataTests
     {
         private static string NewFolder()
         {
