@@ -3,7 +3,7 @@ Imports Xunit
 
 ''' <summary>The description PK library (id 230) loaded from library\PK230.dll through TelvoTia: the text of its
 ''' description group list, wrapped at the list's description length.</summary>
-Public Class DescriptionWrap146MendTests
+Public Class DescriptionWrapTests
     <Fact>
     Public Sub DescriptionGroupList_StartsEachPieceThatPassesTheWidthOnItsOwnLine()
         Dim library As Assembly = CType(PKChainTests.LoadPK(230, "Description"), Object).GetType().Assembly
