@@ -3,7 +3,7 @@ Imports Xunit
 
 ''' <summary>Checks of the limitations PK library (id 225) loaded from library\PK225.dll through TelvoTia, on
 ''' windows the test builds: equal dimensions, two different grille kinds, and a commercial sill with no jamb depth yet.</summary>
-Public Class CalcLimitations117MendTests
+Public Class LimitationChecksTests
     Private Shared Function Limits() As Object
         Dim pk As Object = PKChainTests.LoadPK(225, "CalcLimitations")
         pk.DebugMode = True
