@@ -5,7 +5,7 @@ Imports WeltaRia.Data
 Imports Xunit
 
 ''' <summary>097's NonCS_WindowQuestionFiltering under PK 210's chain, as the configurator loads it (library\PK210.dll).</summary>
-Public Class WQF097MendTests
+Public Class WindowQuestionFilteringBaseTests
     Private Shared Function LoadFiltering() As Object
         Return PKChainTests.LoadPK(210, "GeneratedScript_WindowQuestionFiltering")
     End Function
