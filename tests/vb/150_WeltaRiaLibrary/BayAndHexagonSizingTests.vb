@@ -2,7 +2,7 @@ Imports WeltaRia
 Imports Xunit
 
 ''' <summary>150's Library (window shapes and their functions) sizing bay and hexagon window sets the test builds.</summary>
-Public Class BaySizingMendTests
+Public Class BayAndHexagonSizingTests
     Private Shared Function NumericDimension(name As String, value As Single) As Dimension
         Return New Dimension(name, MeasurementTypes.Width, QuestionTypes.FreeNumeric) With {.BackendName = name, .DisplayName = name, .Value = value, .Visible = True}
     End Function
