@@ -3,7 +3,7 @@ Imports Xunit
 
 ''' <summary>The grille hooks of the bill of materials PK library (PK240.dll, whose NonCS_BillOfMaterials comes from
 ''' 110), loaded through TelvoTia as the configurator loads it, on plain grille settings.</summary>
-Public Class BillOfMaterials110MendTests
+Public Class BillOfMaterialsGrilleHooksTests
     Private Shared Function LoadBillOfMaterials() As Object
         Return PKChainTests.LoadPK(240, "BillOfMaterials")
     End Function
