@@ -3,7 +3,7 @@ Imports Xunit
 
 ''' <summary>Generated instruction filters of the bill of materials (145, compiled into PK240.dll) as GenerateBOM asks
 ''' them through the PK class that TelvoTia loads.</summary>
-Public Class P145GeneratedRulesMendTests
+Public Class BillOfMaterialsGeneratedFiltersTests
     <Fact>
     Public Sub InstructionFilter1028_KeepsTheInstruction_ForASeriesOutsideItsListWithGrilleApplication6()
         Dim bom As Object = PKChainTests.LoadPK(240, "BillOfMaterials")
