@@ -3,7 +3,7 @@ Imports Xunit
 
 ' The advanced drawing parametrics that WeltaRia.PKLibrary takes from 170: an intermediate container recalculated with a
 ' held intermediate on its line, and a glass and a frame copied and given an inside component.
-Public Class ContainerAndCopyMendTests
+Public Class ContainerAndCopyTests
     Private Shared Function Rectangle(startY As Double, height As Double) As GeneralShapeParametric
         Dim adp As New GeneralShapeParametric()
         adp.StartX = 0 : adp.StartY = startY : adp.Width = 80 : adp.Height = height : adp.Shape = ExtendedShapes.Rectangle
