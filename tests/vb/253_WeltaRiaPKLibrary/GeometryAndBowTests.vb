@@ -1,7 +1,7 @@
 Imports WeltaRia.PKLibrary
 Imports Xunit
 
-Public Class GeometryAndBowMendTests
+Public Class GeometryAndBowTests
     ' -0.3 is three steps of 0.1, though binary division gives -2.9999999999999996 of them.
     <Fact>
     Public Sub Round_KeepsANegativeExactMultipleOfTheTolerance()
