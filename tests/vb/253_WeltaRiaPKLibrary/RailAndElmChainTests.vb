@@ -1,7 +1,7 @@
 Imports WeltaRia.PKLibrary
 Imports Xunit
 
-Public Class RailAndElmChainMendTests
+Public Class RailAndElmChainTests
     <Fact>
     Public Sub ContinuousRail_Recalculate_RaisesRecalculatedOnce()
         Dim rail As New SnRContinuousIntermediateRailParametric
