@@ -2,7 +2,7 @@ Imports WeltaRia
 Imports Xunit
 
 ''' <summary>PK220's drawing logic (142's NonCS_DrawingLogic), loaded through TelvoTia as the configurator loads it.</summary>
-Public Class DrawingLogic142MendTests
+Public Class DrawingLogicTests
     ' Runs a PK220 sub that takes a window and the drawing information (PK1's structure) by reference, with a new
     ' parameter list and the product type and parametric name set, and hands back the information as the sub left it.
     Private Shared Function RunWithInfo(drawing As Object, subName As String, unit As AWindow, productType As ProductTypes,
