@@ -2,7 +2,7 @@ Imports WeltaRia
 Imports Xunit
 
 ' Pattern 12 as the configurator loads it, on plain sashes.
-Public Class GP12MendTests
+Public Class GP12PaneNamesAndBorderTests
     ''' <summary>A list question whose answers carry the numbers 0 to 10, its first answer current.</summary>
     Private Shared Function Numbers(name As String) As Question
         Return GP13BringThroughTests.Numbers(name, 10, 0)
