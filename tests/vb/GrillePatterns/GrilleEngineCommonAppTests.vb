@@ -6,7 +6,7 @@ Imports Xunit
 
 ' The grille engine as TelvoTia loads it: an application picked for all windows by its display
 ' name goes only to the windows that offer an application of that name.
-Public Class GrilleEngineMendTests116
+Public Class GrilleEngineCommonAppTests
     ''' <summary>Answers IDataAccess.GetGrilleApp with the window's application of that GAI.</summary>
     Private Class AppsDataAccess : Inherits RealProxy
         Private ReadOnly m_apps As GrilleAppList
