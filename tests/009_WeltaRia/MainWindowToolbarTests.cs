@@ -192,8 +192,8 @@ namespace Suite.Tests
                     Assert.True(new WeltaRia.SimpleQuoteOperations(app).SaveQuote(ret, true, true));
                     returns.Add(ret);
                 }
-                Func<ReturnLIMTypes> mark = () => ((clsLineItemMaster)new WeltaRia.SimpleQuoteOperations(app)
-                    .LoadQuote(order.QuotationID, false, false, app.AppConfig.ApplicationName, false).LineItemMasters[0]).ReturnLIM;
+                Func<ReturnLIMTypes> mark = () => new WeltaRia.SimpleQuoteOperations(app)
+                    .LoadQuote(order.QuotationID, false, false, app.AppConfig.ApplicationName, false).LineItemMasters[0].ReturnLIM;
                 form.Show();
                 var dialogs = new Timer { Interval = 100 };
                 dialogs.Tick += delegate
