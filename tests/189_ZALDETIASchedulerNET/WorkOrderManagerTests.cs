@@ -191,8 +191,8 @@ namespace Suite.Tests
 
             WorkOrderList whole = manager.SplitWorkOrderNotUpdateFlag(internalOrder, null);
 
-            Assert.Equal("WO200 1of5", ((WorkOrder)whole[0]).WorkOrderNumber);
-            Assert.Equal(5.0, ((WorkOrder)whole[0]).WorkOrderQty);
+            Assert.Equal("WO200 1of5", whole[0].WorkOrderNumber);
+            Assert.Equal(5.0, whole[0].WorkOrderQty);
             Assert.Equal(new[] { "tracking 500 True", "line tracking False", "split flag True" }, data.Log);
 
             data.Log.Clear();
@@ -235,7 +235,7 @@ namespace Suite.Tests
                 Assert.Equal(new[] { "scanned WO1 at " + Guid.Empty, "scanned WO2 at " + Guid.Empty }, data.Log);
 
                 data.Log.Clear();
-                ((WorkOrder)orders[1]).CurrentScheduledStatus = ScheduledStatus.Adjusted;
+                orders[1].CurrentScheduledStatus = ScheduledStatus.Adjusted;
                 Assert.False(manager.ChangeStatus(orders));
                 Assert.Empty(data.Log);
             }
