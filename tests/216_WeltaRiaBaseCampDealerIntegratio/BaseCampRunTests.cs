@@ -86,7 +86,7 @@ namespace Suite.Tests
                 Assert.Equal(quote.UserQuoteNumber, (string)standard.Element("QuoteNumber"));
                 Assert.Equal(quote.QuotationID, (Guid)standard.Element("QuoteID"));
                 XElement master = Assert.Single(standard.Element("LineItemMasters").Elements());
-                Assert.Equal(((clsLineItemMaster)quote.LineItemMasters[0]).LineItemMasterID, (Guid)master.Element("LineItemMasterID"));
+                Assert.Equal(quote.LineItemMasters[0].LineItemMasterID, (Guid)master.Element("LineItemMasterID"));
                 Assert.Equal(2, (double)master.Element("Quantity"));
             }
         }
