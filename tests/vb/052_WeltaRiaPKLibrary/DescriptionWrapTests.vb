@@ -6,7 +6,7 @@ Imports Xunit
 Public Class DescriptionWrapTests
     <Fact>
     Public Sub DescriptionGroupList_StartsEachPieceThatPassesTheWidthOnItsOwnLine()
-        Dim library As Assembly = CType(PKChainTests.LoadPK(230, "Description"), Object).GetType().Assembly
+        Dim library As Assembly = PKChainTests.LoadPK(230, "Description").GetType().Assembly
         Dim list As Object = Activator.CreateInstance(library.GetType("WeltaRia.PKLibrary.NonCS_Description+DescriptionGroupList"), New Object() {False})
         Dim group As Object = Activator.CreateInstance(library.GetType("WeltaRia.PKLibrary.NonCS_Description+DescriptionGroup"), New Object() {"1", "Window", 1, "Options", ", "})
         group.Teir = 1
