@@ -15,7 +15,7 @@ Public Class WindowQuestionFilteringBaseTests
         Dim filtering As Object = LoadFiltering()
         Dim options As New CopyGrilleOptions() With {.CopyGrilleApp = False, .CopyGrillePattern = False}
         Dim errors As New List(Of String)
-        Dim copied As Boolean = filtering.CopyGrilles(CType(New Window(), AWindow), CType(New Window(), AWindow), options, CType(errors, IList(Of String)))
+        Dim copied As Boolean = filtering.CopyGrilles(New Window(), New Window(), options, errors)
         Assert.False(copied)
         Assert.Contains(errors, Function(m) m.Contains("grille engine does not exist"))
     End Sub
@@ -33,7 +33,7 @@ Public Class WindowQuestionFilteringBaseTests
         pane.Questions.Add(paneQuestion)
         unit.glass.Add(pane)
 
-        filtering.ResetStopType(CType(unit, AWindow))
+        filtering.ResetStopType(unit)
 
         Assert.Equal(ZALDETIA.CommonLibrary.StopTypeEnum.None, paneQuestion.StopType)
     End Sub
@@ -46,7 +46,7 @@ Public Class WindowQuestionFilteringBaseTests
         filtering.ParadigmPlusAppConfig = New ParadigmPlusAppConfig(CStr(Nothing)) With {.AlternateUOM = "FEETANDINCHES", .AlternateUOMFractionalTolerance = 0.0625F}
         Dim width As New Dimension("Width") With {.ShowAlternateUOM = True, .Value = 42}
 
-        Dim shown As String = filtering.GetWindowDimensionAttributeValue("42", CType(New Window(), AWindow), width)
+        Dim shown As String = filtering.GetWindowDimensionAttributeValue("42", New Window(), width)
 
         Assert.Equal("42   -   " & ZALDETIA.CommonLibrary.GeneralMath.GetFeetInchesAndFraction(42.0F, 0.0625F), shown)
     End Sub
@@ -69,7 +69,7 @@ Public Class WindowQuestionFilteringBaseTests
         Dim info As Object = pk.CreateInstance("WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering+CombinationQuestionInfo")
         info.Initialize(1, "Frame Color", 0) ' from the window
         Dim params As Object = pk.CreateInstance("WeltaRia.PKLibrary.NonCS_WindowQuestionFiltering+QACombinationFilterParams")
-        params.Window = CType(unit, AWindow)
+        params.Window = unit
         params.GroupID = 7
         params.Questions.Add(info)
 
