@@ -20,7 +20,7 @@ Public Class WindowQuestionFilteringTests
     Private Shared Function LoadFiltering() As Object
         Static resolver As New WindowAndDoorConfiguratorAssemblyResolver(PKFolder(), New List(Of String) From {"library"})
         Dim factory As New TelvoTia()
-        factory.Initialize(False, Nothing, PKFolder(), Nothing, PKFolder(), Nothing, CInt(CompiledPKDLLTypes.VBNET), Nothing,
+        factory.Initialize(False, Nothing, PKFolder(), Nothing, PKFolder(), Nothing, CompiledPKDLLTypes.VBNET, Nothing,
                            Nothing, -1, False, False, Nothing, False, False, ZALDETIA.CommonLibrary.PKCacheLogLevels.None, False)
         Dim pk = factory.GetObject("pklibrary", "210", "GeneratedScript_WindowQuestionFiltering", 0)
         DirectCast(pk, VSAPKLibrary).DataAccess = New FilteringDataAccess().Access
@@ -62,20 +62,20 @@ Public Class WindowQuestionFilteringTests
 
         ' a triple sealed unit takes no bronze, nor bronze with Low-E/Argon
         Dim triple = GlazedWindow("Triple - Sealed Unit", "No")
-        filtering.WindowQuestionFiltering(CType(triple, AWindow))
+        filtering.WindowQuestionFiltering(triple)
         Assert.False(Shown(triple, "Bronze"))
         Assert.False(Shown(triple, "Bronze, Low-E/Argon"))
         Assert.True(Shown(triple, "Low-E/Argon"))
 
         ' with the internal-only options shown, bronze with Low-E/Argon is offered again
         Dim internal = GlazedWindow("Triple - Sealed Unit", "Yes")
-        filtering.WindowQuestionFiltering(CType(internal, AWindow))
+        filtering.WindowQuestionFiltering(internal)
         Assert.False(Shown(internal, "Bronze"))
         Assert.True(Shown(internal, "Bronze, Low-E/Argon"))
 
         ' a double sealed unit keeps them all
         Dim double_ = GlazedWindow("Double - Sealed Unit", "No")
-        filtering.WindowQuestionFiltering(CType(double_, AWindow))
+        filtering.WindowQuestionFiltering(double_)
         Assert.True(Shown(double_, "Bronze"))
         Assert.True(Shown(double_, "Bronze, Low-E/Argon"))
 
@@ -87,7 +87,7 @@ Public Class WindowQuestionFilteringTests
         filtering.ParadigmPlusAppConfig = config
         Dim logged = GlazedWindow("Triple - Sealed Unit", "No")
         logged.LibraryObject = library
-        filtering.WindowQuestionFiltering(CType(logged, AWindow))
+        filtering.WindowQuestionFiltering(logged)
         Assert.Contains(logged.QAHistoryLogs, Function(e) e.RuleID = 65084)
     End Sub
 End Class
