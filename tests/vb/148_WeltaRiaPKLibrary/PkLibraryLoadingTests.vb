@@ -17,7 +17,7 @@ Public Class PkLibraryLoadingTests
     ''' <summary>The class factory as the configurator sets it up for compiled (VB.NET) PK libraries in a test folder.</summary>
     Friend Shared Function NewFactory() As TelvoTia
         Dim factory As New TelvoTia()
-        factory.Initialize(False, "", BinFolder, "", BinFolder, Nothing, CInt(CompiledPKDLLTypes.VBNET), Nothing, Nothing, -1,
+        factory.Initialize(False, "", BinFolder, "", BinFolder, Nothing, CompiledPKDLLTypes.VBNET, Nothing, Nothing, -1,
                            False, False, "", False, False, CType(0, ZALDETIA.CommonLibrary.PKCacheLogLevels), False)
         Return factory
     End Function

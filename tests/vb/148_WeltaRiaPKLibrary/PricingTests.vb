@@ -48,7 +48,7 @@ Public Class PricingTests
                           "", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Date.Today, Nothing, Nothing, Nothing,
                           ZALDETIA.CommonLibrary.WebConfiguratorContext.None)
             Dim factory As New TelvoTia()
-            factory.Initialize(False, Nothing, PKFolder(), Nothing, PKFolder(), Nothing, CInt(CompiledPKDLLTypes.VBNET), Nothing,
+            factory.Initialize(False, Nothing, PKFolder(), Nothing, PKFolder(), Nothing, CompiledPKDLLTypes.VBNET, Nothing,
                                Nothing, -1, False, False, Nothing, False, False, ZALDETIA.CommonLibrary.PKCacheLogLevels.None, False)
             Dim pricing As Object = factory.GetObject("pklibrary", "235", "Pricing", 0)
             ' as the data layer fills in each PK library it hands out

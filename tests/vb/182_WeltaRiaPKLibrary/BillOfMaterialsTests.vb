@@ -21,7 +21,7 @@ Public Class BillOfMaterialsTests
         Static resolver As New WindowAndDoorConfiguratorAssemblyResolver(PKFolder(), New List(Of String) From {"library"})
         Dim factory As New TelvoTia()
         ' no PK version list: the folder is read as it stands (a test data folder)
-        factory.Initialize(False, Nothing, PKFolder(), Nothing, PKFolder(), Nothing, CInt(CompiledPKDLLTypes.VBNET), Nothing,
+        factory.Initialize(False, Nothing, PKFolder(), Nothing, PKFolder(), Nothing, CompiledPKDLLTypes.VBNET, Nothing,
                            Nothing, -1, False, False, Nothing, False, False, ZALDETIA.CommonLibrary.PKCacheLogLevels.None, False)
         Return factory.GetObject("pklibrary", "240", "BillOfMaterials", 0)
     End Function

@@ -25,7 +25,7 @@ Public Class PKChainTests
         ' its own resolver, here over the PK folder's library\
         Static resolver As New WindowAndDoorConfiguratorAssemblyResolver(PKFolder(), New List(Of String) From {"library"})
         Dim factory As New TelvoTia()
-        factory.Initialize(False, Nothing, PKFolder(), Nothing, PKFolder(), Nothing, CInt(CompiledPKDLLTypes.VBNET), Nothing,
+        factory.Initialize(False, Nothing, PKFolder(), Nothing, PKFolder(), Nothing, CompiledPKDLLTypes.VBNET, Nothing,
                            Nothing, -1, False, False, Nothing, False, False, ZALDETIA.CommonLibrary.PKCacheLogLevels.None, False)
         Dim pk = factory.GetObject("pklibrary", CStr(id), className, 0)
         DirectCast(pk, VSAPKLibrary).DataAccess = New MessageDataAccess().Access

@@ -21,7 +21,7 @@ Public Class ParametricsTests
     Private Shared Function NewClassFactory() As TelvoTia
         Dim factory As New TelvoTia()
         factory.Initialize(False, Nothing, ConfiguratorPath() & "\PK1", Nothing, ConfiguratorPath(), Nothing,
-                           CInt(CompiledPKDLLTypes.VBNET), Nothing, Nothing, 1, False, False, Nothing, False, False,
+                           CompiledPKDLLTypes.VBNET, Nothing, Nothing, 1, False, False, Nothing, False, False,
                            ZALDETIA.CommonLibrary.PKCacheLogLevels.None, False)
         Return factory
     End Function
