@@ -50,7 +50,7 @@ Public Class BrickmouldDimensionCalculatorTests
         w.QuestionGroups.Add(unitType)
         w.QuestionGroups.Add(frame)
 
-        calculator.WindowQuestionFiltering(CType(w, AWindow))
+        calculator.WindowQuestionFiltering(w)
 
         Assert.Equal(8.625F, frame.Questions("Custom Jamb Overall Width").CurrentFloatValue)
         ' the interior extension is the capped 8 5/8 less the 6 9/16 base jamb the cap leaves room for
