@@ -424,12 +424,11 @@ namespace ZALDETIA.CommonLibrary
 			writer.WriteStartElement("PaymentInformation");
             writer.WriteAttributeString("NewDateFormat", bool.TrueString);
 			PaymentInformation oRef = new PaymentInformation();
-			if (oRef.PaymentDate != this.PaymentDate)
-			{
-				writer.WriteStartElement("PaymentDate");
-				writer.WriteAttributeString("Value", this.m_dtPaymentDate.ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture));
-				writer.WriteEndElement();
-			}
+			// The date is always written: the reference default is today's date, so a payment
+			// dated on the day it is saved would otherwise reload as the day it is opened.
+			writer.WriteStartElement("PaymentDate");
+			writer.WriteAttributeString("Value", this.m_dtPaymentDate.ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture));
+			writer.WriteEndElement();
 			if (oRef.PaymentMethod != this.PaymentMethod)
 			{
 				writer.WriteStartElement("PaymentMethod");

@@ -23,6 +23,18 @@ namespace Suite.Tests
         }
 
         [Fact]
+        public void PaymentDatedTodayKeepsItsDateInTheSavedQuote()
+        {
+            var payment = new PaymentInformation { PaymentMethod = PaymentMethodEnum.Cash, PaymentDate = DateTime.Today };
+
+            var xml = new XmlDocument();
+            xml.LoadXml(payment.Serialize());
+
+            Assert.Equal(DateTime.Today.ToString("yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture),
+                xml.SelectSingleNode("PaymentInformation/PaymentDate/@Value")?.Value);
+        }
+
+        [Fact]
         public void QuoteStopDateIsTheEarliestLineStopDateWhateverTheLineOrder()
         {
             var quote = new clsQuotation();
