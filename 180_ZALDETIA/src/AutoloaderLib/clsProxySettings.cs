@@ -81,7 +81,7 @@ namespace ZALDETIA.AutoloaderLib
 
         public void SaveSettings()
         {
-            XmlTextWriter textWriter = new XmlTextWriter(PROXY_SETTING_FILE, Encoding.ASCII);
+            XmlTextWriter textWriter = new XmlTextWriter(PROXY_SETTING_FILE, new UTF8Encoding(false));
             textWriter.Formatting = Formatting.Indented;
 
             textWriter.WriteStartDocument();
