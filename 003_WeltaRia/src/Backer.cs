@@ -607,7 +607,8 @@ namespace WeltaRia
                             if (!bar.IsEmpty)
                             {
                                 PrimeHelper.FindClosestEnd(oSelfPrime, bar, out testPT, out i_Start_or_End_of_Pair);
-                                cpSelf.SetTruncationInfo(sInd, i_Start_or_End_of_Pair, bar, berlgeSelf, distance);
+                                PrimeHelper.IsPointOnArc((DrawArc) oSelfPrime, bar, ref fBulgeTest, .004f);
+                                cpSelf.SetTruncationInfo(sInd, i_Start_or_End_of_Pair, bar, fBulgeTest, distance);
                             }
 							break;	
 						}
