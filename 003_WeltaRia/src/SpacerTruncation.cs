@@ -506,7 +506,7 @@ namespace WeltaRia
 					// edge = point touching the edge, theoretically see through to the truncation piece
 					// Cross = point within the bound of the truncation piece
 					// Both = just touching a corner or two or three
-					PointF oTPIS = pP[0, 0, (int)iP[0,0]].X<pP[0, 0, (int)iP[0,1]].X?pP[0, 0, (int)iP[0,0]]:pP[0, 0, (int)iP[0,1]];
+					PointF oTPIS = pP[0, 0, (int)iP[0,0]].X<pP[0, 1, (int)iP[0,1]].X?pP[0, 0, (int)iP[0,0]]:pP[0, 1, (int)iP[0,1]];
 					int iClosePoint = 0;
 					PointF oTP2IS = new PointF(0, 0);
 					DorroTo.RenderControl.Primes.PrimeHelper.FindClosestEnd(cpSelf.Pair[0], oTPIS, out oTP2IS, out iClosePoint);

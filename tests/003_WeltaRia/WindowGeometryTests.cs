@@ -33,5 +33,19 @@ namespace Suite.Tests
             Assert.Equal(0.5f, inner.Y1, 3);
             Assert.Equal(0.5f, inner.Y2, 3);
         }
+
+        [Fact]
+        public void SuperSpacerBarsThatOverrunTheirCornerAreTrimmedToTheOtherBarsOuterFace()
+        {
+            // An L corner whose bars each run 1.7 past the other.
+            StainedGlass sg = new StainedGlass(new ArrayList { Container("Spacer Single", new DrawLine(-1.7f, 0, 20, 0), new DrawLine(0, 20, 0, -1.7f)) });
+            sg.Spacer.Type = "Super Spacer";
+
+            sg.Spacer.SetWidth(1f);
+
+            TruncationPiece[] pieces = sg.Spacer.Truncation.PieceList.Cast<TruncationPiece>().ToArray();
+            Assert.All(pieces[0].Pair.Cast<DrawLine>(), l => Assert.Equal(-0.5f, l.X1, 3));
+            Assert.All(pieces[1].Pair.Cast<DrawLine>(), l => Assert.Equal(-0.5f, l.Y2, 3));
+        }
     }
 }
