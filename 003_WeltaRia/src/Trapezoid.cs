@@ -40,8 +40,7 @@ namespace WeltaRia
 
 			//Sill Dimension
 			l_dimension = new Dimension();
-			// Sill is the only dimension shown to the user; the head length below is kept but
-			// hidden.
+			// Sill is the only dimension shown to the user; the ones below are kept but hidden.
 			l_dimension.Visible = true;
 			l_dimension.DisplayName = "FRAME SILL LENGTH";
 			l_dimension.MeasurementKind = MeasurementTypes.sill;
@@ -52,20 +51,22 @@ namespace WeltaRia
 			l_dimension.Visible = false;
 			l_dimension.DisplayName = "FRAME TALL SIDE";
 			l_dimension.MeasurementKind = MeasurementTypes.Height;
+			l_dimensions.Add(l_dimension);
 
 			//Short side Dimension
 			l_dimension = new Dimension();
 			l_dimension.Visible = false;
 			l_dimension.DisplayName = "FRAME SHORT SIDE";
 			l_dimension.MeasurementKind = MeasurementTypes.horzmisc;
+			l_dimensions.Add(l_dimension);
 
 			//Head Length Dimension
 			l_dimension = new Dimension();
 			l_dimension.Visible = false;
 			l_dimension.DisplayName = "FRAME HEAD LENGTH";
 			l_dimension.MeasurementKind = MeasurementTypes.horzmisc;
-			// The list ends up holding two entries, sill first and then head length, so
-			// index-based lookups depend on this order.
+			// The list ends up holding four entries, sill, tall side, short side and then head
+			// length, so index-based lookups depend on this order.
 			l_dimensions.Add(l_dimension);
 
 			//assign the dimensions to the window

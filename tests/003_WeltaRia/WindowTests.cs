@@ -70,5 +70,14 @@ namespace Suite.Tests
 
             Assert.Same(covering, new WindowGroup(da, null).GetTopWindow(top, make(5f, 10f)));
         }
+
+        [Fact]
+        public void ATrapezoidHasATallSideHeightToSizeFrom()
+        {
+            Trapezoid t = new Trapezoid();
+            t.Height = 30f;
+            Assert.Equal(30f, t.Height);
+            Assert.Equal(4, t.Dimensions.Count);
+        }
     }
 }
