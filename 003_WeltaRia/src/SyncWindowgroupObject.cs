@@ -100,6 +100,7 @@ namespace WeltaRia
             oOMDP.TargetDimensions = newWindowgroup.Dimensions;
             oOMDP.SynchronizationContext = Context;
             oOMDP.OverrideMappings = new Dictionary<Dimension,Dimension>();  //Even in the case of no override, we must provide a dictionary
+            oldWindowgroup.LibraryObject.GetOverrideDimensionsMapping(oOMDP);
 
             Dictionary<Dimension, Dimension> mappings = oOMDP.OverrideMappings;
 

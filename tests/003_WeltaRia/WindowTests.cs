@@ -79,5 +79,24 @@ namespace Suite.Tests
             Assert.Equal(30f, t.Height);
             Assert.Equal(4, t.Dimensions.Count);
         }
+
+        [Fact]
+        public void WindowGroupSyncHandsDimensionsToTheMappingTheLibraryGives()
+        {
+            IDataAccess da = new Mock<IDataAccess>().Object;
+            WindowGroup source = new WindowGroup(da, null), target = new WindowGroup(da, null);
+            Dimension from = new Dimension("Overall", MeasurementTypes.Width, QuestionTypes.FreeNumeric) { BackendName = "OVERALL WIDTH", Value = 50f };
+            Dimension to = new Dimension("Width", MeasurementTypes.Width, QuestionTypes.FreeNumeric) { BackendName = "WIDTH", Value = 10f };
+            source.Dimensions.Add(from);
+            target.Dimensions.Add(to);
+            Mock<MIREVELLibrary> library = new Mock<MIREVELLibrary> { DefaultValue = DefaultValue.Mock };
+            library.Setup(l => l.GetOverrideDimensionsMapping(It.IsAny<OverrideMappingDimensionParameters>()))
+                .Callback<OverrideMappingDimensionParameters>(p => p.OverrideMappings[from] = to);
+            source.LibraryObject = library.Object;
+            target.LibraryObject = library.Object;
+
+            Assert.True(SyncWindowGroupObject.SyncWindowgroupDimensions(source, target, SynchronizationContext.GlobalSeriesChange));
+            Assert.Equal(50f, to.Value);
+        }
     }
 }
