@@ -47,24 +47,24 @@ namespace WeltaRia
         {
             bool myReturn = false;
 
-            // The path is stored before loading, so a failed load still leaves the new path in
-            // place alongside whichever image was there before.
-            AppliedImagePath = ImageURL;
+            // A failed load keeps whichever image was there before; the new path is still taken
+            // over below.
+            Image image = AppliedImage;
 
             // Any load failure is swallowed; the caller sees only a false return, and the change
             // report below still runs.
             try
             {
-                AppliedImage = Image.FromFile(ImageURL, true);
-                if (AppliedImage != null) myReturn = true;
+                image = Image.FromFile(ImageURL, true);
+                if (image != null) myReturn = true;
             }
             catch (System.Exception ex)
             {
             }
 
-            // Both arguments are the current values, so this mostly reports the path and image
-            // just assigned; an unchanged image or path is not reported.
-            TrackAppliedImageChanged(AppliedImage, AppliedImagePath);
+            // The image and path are taken over here, so the reports carry the earlier ones as
+            // the previous values.
+            TrackAppliedImageChanged(image, ImageURL);
 
             return myReturn;
         }

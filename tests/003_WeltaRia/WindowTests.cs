@@ -1,5 +1,8 @@
 using System;
 using System.Collections.Generic;
+using System.Drawing;
+using System.Drawing.Imaging;
+using System.IO;
 using Moq;
 using WeltaRia;
 using WeltaRia.Data;
@@ -97,6 +100,38 @@ namespace Suite.Tests
 
             Assert.True(SyncWindowGroupObject.SyncWindowgroupDimensions(source, target, SynchronizationContext.GlobalSeriesChange));
             Assert.Equal(50f, to.Value);
+        }
+
+        [Fact]
+        public void SetAppliedImageReportsTheImageAndPathItReplaces()
+        {
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".png");
+            using (Bitmap b = new Bitmap(2, 2)) b.Save(file, ImageFormat.Png);
+            try
+            {
+                Window w = new Window();
+                Image old = new Bitmap(1, 1);
+                w.AppliedImage = old;
+                w.AppliedImagePath = "old.png";
+                AppliedImageChangedEventArgs image = null;
+                AppliedImagePathChangedEventArgs path = null;
+                Mock<MIREVELLibrary> library = new Mock<MIREVELLibrary>();
+                library.Setup(l => l.WindowAppliedImageChanged(w, It.IsAny<AppliedImageChangedEventArgs>()))
+                    .Callback<AWindow, AppliedImageChangedEventArgs>((_, e) => image = e);
+                library.Setup(l => l.WindowAppliedImagePathChanged(w, It.IsAny<AppliedImagePathChangedEventArgs>()))
+                    .Callback<AWindow, AppliedImagePathChangedEventArgs>((_, e) => path = e);
+                w.LibraryObject = library.Object;
+
+                Assert.True(w.SetAppliedImage(file));
+                Assert.Same(old, image.OldImage);
+                Assert.Same(w.AppliedImage, image.NewImage);
+                Assert.Equal("old.png", path.OldImagePath);
+                Assert.Equal(file, path.NewImagePath);
+            }
+            finally
+            {
+                File.Delete(file);
+            }
         }
     }
 }
