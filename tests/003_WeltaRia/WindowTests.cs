@@ -3,6 +3,9 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
+using System.Reflection;
+using System.Text;
+using System.Xml;
 using Moq;
 using WeltaRia;
 using WeltaRia.Data;
@@ -132,6 +135,30 @@ namespace Suite.Tests
             {
                 File.Delete(file);
             }
+        }
+
+        [Fact]
+        public void AGroupingWritesItsShortAndLongDescriptionUnderTheirOwnNames()
+        {
+            Mock<MIREVELCommon> common = new Mock<MIREVELCommon> { DefaultValue = DefaultValue.Mock };
+            common.SetupGet(c => c.ShortDescription).Returns("Short");
+            common.SetupGet(c => c.LongDescription).Returns("Long");
+            common.SetupGet(c => c.AdditionalLines).Returns(new CommonList());
+            Mock<MIREVELWrapping> wrapping = new Mock<MIREVELWrapping> { DefaultValue = DefaultValue.Mock };
+            wrapping.SetupGet(r => r.WindowSets).Returns(new WindowSetList());
+            MullWindowGroups grouping = new MullWindowGroups();
+            grouping.CommonDLL = common.Object;
+            grouping.WrappingDLL = wrapping.Object;
+
+            StringBuilder xml = new StringBuilder();
+            using (XmlWriter writer = XmlWriter.Create(xml))
+                typeof(WindowGroup).GetMethod("GenerateWindowGroupingXML", BindingFlags.NonPublic | BindingFlags.Instance)
+                    .Invoke(new WindowGroup(), new object[] { grouping, new PKSerializationParams(), false, writer });
+            XmlDocument doc = new XmlDocument();
+            doc.LoadXml(xml.ToString());
+
+            Assert.Equal("Short", doc.SelectSingleNode("windowgrouping/shortdescription/@Value").Value);
+            Assert.Equal("Long", doc.SelectSingleNode("windowgrouping/longdescription/@Value").Value);
         }
     }
 }
