@@ -97,6 +97,15 @@ namespace Suite.Tests
         }
 
         [Fact]
+        public void SumOfAGroupBelowZeroShowsTheNegativeTotal()
+        {
+            var sum = AggregateFactory.GetAggregate(AggregateAction.NumericSum);
+            sum.Add(2.5);
+            sum.Add("-4");
+            Assert.Equal("-1.5", sum.GetFormattedValue());
+        }
+
+        [Fact]
         public void SelectRangeSelectsTheGivenNumberOfRows()
         {
             using (var grid = Load(false, "a", "b", "c"))

@@ -184,9 +184,9 @@ namespace DorroTo.GroupGrid.Aggregates
         
         public string GetFormattedValue()
         {
-            // A total below zero displays as empty, not as a negative number. A zero total,
-            // including no input, shows "0".
-            if (dAggregate >= 0)
+            // A negative total shows as a negative number. A zero total, including no input,
+            // shows "0"; only a total that is not a number shows as empty.
+            if (!Double.IsNaN(dAggregate))
                 return dAggregate.ToString();
             else
                 return string.Empty;
