@@ -76,12 +76,12 @@ namespace ZALDETIA.PelneLor
 			bool bRetVal = false;
 			if (oDA != null) {
 				// Only the remote SQL access supports the smart add; with any other access nothing
-				// is written, yet the method still returns true.
+				// is written, and the method returns false.
 				if (oDA is ARemoteDataAccessSQL) {
 					((ARemoteDataAccessSQL)oDA).AddSmartLineItemMaster(QuoteID, oIM, quoteHistoryID, false, quoteLastModified, null, quoteHashCodeTypeVersion);
 				}
-				// True means only that a data access exists, not that lines were added.
-				bRetVal = true;
+				// True means the group was sent to the remote SQL access, not that lines were changed.
+				bRetVal = oDA is ARemoteDataAccessSQL;
 			}
 
 			return bRetVal;

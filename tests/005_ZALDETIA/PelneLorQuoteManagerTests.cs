@@ -49,5 +49,16 @@ namespace Suite.Tests
             data.Verify(d => d.UpdateQuoteStatus(open.QuotationID, It.IsAny<QuoteStatus>()), Times.Never());
             data.Verify(d => d.ClearOutputErrors(), Times.Exactly(2));
         }
+
+        // A manufacturer's group added through a data access that is not the remote SQL one is written nowhere, and the add
+        // reports it unsaved.
+        [Fact]
+        public void ManufacturerAdd_ThroughADataAccessThatIsNotRemoteSql_ReportsNotSaved()
+        {
+            var group = new clsLineItemMaster();
+            group.AddLineItem(new clsLineItem());
+
+            Assert.False(new LineItemMasterManager(new Mock<IDataAccess>().Object).Add(Guid.NewGuid(), group, true, default));
+        }
     }
 }

@@ -41,8 +41,8 @@ namespace ZALDETIA.PelneLor{
 			return bRetval;
 		}
 		/// <summary>
-		/// Returns true whenever a data access object exists, even when it is not the remote SQL
-		/// type and nothing is written. Callers' failure checks therefore only catch a missing oDA.
+		/// Returns true when the data access is the remote SQL type and the group was sent to it;
+		/// any other data access writes nothing and returns false.
 		/// </summary>
 		public bool AddSmart(Guid QuoteID, clsLineItemMaster oIM, Guid quoteHistoryID, DateTime? quoteLastModified, ParadigmPlus.WebCommon.QuoteHashCodeTypeVersion? quoteHashCodeTypeVersion){
 			bool bRetval = false;
@@ -50,7 +50,7 @@ namespace ZALDETIA.PelneLor{
 				var rdal = oDA as ARemoteDataAccessSQL;
 				if(rdal != null)
 					rdal.AddSmartLineItemMaster(QuoteID, oIM, quoteHistoryID, false, quoteLastModified, null, quoteHashCodeTypeVersion);
-				bRetval = true;
+				bRetval = rdal != null;
 			}
 			return bRetval;
 		}
