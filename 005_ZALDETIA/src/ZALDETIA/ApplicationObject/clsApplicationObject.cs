@@ -1313,11 +1313,12 @@ namespace ZALDETIA.ApplicationObject
 
 				oReturnCode = this.RemoteDataAccess.GetLoginSynchronizationCategories(true, true, true, oData.Vendor, out LoginSyncCategories);
 
-				// Falling back to All sets the categories only. oReturnCode stays non-Success, so
-				// every later step gated on oReturnCode == Success is skipped in this run.
+				// Falling back to All syncs every category; oReturnCode is reset to Success so the
+				// later steps gated on it run, and their own failures mark the sync failed.
 				if (oReturnCode != ReturnCodes.Success)
 				{
 					LoginSyncCategories = LoginSynchronizationCategories.All;
+					oReturnCode = ReturnCodes.Success;
 				}
 
 				// Favorites sync only for the base (non-vendor) sync. Any exception in this block
