@@ -449,9 +449,9 @@ namespace WeltaRia.ClientApplication
 				}
 				else
 				{
-					// The load failed, but the code below still runs against
-					// oTempNewQuote.oCurrentOpenQuote.
+					// The load failed, so the open stops here, as after every other failed check.
 					ResetQuote(oTempNewQuote.oCurrentOpenQuote);
+					return;
 				}
 
 				bool bForcePKUpdate = AppObject.AppConfig.ForcePKUpdateWhenOpeningQuotes;
