@@ -79,10 +79,12 @@ namespace WeltaRia.ClientApplication
             }
 
 
-            // Restart the order process for held orders the user is allowed to edit
+            // Restart the order process for held orders the user is allowed to edit, except in an
+            // impersonated session, whose save is refused below
             if (Quote.Status == QuoteStatus.OrderHeld
                 && AppObject.AppConfig.RestartOrderProcessOnHeldReorder
-                && AppObject.User.ValidateSecurity("CanEditHeldOrders"))
+                && AppObject.User.ValidateSecurity("CanEditHeldOrders")
+                && !AppObject.User.ImpersonatedSession)
             {
                 // A held order being restarted is turned back into a new quote with its holds,
                 // verification status, workflow queue status and workflow info cleared, so it
