@@ -270,9 +270,9 @@ namespace WeltaRia.ClientApplication
                     ///READONLY DESIGNS MAY HAVE LINES IN PROD STATUS=PRODUCED OR LOCKED IN WHICH CASE UPDATE LINE ITEMS WILL THROW UP PROMPTS EXPECTING DESIGN TO BE EDITABLE
                     ///THE SMART CLONE PREVENTS PICKING UP THE _sOriginalQuote FROM QUOTATION AND MAKES SURE WE GET BACK A FRESH COPY WITH READONLY SET TO FALSE
                     quoteToPrint = quoteToPrint.SmartClone(true, false, null, null, false, false, true);
-                    // This variable holds the same reference as quoteToPrint after the clone, not
-                    // a separate copy; the restore loop below reads both names through it.
-                    clsQuotation cloneCopyHavingProdCompLines = quoteToPrint;
+                    // A second copy of the clone keeps the locks and production statuses that the
+                    // loop below clears on quoteToPrint, so the restore loop can copy them back.
+                    clsQuotation cloneCopyHavingProdCompLines = quoteToPrint.SmartClone(true, false, null, null, false, false, true);
                     bool prodCompletedOrLockedOnLinesDuringClone = false;
                     System.Collections.Generic.List<Tuple<int, int>> prodCompletedOrLockedLinePositionsInClone = new System.Collections.Generic.List<Tuple<int, int>>();
                     for (int limCount = 0; limCount < quoteToPrint.LineItemMasters.Count; limCount++)
