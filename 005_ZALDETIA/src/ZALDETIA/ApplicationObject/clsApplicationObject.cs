@@ -1321,8 +1321,8 @@ namespace ZALDETIA.ApplicationObject
 					oReturnCode = ReturnCodes.Success;
 				}
 
-				// Favorites sync only for the base (non-vendor) sync. Any exception in this block
-				// is swallowed, so a favorites failure never fails the client sync.
+				// Favorites sync only for the base (non-vendor) sync. Any exception or failed call in
+				// this block is swallowed, so a favorites failure never fails or stops the client sync.
 				if (oReturnCode == ReturnCodes.Success && !ThreadFailed && oData.Vendor == null && LoginSyncCategories.HasFlag(LoginSynchronizationCategories.MyFavorites))
 				{
                     try
@@ -1390,6 +1390,7 @@ namespace ZALDETIA.ApplicationObject
 					}
 					catch
 					{ }
+					oReturnCode = ReturnCodes.Success;
 				}
 
 				// All client data below is refreshed only when the remote update time stamp is
