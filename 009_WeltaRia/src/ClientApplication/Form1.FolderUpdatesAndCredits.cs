@@ -695,16 +695,16 @@ namespace WeltaRia.ClientApplication {
                     if (ParentQuoteID != Guid.Empty) {
                         ParentQuote = oSQO.LoadQuote(ParentQuoteID, true, false, AppObject.AppConfig.ApplicationName, false);
                         // On failure the already loaded return is unlocked through
-                        // RemoteDataAccessSQL before returning false.
+                        // DataAccess before returning false.
                         if (ParentQuote == null) {
-                            AppObject.RemoteDataAccessSQL.UnlockQuote(ChildQuote.QuotationID, AppObject.RemoteDataAccessSQL.UserID);
+                            AppObject.DataAccess.UnlockQuote(ChildQuote.QuotationID, AppObject.DataAccess.UserID);
                             return false;
                         }
                     }
                 } else {
                     // A Return with no parent relationship cannot be processed. It is unlocked and
                     // rejected.
-                    AppObject.RemoteDataAccessSQL.UnlockQuote(ChildQuote.QuotationID, AppObject.RemoteDataAccessSQL.UserID);
+                    AppObject.DataAccess.UnlockQuote(ChildQuote.QuotationID, AppObject.DataAccess.UserID);
                     return false;
                 }
             } else {
