@@ -651,7 +651,6 @@ namespace WeltaRia.ClientApplication
                     {
                         //THe LIM qty should match the first LI qty
                         LIM.Quantity = ((clsLineItem)LIM.LineItems[0]).Quantity;
-                        if (parentQuote != null)
                         foreach (clsLineItemMaster LIMp in parentQuote.LineItemMasters)
                         {
                             if (LIM.SourceLineItemMaster == LIMp.LineItemMasterID)
