@@ -371,7 +371,6 @@ namespace WeltaRia.ClientApplication
             mnuExit.Text = CenterpointResources.Strings.MenuNameExit;
             mnuExit.Click += FileExit_Click;
             mnuFile.DropDownItems.Add(mnuExit);
-            mnuFile.DropDown.ResumeLayout();
             // The File menu is added to the main menu strip only after all of its items are in
             // place.
             mainMenu1.Items.Add(mnuFile);
