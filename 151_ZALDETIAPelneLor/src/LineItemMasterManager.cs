@@ -79,9 +79,9 @@ namespace ZALDETIA.PelneLor
 				// is written, and the method returns false.
 				if (oDA is ARemoteDataAccessSQL) {
 					((ARemoteDataAccessSQL)oDA).AddSmartLineItemMaster(QuoteID, oIM, quoteHistoryID, false, quoteLastModified, null, quoteHashCodeTypeVersion);
+					// True means the group was sent to the remote SQL access, not that lines were changed.
+					bRetVal = true;
 				}
-				// True means the group was sent to the remote SQL access, not that lines were changed.
-				bRetVal = oDA is ARemoteDataAccessSQL;
 			}
 
 			return bRetVal;
