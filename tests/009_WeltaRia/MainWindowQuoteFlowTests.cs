@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
@@ -11,37 +10,9 @@ using ZALDETIA.CommonLibrary.Quotation;
 
 namespace Suite.Tests
 {
-    // The dealer's main window (Form1, made as CenterpointMain's RunMainForm makes it, on a new local database that the
-    // login's synchronisation has enabled) saving a quote; the test answers the windows it opens as the user would.
+    // The dealer's main window (MainWindowToolbarTests') saving a quote; the test answers the windows it opens as the user would.
     public class MainWindowQuoteFlowTests
     {
-        static WeltaRia.ClientApplication.Form1 MainWindow(out clsApplicationObject app, out Guid clientID, string settings = "")
-        {
-            string dir = Path.Combine(Path.GetTempPath(), "mwq-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(dir);
-            app = ProjectTreeAndQuoteTests.CreateApp(dir, Guid.NewGuid(), settings);
-            clientID = Guid.NewGuid();
-            app.LocalDataAccess.InsertUsersToClientsRecord(app.User.UserID, clientID);
-            Assert.True(app.LocalDataAccess.AddUser(app.User));
-            app.LocalDataAccess.UpdateUserLastServerLoginTime(app.User.UserID, DateTime.Now);
-            app.LocalDataAccess.GetMID();
-            app.LocalDataAccess.SaveServerTimeStamp(DateTime.Now);
-            app.TranslationConfig = new ZALDETIA.ApplicationConfiguration.TranslationConfiguration(Application.CurrentCulture.Name);
-            return new WeltaRia.ClientApplication.Form1(dir, app, new WeltaRia.ProgrammingPoints.ProgrammingPoints(), System.Drawing.SystemIcons.Application,
-                LoginState.LoginPass, false, DateTime.Now, TimeSpan.Zero);
-        }
-
-        static clsQuotation Save(clsApplicationObject app, Guid clientID, string number, QuoteStatus status)
-        {
-            PersonalInfoTag tag;
-            tag.gUserID = app.User.UserID;
-            tag.gMachineID = app.User.MachineID;
-            var quote = new clsQuotation(tag) { QuoteNumber = number, UserQuoteNumber = number, QuotationName = number, ProjectName = "Lee",
-                ClientID = clientID, Status = status };
-            Assert.True(new WeltaRia.SimpleQuoteOperations(app).SaveQuote(quote, true, true));
-            return quote;
-        }
-
         // Calls one of the main window's own steps, closing each window it opens (as the user's OK) and giving their titles.
         static object Run(WeltaRia.ClientApplication.Form1 form, out List<string> seen, string method, params object[] args)
         {
@@ -80,9 +51,9 @@ namespace Suite.Tests
         {
             clsApplicationObject app;
             Guid clientID;
-            using (WeltaRia.ClientApplication.Form1 form = MainWindow(out app, out clientID, "<config RestartOrderProcessOnHeldReorder=\"true\"/>"))
+            using (WeltaRia.ClientApplication.Form1 form = MainWindowToolbarTests.MainWindow(out app, out clientID, settings: "<config RestartOrderProcessOnHeldReorder=\"true\"/>"))
             {
-                clsQuotation order = Save(app, clientID, "Q-2", QuoteStatus.OrderHeld);
+                clsQuotation order = MainWindowToolbarTests.Save(app, clientID, "Q-2", ChildQuoteTypes.None, QuoteStatus.OrderHeld);
                 form.Show();
                 var server = new Moq.Mock<ZALDETIA.RemoteDataAccess.IRemoteDataAccess>();
                 app.RemoteDataAccess = server.Object;

@@ -16,12 +16,12 @@ namespace Suite.Tests
     // synchronisation has enabled; the test answers the windows it opens as the user would.
     public class MainWindowToolbarTests
     {
-        // (With a server, the dealer's installation that works with it.)
-        static WeltaRia.ClientApplication.Form1 MainWindow(out clsApplicationObject app, out Guid clientID, DealerServer server = null)
+        // (With a server, the dealer's installation that works with it; without one, a new installation with the settings.)
+        internal static WeltaRia.ClientApplication.Form1 MainWindow(out clsApplicationObject app, out Guid clientID, DealerServer server = null, string settings = "")
         {
             string dir = server == null ? Path.Combine(Path.GetTempPath(), "mwt-" + Guid.NewGuid().ToString("N")) : Path.Combine(server.Folder, "office");
             Directory.CreateDirectory(dir);
-            app = server == null ? ProjectTreeAndQuoteTests.CreateApp(dir, Guid.NewGuid()) : server.Installation("office");
+            app = server == null ? ProjectTreeAndQuoteTests.CreateApp(dir, Guid.NewGuid(), settings) : server.Installation("office");
             clientID = Guid.NewGuid();
             app.LocalDataAccess.InsertUsersToClientsRecord(app.User.UserID, clientID);
             Assert.True(app.LocalDataAccess.AddUser(app.User));
@@ -34,7 +34,7 @@ namespace Suite.Tests
             return form;
         }
 
-        static clsQuotation Save(clsApplicationObject app, Guid clientID, string number, ChildQuoteTypes childType, QuoteStatus status = QuoteStatus.Ordered, QuoteErrors error = QuoteErrors.None,
+        internal static clsQuotation Save(clsApplicationObject app, Guid clientID, string number, ChildQuoteTypes childType, QuoteStatus status = QuoteStatus.Ordered, QuoteErrors error = QuoteErrors.None,
             clsLineItemMaster line = null)
         {
             PersonalInfoTag tag;
@@ -142,6 +142,32 @@ namespace Suite.Tests
 
                     Assert.Equal(new[] { "FormLISelect", "3" }, PickQuote(form, "toolBarButtonNewReturn", "Q-4").SkipWhile(s => s != "FormLISelect"));
                 }
+            }
+        }
+
+        // New Return on a return that the quote search finds but that cannot be returned here, as its order is not on this
+        // computer or it has none: the return window does not open (for a return with no order, no window at all), and the
+        // return is left unlocked.
+        [Fact]
+        public void DealersNewReturn_OnAReturnWhoseOrderIsNotHere_OpensNothing_AndUnlocksIt()
+        {
+            clsApplicationObject app;
+            Guid clientID;
+            using (WeltaRia.ClientApplication.Form1 form = MainWindow(out app, out clientID))
+            {
+                PersonalInfoTag tag;
+                tag.gUserID = app.User.UserID;
+                tag.gMachineID = app.User.MachineID;
+                var orphan = new clsQuotation(tag) { QuoteNumber = "R-1", UserQuoteNumber = "R-1", QuotationName = "R-1", ProjectName = "Lee", ClientID = clientID, ChildType = ChildQuoteTypes.Return };
+                orphan.ParentQuotes.Add(new QuoteRelationShip { ParentID = Guid.NewGuid(), ChildID = orphan.QuotationID, ChildType = ChildQuoteTypes.Return });
+                Assert.True(new WeltaRia.SimpleQuoteOperations(app).SaveQuote(orphan, true, true));
+                clsQuotation standalone = Save(app, clientID, "R-2", ChildQuoteTypes.Return, QuoteStatus.None);
+                form.Show();
+
+                Assert.DoesNotContain("FormLISelect", PickQuote(form, "toolBarButtonNewReturn", "R-1"));   // (loading the missing order reports it)
+                Assert.False(app.LocalDataAccess.QuoteIsLocked(orphan.QuotationID));
+                Assert.Empty(PickQuote(form, "toolBarButtonNewReturn", "R-2"));
+                Assert.False(app.LocalDataAccess.QuoteIsLocked(standalone.QuotationID));
             }
         }
 
