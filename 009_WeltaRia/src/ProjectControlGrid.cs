@@ -3691,13 +3691,15 @@ namespace WeltaRia
             bool showToggleMessage = true;
 
             //select the parent quotes for the selected children so that we can recursively remove the full quote structure
-            foreach (iGRow gridRow in iGridProjects.SelectedRows)
+            // (over a copy of the selection, which selecting the parents changes)
+            foreach (iGRow gridRow in iGridProjects.SelectedRows.ToList())
             {
                 Guid parent = ((ProjectGridDisplayQuoteInfo)gridRow.Tag).ParentQuoteID;
                 // Each pass looks up the current parent row and moves one level up. If no parent
                 // row is found, the selected row is recorded and the walk stops.
                 while (parent != Guid.Empty)
                 {
+                    bool parentFound = false;
                     foreach (iGRow row in iGridProjects.Rows)
                     {
                         ProjectGridDisplayQuoteInfo currentQuote = (ProjectGridDisplayQuoteInfo)row.Tag;
@@ -3710,10 +3712,11 @@ namespace WeltaRia
                             row.Selected = true;
                             parent = currentQuote.ParentQuoteID;
                             toggleSelected = true;
+                            parentFound = true;
                             break;
                         }
                     }
-                    if (toggleSelected == false)
+                    if (parentFound == false)
                     {
                         selectedRows.Add(gridRow);
                         parent = Guid.Empty;

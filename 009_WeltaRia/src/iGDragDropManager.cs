@@ -93,12 +93,9 @@ namespace WeltaRia
                 return;
 
             Type type = ( new LineItemMasterDragAndDrop() ).GetType();
-            // The grid under the pointer is recorded as the source on every drag-over, so fSrcGrid
-            // equals this grid whenever the pointer is over it; the same-grid test below compares
-            // the two.
-            this.fSrcGrid = (iGrid)sender;
-
-            if ( e.Data.GetDataPresent( type ) && this.fSrcGrid != null )
+            // fSrcGrid is the managed grid the drag started from (grid_StartDragCell), or null when
+            // it came from elsewhere; the same-grid test below compares it with this grid.
+            if ( e.Data.GetDataPresent( type ) )
             {
                 ResetDst();
 
@@ -206,7 +203,7 @@ namespace WeltaRia
             #region check sender-grid and LineItemMasterData
             // Relies on the target chosen by the last drag-over; without one, nothing happens and
             // the stored state is left as it is.
-            if ( fDstIndex >= 0 && fDstGrid != null && fSrcGrid != null && fDstIndex < fDstGrid.Rows.Count)
+            if ( fDstIndex >= 0 && fDstGrid != null && fDstIndex < fDstGrid.Rows.Count)
             {
                 // Suppresses grid_Paint highlighting while the drop and its dialogs run; ResetDst
                 // clears it.

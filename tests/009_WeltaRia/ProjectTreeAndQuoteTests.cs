@@ -8,6 +8,7 @@ using WeltaRia;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.PerformanceData;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.User;
@@ -131,6 +132,37 @@ namespace Suite.Tests
             var stored = new System.Xml.XmlDocument();
             stored.Load(Path.Combine(dir, "Properties.xml"));
             Assert.Equal("<Project>Project</Project>", stored.DocumentElement["ProjectsXML"].InnerText);
+        }
+
+        // File > Exit with the performance export on: today's performance data goes to ConfigurationPerformanceData.csv in the
+        // working folder, each configurator session's rows together under one number, the sessions in the order they began,
+        // although their rows were made interleaved.
+        [Fact]
+        public void MainWindow_ExitExportsEachConfiguratorSessionsRowsUnderOneNumber()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "pct-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(Path.Combine(dir, "BaseCampFiles"));
+            clsApplicationObject app = CreateAppWithClient(dir, Guid.NewGuid(), "<config EnableConfiguratorDiscreteOperationPerformanceExport=\"true\"/>");
+            var data = new ConfiguratorPerformanceData();
+            Guid first = new Guid("00000000-0000-0000-0000-000000000001"), second = new Guid("00000000-0000-0000-0000-000000000002");
+            foreach (Guid session in new[] { first, second, first })
+                data.TimedInfo.Add(new TimedInfo { ConfiguratorSessionID = session, Operation = TimedInfoOperation.Login, CreationTime = DateTime.Today.AddMinutes(data.TimedInfo.Count) });
+            Directory.CreateDirectory(Path.Combine(dir, "BaseCampFiles", app.User.UserID.ToString()));
+            data.WriteFile(Path.Combine(dir, "BaseCampFiles", app.User.UserID.ToString(), "ConfiguratorPerformanceDataForExport_" + DateTime.Now.ToString("MMddyyyy", System.Globalization.CultureInfo.InvariantCulture)));
+            string workingFolder = Environment.CurrentDirectory;
+            Environment.CurrentDirectory = dir;
+            try
+            {
+                var form = new WeltaRia.ClientApplication.Form1(dir, app, new WeltaRia.ProgrammingPoints.ProgrammingPoints(), System.Drawing.SystemIcons.Application,
+                    LoginState.LoginPass, false, DateTime.Now, TimeSpan.Zero);
+                form.Show();
+                ((ToolStripMenuItem)form.MainMenuStrip.Items["mnuFile"]).DropDownItems["mnuExit"].PerformClick();
+            }
+            finally
+            {
+                Environment.CurrentDirectory = workingFolder;
+            }
+            Assert.Equal(new[] { "1", "1", "2" }, File.ReadAllLines(Path.Combine(dir, "ConfigurationPerformanceData.csv")).Skip(1).Select(l => l.Split(',')[0]));
         }
 
         // The dealer's session is online while the server (its stand-in) answers: the main window, activated by the window
@@ -305,6 +337,85 @@ namespace Suite.Tests
         {
             var user = new clsUser { Manufacturer = manufacturer, SecurityXML = "<Security><" + right + " value='true'/></Security>" };
             Assert.Equal(offered, ProjectControlTreeShared.DeleteIsAvailableForQuote(status, user, false));
+        }
+
+        // Remove from project tree on a child quote whose parent is listed but whose grandparent is not: the walk up its
+        // parents stops at the missing one and asks (answered No here) instead of looping; a looping walk is let out after
+        // ten seconds by listing the grandparent.
+        [Fact]
+        public void RemoveFromProjectTree_ChildWhoseGrandparentIsNotListed_AsksAndReturns()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "pct-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            clsApplicationObject app = CreateAppWithClient(dir, Guid.NewGuid());
+            var sqo = new SimpleQuoteOperations(app);
+            PersonalInfoTag tag;
+            tag.gUserID = app.User.UserID;
+            tag.gMachineID = app.User.MachineID;
+            Guid grandparentID = Guid.NewGuid();
+            var parent = new clsQuotation(tag) { QuotationName = "Remake", ProjectName = "Lee", ClientID = DealerClientID, ChildType = ChildQuoteTypes.Remake };
+            var child = new clsQuotation(tag) { QuotationName = "Return", ProjectName = "Lee", ClientID = DealerClientID, ChildType = ChildQuoteTypes.Return };
+            parent.ParentQuotes.Add(new QuoteRelationShip { ParentID = grandparentID, ChildID = parent.QuotationID });
+            child.ParentQuotes.Add(new QuoteRelationShip { ParentID = parent.QuotationID, ChildID = child.QuotationID });
+            Assert.True(sqo.SaveQuote(parent, true, true));
+            Assert.True(sqo.SaveQuote(child, true, true));
+            using (var form = new Form())
+            {
+                ProjectControl pc = ShowProjectControl(form, app, sqo);
+                ProjectControlGrid list = AllControls(pc).OfType<ProjectControlGrid>().First();
+                var grid = (TenTec.Windows.iGridLib.iGrid)typeof(ProjectControlGrid).GetField("iGridProjects", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(list);
+                Func<Guid, TenTec.Windows.iGridLib.iGRow> row = id => grid.Rows.First(r => r.Tag is ProjectGridDisplayQuoteInfo && ((ProjectGridDisplayQuoteInfo)r.Tag).QuoteID == id);
+                var parentInfo = (ProjectGridDisplayQuoteInfo)row(parent.QuotationID).Tag;
+                Assert.Equal(grandparentID, parentInfo.ParentQuoteID);
+                row(child.QuotationID).Selected = true;
+                int asked = 0;
+                var dialogs = new Timer { Interval = 100 };
+                dialogs.Tick += delegate
+                {
+                    foreach (ZALDETIAMessageBox box in Application.OpenForms.OfType<ZALDETIAMessageBox>().ToArray())
+                    {
+                        asked++;
+                        box.DialogResult = DialogResult.No;
+                    }
+                };
+                bool looped = false;
+                dialogs.Start();
+                using (new System.Threading.Timer(_ => { looped = true; parentInfo.ParentQuoteID = Guid.Empty; parentInfo.QuoteID = grandparentID; }, null, 10000, System.Threading.Timeout.Infinite))
+                    typeof(ProjectControlGrid).GetMethod("mnuItemRemoveFromProjectTree_Click", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(list, new object[] { null, EventArgs.Empty });
+                dialogs.Stop();
+                Assert.False(looped);
+                Assert.Equal(1, asked);
+                Assert.False(row(parent.QuotationID).Selected);
+            }
+        }
+
+        // A drag of line items (the quote's line list starts it, not a managed grid) over a grid the drag-and-drop manager
+        // manages with its default setting (no moves within one grid): the quote row under the pointer takes the drop.
+        [Fact]
+        public void LineItemsDraggedOverAManagedGrid_FromOutsideIt_CanBeDropped()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "pct-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            Type managerType = typeof(ProjectControlGrid).Assembly.GetType("WeltaRia.iGDragDropManager");
+            object manager = Activator.CreateInstance(managerType);
+            using (var form = new Form())
+            {
+                var grid = new TenTec.Windows.iGridLib.iGrid { Dock = DockStyle.Fill };
+                form.Controls.Add(grid);
+                form.Show();
+                grid.Rows.Add().Tag = new ProjectGridDisplayQuoteInfo();
+                managerType.GetMethod("Manage").Invoke(manager, new object[] { grid, false, true, CreateApp(dir, Guid.NewGuid()), new List<clsQuotation>(), form, null,
+                    new WeltaRia.ProgrammingPoints.ProgrammingPoints() });
+                System.Drawing.Point over = grid.PointToScreen(new System.Drawing.Point(10, grid.Rows[0].Y + 2));
+                var e = new DragEventArgs(new DataObject(new LineItemMasterDragAndDrop()), 0, over.X, over.Y, DragDropEffects.Copy | DragDropEffects.Move, DragDropEffects.None);
+                managerType.GetMethod("grid_DragOver", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(manager, new object[] { grid, e });
+                Assert.Equal(DragDropEffects.Move, e.Effect);
+            }
+        }
+
+        private static IEnumerable<Control> AllControls(Control c)
+        {
+            return c.Controls.Cast<Control>().SelectMany(child => new[] { child }.Concat(AllControls(child)));
         }
 
         // A new quote saved to the local database is listed under its project and, after a restart (a new application

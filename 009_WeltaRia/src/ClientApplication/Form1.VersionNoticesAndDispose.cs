@@ -310,18 +310,20 @@ namespace WeltaRia.ClientApplication
                                 ConfiguratorPerformanceData oLocalPerformanceData = new ConfiguratorPerformanceData();
                                 oLocalPerformanceData.LoadFromFile(fileNameWithDate);
                                 // sort  by Session + operation, as this is what's exported and will be used to create indices
+                                Dictionary<Guid, DateTime> sessionStarts = oLocalPerformanceData.TimedInfo.GroupBy(t => t.ConfiguratorSessionID).ToDictionary(g => g.Key, g => g.Min(t => t.CreationTime));
                                 oLocalPerformanceData.TimedInfo.Sort((TimedInfo a, TimedInfo b) =>
                                     {
                                         // Rows of one configurator session are ordered by
-                                        // Operation. Across sessions, a row created earlier comes
-                                        // first; otherwise the order falls back to comparing
-                                        // session IDs. This keeps all rows of a session together,
-                                        // which the numbering loop below relies on.
-                                        int creationTimeCompare = a.CreationTime.CompareTo(b.CreationTime);
+                                        // Operation. Across sessions, the session whose first row
+                                        // was created earlier comes first; otherwise the order
+                                        // falls back to comparing session IDs. This keeps all rows
+                                        // of a session together, which the numbering loop below
+                                        // relies on.
+                                        int creationTimeCompare = sessionStarts[a.ConfiguratorSessionID].CompareTo(sessionStarts[b.ConfiguratorSessionID]);
                                         int ConfiguratorSessionIDcompare = a.ConfiguratorSessionID.CompareTo(b.ConfiguratorSessionID);
                                         if (ConfiguratorSessionIDcompare == 0)
                                             return a.Operation.CompareTo(b.Operation); //sort by Operation in case 2+ ops have the same time
-                                        else if (creationTimeCompare < 0) //never negative, but in case something breaks in the future
+                                        else if (creationTimeCompare != 0)
                                             return creationTimeCompare;
                                         return ConfiguratorSessionIDcompare;
                                     });

@@ -730,9 +730,16 @@ namespace WeltaRia.TouchQuote
                     // window ignores any later changes to e.Cancel.
                     e.Cancel = true;
                 }
-                else if (m_eCurrentFormView == CurrentFormView.AssessmentLineGrid && !await HandleClosingLineGridAsync(false))
+                else if (m_eCurrentFormView == CurrentFormView.AssessmentLineGrid && ctlGrid.QuoteIsDirty)
                 {
+                    // The grid asks the user after an await, so the close is cancelled first and
+                    // started again once the user agrees to drop the grid's changes.
                     e.Cancel = true;
+                    if (await HandleClosingLineGridAsync(false))
+                    {
+                        ctlGrid.QuoteIsDirty = false;
+                        ((Window)this).Close();
+                    }
                 }
                 else if (ApplicationContext != TouchQuoteAssessmentsContext.TouchQuoteForWindows)
                 {	

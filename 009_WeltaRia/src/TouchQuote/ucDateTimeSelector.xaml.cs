@@ -17,10 +17,10 @@ namespace WeltaRia.TouchQuote {
    /// </summary>
    internal partial class ucDateTimeSelector : UserControl, IModalUserControl {
       /// <summary>
-      /// Read by the constructor for minute rounding and for the minute spinner's step, so it must
-      /// be positive and set before the constructor runs; zero divides by zero there.
+      /// Read by the constructor for minute rounding and for the minute spinner's step, so it is
+      /// registered with a default of 15 minutes; zero would divide by zero there.
       /// </summary>
-      public static DependencyProperty MinuteGranularityProperty = DependencyProperty.Register("MinuteGranularity", typeof(int), typeof(ucDateTimeSelector));
+      public static DependencyProperty MinuteGranularityProperty = DependencyProperty.Register("MinuteGranularity", typeof(int), typeof(ucDateTimeSelector), new PropertyMetadata(15));
       /// <summary>
       /// Year spinner bounds, also used by IsValidDateForDateSelector; change both together with
       /// any caller that checks dates first.

@@ -2400,7 +2400,7 @@ namespace WeltaRia.TouchQuote
 					{
 						Quote = CurrentQuote,
 						LIM = oLIM,
-						CancelledStatus = CanceledStatus.True,
+						CancelledStatus = bCancel ? CanceledStatus.True : CanceledStatus.False,
 						SuppressUI = false,
 						HardDeleted = false,
 						CustomerCancel = false,
