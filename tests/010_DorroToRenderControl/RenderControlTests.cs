@@ -89,6 +89,19 @@ namespace Suite.Tests
         }
 
         [Fact]
+        public void EnclosingPrimesReturnWhenTheFirstRayHitsNothing()
+        {
+            LayerContainer layer = new LayerContainer();
+            layer.AddPrime(new DrawLine(0, 0, 10, 0));
+            layer.AddPrime(new DrawLine(0, 0, 0, 10));
+            ArrayList found = null;
+
+            // Nothing lies between (5,5) and the right edge of the limits.
+            Assert.True(System.Threading.Tasks.Task.Run(() => found = PrimeHelper.GetEnclosingPrimes(5, 5, layer, false)).Wait(5000));
+            Assert.Empty(found);
+        }
+
+        [Fact]
         public void DxfNumbersAreWrittenWithAPointUnderACommaCulture()
         {
             CultureInfo previous = Thread.CurrentThread.CurrentCulture;
