@@ -1,5 +1,8 @@
 using System;
 using System.IO;
+using System.Reflection;
+using System.Runtime.Serialization;
+using System.Windows.Forms;
 using System.Xml;
 using SharedExternal;
 using WeltaRiaEditor.Parts;
@@ -57,6 +60,28 @@ namespace Suite.Tests
             Assert.Contains("Column PartStatus", error);
             Assert.Contains("Cut length unit of measure must be specified.", error);
             Assert.Contains("Node 2 in the node string has no name.", error);
+        }
+
+        // The edit form needs a parts database to open, so its Form part is built alone and a stored Part put in.
+        [Fact]
+        public void TrackPointKeepsAStoredPartActiveAvailableAndNotConfigurable()
+        {
+            const BindingFlags Any = BindingFlags.NonPublic | BindingFlags.Instance;
+            PartEditForm form = (PartEditForm)FormatterServices.GetUninitializedObject(typeof(PartEditForm));
+            typeof(Form).GetConstructor(Type.EmptyTypes).Invoke(form, null);
+            try
+            {
+                typeof(PartEditForm).GetMethod("InitializeComponent", Any).Invoke(form, null);
+                typeof(PartEditForm).GetMethod("PopulateListPriceUnits", Any).Invoke(form, null);
+                Part stored = new Part { ID = 7, PartStatus = true, AvailableForPartsOnlyDealer = false, Configurable = true };
+                typeof(PartEditForm).GetField("m_LoadedPart", Any).SetValue(form, stored);
+                form.InitializeFromTrackPoint("9402", "Sill", 12.5f, 3f, "EA", "", null, "", "", DateTime.MinValue);
+                Func<string, bool> isChecked = name => ((CheckBox)typeof(PartEditForm).GetField(name, Any).GetValue(form)).Checked;
+                Assert.True(isChecked("chkActive"));
+                Assert.True(isChecked("chkAvail"));
+                Assert.False(isChecked("chkConfigurable"));
+            }
+            finally { form.Dispose(); }
         }
     }
 }

@@ -188,6 +188,10 @@ namespace WeltaRiaEditor.Parts
                 this.m_LoadedPart.ObsoleteDate = ObsoleteDate;
             }
 
+            // Populate the form controls with data from the passed in Part object before the
+            // TrackPoint values below are forced, so the stored Part cannot undo them.
+            this.DisplayPart( this.m_LoadedPart );
+
             // Fields supplied by TrackPoint are locked so the dialog cannot change them.
             this.txtNumber.Enabled =
             this.txtListPrice.Enabled =
@@ -212,9 +216,6 @@ namespace WeltaRiaEditor.Parts
             // Default all Parts from TrackPoint to be Non-Configurable.
             this.chkConfigurable.Checked = false;
             this.chkConfigurable.Enabled = false;
-
-            // Populate the form controls with data from the passed in Part object.
-            this.DisplayPart( this.m_LoadedPart );
         }
 
         /// <summary>
