@@ -1162,8 +1162,7 @@ namespace WeltaRia.BusinessLogic
 
         /// <summary>
         /// Nomenclature selection is never complete. Otherwise the group must have no stop, and the
-        /// loop below sets incomplete on any limitation whose level is not HardStopE. It does not
-        /// check for hard stops.
+        /// loop below sets incomplete on any hard-stop limitation, HardStopE included.
         /// </summary>
         public static bool DetermineIfUnitComplete(System.Collections.ArrayList limitations, CurrentConfiguratorState currentConfiguratorState, AWindowGroup windowGroup)
         {
@@ -1177,7 +1176,7 @@ namespace WeltaRia.BusinessLogic
             {
                 foreach (Limitations limit in limitations)
                 {
-                    if (limit.LimitationLevel != LimitationLevels.HardStopE)
+                    if (limit.IsHardStop || limit.LimitationLevel == LimitationLevels.HardStopE)
                     {
                         determinedIfUnitComplete = false;
                         break;

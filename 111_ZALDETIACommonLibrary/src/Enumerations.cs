@@ -205,8 +205,11 @@ namespace ZALDETIA.CommonLibrary
     public enum StopTypeEnum
     {
         None = 0,
+        TAG_StopType_None = None, // 016's names for these three stops
         SoftStop = 1,
+        TAG_StopType_Soft = SoftStop,
         HardStop = 2,
+        TAG_StopType_Hard = HardStop,
         DontAllowCertify = 3,
         DontAllowOrder = 4,
         Stop = 5,
@@ -229,9 +232,6 @@ namespace ZALDETIA.CommonLibrary
         NotRequired = 21,
         Off = 22,
         Soft = 23,
-        TAG_StopType_Hard = 24,
-        TAG_StopType_None = 25,
-        TAG_StopType_Soft = 26,
         Unset = 27,
         Windows = 28,
         // Named by 152's helpers (ZALDETIA.HelperClasses).

@@ -1,4 +1,8 @@
+using System.Collections;
+using Moq;
+using WeltaRia;
 using WeltaRia.BusinessLogic;
+using WeltaRia.Data;
 using Xunit;
 
 namespace Suite.Tests
@@ -25,6 +29,19 @@ namespace Suite.Tests
             Assert.Null(InitiateSessionFromWindowSetIDResultStatic.GetErrorMessage(InitiateSessionFromWindowSetIDResult.Success));
             Assert.Equal("Window set brand does not exist",
                 InitiateSessionFromWindowSetIDResultStatic.GetErrorMessage(InitiateSessionFromWindowSetIDResult.InvalidBrand));
+        }
+
+        [Fact]
+        public void OnlyHardStopLimitationsLeaveAUnitIncomplete()
+        {
+            var group = new WindowGroup(new Mock<IAppDataAccess>().Object, null);
+            // A unit with no stops is complete; only hard-stop limitations hold it back.
+            Assert.True(BusinessLogicDEC.DetermineIfUnitComplete(group, null));
+            foreach (var level in new[] { LimitationLevels.SoftWarning, LimitationLevels.HardStopE, LimitationLevels.CannotBuild })
+            {
+                var limits = new ArrayList { new Limitations { LimitationLevel = level } };
+                Assert.Equal(level == LimitationLevels.SoftWarning, BusinessLogicDEC.DetermineIfUnitComplete(limits, CurrentConfiguratorState.DEC, group));
+            }
         }
     }
 }
