@@ -43,15 +43,15 @@ namespace WeltaRia.Data
             {
                 // If the dates do not match (and this isn't an initial edition of the nomenclature) we must return the edition of the nomenclature current before the rule date.  We are doing a '<' comparison 
                 // however on dates that have a hh:mm:ss value that is non-zero e.g. 2008-01-01 04:25:15 is later than 2008-01-01 00:00:00.  To deal with this we would have to typically call DateTime.AddMilliseconds
-                // on the effective date with some arbitrary value. AddDays is cleaner and using millisecond values doesn't otherwise give any improved accuracy - we are dealing with simulated database time abstraction;
+                // on the effective date with some arbitrary value. Taking the date alone is cleaner and using millisecond values doesn't otherwise give any improved accuracy - we are dealing with simulated database time abstraction;
                 // the nomenclature files are decoded down to a day period anyway.
                 if (!matchingNomenclatureEffectiveFrom)
                 {
-                    // With the strict '<' comparison below, moving the date one day forward makes
-                    // an edition that starts on the rule date itself count as already in force.
-                    // For example, a rule date of 2008-01-01 becomes 2008-01-02, so an edition
-                    // effective from 2008-01-01 00:00:00 is picked rather than the one before it.
-                    effectiveDate = effectiveDate.AddDays(1);
+                    // With the strict '<' comparison below, dropping the time of day makes an
+                    // edition that starts on the rule date itself count as not yet in force.
+                    // For example, a rule date of 2008-01-01 04:25:15 becomes 2008-01-01, so the
+                    // edition before one effective from 2008-01-01 00:00:00 is picked.
+                    effectiveDate = effectiveDate.Date;
                 }
                 DBFactory.AddParameterDate(q, "@EffDt", effectiveDate);
                 StringBuilder tsql = new StringBuilder(527);

@@ -33,7 +33,7 @@ namespace WeltaRia.Data
       {
         AWindowGroup window = (AWindowGroup) obj;
         // The dimensions and generated data are loaded only from schema version 12 on, and only
-        // for clear-text XML or Raptor DB packages. Any other method raises an error.
+        // for the DBDriven and FromPK data methods. Any other method raises an error.
         if ((int) dataAccess.CurrentSchemaVersion >= 12)
         {
           if (dataAccess.PKDataMethod == PKDataMethods.DBDriven)

@@ -86,6 +86,33 @@ namespace Suite.Tests
         }
 
         [Fact]
+        public void AllQuickCodesOfADatabaseWithoutTheSecondStandardsTableAreListed()
+        {
+            WithLocalDatabase(76, new[] {
+                "CREATE TABLE QuickCode (ID guid, Code text, StopAtLayout int, WindowSetID int, NumberWide int)",
+                "INSERT INTO QuickCode VALUES ('" + Guid.NewGuid() + "', 'EW2', 1, 12, 2)" }, da =>
+            {
+                Assert.Equal(new[] { "EW2" }, da.GetAllQuickCodes().Cast<QuickCode>().Select(q => q.Code));
+            });
+        }
+
+        [Fact]
+        public void TheNomenclatureEditionInForceBeforeTheEffectiveDateIsTakenOnTheDayANewOneBegins()
+        {
+            WithLocalDatabase(78, new[] {
+                "CREATE TABLE Nomenclatures (ID int, BackendName text, WindowSetID int)",
+                "CREATE TABLE NomenclatureVersions (NomenclatureID int, BackendName text, DisplayName text, EffectiveFrom datetime)",
+                "CREATE TABLE WindowSets (WindowSetID int, DISPNAME text)",
+                "INSERT INTO Nomenclatures VALUES (1, 'N', NULL)",
+                "INSERT INTO NomenclatureVersions VALUES (1, 'old', 'Old', '2000-01-01 00:00:00')",
+                "INSERT INTO NomenclatureVersions VALUES (1, 'previous', 'Previous', '" + DateTime.Today.AddDays(-1).ToString("yyyy-MM-dd HH:mm:ss") + "')",
+                "INSERT INTO NomenclatureVersions VALUES (1, 'new', 'New', '" + DateTime.Today.ToString("yyyy-MM-dd HH:mm:ss") + "')" }, da =>
+            {
+                Assert.Equal(new[] { "previous" }, da.GetEffectiveNomenclatureVersions().Select(v => v.VersionBackendName));
+            });
+        }
+
+        [Fact]
         public void SeriesWithANullOrNumericActiveFlagAreListed()
         {
             WithLocalDatabase(73, new[] {
