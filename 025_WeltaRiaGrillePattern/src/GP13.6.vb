@@ -469,15 +469,15 @@ Partial Public Class GP13
         DOStartX = DOStartX + owindow.StartX
 
         Dim oaStartX As Single, oaWidth As Single
-        ' When the glass has no segment list, or it yields no compensated segments, both outputs
-        ' end as zero. Otherwise they take the overall start and width of the first compensated
-        ' segment, replacing the per-shape results worked out above.
+        ' With compensated segments, both outputs take the overall start and width of the first
+        ' one. When the glass has no segment list, or it yields no compensated segments, the
+        ' per-shape results worked out above stand.
         If Not IsNothing(segcomp) AndAlso segcomp.Length > 0 Then
             oaStartX = segcomp(0).OAStartX
             oaWidth = segcomp(0).OAWidth
+            DOStartX = oaStartX
+            DOWidth = oaWidth
         End If
-        DOStartX = oaStartX
-        DOWidth = oaWidth
 
         GetDOWidth = pitchx
 

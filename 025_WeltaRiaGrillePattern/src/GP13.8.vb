@@ -129,7 +129,7 @@ Partial Public Class GP13
             oquestion = oglass.Questions("Bring Vertical Bars Through")
             oquestion.Locked = False
             oprevBarsNum = GetPreviousVerticalGrilleBars(oglass)
-            Dim bAllowVerticalThrough As Boolean = Me.ValidatePreviousGrilleBars(oglass, oprevBarsNum, iPrevAllowableNumWide)
+            Dim bAllowVerticalThrough As Boolean = Me.ValidatePreviousGrilleBars(oglass, oprevBarsNum, iPrevAllowableNumWide, iPrevAllowablePatternNum)
 
             If bMustMatchVertical And bAllowVerticalThrough Then
                 If bDaylightChangeable Then

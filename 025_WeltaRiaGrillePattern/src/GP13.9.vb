@@ -722,11 +722,10 @@ Partial Public Class GP13
     Private Function GetPreviousPoints(ByVal oGlass As Glass) As GrilleBarList
         Dim oGridlines As GrilleBarList = New GrilleBarList
         Dim oGB As GrilleBar
-        Dim sngCPCoordinate As Drawing.Point
+        Dim sngCPCoordinate As Point
         For Each sngCPCoordinate In Me.SelectedConnectionPoints
-            ' An empty Point has both X and Y at 0, so a connection point at the origin is
-            ' ignored.
-            If Not sngCPCoordinate.IsEmpty Then
+            ' The list holds the window's connection points; a missing entry is skipped.
+            If Not sngCPCoordinate Is Nothing Then
                 ' Only X decides. A point lying on a glass edge is excluded.
                 If (sngCPCoordinate.X > oGlass.DOStartX) And (sngCPCoordinate.X < oGlass.DOStartX + oGlass.DOWidth) Then
                     oGB = New GrilleBar

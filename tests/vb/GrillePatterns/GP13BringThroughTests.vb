@@ -43,14 +43,8 @@ Public Class GP13BringThroughTests
         Return gp
     End Function
 
-    <Fact>
-    Public Sub SecondPane_IsOfferedTheFirstPanesHorizontalBars()
-        Dim f = GrillePatternTests.NewFactory()
-        Dim gp = NewPattern13(f)
-        Dim w = GrillePatternTests.NewSash(f, gp)
-        w.WindowType = WindowTypes.Square
-        w.glass(0).GlassShape = WindowTypes.Square
-        w.glass.Add(New Glass With {.StartX = 40, .StartY = 5, .Width = 30, .Height = 40, .DOStartX = 40, .DOStartY = 5, .DOWidth = 30, .DOHeight = 40, .GlassShape = WindowTypes.Square})
+    ''' <summary>Gives each pane the pattern's questions, joins the data layer and library, and lays the pattern out.</summary>
+    Private Shared Sub LayOut(gp As clsGrillePattern, w As Window)
         For Each g As Glass In w.glass
             g.Questions = CType(gp.Questions.Clone(), QuestionList)
         Next
@@ -63,6 +57,17 @@ Public Class GP13BringThroughTests
 
         gp.Initialize()
         gp.ApplyLayout()
+    End Sub
+
+    <Fact>
+    Public Sub SecondPane_IsOfferedTheFirstPanesHorizontalBars()
+        Dim f = GrillePatternTests.NewFactory()
+        Dim gp = NewPattern13(f)
+        Dim w = GrillePatternTests.NewSash(f, gp)
+        w.WindowType = WindowTypes.Square
+        w.glass(0).GlassShape = WindowTypes.Square
+        w.glass.Add(New Glass With {.StartX = 40, .StartY = 5, .Width = 30, .Height = 40, .DOStartX = 40, .DOStartY = 5, .DOWidth = 30, .DOHeight = 40, .GlassShape = WindowTypes.Square})
+        LayOut(gp, w)
 
         ' two lites high: the first pane gets its middle bar, and the second pane, beside it at the
         ' same height, is offered that bar, brings it through by default and draws it at that height
@@ -73,5 +78,26 @@ Public Class GP13BringThroughTests
         Assert.Equal({GrilleBarTypes.Horizontal, GrilleBarTypes.Horizontal}, bars.Select(Function(b) b.GrilleBarType).ToArray())
         Assert.Equal({10.0F, 40.0F}, bars.Select(Function(b) b.DrawStartX).ToArray())
         Assert.Equal({25.0F, 25.0F}, bars.Select(Function(b) b.DrawStartY).ToArray())
+    End Sub
+
+    ''' <summary>The 30 wide pane at x 10 of a sash of the given type, with one connection point picked at (x, 20).</summary>
+    Private Shared Function CustomAlignedOffered(windowType As WindowTypes, x As Single) As Boolean
+        Dim f = GrillePatternTests.NewFactory()
+        Dim gp = NewPattern13(f)
+        Dim w = GrillePatternTests.NewSash(f, gp)
+        w.WindowType = windowType
+        w.glass(0).GlassShape = WindowTypes.Square
+        gp.SelectedConnectionPoints.Add(New WeltaRia.Point(x, 20))
+        LayOut(gp, w)
+        Return w.glass(0).Questions("Bring Vertical Bars Through").Answers("Custom Aligned").Visible
+    End Function
+
+    <Fact>
+    Public Sub ConnectionPoints_OfferCustomAlignedBars()
+        ' a point at the middle of the pane: one bar there, two lites
+        Assert.True(CustomAlignedOffered(WindowTypes.Square, 25))
+        ' in a center peak gable a point left of the pane's centre (25) stands for a mirrored
+        ' pair of bars, so it is counted against the pane's own start and width
+        Assert.True(CustomAlignedOffered(WindowTypes.CenterPeakGable, 17))
     End Sub
 End Class
