@@ -450,7 +450,8 @@ private void RefreshHeaderList(string sHeaderName)
 
 /// <summary>
 /// Checks run in this order: empty name, duplicate name, logo size, default confirmation. Any
-/// rejection returns false before a header is changed.
+/// rejection returns false before a header is changed. A header that keeps its own name is not
+/// checked as a duplicate of itself.
 /// </summary>
 private bool SaveCurrentHeader()
 {
@@ -459,7 +460,7 @@ private bool SaveCurrentHeader()
         MessageBox.Show(Strings.QuoteHeaderIsEmpty, ParentForm.Text);
         return false;
     }
-    if (m_Unsaved && (m_oCurrentQuotePrintHeader == null || (m_oCurrentQuotePrintHeader != null && m_oCurrentQuotePrintHeader.Action != QuotePrintHeaderAction.New)))
+    if (m_Unsaved && (m_oCurrentQuotePrintHeader == null || (m_oCurrentQuotePrintHeader != null && m_oCurrentQuotePrintHeader.Action != QuotePrintHeaderAction.New && m_oCurrentQuotePrintHeader.RealName.Trim() != tbHeaderName.Text.Trim())))
     {
         QuotePrintHeader oHead = QuotePrintHeaders.Find(qph => qph.RealName == tbHeaderName.Text.Trim());
         // A local name held only by a Delete-flagged header is free locally, but it is still

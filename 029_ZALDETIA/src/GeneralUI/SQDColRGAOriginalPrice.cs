@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary.Quotation;
 
@@ -11,6 +12,8 @@ namespace ZALDETIA.GeneralUI
     public class SQDColRGAOriginalPrice : SelectedQuoteData
     {
         DataGridViewTextBoxColumn column;
+        // New lines whose customer price a save of this window has grossed up already.
+        List<Guid> grossedUpLines = new List<Guid>();
 
         public SQDColRGAOriginalPrice()
             : this(false)
@@ -99,9 +102,11 @@ namespace ZALDETIA.GeneralUI
                 Guid sourceLI = oSelLI.SourceLineItem;
 
                 // Only new lines are changed. CustomerPrice is grossed up by the same rule as the
-                // display, so calling this twice divides twice.
-                if (oSelLI.SourceLineItem == Guid.Empty)
+                // display, once per line for this window: a later save of the same window finds the
+                // price grossed up already.
+                if (oSelLI.SourceLineItem == Guid.Empty && !grossedUpLines.Contains(oSelLI.LineItemID))
                 {
+                    grossedUpLines.Add(oSelLI.LineItemID);
                     //the line item is newly created, calculate the price
                     if ((1.0 - oSelLI.RestockPct) > 0)
                     {

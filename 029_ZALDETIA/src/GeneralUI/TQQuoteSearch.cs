@@ -442,7 +442,7 @@ namespace ZALDETIA.GeneralUI
 			{
 				ZALDETIABox.Show(GeneralUIResources.Strings.TheCurrentSearchHasNoResultsToDisplayPleaseTryADifferentSearch, GeneralUIResources.Strings.Information);
 			}
-			this.DisplayResult(oResult.SearchResultList);
+			this.DisplayResult(oResult != null ? oResult.SearchResultList : new FieldCollectionList());
 			this.Cursor = Cursors.Default;
 		}
 

@@ -36,6 +36,7 @@ namespace ZALDETIA.GeneralUI
             resources.ApplyResources(this.checkBoxActive, "checkBoxActive");
             this.checkBoxActive.Name = "checkBoxActive";
             this.checkBoxActive.UseVisualStyleBackColor = true;
+            this.checkBoxActive.CheckedChanged += new System.EventHandler(this.checkBoxActive_CheckedChanged);
             // 
             // textBoxAssociatedClient
             // 
@@ -52,6 +53,7 @@ namespace ZALDETIA.GeneralUI
             // 
             resources.ApplyResources(this.textBoxTemplateDescription, "textBoxTemplateDescription");
             this.textBoxTemplateDescription.Name = "textBoxTemplateDescription";
+            this.textBoxTemplateDescription.TextChanged += new System.EventHandler(this.textBoxTemplateDescription_TextChanged);
             // 
             // labelTemplateDescription
             // 
@@ -62,6 +64,7 @@ namespace ZALDETIA.GeneralUI
             // 
             resources.ApplyResources(this.textBoxTemplateName, "textBoxTemplateName");
             this.textBoxTemplateName.Name = "textBoxTemplateName";
+            this.textBoxTemplateName.TextChanged += new System.EventHandler(this.textBoxTemplateName_TextChanged);
             // 
             // labelTemplateName
             // 

@@ -169,6 +169,11 @@ namespace ZALDETIA.GeneralUI
 			m_oCSO.NameSearchString = clientName;
 			m_oCSO.BillToSearchString = billTo;
 			m_oCSO.ExtraField4SearchString = ExtralField;
+			m_oCSO.OnlyParentClients = m_bOnlyAllowParentClients;
+			if (m_oRestrictByParentClient != null)
+			{
+				m_oCSO.RestrictByParentClient = m_oRestrictByParentClient.ClientID;
+			}
 
 			// A chosen parent client counts as a criterion on its own, even with every text box
 			// empty.
@@ -191,7 +196,7 @@ namespace ZALDETIA.GeneralUI
 			ClientSearchInformationList results = new ClientSearchInformationList();
 			if (m_bIsManufacturer)
 			{
-				// Manufacturer user - no ParentClientID restriction
+				// Manufacturer user - no restriction by the user's own parentage
 				results = m_oRDASQL.GetClientSearchResults(m_oCSO);
 			}
 			else
