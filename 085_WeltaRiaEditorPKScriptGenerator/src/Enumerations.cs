@@ -276,9 +276,6 @@ namespace WeltaRiaEditor.PKScriptGenerator
         FreeText,
         FreeNumeric,
 
-        // Named by 034's templates logic (appended).
-        Selected,
-        NotSelected,
         // Named by 188's rule builder (appended).
         Equals
     }

@@ -361,8 +361,8 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             GroupQueryResult = TemplatesLogicCore.CoreRoutines.SqlRoutines.ExecuteSQLQuery(CoreSettings.CurrentSystemSettings.ParadigmPlusConnection, "SELECT GroupID FROM Questions WHERE QuestionID = '" + SourceRuleQuestion.QuestionID + "'").Tables[0].Rows[0]["GroupID"].ToString();
             switch (SourceRuleQuestion.QuestionConditionType)
             {
-              case PKScriptGenerator.QuestionConditionTypes.NotSelected:
-              case PKScriptGenerator.QuestionConditionTypes.Selected:
+              case PKScriptGenerator.QuestionConditionTypes.FreeText:
+              case PKScriptGenerator.QuestionConditionTypes.FreeNumeric:
                 sb.Append("INSERT INTO SimpleRuleQuestions (QuestionGroupID, QuestionID, AnswerValue, QuestionConditionType");
                 if ((int)DBSchema >= 38)
                 {
@@ -409,8 +409,8 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             GroupQueryResult = TemplatesLogicCore.CoreRoutines.SqlRoutines.ExecuteSQLQuery(CoreSettings.CurrentSystemSettings.ParadigmPlusConnection, "SELECT GroupID FROM WrappingQuestions WHERE QuestionID = '" + SourceRuleQuestion.QuestionID + "'").Tables[0].Rows[0]["GroupID"].ToString();
             switch (SourceRuleQuestion.QuestionConditionType)
             {
-              case PKScriptGenerator.QuestionConditionTypes.NotSelected:
-              case PKScriptGenerator.QuestionConditionTypes.Selected:
+              case PKScriptGenerator.QuestionConditionTypes.FreeText:
+              case PKScriptGenerator.QuestionConditionTypes.FreeNumeric:
 
                 sb.Append("INSERT INTO SimpleRuleQuestions (WrappingQuestionGroupID, WrappingQuestionID, AnswerValue, QuestionConditionType");
                 if ((int)DBSchema >= 38)
@@ -453,8 +453,8 @@ namespace WeltaRiaEditor.TemplatesLogicCore
         case PKScriptGenerator.SimpleRuleQuestionTypes.GrilleAppQuestion:
           switch (SourceRuleQuestion.QuestionConditionType)
           {
-            case PKScriptGenerator.QuestionConditionTypes.NotSelected:
-            case PKScriptGenerator.QuestionConditionTypes.Selected:
+            case PKScriptGenerator.QuestionConditionTypes.FreeText:
+            case PKScriptGenerator.QuestionConditionTypes.FreeNumeric:
               sb.Append("INSERT INTO SimpleRuleQuestions (GrilleAppQuestionID, AnswerValue, QuestionConditionType");
               if ((int)DBSchema >= 38)
               {
@@ -495,7 +495,8 @@ namespace WeltaRiaEditor.TemplatesLogicCore
         case PKScriptGenerator.SimpleRuleQuestionTypes.WindowDimension:
           switch (SourceRuleQuestion.QuestionConditionType)
           {
-            case PKScriptGenerator.QuestionConditionTypes.Selected:
+            case PKScriptGenerator.QuestionConditionTypes.FreeText:
+            case PKScriptGenerator.QuestionConditionTypes.FreeNumeric:
 
               sb.Append("INSERT INTO SimpleRuleQuestions (DimensionID, AnswerValue, QuestionConditionType");
               if ((int)DBSchema >= 38)
