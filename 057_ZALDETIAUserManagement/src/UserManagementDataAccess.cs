@@ -1017,10 +1017,9 @@ namespace ZALDETIA.UserManagement
                     {
                         if (this.LoginUser() == ReturnCodes.Success)
                         {
-                            // After the new login the retry calls the simpler overload and fills
-                            // userList, but outputParams still holds the first attempt's empty
-                            // result, so the empty check below returns an empty list.
-                            DoGetUsersCorrespondingTo(userID, isManufacturer, userManagementService, out userList);
+                            // After the new login the same search is sent again, and its result is
+                            // the one read below.
+                            DoGetUsersCorrespondingTo(inputParams, userManagementService, out outputParams, encoding);
                         }
                     }
                     outputOfGetUsersCorrespondingTo = outputParams.SerializedUsers;
