@@ -338,5 +338,33 @@ namespace WeltaRia.PKLibrary
                 Assert.Contains("<message> Max Frame Width cannot be greater than 60</message>", line.GetAllLimitations());
             }
         }
+
+        // The PK testing calls (here the limitations of a window set the product lacks) mark the PK error file beside the
+        // configurator for their run and put it back after, as its other calls do, so its later work shows PK errors again.
+        [Fact]
+        public void APKTestingCall_PutsThePKErrorFileBackAfter()
+        {
+            using (var install = new Installation())
+            {
+                dynamic configurator = install.Configurator(null, "<ParadigmPlusAppConfig/>");
+                // The configurator's assembly stays loaded from the folder of the test that loaded it first, which may be gone.
+                string folder = Path.GetDirectoryName(((object)configurator).GetType().Assembly.Location), file = Path.Combine(folder, "PKError.config");
+                string root = Path.GetFullPath(Path.Combine(folder, "..", "..", ".."));
+                bool made = !Directory.Exists(root);
+                Directory.CreateDirectory(folder);
+                File.WriteAllText(file, "<PKError><Settings RunningOnServer=\"False\" /></PKError>");
+                try
+                {
+                    IDictionary<string, string> limitations = configurator.GetLimitationsListForWindowset(12);
+
+                    Assert.Empty(limitations);
+                    Assert.Contains("RunningOnServer=\"False\"", File.ReadAllText(file));
+                }
+                finally
+                {
+                    if (made) Directory.Delete(root, true); else File.Delete(file);
+                }
+            }
+        }
     }
 }

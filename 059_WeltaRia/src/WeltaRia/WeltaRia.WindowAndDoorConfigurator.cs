@@ -226,7 +226,7 @@ namespace WeltaRia
                 this.oDA,
                 null,
                 iconAppIcon,
-                originalLIM.LineItemMasterID))
+                originalLIM == null ? wg.LineItemMasterID : originalLIM.LineItemMasterID))
             {
                 form.ShowBOM += this.DisplaySGBOM;
                 form.ChooseNewShape += this.OnChooseNewShapeForSG;

@@ -328,23 +328,30 @@ namespace WeltaRia
             //Turn off error suppression for PK erroring
             ModfifyPkErrorXML(true);
 
-            List<string> callSizes = new List<string>();
-            // With a glass-size measurement the overall-width dimension is listed. With any other
-            // measurement type the overall height is listed.
-            MeasurementTypes measurementKind = measurementType == FrameMeasurementType.GlassSize ? MeasurementTypes.OverallWidth : MeasurementTypes.OverallHeight;
-
-            if (NewWindowGroupFromWSID(windowsetId))   //assume always called with a brand new WindowSetId
+            try
             {
-                AWindowGroup windowgroup = this.windowgroup;
-                // The lock check is skipped so that a locked size list still gives its call sizes.
-                Dimension dim = GetValidCallSizeDimension(windowgroup.WindowSets[0].Windows[0], measurementKind, true);
-                foreach(Answer answer in GetValidCallSizeAnswers(dim, windowgroup.ParadigmPlusAppConfig))
-                {
-                    callSizes.Add(answer.DisplayName);
-                }
-            }
+                List<string> callSizes = new List<string>();
+                // With a glass-size measurement the overall-width dimension is listed. With any other
+                // measurement type the overall height is listed.
+                MeasurementTypes measurementKind = measurementType == FrameMeasurementType.GlassSize ? MeasurementTypes.OverallWidth : MeasurementTypes.OverallHeight;
 
-            return callSizes;
+                if (NewWindowGroupFromWSID(windowsetId))   //assume always called with a brand new WindowSetId
+                {
+                    AWindowGroup windowgroup = this.windowgroup;
+                    // The lock check is skipped so that a locked size list still gives its call sizes.
+                    Dimension dim = GetValidCallSizeDimension(windowgroup.WindowSets[0].Windows[0], measurementKind, true);
+                    foreach(Answer answer in GetValidCallSizeAnswers(dim, windowgroup.ParadigmPlusAppConfig))
+                    {
+                        callSizes.Add(answer.DisplayName);
+                    }
+                }
+
+                return callSizes;
+            }
+            finally
+            {
+                ModfifyPkErrorXML(false);
+            }
         }
 
 
@@ -358,26 +365,33 @@ namespace WeltaRia
             //Turn off error suppression for PK erroring
             ModfifyPkErrorXML(true);
 
-            Dictionary<string, string> limitations = new Dictionary<string, string>();
-
-            if (NewWindowGroupFromWSID(windowsetId))   //assume always called with a brand new WindowSetId
+            try
             {
-                AWindowset ws = windowgroup.WindowSets[0];
-                List<LimitationValue> lvList = oDA.GetLimitationValues(ws.SeriesID, ws.ProductType, ws.Shape, ws.BaseProductType, ws.ProductConfiguration, true) as List<LimitationValue>;
+                Dictionary<string, string> limitations = new Dictionary<string, string>();
 
-                // Only the four frame width and height limits are kept. A repeated backend name
-                // would make Add throw.
-                foreach (LimitationValue lv in lvList)
+                if (NewWindowGroupFromWSID(windowsetId))   //assume always called with a brand new WindowSetId
                 {
-                    if (lv.BackendName == "Min Frame Width" || lv.BackendName == "Max Frame Width" || lv.BackendName == "Min Frame Height" || lv.BackendName == "Max Frame Height")
+                    AWindowset ws = windowgroup.WindowSets[0];
+                    List<LimitationValue> lvList = oDA.GetLimitationValues(ws.SeriesID, ws.ProductType, ws.Shape, ws.BaseProductType, ws.ProductConfiguration, true) as List<LimitationValue>;
+
+                    // Only the four frame width and height limits are kept. A repeated backend name
+                    // would make Add throw.
+                    foreach (LimitationValue lv in lvList)
                     {
-                        limitations.Add(lv.BackendName, lv.Value);
+                        if (lv.BackendName == "Min Frame Width" || lv.BackendName == "Max Frame Width" || lv.BackendName == "Min Frame Height" || lv.BackendName == "Max Frame Height")
+                        {
+                            limitations.Add(lv.BackendName, lv.Value);
+                        }
                     }
+
                 }
 
+                return limitations;
             }
-
-            return limitations;
+            finally
+            {
+                ModfifyPkErrorXML(false);
+            }
         }
 
 
@@ -386,45 +400,52 @@ namespace WeltaRia
             //Turn off error suppression for PK erroring
             ModfifyPkErrorXML(true);
 
-            MIREVELLibrary lib = (MIREVELLibrary)oDA.GetLibrary();
-            CustomDimension custDim = new CustomDimension();
-
-            if (NewWindowGroupFromWSID(windowsetId))  //assume always called with a brand new WindowSetId
+            try
             {
-                AWindowGroup windowgroup = this.windowgroup;
-                CustomDimensionsParameters oParms = new CustomDimensionsParameters();
-                oParms.Dimensions = new DimensionList();
-                oParms.Windowset = windowgroup.WindowSets[0];
+                MIREVELLibrary lib = (MIREVELLibrary)oDA.GetLibrary();
+                CustomDimension custDim = new CustomDimension();
 
-                lib.GetPKTestingCustomDimensions(oParms);
-                // Null means the library returned no dimensions. An empty CustomDimension means
-                // the window group could not be built.
-                if (oParms.Dimensions.Count == 0)
+                if (NewWindowGroupFromWSID(windowsetId))  //assume always called with a brand new WindowSetId
                 {
-                    return null;
-                }
-                else
-                {
-                    // Each pass overwrites custDim, so when there are several dimensions only the
-                    // last one is returned.
-                    foreach (Dimension d in oParms.Dimensions)
+                    AWindowGroup windowgroup = this.windowgroup;
+                    CustomDimensionsParameters oParms = new CustomDimensionsParameters();
+                    oParms.Dimensions = new DimensionList();
+                    oParms.Windowset = windowgroup.WindowSets[0];
+
+                    lib.GetPKTestingCustomDimensions(oParms);
+                    // Null means the library returned no dimensions. An empty CustomDimension means
+                    // the window group could not be built.
+                    if (oParms.Dimensions.Count == 0)
                     {
-                        List<CustomDimensionAsnswer> answers = new List<CustomDimensionAsnswer>();
-                        foreach (Answer a in d.Answers)
+                        return null;
+                    }
+                    else
+                    {
+                        // Each pass overwrites custDim, so when there are several dimensions only the
+                        // last one is returned.
+                        foreach (Dimension d in oParms.Dimensions)
                         {
-                            CustomDimensionAsnswer custDimAns = new CustomDimensionAsnswer();
-                            custDimAns.BackendName = a.BackendName;
-                            custDimAns.DisplayName = a.DisplayName;
-                            answers.Add(custDimAns);
+                            List<CustomDimensionAsnswer> answers = new List<CustomDimensionAsnswer>();
+                            foreach (Answer a in d.Answers)
+                            {
+                                CustomDimensionAsnswer custDimAns = new CustomDimensionAsnswer();
+                                custDimAns.BackendName = a.BackendName;
+                                custDimAns.DisplayName = a.DisplayName;
+                                answers.Add(custDimAns);
+                            }
+                            custDim.BackendName = d.BackendName;
+                            custDim.DisplayName = d.DisplayName;
+                            custDim.Answers = answers;
                         }
-                        custDim.BackendName = d.BackendName;
-                        custDim.DisplayName = d.DisplayName;
-                        custDim.Answers = answers;
                     }
                 }
-            }
 
-            return custDim;
+                return custDim;
+            }
+            finally
+            {
+                ModfifyPkErrorXML(false);
+            }
         }
 
 
