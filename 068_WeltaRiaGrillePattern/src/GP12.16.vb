@@ -15,7 +15,7 @@ Partial Public Class GP12
     ''' ring offset by minus the offset and an outer ring offset by width minus offset. When
     ''' oGlass is given, its daylight-opening bounds and segments come from the inner ring.
     ''' </summary>
-    Private Sub DrawSurround(ByRef oSegs() As CompSegment, ByRef oLayer As DorroTo.RenderControl.Primes.LayerContainer, ByRef oFill As DorroTo.RenderControl.Primes.PrimeFill, ByVal SurroundSillOffsetfromDLO As Single, ByVal SurroundSideOffsetfromDLO As Single, ByVal SurroundHeadOffsetfromDLO As Single, ByVal SurroundSillWidth As Single, ByVal SurroundSideWidth As Single, ByVal SurroundHeadWidth As Single, Optional ByVal oGlass As Glass = Nothing)
+    Private Sub DrawSurround(ByVal oSegs() As CompSegment, ByRef oLayer As DorroTo.RenderControl.Primes.LayerContainer, ByRef oFill As DorroTo.RenderControl.Primes.PrimeFill, ByVal SurroundSillOffsetfromDLO As Single, ByVal SurroundSideOffsetfromDLO As Single, ByVal SurroundHeadOffsetfromDLO As Single, ByVal SurroundSillWidth As Single, ByVal SurroundSideWidth As Single, ByVal SurroundHeadWidth As Single, Optional ByVal oGlass As Glass = Nothing)
         Dim i As Integer
         Dim dblStartAngle As Double
         Dim CS As CompSettings
@@ -68,9 +68,9 @@ Partial Public Class GP12
         TempSeg(0).OAStartY = TempSeg2(0).OAStartY
 
 
-        ' When CalcCompLengths returned a different segment count, oSegs is replaced by the inner
-        ' ring, which the caller also sees through ByRef. The outer ring below is then offset by the
-        ' width alone from that inner ring rather than from the original segments.
+        ' When CalcCompLengths returned a different segment count, oSegs is replaced here by the
+        ' inner ring; the caller's variable keeps its own segments. The outer ring below is then
+        ' offset by the width alone from that inner ring rather than from the original segments.
         If UBound(oSegs) = UBound(TempSeg2) Then
             CS.HeadO = SurroundHeadWidth - SurroundHeadOffsetfromDLO
             CS.LeftSideO = SurroundSideWidth - SurroundSideOffsetfromDLO
